@@ -1,0 +1,272 @@
+Option Strict Off
+Imports QSSDBIDll.DBMgr
+Imports QSSNETBase
+Imports QSSNETShared
+Imports System.Data.SqlClient
+Imports System.Runtime.InteropServices
+Imports LorroZo.TELTANORNetBase
+Imports LorroZo.TELTANORNetBase.QSSHPNET
+Partial Public Class PERPAY
+
+
+    Partial Public Structure W2REC09
+        Implements IMasterfileRetriever
+        'VATIF-2506 Changes for NQP Reportable for 457B
+        Public Function FromString(ByVal str As String,
+                          ByVal DataFormatString As String) As W2REC09 Implements IMasterfileRetriever.FromstrING
+            Try
+                Dim NewObject As New W2REC09(Nothing)
+
+                Dim sSuppliedString As String
+
+                sSuppliedString = Trim(UCase(DataFormatString))
+
+                If sSuppliedString = "QDBI" Then
+                    sQDBIInt = sQDBIInt.fromstring(str)
+
+                    'Begin transferring over old properties for compatibility
+                    NewObject.DiNo = DeflateString(New String(sQDBIInt.DiNo), 2, "0", True)
+                    NewObject.Ssn = HPUnsignedNumToVar(New String(sQDBIInt.Ssn), 0)
+                    NewObject.EmpType = HPStrToVBStr(New String(sQDBIInt.EmpType))
+                    NewObject.ExtrefNo = HPUnsignedNumToVar(New String(sQDBIInt.ExtrefNo), 0)
+                    NewObject.TaxYear = HPStrToVBStr(New String(sQDBIInt.TaxYear))
+                    NewObject.DateChanged = HPUnsignedNumToVBDate(New String(sQDBIInt.DateChanged))
+                    NewObject.LastName = HPStrToVBStr(New String(sQDBIInt.LastName))
+                    NewObject.FirstName = HPStrToVBStr(New String(sQDBIInt.FirstName))
+                    NewObject.Mi = HPStrToVBStr(New String(sQDBIInt.Mi))
+                    NewObject.Suffix = HPStrToVBStr(New String(sQDBIInt.Suffix))
+                    NewObject.Street = HPStrToVBStr(New String(sQDBIInt.Street))
+                    NewObject.City = HPStrToVBStr(New String(sQDBIInt.City))
+                    NewObject.State = HPStrToVBStr(New String(sQDBIInt.State))
+                    NewObject.ZipCode = HPStrToVBStr(New String(sQDBIInt.ZipCode))
+                    NewObject.ZipDash = HPStrToVBStr(New String(sQDBIInt.ZipDash))
+                    NewObject.ZipExt = HPStrToVBStr(New String(sQDBIInt.ZipExt))
+                    NewObject.PcNo = HPStrToVBStr(New String(sQDBIInt.PcNo))
+                    NewObject.RetSystem = HPStrToVBStr(New String(sQDBIInt.RetSystem))
+                    NewObject.PayLoc = HPStrToVBStr(New String(sQDBIInt.PayLoc))
+                    NewObject.PayLoc2 = HPStrToVBStr(New String(sQDBIInt.PayLoc2))
+                    NewObject.BirthYear = HPStrToVBStr(New String(sQDBIInt.BirthYear)) 'VATIF-438
+                    NewObject.ExemSit = HPStrToVBStr(New String(sQDBIInt.ExemSit))
+                    NewObject.EmpInfoRfu = HPStrToVBStr(New String(sQDBIInt.EmpInfoRfu))
+                    NewObject.ControlDi = DeflateString(New String(sQDBIInt.ControlDi), 2, "0", True)
+                    NewObject.ControlSeq = HPStrToVBStr(New String(sQDBIInt.ControlSeq))
+                    NewObject.StateCode = HPStrToVBStr(New String(sQDBIInt.StateCode))
+                    NewObject.HandEnteredFlag = HPStrToVBStr(New String(sQDBIInt.HandEnteredFlag))
+                    NewObject.RetFlag = HPStrToVBStr(New String(sQDBIInt.RetFlag))
+                    NewObject.SsnFlag = HPStrToVBStr(New String(sQDBIInt.SsnFlag))
+                    NewObject.W23pSlFlag = HPStrToVBStr(New String(sQDBIInt.W23pSlFlag))
+                    NewObject.RetplanFlag = HPStrToVBStr(New String(sQDBIInt.RetplanFlag))
+                    NewObject.StatEmployee = HPStrToVBStr(New String(sQDBIInt.StatEmployee))
+                    NewObject.RecordSource = HPStrToVBStr(New String(sQDBIInt.RecordSource))
+                    NewObject.StateGrossIsValid = HPStrToVBStr(New String(sQDBIInt.StateGrossIsValid))
+                    NewObject.SuffixIsValid = HPStrToVBStr(New String(sQDBIInt.SuffixIsValid))
+                    NewObject.FlagRfu = HPStrToVBStr(New String(sQDBIInt.FlagRfu))
+                    NewObject.FedGross = QDBISignedNumToVar(New String(sQDBIInt.FedGross), 2)
+                    NewObject.FicaGross = QDBISignedNumToVar(New String(sQDBIInt.FicaGross), 2)
+                    'VATIF-2970 Changes Starts
+                    NewObject.Fica = QDBISignedNumToVar(New String(sQDBIInt.Fica), 2)
+                    NewObject.MedicareGross = QDBISignedNumToVar(New String(sQDBIInt.MedicareGross), 2)
+                    NewObject.Medicare = QDBISignedNumToVar(New String(sQDBIInt.Medicare), 2)
+                    NewObject.Fit = QDBISignedNumToVar(New String(sQDBIInt.Fit), 2)
+                    NewObject.Sit = QDBISignedNumToVar(New String(sQDBIInt.Sit), 2)
+                    NewObject.Sdi = QDBISignedNumToVar(New String(sQDBIInt.Sdi), 2)
+                    'VATIF-2970 Changes End
+                    NewObject.Eic = QDBISignedNumToVar(New String(sQDBIInt.Eic), 2)
+                    NewObject.CarAmount = QDBISignedNumToVar(New String(sQDBIInt.CarAmount), 2)
+                    NewObject.FringeOther = QDBISignedNumToVar(New String(sQDBIInt.FringeOther), 2)
+                    NewObject.NtxGross = QDBISignedNumToVar(New String(sQDBIInt.NtxGross), 2)
+                    NewObject.Gli = QDBISignedNumToVar(New String(sQDBIInt.Gli), 2)
+                    NewObject.Sui = QDBISignedNumToVar(New String(sQDBIInt.Sui), 2)
+                    NewObject.NqpNon457 = QDBISignedNumToVar(New String(sQDBIInt.NqpNon457), 2)
+                    NewObject.Nqp457 = QDBISignedNumToVar(New String(sQDBIInt.Nqp457), 2)
+                    NewObject.Eme = QDBISignedNumToVar(New String(sQDBIInt.Eme), 2)
+                    NewObject.StateGross = QDBISignedNumToVar(New String(sQDBIInt.StateGross), 2)
+                    NewObject.RetAddBack = QDBISignedNumToVar(New String(sQDBIInt.RetAddBack), 2)
+                    NewObject.DepCare = QDBISignedNumToVar(New String(sQDBIInt.DepCare), 2)
+                    NewObject.LocalGross1 = QDBISignedNumToVar(New String(sQDBIInt.LocalGross1), 2)
+                    NewObject.LocalTax1 = QDBISignedNumToVar(New String(sQDBIInt.LocalTax1), 2)
+                    NewObject.LocalGross2 = QDBISignedNumToVar(New String(sQDBIInt.LocalGross2), 2)
+                    NewObject.LocalTax2 = QDBISignedNumToVar(New String(sQDBIInt.LocalTax2), 2)
+                    NewObject.LocalCode1 = HPStrToVBStr(New String(sQDBIInt.LocalCode1))
+                    NewObject.LocalCode2 = HPStrToVBStr(New String(sQDBIInt.LocalCode2))
+                    NewObject.DcCode = HPStrToVBStr(New String(sQDBIInt.DcCode))
+                    NewObject.DcEmpe = QDBISignedNumToVar(New String(sQDBIInt.DcEmpe), 2)
+                    NewObject.DcEmpr = QDBISignedNumToVar(New String(sQDBIInt.DcEmpr), 2)
+                    NewObject.AddDcCode1 = HPStrToVBStr(New String(sQDBIInt.AddDcCode1))
+                    NewObject.AddDcEmpe1 = QDBISignedNumToVar(New String(sQDBIInt.AddDcEmpe1), 2)
+                    NewObject.AddDcEmpr1 = QDBISignedNumToVar(New String(sQDBIInt.AddDcEmpr1), 2)
+                    NewObject.AddDcCode2 = HPStrToVBStr(New String(sQDBIInt.AddDcCode2))
+                    NewObject.AddDcEmpe2 = QDBISignedNumToVar(New String(sQDBIInt.AddDcEmpe2), 2)
+                    NewObject.AddDcEmpr2 = QDBISignedNumToVar(New String(sQDBIInt.AddDcEmpr2), 2)
+                    NewObject.AddDcCode3 = HPStrToVBStr(New String(sQDBIInt.AddDcCode3))
+                    NewObject.AddDcEmpe3 = QDBISignedNumToVar(New String(sQDBIInt.AddDcEmpe3), 2)
+                    NewObject.AddDcEmpr3 = QDBISignedNumToVar(New String(sQDBIInt.AddDcEmpr3), 2)
+                    NewObject.SickPay = QDBISignedNumToVar(New String(sQDBIInt.SickPay), 2)
+                    NewObject.Ret1Ts = QDBISignedNumToVar(New String(sQDBIInt.Ret1Ts), 2)
+                    NewObject.Ret2Ts = QDBISignedNumToVar(New String(sQDBIInt.Ret2Ts), 2)
+                    NewObject.Ret3Ts = QDBISignedNumToVar(New String(sQDBIInt.Ret3Ts), 2)
+                    NewObject.Section125 = QDBISignedNumToVar(New String(sQDBIInt.Section125), 2)
+                    NewObject.OtherNtx = QDBISignedNumToVar(New String(sQDBIInt.OtherNtx), 2)
+                    NewObject.UncollOasdi = QDBISignedNumToVar(New String(sQDBIInt.UncollOasdi), 2)
+                    NewObject.UncollMedi = QDBISignedNumToVar(New String(sQDBIInt.UncollMedi), 2)
+                    NewObject.CityCode1 = HPStrToVBStr(New String(sQDBIInt.CityCode1))
+                    NewObject.CityCode2 = HPStrToVBStr(New String(sQDBIInt.CityCode2))
+                    NewObject.CityGross1 = QDBISignedNumToVar(New String(sQDBIInt.CityGross1), 2)
+                    NewObject.CityTax1 = QDBISignedNumToVar(New String(sQDBIInt.CityTax1), 2)
+                    NewObject.CityGross2 = QDBISignedNumToVar(New String(sQDBIInt.CityGross2), 2)
+                    NewObject.CityTax2 = QDBISignedNumToVar(New String(sQDBIInt.CityTax2), 2)
+                    'VATIF-2506 Changes Starts
+                    NewObject.FitAddbackGross = QDBISignedNumToVar(New String(sQDBIInt.FitAddbackGross), 2)
+                    NewObject.EmployerHsa = QDBISignedNumToVar(New String(sQDBIInt.EmployerHsa), 2)
+                    NewObject.SitAddbackGross = QDBISignedNumToVar(New String(sQDBIInt.SitAddbackGross), 2)
+                    NewObject.Roth401k = QDBISignedNumToVar(New String(sQDBIInt.Roth401k), 2)
+                    NewObject.Roth403b = QDBISignedNumToVar(New String(sQDBIInt.Roth403b), 2)
+                    NewObject.EmployerMsa = QDBISignedNumToVar(New String(sQDBIInt.EmployerMsa), 2)
+                    'VATIF-2506 Changes Ends
+                    NewObject.Seber = QDBISignedNumToVar(New String(sQDBIInt.Seber), 2)
+                    NewObject.AdoptionBen = QDBISignedNumToVar(New String(sQDBIInt.AdoptionBen), 2)
+                    NewObject.RfuAmt(0) = QDBISignedNumToVar(New String(sQDBIInt.RfuAmt_1), 2)
+                    NewObject.RfuAmt(1) = QDBISignedNumToVar(New String(sQDBIInt.RfuAmt_2), 2)
+                    NewObject.RfuAmt(2) = QDBISignedNumToVar(New String(sQDBIInt.RfuAmt_3), 2)
+                    NewObject.RfuAmt(3) = QDBISignedNumToVar(New String(sQDBIInt.RfuAmt_4), 2)
+                    NewObject.RfuAmt(4) = QDBISignedNumToVar(New String(sQDBIInt.RfuAmt_5), 2)
+                    NewObject.RfuAmt(5) = QDBISignedNumToVar(New String(sQDBIInt.RfuAmt_6), 2)
+                    NewObject.RfuAmt(6) = QDBISignedNumToVar(New String(sQDBIInt.RfuAmt_7), 2)
+                    NewObject.RfuAmt(7) = QDBISignedNumToVar(New String(sQDBIInt.RfuAmt_8), 2)
+                    NewObject.RfuAmt(8) = QDBISignedNumToVar(New String(sQDBIInt.RfuAmt_9), 2)
+                    NewObject.RfuAmt(9) = QDBISignedNumToVar(New String(sQDBIInt.RfuAmt_10), 2)
+
+                    NewObject.Rfu = HPStrToVBStr(New String(sQDBIInt.Rfu))
+                    'End transferring over old properties for compatibility
+                Else
+                    sHPInt = sHPInt.fromstring(str)
+
+                    'Begin transferring over old properties for compatibility
+                    NewObject.DiNo = HPStrToVBStr(New String(sHPInt.DiNo))
+                    NewObject.Filler = HPUnsignedNumToVar(New String(sHPInt.Filler), 0)
+                    NewObject.Ssn = HPUnsignedNumToVar(New String(sHPInt.Ssn), 0)
+                    NewObject.EmpType = HPStrToVBStr(New String(sHPInt.EmpType))
+                    NewObject.ExtrefNo = HPUnsignedNumToVar(New String(sHPInt.ExtrefNo), 0)
+                    NewObject.TaxYear = HPStrToVBStr(New String(sHPInt.TaxYear))
+                    NewObject.DateChanged = HPUnsignedNumToVBDate(New String(sHPInt.DateChanged))
+                    NewObject.LastName = HPStrToVBStr(New String(sHPInt.LastName))
+                    NewObject.FirstName = HPStrToVBStr(New String(sHPInt.FirstName))
+                    NewObject.Mi = HPStrToVBStr(New String(sHPInt.Mi))
+                    NewObject.Suffix = HPStrToVBStr(New String(sHPInt.Suffix))
+                    NewObject.Street = HPStrToVBStr(New String(sHPInt.Street))
+                    NewObject.City = HPStrToVBStr(New String(sHPInt.City))
+                    NewObject.State = HPStrToVBStr(New String(sHPInt.State))
+                    NewObject.ZipCode = HPStrToVBStr(New String(sHPInt.ZipCode))
+                    NewObject.ZipDash = HPStrToVBStr(New String(sHPInt.ZipDash))
+                    NewObject.ZipExt = HPStrToVBStr(New String(sHPInt.ZipExt))
+                    NewObject.PcNo = HPStrToVBStr(New String(sHPInt.PcNo))
+                    NewObject.RetSystem = HPStrToVBStr(New String(sHPInt.RetSystem))
+                    NewObject.PayLoc = HPStrToVBStr(New String(sHPInt.PayLoc))
+                    NewObject.PayLoc2 = HPStrToVBStr(New String(sHPInt.PayLoc2))
+                    NewObject.BirthYear = HPStrToVBStr(New String(sHPInt.BirthYear)) 'VATIF-438
+                    NewObject.ExemSit = HPStrToVBStr(New String(sHPInt.ExemSit))
+                    NewObject.EmpInfoRfu = HPStrToVBStr(New String(sHPInt.EmpInfoRfu))
+                    NewObject.ControlDi = HPStrToVBStr(New String(sHPInt.ControlDi))
+                    NewObject.ControlSeq = HPStrToVBStr(New String(sHPInt.ControlSeq))
+                    NewObject.StateCode = HPStrToVBStr(New String(sHPInt.StateCode))
+                    NewObject.HandEnteredFlag = HPStrToVBStr(New String(sHPInt.HandEnteredFlag))
+                    NewObject.RetFlag = HPStrToVBStr(New String(sHPInt.RetFlag))
+                    NewObject.SsnFlag = HPStrToVBStr(New String(sHPInt.SsnFlag))
+                    NewObject.W23pSlFlag = HPStrToVBStr(New String(sHPInt.W23pSlFlag))
+                    NewObject.RetplanFlag = HPStrToVBStr(New String(sHPInt.RetplanFlag))
+                    NewObject.StatEmployee = HPStrToVBStr(New String(sHPInt.StatEmployee))
+                    NewObject.RecordSource = HPStrToVBStr(New String(sHPInt.RecordSource))
+                    NewObject.StateGrossIsValid = HPStrToVBStr(New String(sHPInt.StateGrossIsValid))
+                    NewObject.SuffixIsValid = HPStrToVBStr(New String(sHPInt.SuffixIsValid))
+                    NewObject.FlagRfu = HPStrToVBStr(New String(sHPInt.FlagRfu))
+                    NewObject.FedGross = QDBISignedNumToVar(New String(sHPInt.FedGross), 2)
+                    NewObject.FicaGross = QDBISignedNumToVar(New String(sHPInt.FicaGross), 2)
+                    'VATIF-2970 Changes Starts
+                    NewObject.Fica = QDBISignedNumToVar(New String(sHPInt.Fica), 2)
+                    NewObject.MedicareGross = QDBISignedNumToVar(New String(sHPInt.MedicareGross), 2)
+                    NewObject.Medicare = QDBISignedNumToVar(New String(sHPInt.Medicare), 2)
+                    NewObject.Fit = QDBISignedNumToVar(New String(sHPInt.Fit), 2)
+                    NewObject.Sit = QDBISignedNumToVar(New String(sHPInt.Sit), 2)
+                    NewObject.Sdi = QDBISignedNumToVar(New String(sHPInt.Sdi), 2)
+                    'VATIF-2970 Changes End
+                    NewObject.Eic = QDBISignedNumToVar(New String(sHPInt.Eic), 2)
+                    NewObject.CarAmount = QDBISignedNumToVar(New String(sHPInt.CarAmount), 2)
+                    NewObject.FringeOther = QDBISignedNumToVar(New String(sHPInt.FringeOther), 2)
+                    NewObject.NtxGross = QDBISignedNumToVar(New String(sHPInt.NtxGross), 2)
+                    NewObject.Gli = QDBISignedNumToVar(New String(sHPInt.Gli), 2)
+                    NewObject.Sui = QDBISignedNumToVar(New String(sHPInt.Sui), 2)
+                    NewObject.NqpNon457 = QDBISignedNumToVar(New String(sHPInt.NqpNon457), 2)
+                    NewObject.Nqp457 = QDBISignedNumToVar(New String(sHPInt.Nqp457), 2)
+                    NewObject.Eme = QDBISignedNumToVar(New String(sHPInt.Eme), 2)
+                    NewObject.StateGross = QDBISignedNumToVar(New String(sHPInt.StateGross), 2)
+                    NewObject.RetAddBack = QDBISignedNumToVar(New String(sHPInt.RetAddBack), 2)
+                    NewObject.DepCare = QDBISignedNumToVar(New String(sHPInt.DepCare), 2)
+                    NewObject.LocalGross1 = QDBISignedNumToVar(New String(sHPInt.LocalGross1), 2)
+                    NewObject.LocalTax1 = QDBISignedNumToVar(New String(sHPInt.LocalTax1), 2)
+                    NewObject.LocalGross2 = QDBISignedNumToVar(New String(sHPInt.LocalGross2), 2)
+                    NewObject.LocalTax2 = QDBISignedNumToVar(New String(sHPInt.LocalTax2), 2)
+                    NewObject.LocalCode1 = HPStrToVBStr(New String(sHPInt.LocalCode1))
+                    NewObject.LocalCode2 = HPStrToVBStr(New String(sHPInt.LocalCode2))
+                    NewObject.DcCode = HPStrToVBStr(New String(sHPInt.DcCode))
+                    NewObject.DcEmpe = QDBISignedNumToVar(New String(sHPInt.DcEmpe), 2)
+                    NewObject.DcEmpr = QDBISignedNumToVar(New String(sHPInt.DcEmpr), 2)
+                    NewObject.AddDcCode1 = HPStrToVBStr(New String(sHPInt.AddDcCode1))
+                    NewObject.AddDcEmpe1 = QDBISignedNumToVar(New String(sHPInt.AddDcEmpe1), 2)
+                    NewObject.AddDcEmpr1 = QDBISignedNumToVar(New String(sHPInt.AddDcEmpr1), 2)
+                    NewObject.AddDcCode2 = HPStrToVBStr(New String(sHPInt.AddDcCode2))
+                    NewObject.AddDcEmpe2 = QDBISignedNumToVar(New String(sHPInt.AddDcEmpe2), 2)
+                    NewObject.AddDcEmpr2 = QDBISignedNumToVar(New String(sHPInt.AddDcEmpr2), 2)
+                    NewObject.AddDcCode3 = HPStrToVBStr(New String(sHPInt.AddDcCode3))
+                    NewObject.AddDcEmpe3 = QDBISignedNumToVar(New String(sHPInt.AddDcEmpe3), 2)
+                    NewObject.AddDcEmpr3 = QDBISignedNumToVar(New String(sHPInt.AddDcEmpr3), 2)
+                    NewObject.SickPay = QDBISignedNumToVar(New String(sHPInt.SickPay), 2)
+                    NewObject.Ret1Ts = QDBISignedNumToVar(New String(sHPInt.Ret1Ts), 2)
+                    NewObject.Ret2Ts = QDBISignedNumToVar(New String(sHPInt.Ret2Ts), 2)
+                    NewObject.Ret3Ts = QDBISignedNumToVar(New String(sHPInt.Ret3Ts), 2)
+                    NewObject.Section125 = QDBISignedNumToVar(New String(sHPInt.Section125), 2)
+                    NewObject.OtherNtx = QDBISignedNumToVar(New String(sHPInt.OtherNtx), 2)
+                    NewObject.UncollOasdi = QDBISignedNumToVar(New String(sHPInt.UncollOasdi), 2)
+                    NewObject.UncollMedi = QDBISignedNumToVar(New String(sHPInt.UncollMedi), 2)
+                    NewObject.CityCode1 = HPStrToVBStr(New String(sHPInt.CityCode1))
+                    NewObject.CityCode2 = HPStrToVBStr(New String(sHPInt.CityCode2))
+                    NewObject.CityGross1 = QDBISignedNumToVar(New String(sHPInt.CityGross1), 2)
+                    NewObject.CityTax1 = QDBISignedNumToVar(New String(sHPInt.CityTax1), 2)
+                    NewObject.CityGross2 = QDBISignedNumToVar(New String(sHPInt.CityGross2), 2)
+                    NewObject.CityTax2 = QDBISignedNumToVar(New String(sHPInt.CityTax2), 2)
+                    'VATIF-2506 Changes Starts
+                    NewObject.FitAddbackGross = QDBISignedNumToVar(New String(sHPInt.FitAddbackGross), 2)
+                    NewObject.EmployerHsa = QDBISignedNumToVar(New String(sHPInt.EmployerHsa), 2)
+                    NewObject.SitAddbackGross = QDBISignedNumToVar(New String(sHPInt.SitAddbackGross), 2)
+                    NewObject.Roth401k = QDBISignedNumToVar(New String(sHPInt.Roth401k), 2)
+                    NewObject.Roth403b = QDBISignedNumToVar(New String(sHPInt.Roth403b), 2)
+                    NewObject.EmployerMsa = QDBISignedNumToVar(New String(sHPInt.EmployerMsa), 2)
+                    'VATIF-2506 Changes Ends
+                    NewObject.Seber = QDBISignedNumToVar(New String(sHPInt.Seber), 2)
+                    NewObject.AdoptionBen = QDBISignedNumToVar(New String(sHPInt.AdoptionBen), 2)
+                    NewObject.RfuAmt(0) = QDBISignedNumToVar(New String(sHPInt.RfuAmt_1), 2)
+                    NewObject.RfuAmt(1) = QDBISignedNumToVar(New String(sHPInt.RfuAmt_2), 2)
+                    NewObject.RfuAmt(2) = QDBISignedNumToVar(New String(sHPInt.RfuAmt_3), 2)
+                    NewObject.RfuAmt(3) = QDBISignedNumToVar(New String(sHPInt.RfuAmt_4), 2)
+                    NewObject.RfuAmt(4) = QDBISignedNumToVar(New String(sHPInt.RfuAmt_5), 2)
+                    NewObject.RfuAmt(5) = QDBISignedNumToVar(New String(sHPInt.RfuAmt_6), 2)
+                    NewObject.RfuAmt(6) = QDBISignedNumToVar(New String(sHPInt.RfuAmt_7), 2)
+                    NewObject.RfuAmt(7) = QDBISignedNumToVar(New String(sHPInt.RfuAmt_8), 2)
+                    NewObject.RfuAmt(8) = QDBISignedNumToVar(New String(sHPInt.RfuAmt_9), 2)
+                    NewObject.RfuAmt(9) = QDBISignedNumToVar(New String(sHPInt.RfuAmt_10), 2)
+
+                    NewObject.Rfu = HPStrToVBStr(New String(sHPInt.Rfu))
+                    'End transferring over old properties for compatibility
+                End If
+
+                Return NewObject
+            Catch ex As Exception
+                MsgBox("Error in Public FromString.  Class>PERPAY and structure>W2REC09.  message>" _
+                & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
+                Throw New ApplicationException("Error in Public FromString.  Class>PERPAY and " & _
+                                               "structure>W2REC09.  message>" _
+                & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
+            End Try
+        End Function
+
+    End Structure
+End Class
