@@ -68,7 +68,7 @@ Partial Public Class BDEVOL
 	''' <summary>
 	''' The format name is trimmed and upper-cased, so "qdbi " selects the QDBI layout.
 	''' </summary>
-	Public Function AsString(ByVal DataFormatString As String) As String
+	Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 		Select Case Trim(UCase(DataFormatString))
 			Case "QDBI"
 				Try

@@ -19,7 +19,7 @@ Partial Public Class BDEVOL
         ''' Convert masterfile to String.
         ''' NOTE: This function should be called by wrapper function
         '''</Summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim DFS As String
             Dim FormatQDBI As Boolean
             DFS = Trim(UCase(DataFormatString))

@@ -141,7 +141,7 @@ Partial Public Class BDEVOL
                End If
            End Function
 
-           Public Function AsString(ByVal DataFormatString As String) As String
+           Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
                ' Trim and UCase make the layout choice ignore case and surrounding spaces.
                ' Anything other than QDBI, including Nothing, falls through to the HP layout.
                Select Case Trim(UCase(DataFormatString))

@@ -63,7 +63,7 @@ Partial Public Class BDEVOL
         End Function
         'Public AsString creates a string from the structure in accordance with the specified DataFormatString
         'and returns the string
-        Public Overloads Function AsString(ByVal DataFormatString As String) As String
+        Public Overloads Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim DataFormatInt As String
 

@@ -12,7 +12,7 @@ Partial Public Class BDEVOL
         ''' is shown and an ApplicationException is thrown, so no partial record is ever
         ''' returned.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' DESCRIPTION:
             '   This function returns string representation of a current structure value. If DataFormatString is "QDBI",
             '   numeric data will be converted into PIC 9 data formats. Otherwise data will be converted into HP3000 PIC X

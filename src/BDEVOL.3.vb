@@ -149,7 +149,7 @@ Partial Public Class BDEVOL
     ''' Any format other than "QDBI", after trimming and uppercasing, is written in the HP layout.
     ''' The same rule applies in FromString.
     ''' </summary>
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
       Dim aDataFormatString = Trim(UCase(DataFormatString))
 

@@ -234,7 +234,7 @@ Partial Public Class BDEVOL
             Return returnValue
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim returnValue As String
             Dim formatString As String = Trim(UCase(DataFormatString))
             If formatString = "QDBI" Then

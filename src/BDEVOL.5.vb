@@ -251,7 +251,7 @@ Partial Public Class BDEVOL
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any format other than QDBI, including an empty or null one, uses the HP layout.
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"

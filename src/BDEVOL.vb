@@ -74,7 +74,7 @@ Partial Public Class BDEVOL
 
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim sReturn As String
             Dim DataFormat As String
 

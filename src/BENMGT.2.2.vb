@@ -71,7 +71,7 @@ Partial Public Class BENMGT
         ''' Pads each string to its field width with spaces and writes Nothing as all spaces.
         ''' PadRight never shortens, so a longer value reaches the conversion at full length.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

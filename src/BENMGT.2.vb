@@ -184,7 +184,7 @@ Partial Public Class BENMGT
                 End Try
             End If
         End Function
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Case and surrounding spaces are ignored; any value other than QDBI, including an
             ' empty one, selects the HP layout.
             Select Case Trim(UCase(DataFormatString))

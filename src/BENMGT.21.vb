@@ -11,7 +11,7 @@ Partial Public Class BENMGT
         ''' if every field decodes. Any failure in any field rejects the whole record, and no partly
         ''' filled entry is returned.
         ''' </summary>
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As M_BEN_FTE_TBL Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As M_BEN_FTE_TBL
             Try
                 ' Every array below is written at indices 0 to 19, so each must already hold 20
                 ' slots once this constructor returns. If one is shorter, the first write past its

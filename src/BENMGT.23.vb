@@ -12,7 +12,7 @@ Partial Public Class BENMGT
 
 #Region "Private type functions"
         'public MasterfileRetrieverInterface functions
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The format name is trimmed and upper-cased, so " qdbi " selects the QDBI layout. Any
             ' other value selects the HP layout.
             Dim UCDataFormatString As String = Trim(UCase(DataFormatString))

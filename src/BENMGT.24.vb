@@ -10,7 +10,7 @@ Partial Public Class BENMGT
         ''' This encodes the record into the fixed-width text of the chosen layout: 67 characters
         ''' for "QDBI" and 104 for any other format.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Format names are matched after trimming and upper-casing, so " qdbi" selects QDBI.
             ' Any other text uses the HP layout.
             Dim dataFormat As String = Trim(UCase(DataFormatString))

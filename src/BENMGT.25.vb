@@ -33,7 +33,7 @@ Partial Public Class BENMGT
         ''' <summary>
         ''' Serialises this record into the fixed-width layout chosen by DataFormatString.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Try
                 ' Only "QDBI", after trimming and upper-casing, selects the 75-byte layout; any
                 ' other value, including a misspelt one, writes the 106-byte HP layout.

@@ -180,7 +180,7 @@ Partial Public Class BENMGT
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The format is trimmed and upper-cased, so " qdbi " selects QDBI. Any other
             ' value, including an empty one, uses the HP layout.
             Dim sFormat As String = Trim(UCase(DataFormatString))

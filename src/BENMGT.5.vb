@@ -27,7 +27,7 @@ Partial Public Class BENMGT
         ''' there is no structure within the incomming bytes (it is just a 400 character array).  But the N810F return record will always
         ''' return a series of fields separated by [RS].  The structure is provided to map the incoming array to fields that can be read easily.</remarks>
         '''*************************************************************************
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim CS_AsString As String = ""
             ' The format name is trimmed and upper-cased, so " qdbi " also selects the QDBI
             ' layout. Any other value, including an empty string, falls through to the HP layout

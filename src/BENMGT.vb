@@ -107,7 +107,7 @@ Partial Public Class BENMGT
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The match ignores case and surrounding blanks. Any other value, including an empty
             ' string, selects the HP layout.
             Select Case Trim(UCase(DataFormatString))

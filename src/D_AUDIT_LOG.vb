@@ -199,7 +199,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any value other than QDBI after trimming and uppercasing, including an empty one,
             ' selects the MPE layout.
             Dim sFormat As String = Trim(UCase(DataFormatString))

@@ -101,7 +101,7 @@ Partial Public Class BENMGT
 		''' The format is trimmed and upper-cased first, so " qdbi " selects the QDBI layout.
 		''' Nothing or any other value selects the HP layout.
 		''' </summary>
-		Public Function AsString(DataFormatString As String) As String
+		Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			Dim tempType As String = Trim(UCase(DataFormatString))
 			If tempType = "QDBI" Then 'If requested to pass back a QDBI string
 				Try

@@ -16,7 +16,7 @@ Partial Public Structure D_PERS_ID_XREF
     ''' spaces, picks the QDBI layout. Any other value, including Nothing or empty, picks the HP
     ''' layout.
     ''' </summary>
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
         Select Case Trim(UCase(DataFormatString))
             Case "QDBI"
                 Try

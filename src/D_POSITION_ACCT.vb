@@ -69,7 +69,7 @@ Partial Public Class PERPAY
 
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Anything other than QDBI after trimming and uppercasing, including an empty
             ' string, produces the MPE layout.

@@ -13,7 +13,7 @@ Partial Public Class ECOMRC
         ''' keep the field order and widths of their target layout, because the resulting string is
         ''' positional.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             'Converts entity instance to HP raw struct as String
             'function level variable to store current property value
             Dim ls As String

@@ -43,7 +43,7 @@ Partial Public Class ECOMRC
         ''' DataFormatString. Null strings become spaces, and numbers and dates go through their own
         ''' converters.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             'This method uses StructLayout attributes to properly pad/upsize fields (e.g if a
             'character field is too short for the FD, its field will be padded to cover the FD
             'size). This is important for PIC X and PIC 9 fields. For fields with S in the PIC,

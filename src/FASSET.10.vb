@@ -88,7 +88,7 @@ Partial Public Class FASSET
     ''' A Nothing string is written as spaces of its field width, so every field is always set. The
     ''' result has one character per byte of the chosen layout.
     ''' </summary>
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
       Dim InitialFormatString As String = Trim(UCase(DataFormatString))
       If InitialFormatString = "QDBI" Then
         Try

@@ -324,7 +324,7 @@ Partial Public Class FASSET
 			End If
 		End Function
 
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			' Trimming and upper-casing let " qdbi " select QDBI. Nothing becomes an empty string
 			' and falls through to the HP layout.
 			Dim strFormat As String = Trim(UCase(DataFormatString))

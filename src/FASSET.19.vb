@@ -49,7 +49,7 @@ Partial Public Class FASSET
   ''' Returns one fixed-width record for this inventory entry. DataFormatString chooses between the
   ''' two layouts, and any failure is shown to the user before it is rethrown.
   ''' </summary>
-  Public Function AsString(ByVal DataFormatString As String) As String
+  Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
    Dim sTmpStr As String
    ' The format name is trimmed and upper-cased first, so " qdbi" and "Qdbi" both pick the first
    ' layout. Any other value, including an empty one, picks the second layout.

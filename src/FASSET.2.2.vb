@@ -79,7 +79,7 @@ Partial Public Class FASSET
         ''' <param name="DataFormatString">"QDBI" for Audit fields included, "MPE" for just the Record Length, or anything else for just the data fields without audit information.</param>
         ''' <returns>String representing this structure in memory.</returns>
         ''' <remarks></remarks>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Trimming and upper-casing make " qdbi " select the QDBI layout as well.
             Dim tmp As String = Trim(UCase(DataFormatString))
             If tmp = "QDBI" Then

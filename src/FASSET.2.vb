@@ -4,7 +4,7 @@ Partial Public Class FASSET
     Partial Public Structure M_BUILDING
         Implements IMasterfileRetriever
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Only "QDBI", ignoring case and surrounding blanks, selects the QDBI layout. Any
             ' other text writes the shorter HP layout without audit stamps.
             If Trim(UCase(DataFormatString)) = "QDBI" Then

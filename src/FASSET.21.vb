@@ -139,7 +139,7 @@ Partial Public Class FASSET
             Return ans
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim ans As String
             ' Trimming and upper-casing let " qdbi " select QDBI. Nothing or empty becomes "" and
             ' falls to the HP layout.

@@ -20,7 +20,7 @@ Partial Public Class FASSET
 		''' field. The layouts differ in several widths, in which numeric and date encoders they
 		''' call, and in a few fields that only one of them has.
 		''' </summary>
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			Dim ReturnValue As String
 			' Case and surrounding spaces are ignored, so " qdbi " selects the QDBI layout.
 			' Every other value, including an empty string or a misspelling such as "QDB",

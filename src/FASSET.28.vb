@@ -214,7 +214,7 @@ Partial Public Class FASSET
             Return length
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim strFmt As String
             ' Trimming and upper-casing mean " qdbi " selects the QDBI layout. Any other value,
             ' including Nothing, selects the HP layout.

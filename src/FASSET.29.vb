@@ -344,7 +344,7 @@ Partial Public Class FASSET
         ''' The format name is trimmed and uppercased, so "qdbi " selects the QDBI layout. Anything
         ''' else, including Nothing, selects the HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim str As String = Trim(UCase(DataFormatString))
             If str = "QDBI" Then
                 Try

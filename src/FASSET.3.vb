@@ -212,7 +212,7 @@ Partial Public Class FASSET
 
 #End Region
 
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
       ' Case and surrounding spaces are ignored. Any value other than QDBI, including an empty
       ' one, selects the HP layout.

@@ -213,7 +213,7 @@ Partial Public Class FASSET
 
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim returnString As String
 
             ' The format name is trimmed and uppercased, so " qdbi" selects QDBI. Any other

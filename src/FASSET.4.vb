@@ -213,7 +213,7 @@ Partial Public Class FASSET
                 End Function
             End Structure
 
-            Public Function AsString(ByVal DataFormatString As String) As String
+            Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
                 ' The format name is trimmed and upper-cased before the test. Any value other than
                 ' QDBI selects the HP layout.
                 Dim dfs As String = Trim(UCase(DataFormatString))

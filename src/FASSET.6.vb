@@ -12,7 +12,7 @@ Partial Public Class FASSET
         ''' Builds the fixed-width record text for the chosen format from this value's fields. Any
         ''' failure inside is shown and then rethrown as an ApplicationException.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim Str As String
 
             ' The format name is trimmed and upper-cased before matching, so " qdbi" selects QDBI.

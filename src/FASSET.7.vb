@@ -66,7 +66,7 @@ Partial Public Class FASSET
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Here the format is trimmed and uppercased, so " qdbi " selects QDBI. Any other value
             ' serializes with the MPE layout.
             Dim dataFormat As String = Trim(UCase(DataFormatString))

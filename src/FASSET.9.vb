@@ -338,7 +338,7 @@ Partial Public Class FASSET
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' After trimming and upper-casing, any value other than "QDBI", including an empty
             ' string or Nothing, selects the HP layout.
             Dim dfs As String = Trim(UCase(DataFormatString))

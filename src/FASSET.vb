@@ -87,7 +87,7 @@ Partial Public Class FASSET
         ''' <summary>
         ''' Converts a Visual Basic structure to a String.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim str As String
             ' Normalizing means "qdbi " also selects QDBI. Every other value, including an empty
             ' one, selects the MPE layout.

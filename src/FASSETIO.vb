@@ -101,7 +101,7 @@ Partial Public Class FASSET
             End If
         End Function
 
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As APY_X_REF Implements IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As APY_X_REF
             Dim DataFormatType As String
 
             Try

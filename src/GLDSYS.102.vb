@@ -75,7 +75,7 @@ Partial Public Class GLDSYS
                 End Try
             End If
         End Function
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any value other than QDBI after trimming and upper-casing, including an empty
             ' string, selects the HP layout.
             Dim sDataFormatString As String = Trim(UCase(DataFormatString))

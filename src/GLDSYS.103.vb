@@ -130,7 +130,7 @@ Partial Public Class GLDSYS
         ''' fields. Every field of the shared struct is reassigned, so nothing from an earlier
         ''' record remains.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim str As String
 
             ' Any other value selects the HP layout, including an empty or missing one,

@@ -121,7 +121,7 @@ Partial Public Class GLDSYS
             End If
 
         End Function
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim _DataFormatString As String
 
             ' Trim and UCase make the format match ignore case and surrounding spaces, so " qdbi "

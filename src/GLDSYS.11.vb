@@ -36,7 +36,7 @@ Partial Public Class GLDSYS
 		''' <param name="str">String.  The QDBI-compatible string.</param>
 		''' <param name="DataFormatString">String.  The requested data format.</param>
 		''' <returns>Structure (variable/decimal).  The decimal/variable version from the passed-in string.</returns>
-		Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As TEN99_MISC_ADDTL Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.FromString
+		Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As TEN99_MISC_ADDTL
 
 			Try
 				' The indexed assignments below need TnmaDesc and TnmaAmount to hold indexes 0 to

@@ -233,7 +233,7 @@ Partial Public Class GLDSYS
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' AsString and FromString trim and upper-case the format name. GetSize compares it
             ' exactly, so "qdbi" or " QDBI" gives the HP size there but the QDBI layout here.
             Dim strFormat As String = Trim(UCase(DataFormatString))

@@ -219,7 +219,7 @@ Partial Public Class GLDSYS
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Case and surrounding spaces are ignored, so " qdbi " selects the QDBI layout. Every
             ' other value, including Nothing, falls through to the HP layout.
             Dim myFormat As String = Trim(UCase(DataFormatString))

@@ -47,7 +47,7 @@ Partial Public Class GLDSYS
 
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Any value other than "QDBI" after trimming and upper-casing falls through to the HP
             ' layout.

@@ -163,7 +163,7 @@ Partial Public Class GLDSYS
 
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"

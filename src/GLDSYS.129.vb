@@ -108,7 +108,7 @@ Partial Public Class GLDSYS
             End If
             Return Size
         End Function
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim str As String
 
             ' Any value that is not "QDBI" after trimming and upper-casing takes the MPE branch.

@@ -377,7 +377,7 @@ Partial Public Class GLDSYS
         ''' </summary>
         ''' <param name="DataFormatString"></param>
         ''' <returns></returns>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The format is trimmed and uppercased, so "qdbi " selects QDBI. Every other value,
             ' including an empty string or Nothing, selects the HP layout.
             Dim sFormat As String = Trim(UCase(DataFormatString))

@@ -15,7 +15,7 @@ Partial Public Class GLDSYS
         ''' value, including an empty string, selects the 90-character HP layout. A Nothing string
         ''' field is written as blanks of its field width.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim sTmp As String = Trim(UCase(DataFormatString))
             If sTmp = "QDBI" Then
                 Try

@@ -57,7 +57,7 @@ Partial Public Class GLDSYS
         ''' <summary>
         ''' Builds the fixed-width record for this instance. Tag and ExtraData are never written.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim str As String
             ' Case and surrounding blanks are ignored. Any code other than QDBI, including an

@@ -13,7 +13,7 @@ Partial Public Class GLDSYS
         ''' audit date and time. The method either returns the complete text or throws; it never
         ''' returns a partly built string.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Set only on the last line of each With block. Every failure path throws before
             ' the return, so the method returns this value only when that line has run.

@@ -323,7 +323,7 @@ Partial Public Class GLDSYS
       '    Attributes    - application level code
       '
       '
-      Public Function AsString(ByVal DataFormatString As String) As String
+      Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
          Dim s As String
          ' The comparison ignores case and surrounding spaces, so " qdbi " selects QDBI. Every
          ' other value, including "MPE" or empty, takes the HP layout.

@@ -17,7 +17,7 @@ Partial Public Class GLDSYS
     ''' Format names are compared after trimming and uppercasing, so " qdbi " also selects the
     ''' QDBI layout. Any other value, including an empty string, falls through to the HP layout.
     ''' </summary>
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
       Dim str As String
 

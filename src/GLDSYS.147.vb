@@ -250,7 +250,7 @@ Partial Public Class GLDSYS
         ''' uppercased, so " qdbi " selects the database-interface layout; any other value, empty
         ''' included, selects the host layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

@@ -196,7 +196,7 @@ Partial Public Class GLDSYS
             ExtraData = New Dictionary(Of String, Object)
         End Sub
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim retstr As String
             ' Trimmed and upper-cased before comparing, so " qdbi" selects the database layout.
             ' Any other name selects the host layout.

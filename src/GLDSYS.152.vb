@@ -117,7 +117,7 @@ Partial Public Class GLDSYS
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Trimmed and upper-cased, so " qdbi" selects the interface layout. Any other value,
             ' including an empty one, selects the minicomputer layout.
             Dim formatString As String = Trim(UCase(DataFormatString))

@@ -299,7 +299,7 @@ Partial Public Class GLDSYS
             Return returnSize
         End Function 'GetSize
 
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             'Convert this structure to a "string" in the requested data format
             Dim returnString As String
             ' The value is trimmed and uppercased, so " qdbi " selects QDBI. Any other value,

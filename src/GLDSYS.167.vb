@@ -173,7 +173,7 @@ Partial Public Class GLDSYS
         ''' </summary>
         ''' <param name="DataFormatString">Takes a string as the DataFormatString.  "QDBI" for Q QDBI format, all other values assumed to be an MPE file descriptor.</param>
         ''' <returns>A string containing the data in the particular structure instance</returns>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' The format is trimmed and upper-cased, so " qdbi " selects the QDBI layout. Any
             ' other value, including an empty string or Nothing, falls through to the HP layout.

@@ -330,7 +330,7 @@ Partial Public Class GLDSYS
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' UCase of Nothing gives an empty string, which falls through to Case Else and selects
             ' the host layout.
             Select Case Trim(UCase(DataFormatString))

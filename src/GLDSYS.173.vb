@@ -17,7 +17,7 @@ Partial Public Class GLDSYS
         'they take up more room than you would want ( 4 bytes lets call Integers 2 )
         'Certain other fields must be forced to short size in the QDBI interfaces,
         'Otherwise they take up too much room.
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Case and surrounding spaces are ignored. Only "QDBI" selects the QDBI layout; every
             ' other value falls through to the HP layout.

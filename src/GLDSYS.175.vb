@@ -13,7 +13,7 @@ Partial Public Class GLDSYS
 		''' field is written on each call, so the output depends only on this header's values. Any
 		''' failure is shown in a message box and then raised again as an ApplicationException.
 		''' </summary>
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			Dim Str As String
 
 			' The format name is upper-cased and trimmed, so " qdbi" still selects QDBI. Every

@@ -11,7 +11,7 @@ Partial Public Class GLDSYS
         ''' <summary>
         ''' Returns this line as one record string in the layout named by DataFormatString.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim BooleanFieldString As String
 

@@ -115,7 +115,7 @@ Partial Public Class GLDSYS
         ''' Builds one fixed-width record from the public fields. The format is trimmed and
         ''' upper-cased first, so "qdbi " selects the QDBI layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim fmt As String = Trim(UCase(DataFormatString))
             If fmt = "QDBI" Then
                 Try

@@ -302,7 +302,7 @@ Partial Public Class GLDSYS
         ''' Only "QDBI", after trimming and uppercasing, selects the 53-character layout. Any other
         ''' value, including an empty string or Nothing, selects the 38-character HP layout.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
 

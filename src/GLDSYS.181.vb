@@ -43,7 +43,7 @@ Partial Public Class GLDSYS
       End If
     End Function    'GetSize
     '
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
       Dim strFormat As String = Trim(UCase(DataFormatString))
       If strFormat = "QDBI" Then
         Try

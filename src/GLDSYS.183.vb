@@ -138,7 +138,7 @@ Partial Public Class GLDSYS
 		''''</summary>
 		''''<param name="DataFormatString">Can be Hostplus or any other valid format.</param>
 		''''<returns>Returns a string which can be passed to the FromString() function.</returns>	
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			' Format match ignores case and surrounding blanks. Only QDBI selects the database
 			' layout. Any other value, including an empty string, produces the host layout.
 			Dim sTemp As String = Trim(UCase(DataFormatString))

@@ -13,7 +13,7 @@ Partial Public Class GLDSYS
         ''' </summary>
         ''' <param name="DataFormatString">HP or QDBI</param>
         ''' <returns>Record in String Format</returns>
-        Public Overloads Function AsString(ByVal DataFormatString As String) As String
+        Public Overloads Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Only "QDBI", in any letter case and with surrounding spaces allowed, selects the
             ' QDBI layout. Every other value, including an empty or misspelled one, falls through
             ' to the HP layout rather than failing, so a typo quietly produces the other record

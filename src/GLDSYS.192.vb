@@ -318,7 +318,7 @@ Partial Public Class GLDSYS
 		''' <param name="obj">Obj to populate string from</param>
 		''' <param name="DataFormatString">String containing the format of the string.  Currently only MPE format supported.</param>
 		''' <returns>Populated string</returns>
-		Public		Function ObjectToString(obj As LorroZo.QSSNETBase.IMasterfileRetriever, dataformatstring As String) As String Implements LorroZo.QSSNETBase.IMasterfileRetriever.ObjectToString
+		Public		Function ObjectToString(obj As LorroZo.TELTANORNetBase.IMasterfileRetriever, dataformatstring As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.ObjectToString
 			' obj is not read. The string is built from this instance, and the format is
 			' passed on unchanged.
 			Return AsString(DataFormatString)
@@ -330,7 +330,7 @@ Partial Public Class GLDSYS
 		''' <param name="str">String to populate object from</param>
 		''' <param name="DataFormatString">String containing the format of the string ("MPE" or "QDBI").</param>
 		''' <returns>object that is populated.</returns>
-		Public		Function StringToObject(str As String, dataformatstring As String) As LorroZo.QSSNETBase.IMasterfileRetriever Implements LorroZo.QSSNETBase.IMasterfileRetriever.StringToObject
+		Public		Function StringToObject(str As String, dataformatstring As String) As LorroZo.TELTANORNetBase.IMasterfileRetriever Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.StringToObject
    			' The structure is boxed when returned as the interface. Changes made through the
    			' returned reference do not reach any other copy.
    			Return FromString(str, dataformatstring)

@@ -14,7 +14,7 @@ Partial Public Class GLDSYS
         ''' Serializes this record into the fixed-width layout named by DataFormatString: QDBI for
         ''' "QDBI", and the HP layout for any other value.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The format name is trimmed and upper-cased, so "qdbi" and " QDBI " both select the
             ' QDBI layout. Any other name produces the HP layout.
             Select Case Trim(UCase(DataFormatString))

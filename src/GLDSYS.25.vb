@@ -203,7 +203,7 @@ Partial Public Class GLDSYS
         End Function
 #End Region
 #Region "  AsString"
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The format name is trimmed and upper-cased, so " qdbi " selects the QDBI layout.
             ' Every other value, including an empty string, takes the HP layout.
             Select Case Trim(UCase(DataFormatString))

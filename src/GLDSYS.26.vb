@@ -207,7 +207,7 @@ Partial Public Class GLDSYS
         End Function
 
         'Public function interface
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim RetVar As String
             Dim tmpS As String
             tmpS = Trim(UCase(DataFormatString))

@@ -297,7 +297,7 @@ Partial Public Class GLDSYS
         Private Shared sQDBIInt As QDBIStruct = Nothing
 
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Trimmed and upper-cased, so " qdbi " selects the QDBI layout. Nothing or any other
             ' text falls to the HP layout.

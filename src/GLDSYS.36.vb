@@ -6,7 +6,7 @@ Partial Public Class GLDSYS
         Implements IMasterfileRetriever
 
 #Region "Method"
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As CSSF_OPTION Implements IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As CSSF_OPTION
             Try
                 ' The result starts as a new structure, and each branch fills only the fields
                 ' its own layout has. The QDBI branch never sets the four trust arrays, and

@@ -16,7 +16,7 @@ Partial Public Class GLDSYS
         ''' with or without surrounding spaces, selects the QDBI layout. Every other value,
         ''' including an empty string, selects the HP/COMP-3 layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 'qdbi string

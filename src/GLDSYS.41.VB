@@ -54,7 +54,7 @@ Partial Public Class GLDSYS
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
         ''---------------------------------------------------------
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             'Declare local variables.
             Dim ReturnStr As String

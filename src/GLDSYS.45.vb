@@ -14,7 +14,7 @@ Partial Public Class GLDSYS
         ''' value. Both branches fill the same set of fields; they differ only in which raw
         ''' structure is parsed and which routines convert keys, numbers and the audit date.
         ''' </summary>
-        Public Function FromString(str As String, DataFormatString As String) As DISTRICT Implements TELTANORNetBase.IMasterfileRetriever.FromString
+        Public Function FromString(str As String, DataFormatString As String) As DISTRICT
             ' Any exception from parsing or converting, including an index error on a short array,
             ' is shown and rethrown by the Catch at the end.
             Try

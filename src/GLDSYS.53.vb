@@ -192,7 +192,7 @@ Partial Public Class GLDSYS
         End Function
 
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Trimming and uppercasing means " qdbi " selects QDBI. Every other value, including
             ' Nothing or an empty string, falls through to the HP layout.
             Dim qFormat As String = Trim(UCase(DataFormatString))

@@ -10,7 +10,7 @@ Partial Public Class GLDSYS
         ''' (any case, surrounding blanks ignored) selects the QDBI layout; every other value,
         ''' including an empty one, selects the COMP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim functionReturnValue As String
             Dim TmString As String = Nothing
             ' Trim and UCase let " qdbi " match; any other spelling falls through to COMP.

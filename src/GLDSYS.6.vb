@@ -72,7 +72,7 @@ Partial Public Class GLDSYS
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any format name other than QDBI, after trimming and uppercasing, including an empty
             ' one, selects the MPE layout.
             Select Case Trim(UCase(DataFormatString))

@@ -98,7 +98,7 @@ Partial Public Class GLDSYS
             Return res
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim res As String
             ' The layout name is trimmed and upper-cased, so " qdbi " selects the QDBI layout. Any
             ' other value, including Nothing or an empty string, falls through to the HP layout.

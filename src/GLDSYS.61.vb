@@ -5,7 +5,7 @@ Partial Public Class GLDSYS
     Partial Public Structure D_AR_RECEIVED
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Only "QDBI" (any case, surrounding blanks ignored) selects the QDBI layout; every
             ' other value, empty included, falls to the HP layout.
             Select Case Trim(UCase(DataFormatString))

@@ -34,7 +34,7 @@ Partial Public Class GLDSYS
         ''' missing one, gets the HP layout. Both layouts use the same widths except for division,
         ''' year and operator id.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' A missing format name ends up compared as an empty string, which matches no Case and
             ' so takes the HP branch.
             Dim lstrformat As String = Trim(UCase(DataFormatString))

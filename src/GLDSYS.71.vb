@@ -189,7 +189,7 @@ Partial Public Class GLDSYS
 
         '---------------------------------------------------------------
 
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             'convert the file data to a fixed length non-comma delimted string
 
             Dim OutString As String

@@ -80,12 +80,12 @@ Partial Public Class GLDSYS
 
     End Function
 #Region "IMasterFileRetriever"
-    'Implements the interface LorroZo.QSSNETBase.IMasterFileRetriever
+    'Implements the interface LorroZo.TELTANORNetBase.IMasterFileRetriever
     Public Function ObjectToString(ByVal obj As LorroZo.TELTANORNetBase.IMasterfileRetriever, ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.ObjectToString
       ' obj is not used; the record written out is this instance.
       Return AsString(DataFormatString)
     End Function
-    'Implements the interface LorroZo.QSSNETBase.IMasterFileRetriever
+    'Implements the interface LorroZo.TELTANORNetBase.IMasterFileRetriever
     Public Function StringToObject(ByVal str As String, ByVal DataFormatString As String) As LorroZo.TELTANORNetBase.IMasterfileRetriever Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.StringToObject
       ' The structure is returned boxed as IMasterfileRetriever, so callers get a copy.
       Return FromString(str, DataFormatString)

@@ -10,7 +10,7 @@ Partial Public Class GLDSYS
 
 
 #End Region
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim FunctionReturnValue As String
 
             ' Case is ignored and surrounding blanks are trimmed, so " qdbi " selects QDBI. Any

@@ -237,7 +237,7 @@ Partial Public Class GLDSYS
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Case and surrounding blanks are ignored here. Any name other than QDBI, including an
             ' empty one, produces the HP layout.
             Dim formatName As String = Trim(UCase(DataFormatString))

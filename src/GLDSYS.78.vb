@@ -26,7 +26,7 @@ Partial Public Class GLDSYS
     ''' Returns the record as fixed-width text. A field that is Nothing is written as spaces of its
     ''' field width, so the text has the same shape whichever fields are set.
     ''' </summary>
-    Public Function AsString(DataFormatString As String) As String
+    Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
       ' * Converts this object to a HP3000 character representation.
 
       Dim WorkFormat As String = Trim(UCase(DataFormatString))

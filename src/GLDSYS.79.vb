@@ -327,7 +327,7 @@ Partial Public Class GLDSYS
         ''' Builds the fixed-width record text. "QDBI" is matched after trimming and upper-casing.
         ''' Every other value, including Nothing or an empty string, produces the HP layout.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim sTmp As String
             Dim formatString As String = Trim(UCase(DataFormatString))

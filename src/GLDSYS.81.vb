@@ -26,7 +26,7 @@ Partial Public Class GLDSYS
       Return FromString(str, DataFormatString)
     End Function
 
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
       Dim returnVal As String
       ' Only "QDBI" selects the QDBI layout, in any case and ignoring surrounding spaces. Every
       ' other value, including an empty one, selects the HP layout.

@@ -97,7 +97,7 @@ Partial Public Class GLDSYS
         ''' trimmed and upper-cased, so " qdbi" selects the database layout and any other text
         ''' selects HP. A Nothing string field becomes spaces of the field width.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim fmt As String = Trim(UCase(DataFormatString))
             If fmt = "QDBI" Then
                 Try

@@ -12,7 +12,7 @@ Partial Public Class GLDSYS
         ''' The format string is trimmed and upper-cased, so "qdbi " selects QDBI. Every other
         ''' value, including an unknown name, selects the HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

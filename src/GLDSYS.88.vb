@@ -190,7 +190,7 @@ End Structure
 		
 #Region "Public Methods"
 		' Convert this instance to a binary string
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			
 			' Any format name other than QDBI, after trimming and upper-casing, selects the HP
 			' layout.

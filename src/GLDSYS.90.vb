@@ -15,7 +15,7 @@ Partial Public Class GLDSYS
 #End Region 'D_REQ_APP_COMMNT DEFINITION
 
         ' CONVERT TO STRING REPRESENTATION DATA FORMAT.
-        Public Overloads Function AsString(ByVal DataFormatString As String) As String
+        Public Overloads Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim Result As String
             Dim TrimUCaseDFS As String

@@ -134,7 +134,7 @@ Partial Public Class GLDSYS
         ''' 60-wide From/To values and an 8-wide AuditId, and has no RqchZero. HP has 2-wide DiNo
         ''' and year, 40-wide From/To values and a 4-wide AuditId, and includes RqchZero.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim dfs As String = Trim(UCase(DataFormatString))
             If dfs = "QDBI" Then
                 Try

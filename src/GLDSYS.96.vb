@@ -164,7 +164,7 @@ Partial Public Class GLDSYS
         ''' upper-cased first, so " qdbi" is rejected the same way as "QDBI". Any other name
         ''' produces the HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim sDataFormatString As String = Trim(UCase(DataFormatString))
             If sDataFormatString = "QDBI" Then
                 Throw New System.ApplicationException("This Data format " & DataFormatString & " is not yet supported")

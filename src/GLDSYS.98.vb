@@ -156,7 +156,7 @@ Partial Public Class GLDSYS
                 End Try
             End If
         End Function
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Trimming and upper-casing make " qdbi " select the QDBI layout. Every other value
             ' selects the host layout.
             Dim DFS As String = Trim(UCase(DataFormatString))

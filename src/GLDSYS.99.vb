@@ -203,7 +203,7 @@ Partial Public Class GLDSYS
         ''' Writes every field into the chosen layout and returns it as a fixed-width string. " qdbi
         ''' " selects the database layout, and any other value selects the host layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim msg As String
             ' Trimmed and upper-cased, so case and surrounding spaces do not affect the choice of
             ' layout.

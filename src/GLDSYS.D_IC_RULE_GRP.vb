@@ -61,7 +61,7 @@ Partial Public Class GLDSYS
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim dfs As String = Trim(UCase(DataFormatString))
             If dfs = "QDBI" Then
                 Try

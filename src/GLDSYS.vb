@@ -63,7 +63,7 @@ Partial Public Class GLDSYS
         ''' is trimmed and upper-cased, and every value other than QDBI, including an empty string,
         ''' selects the HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

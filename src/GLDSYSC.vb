@@ -254,7 +254,7 @@ Partial Public Class GLDSYS
         ' Declare Public Interface to Progress 4GL
         ' Progress 4GL Structure Declaration
         ' Record Key: "k_PO_TYPE" --> PotType
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             'fill the host structure
             Dim DataFormatSelector As String = Trim(UCase(DataFormatString))

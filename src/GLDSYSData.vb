@@ -165,7 +165,7 @@ Partial Public Class GLDSYS
 
         End Function
 
-        Public Overloads Function AsString(ByVal DataFormatString As String) As String
+        Public Overloads Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim dfs As String = Trim(UCase(DataFormatString))
 
             ' The format name has already been trimmed and upper-cased, so " qdbi " selects this

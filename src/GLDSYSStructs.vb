@@ -292,7 +292,7 @@ Partial Public Structure PO_REQ_DEF_SPLIT
 
     'Structure containing public AsString methods.
 
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
         Dim DPStr As String
         Dim retVal As String
         ' Trimmed and uppercased, so " qdbi " selects QDBI; any other value, including Nothing or

@@ -12,7 +12,7 @@ Partial Public Class GLDSYS
         ''' blanks ignored) selects the QDBI layout; every other value, including an empty string,
         ''' selects the HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             '4     PohxHeaderLen() As Char   That total length of the header and items as they appear in the Items class. PoDeUsed -- Number of items used in this
             '2     PohxDist() As Char        Company code.
             '2     PohxYear() As Char        Last two digits of year, vb year minus 1900

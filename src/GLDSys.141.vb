@@ -128,7 +128,7 @@ Partial Public Class GLDSYS
         ''' Serializes the fields into one fixed-width record. Every string field is padded with
         ''' spaces to its slot width, and a field that is Nothing is written as all spaces.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim s As String
             Dim sFormat As String
             ' The name is trimmed and upper-cased, so " qdbi " selects QDBI. Every other value

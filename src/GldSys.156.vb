@@ -49,7 +49,7 @@ Partial Public Class GLDSYS
         '**********************************************************************************
 
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' This Function is used to convert data as stored in the variant format to the HP 
             '   string format.
             ' if unable to convert a data item the violating field will be returned.

@@ -62,7 +62,7 @@ Partial Public Class PERPAY
         ''' the HP layout. Nothing and short strings are padded with spaces to each field's width
         ''' before encoding. Every path assigns the result or throws.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

@@ -311,7 +311,7 @@ Partial Public Class PERPAY
             End If
             Return i
         End Function
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim rdi As String
             ' Any value other than QDBI after trimming and upper-casing, including Nothing or
             ' empty, selects the HP layout below.

@@ -59,7 +59,7 @@ Partial Public Class PERPAY
         ''' text. Any format other than QDBI after trimming and upper-casing, including Nothing,
         ''' uses the HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim ret As String
             Dim formatString As String = Trim(UCase(DataFormatString))
             If formatString = "QDBI" Then

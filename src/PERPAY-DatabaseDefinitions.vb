@@ -73,7 +73,7 @@ Partial Public Structure XPI_D_BELRERA_RET_HDR : Implements LorroZo.TELTANORNetB
     End Function
 
     'Actually serialize this structure into a string.
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
         Dim formatToUseToInterpret As String
         formatToUseToInterpret = Trim(UCase(DataFormatString))
         ' QDBI is rejected here and in FromString, so only the HP layout can be written or read.

@@ -4,7 +4,7 @@ Partial Public Class PERPAY
         Implements TELTANORNetBase.IMasterfileRetriever
         ''' <param name="DataFormatString">Used To Specify Various Data Formats </param>
         Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As PERPAY.W2REC22 _
-            Implements TELTANORNetBase.IMasterfileRetriever.FromString
+
             ' Converts one fixed-layout text record into a W2REC22. The format string picks
             ' the layout: QDBI uses sQDBIInt, and any other value uses sHPInt. Both branches
             ' fill the same fields in the same order, except DiNo and Filler. A new field must

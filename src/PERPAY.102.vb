@@ -19,7 +19,7 @@ Partial Public Class PERPAY
 ''' Builds the fixed-width record for this structure. "QDBI" selects the QDBI layout and anything
 ''' else selects the HP layout, with different fields and widths.
 ''' </summary>
-Public Function AsString(DataFormatString As String) As String
+Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
         Dim lHostPlatform As String
 

@@ -201,7 +201,7 @@ Partial Public Class PERPAY
         End Function
 
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
 
             ' After trimming and upper-casing, any value other than QDBI, including Nothing or an

@@ -97,7 +97,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any format other than QDBI, including an empty string, falls through to the HP
             ' layout.
             Select Case Trim(UCase(DataFormatString))

@@ -149,7 +149,7 @@ Partial Public Class PERPAY
       End If
     End Function
 
-    Public Function AsString(DataFormatString As String) As String
+    Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
       Dim retStr As String
       Dim CleanDataFormatString As String
 

@@ -224,7 +224,7 @@ Partial Public Class PERPAY
 
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' The format is trimmed and upper-cased first, so " qdbi " selects the QDBI layout.
             ' Every other value uses the HP layout.

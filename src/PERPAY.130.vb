@@ -258,7 +258,7 @@ Partial Public Class PERPAY
         End Function
 
         '''<summary> Converts this structure to a record string in the given data format. </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim result As String
             ' After trimming and uppercasing, any format other than QDBI is written in the HP
             ' layout, including an empty or Nothing format.

@@ -259,7 +259,7 @@ Public Partial Structure D_EMP_SUBJECT
         Return DataSize
     End Function
 
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
         Dim str As String
         Dim mDataFormatString = Trim(UCase(DataFormatString))
         ' Any value other than QDBI, after trimming and upper-casing, selects the HP layout.

@@ -317,7 +317,7 @@ Partial Public Class PERPAY
         ''' The image is built in the shared scratch structure and returned as a string. No
         ''' member of this instance is changed.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             '---------------------------------------------------------------------
             ' PROCEDURE : AsString (Public)
             '             The procedure accepts a string representing the name

@@ -200,7 +200,7 @@ Partial Public Class PERPAY
         ''' <param name="DataFormatString">QDBI or other</param>
         ''' <returns>String</returns>
         ''' <remarks></remarks>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim returnedString As String
             ' Trimmed and upper-cased, so " qdbi " selects the QDBI layout; anything else,
             ' including an empty string or Nothing, selects the HP layout.

@@ -110,7 +110,7 @@ Partial Public Class PERPAY
                 End Try
             End If
         End Function
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The format name is trimmed and upper-cased, so " qdbi " selects QDBI. Every other
             ' value, including Nothing, selects the HP layout.
             Dim dfs As String = Trim(UCase(DataFormatString))

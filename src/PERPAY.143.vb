@@ -44,7 +44,7 @@ Partial Public Class PERPAY
         ''' Packs record data from the structure before writing it to the file.
         ''' </summary>
         ''' <param name="DataFormatString">Text.HP for files generated on the HP; Text.QDBI for files imported from the PC. </param>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' After trimming and uppercasing, only "QDBI" picks the zoned layout. Any other value,
             ' including "HP" or an empty string, produces the HP packed layout.
             Select Case Trim(UCase(DataFormatString))

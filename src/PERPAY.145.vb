@@ -45,7 +45,7 @@ Partial Public Class PERPAY
         ''' the interchange layout, and every other value, including an empty string, selects
         ''' the packed layout.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim vDataFormatString As String = Trim(UCase(DataFormatString))
             Dim vRetval As String
             If vDataFormatString = "QDBI" Then

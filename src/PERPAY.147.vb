@@ -233,7 +233,7 @@ Partial Public Class PERPAY
 
             End If
         End Function
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Trim and UCase make " qdbi " select QDBI; every other value, Nothing included,
             ' takes the HP layout in Case Else.

@@ -138,7 +138,7 @@ Partial Public Class PERPAY
 			Return iSize
 		End Function
 
-		Public Function AsString(DataFormatString As String) As String
+		Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			Dim sResult As String
 			' The format is trimmed and uppercased, so " qdbi " selects QDBI. Every other
 			' value selects the HP layout.

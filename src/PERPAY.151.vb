@@ -142,7 +142,7 @@ Partial Public Class PERPAY
             End If
         End Function
         
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any value other than QDBI after trimming and upper-casing, including Nothing, takes
             ' the HP branch.
             Dim workingValue As String = Trim(UCase(DataFormatString))

@@ -15,7 +15,7 @@ Partial Public Structure D_PAY_CONT_HDR
     ''' " qdbi" selects QDBI. Any other value, including an empty one, selects the HP layout. String
     ''' fields that are Nothing are written as spaces of the field width, the same as empty strings.
     ''' </summary>
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
         Dim sRet As String
         Dim sFormat As String = Trim(UCase(DataFormatString))
         If sFormat = "QDBI" Then

@@ -175,7 +175,7 @@ Partial Public Class PERPAY
         ''' Builds one fixed-width record from the current field values in the layout named by
         ''' DataFormatString.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
                 Dim DFS As String
                 ' Trimmed and upper-cased, so " qdbi " selects QDBI. Any other value, including an
                 ' empty one, falls through to the HP layout.

@@ -160,7 +160,7 @@ Partial Public Class PERPAY
 #End Region
         '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
 #Region "ToString"
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Case and surrounding blanks are ignored, so " qdbi " picks QDBI. Every other value,
             ' empty included, falls to the HP layout.

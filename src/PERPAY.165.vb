@@ -11,7 +11,7 @@ Partial Public Class PERPAY
         ''' constructor gave them. Any exception is shown to the user and then raised again as an
         ''' ApplicationException.
         ''' </summary>
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As D_PAY_HISTORY Implements TELTANORNetBase.IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As D_PAY_HISTORY
             Try
                 ' Start from a freshly constructed record so that no values carry over from an
                 ' earlier call. The array fields assigned below rely on this constructor to create

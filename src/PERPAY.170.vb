@@ -11,7 +11,7 @@ Partial Public Class PERPAY
         ''' selects the packed layout, written through sHPInt. Every path either returns the
         ''' serialized record or throws System.ApplicationException.
         ''' </summary>
-        Public Overloads Function AsString(ByVal DataFormatString As String) As String
+        Public Overloads Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Trimming and upper-casing make the match ignore case and surrounding blanks, so "
             ' qdbi" and "QDBI" pick the same layout. A misspelled format name does not fail; it

@@ -43,7 +43,7 @@ Partial Public Class PERPAY
         Public EodPaidDaysAa As Double
         Public EodPaidDaysTot As Double
 
-        <LorroZo.TELTANORNetBase.ArraySize(6)> Public EodHdHoursDay() As Double
+        <ArraySize(6)> Public EodHdHoursDay() As Double
         Public EodUseHrsDayFlag As String
         Public EodFlagRfu As String
         Public EodPayrollEnd As String

@@ -4,7 +4,7 @@ Partial Public Class PERPAY
     'Definition of Structure Code_Mstr_Name_Hist begin.
 
     Partial Public Structure CODE_MSTR_NAME_HIST
-        Implements LorroZo.QSSNETBase.IMasterfileRetriever
+        Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
         ''' <summary>
         ''' HP layout. The declared widths add up to 200 chars: 2+4+16+60+16+4+4+1, then nine Flag
         ''' fields of 9 (81), then three audit fields of 4 (12).

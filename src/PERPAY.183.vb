@@ -16,7 +16,7 @@ Partial Public Class PERPAY
         ''' converter that matches the layout. Any exception shows a message box and is rethrown
         ''' as an ApplicationException, so the caller gets either a full record or an exception.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The mode test ignores case and surrounding spaces, so " qdbi " selects the QDBI
             ' layout. Every other value takes the HP branch, including "", "QDB" and an unset
             ' string, because such a value never compares equal to "QDBI". A misspelt format

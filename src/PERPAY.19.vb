@@ -16,7 +16,7 @@ Partial Public Class PERPAY
         ''' Serializes this instance into the HP record layout. Every format other than QDBI,
         ''' including an empty one, gets the same HP layout.
         ''' </summary>
-        Function AsString(ByVal DataFormatString As String) As String
+        Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim S As String
 

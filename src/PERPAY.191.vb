@@ -15,7 +15,7 @@ Partial Public Class PERPAY
         ''' the QDBI layout. Any other text, including an empty string, falls through to the HP
         ''' layout rather than failing.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

@@ -11,7 +11,7 @@ Partial Public Class PERPAY
         ''' record. On any failure it shows a message box and throws an ApplicationException; it
         ''' never returns a partial string.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim sReturnValue As String
             ' Matching ignores letter case and surrounding spaces, so " qdbi " picks the QDBI
             ' layout. Only that one word does. Every other value, including an empty string or a

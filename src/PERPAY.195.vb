@@ -5,7 +5,7 @@ Partial Public Class PERPAY
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
         '------------------------------------------------------------------------------------------------------------------------
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As D_PC_SCHEDULE Implements IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As D_PC_SCHEDULE
             ' The Try covers both layouts. Every decoding, conversion or indexing failure in
             ' either branch goes to the same handler.
             Try

@@ -63,7 +63,7 @@ Partial Public Class PERPAY
 			End If
 		End Function
 
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			' Trim and UCase let " qdbi " select QDBI. Every other value, including Nothing or
 			' empty, selects the HP layout.
 			Dim sDataFormat As String = Trim(UCase(DataFormatString))

@@ -65,7 +65,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim DFStr As String
             ' Trimmed and upper-cased, so " qdbi " selects the QDBI layout. Any other value,
             ' including Nothing, falls to the host layout.

@@ -72,7 +72,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any value other than QDBI, after trimming and upper-casing, selects the HP layout.
             Dim strFormat As String = Trim(UCase(DataFormatString))
             If strFormat = "QDBI" Then

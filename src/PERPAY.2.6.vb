@@ -18,7 +18,7 @@ Partial Public Class PERPAY
         Dim AuditDate As DateTime
         Dim AuditTime As Integer
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any casing and surrounding spaces are accepted. Every other value, including Nothing
             ' or an empty string, selects the HP layout.
             Dim datform As String = Trim(UCase(DataFormatString))

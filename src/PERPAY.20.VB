@@ -161,7 +161,7 @@ Partial Public Class PERPAY
             Return ReturnSize
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim ReturnString As String
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"

@@ -103,7 +103,7 @@ Partial Public Class PERPAY
 
         ' this routine hold the knowlege of the map and returns a string in the
         ' data access format for this data file
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim FormatType As String
             ' Any format other than "QDBI" after trimming and upper-casing, Nothing and empty
             ' included, is written in the HP layout.

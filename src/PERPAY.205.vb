@@ -18,7 +18,7 @@ Partial Public Class PERPAY
         Public AuditDate As Date
         Public AuditTime As Integer
         '
-        Public Function FromString(str As String, DataFormatString As String) As D_POSITION_ACCT Implements IMasterfileRetriever.FromString
+        Public Function FromString(str As String, DataFormatString As String) As D_POSITION_ACCT
             Try
                 Dim o As New D_POSITION_ACCT(Nothing)
                 '

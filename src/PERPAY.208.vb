@@ -130,7 +130,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim nformatstring As String = Trim(UCase(DataFormatString))
             If nformatstring = "QDBI" Then
                 Try

@@ -215,7 +215,7 @@ Partial Public Class PERPAY
         ''' Serializes the header into the database layout or the host layout. Each missing string
         ''' field becomes spaces of its width.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Format matching ignores case and surrounding spaces, so " qdbi " selects the
             ' database layout. Anything else falls to the host layout.

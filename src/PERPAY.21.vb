@@ -257,7 +257,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Case and surrounding blanks are ignored. Any value other than QDBI, including an
             ' empty one, selects the HP layout.
             Dim dfs As String = Trim(UCase(DataFormatString))

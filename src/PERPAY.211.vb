@@ -14,7 +14,7 @@ Partial Public Class PERPAY
 		''' </summary>
 		''' <param name="DataFormatString">The data format of the file</param>
 		''' <returns>The file data as a string</returns>
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			' Only a format name equal to QDBI after trimming and upper-casing picks the first
 			' layout. Every other name, including an unknown or misspelt one, silently produces
 			' the second layout rather than failing.

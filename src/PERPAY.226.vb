@@ -79,7 +79,7 @@ Partial Public Class PERPAY
         ''' Builds the fixed-width text for this record in the QDBI or HP layout. It first fills the
         ''' shared buffer for that layout, then marshals it to text.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim StringType As String
 
             StringType = Trim(UCase(DataFormatString))

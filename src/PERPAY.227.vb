@@ -218,7 +218,7 @@ Partial Public Class PERPAY
         ''' After trimming and upper-casing, anything other than QDBI writes the HP layout. A field
         ''' that is Nothing is written as spaces of its width.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim sFormat As String = Trim(UCase(DataFormatString))
             If sFormat = "QDBI" Then
                 Try

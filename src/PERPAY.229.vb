@@ -11,7 +11,7 @@ Partial Public Class PERPAY
         ''' the HP layout. As a side effect, the raw fields are kept on this instance, while the
         ''' returned record is a separate value.
         ''' </summary>
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As M_ABT_AC_RULES Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As M_ABT_AC_RULES
             Try
                 ' A fresh record is built on each call, so nothing decoded from an earlier record
                 ' carries into this one. Both branches assign the same set of fields. A field

@@ -15,7 +15,7 @@ Partial Public Class PERPAY
 
 
         '-- Create an object of this datatype with this function.
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' RetVar is only assigned on success. Every failure path throws, so the Return never
             ' sees it unset.
             Dim RetVar As String

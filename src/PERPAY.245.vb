@@ -34,7 +34,7 @@ Partial Public Class PERPAY
          Return lintSize
       End Function
 
-      Public Function AsString(ByVal DataFormatString As String) As String
+      Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
          Dim lstrReturn As String
          ' Only QDBI, in any case and with surrounding spaces ignored, selects the QDBI layout.
          ' Every other value, including an unknown one, writes the HP layout.

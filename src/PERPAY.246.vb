@@ -40,7 +40,7 @@ Partial Public Class PERPAY
 
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Only "QDBI", after trimming and uppercasing, selects the QDBI layout. Any other
             ' value, including an empty string, falls through to the HP layout.

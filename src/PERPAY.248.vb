@@ -21,7 +21,7 @@ Partial Public Class PERPAY
 #Region " METHODS "
 
         '-------------------------------------------------
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Purpose: Returns structure as string using the proper data type
 

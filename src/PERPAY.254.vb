@@ -210,7 +210,7 @@ Partial Public Structure M_COUNTRY_STATE
 
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Any other value, including "MPE", an empty string or Nothing, selects the HP layout.
             Dim sFormat As String = Trim(UCase(DataFormatString))

@@ -143,7 +143,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Trimmed and upper-cased, so " qdbi" selects the QDBI layout. Any other value, empty
             ' included, falls through to the HP layout.

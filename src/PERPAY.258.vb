@@ -153,7 +153,7 @@ Partial Public Class PERPAY
 
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' The format name is trimmed and upper-cased. Every other value, including Nothing or
             ' an empty string, uses the HP layout.

@@ -49,7 +49,7 @@ Partial Public Class PERPAY
         'Audit Time
 
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Builds the record text from the current field values. The format name is trimmed and
             ' upper-cased before matching, so " qdbi" selects the QDBI layout. Every other value
             ' falls through to the HP layout. Any conversion error shows a message box and is then

@@ -35,7 +35,7 @@ Partial Public Class PERPAY
         ''' layout. A null or empty format also selects MPE, because UCase and Trim turn Nothing
         ''' into an empty string.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             'The following is in sync with M_CTRL version 7.15 dated 5/31/95 ++++++++++++
             '            M_DEGREE.Dist[1:3],

@@ -128,7 +128,7 @@ Partial Public Class PERPAY
 
       End Structure
 
-      Public Function AsString(DataFormatString As String) As String
+      Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
          Try
             ' The format is trimmed and upper-cased, so " qdbi" selects QDBI. Any other value,
             ' including empty or Nothing, falls through to the HP layout.

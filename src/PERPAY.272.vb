@@ -18,7 +18,7 @@ Partial Public Class PERPAY
         ''' differ in width or encoding between the two. A line copied from one branch to the other
         ''' can therefore write the wrong width or encoding.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim OutString As String
 

@@ -233,7 +233,7 @@ Partial Public Class PERPAY
         End Function
 
         ''Instance method (as opposed to above Shared method). Returns a copy of the current Structure as a binary string in the given format.
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Format matching ignores case and surrounding spaces. Any value other than QDBI,
             ' including an empty string, uses the other layout.
             Dim FormatLocal As String = Trim(UCase(DataFormatString))

@@ -132,7 +132,7 @@ Partial Public Class PERPAY
 		''' Any format other than "QDBI", after trimming and upper-casing, is written in the MPE
 		''' layout.
 		''' </summary>
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			Select Case Trim(UCase(DataFormatString))
 				Case "QDBI"
 					Try

@@ -16,7 +16,7 @@ Partial Public Class PERPAY
 		''' spaces ignored) selects the QDBI encoding; any other value, including empty or Nothing,
 		''' falls through to the COMP3 layout.
 		''' </summary>
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			Const DF_QDBI As String = "QDBI"
 			Dim TempDataFormatString As String
 

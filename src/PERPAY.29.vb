@@ -23,7 +23,7 @@ Partial Public Class PERPAY
         ''' carries EadAmtValue, EadCode or EadLastUsedDatePaid, because only the HP branch writes
         ''' them.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim ReturnStringValue As String
             ' The match ignores case and surrounding spaces, so " qdbi " also selects the QDBI
             ' layout.

@@ -147,7 +147,7 @@ Partial Public Class PERPAY
 
         ''' <summary>Returns the record as a string in the given format.</summary>
         ''' <param name="DataFormatString">"QDBI" for the QDBI layout, anything else for the HP layout.</param>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim Ret As String
             ' Any value other than "QDBI" after trimming and upper-casing, including Nothing or an
             ' empty string, selects the HP layout.

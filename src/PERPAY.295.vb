@@ -362,7 +362,7 @@ Partial Public Class PERPAY
         ''' of its width. PadRight only lengthens, so a value longer than its width reaches the
         ''' conversion at full length.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Select Case LTrim(RTrim(UCase(DataFormatString)))
 

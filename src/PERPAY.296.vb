@@ -365,7 +365,7 @@ Partial Public Class PERPAY
         ''' Serializes this record into the chosen fixed-width format. Trimmed, upper-cased "QDBI"
         ''' selects QDBI, and anything else produces HP.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"

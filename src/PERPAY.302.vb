@@ -9,7 +9,7 @@ Partial Public Class PERPAY
   Implements IMasterfileRetriever
 
 
-   Public Function AsString(ByVal DataFormatString As String) As String
+   Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
     Dim aFormat As String
     Dim MyReturn As String
     ' The format name is trimmed and upper-cased, so " qdbi " selects the QDBI layout. Any other

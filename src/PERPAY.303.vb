@@ -423,7 +423,7 @@ Partial Public Structure M_LOCATION_EXT : Implements IMasterfileRetriever
     End If
 
   End Function
-  Public Function AsString(ByVal DataFormatString As String) As String
+  Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
     ' Trimming and upper-casing let " qdbi " select the QDBI branch.
     Dim sDataFormatString As String = Trim(UCase(DataFormatString))
 

@@ -353,7 +353,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim ModeString As String = Trim(UCase(DataFormatString))
 
             ' This check sits outside the Try, so the exception reaches the caller as thrown,

@@ -396,7 +396,7 @@ Partial Public Structure M_MEDICAL
     ''' Any format other than QDBI after trimming and upper-casing falls through to the HP layout.
     ''' This includes an empty string or Nothing.
     ''' </summary>
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
         Select Case Trim(UCase(DataFormatString))
             Case "QDBI"

@@ -287,7 +287,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any value other than QDBI, including Nothing or an empty string, writes the HP
             ' layout.
             Select Case Trim(UCase(DataFormatString))

@@ -29,7 +29,7 @@ Partial Public Class PERPAY
         ''' and time, the text parts take 449 characters in QDBI (3+4+30+8+3x50+2+2+6x16+6x24+8+1+1)
         ''' and 444 in HP, where DiNo is 2 and AuditId is 4.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim lDataFormatString As String
             ' Case and surrounding spaces are ignored, so " qdbi" picks the QDBI layout. Any other
             ' text, including an empty string, builds the HP layout.

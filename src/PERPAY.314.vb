@@ -14,7 +14,7 @@ Partial Public Class PERPAY
         ''' selects the older layout. The instance's own record fields are not changed; the result
         ''' is a new record. On any failure it shows a message box and throws ApplicationException.
         ''' </summary>
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As PERPAY.M_PAYROLL_MASTER Implements IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As PERPAY.M_PAYROLL_MASTER
             Try
 
                 ' Every field below is assigned onto this fresh record. Any field a branch does

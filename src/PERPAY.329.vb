@@ -122,7 +122,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Only "QDBI" after trimming and uppercasing selects that layout; every other value,
             ' blank included, selects the HP layout.
             Dim dfs As String = Trim(UCase(DataFormatString))

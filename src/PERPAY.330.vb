@@ -29,7 +29,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim DFS As String
             ' Format names are trimmed and uppercased, so " qdbi " selects QDBI. Every other
             ' value, empty or Nothing included, selects the HP layout.

@@ -18,7 +18,7 @@ Partial Public Class PERPAY
 	''' failure the user sees a message box and the caller gets an ApplicationException. No partial
 	''' string is ever returned.
 	''' </summary>
-	Public Function AsString(ByVal DataFormatString As String) As String
+	Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Trim and UCase let " qdbi " select the first layout as well. In Visual Basic, the =
             ' comparison on the next line treats Nothing as an empty string. So a null format code
             ' does not throw there; it falls through to the second layout.

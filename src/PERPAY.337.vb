@@ -16,7 +16,7 @@ Partial Public Class PERPAY
         ''' added to one branch and not the other keeps whatever New M_PAY_SCHEDULE(Nothing) left in
         ''' it.
         ''' </summary>
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As M_PAY_SCHEDULE Implements IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As M_PAY_SCHEDULE
             Try
                 ' lvData is local, so an exception partway through returns nothing half filled to
                 ' the caller.

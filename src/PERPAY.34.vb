@@ -17,7 +17,7 @@ Partial Public Class PERPAY
         ''' result is assigned only after every field has converted. Any conversion failure ends in
         ''' the Catch, so a partly filled record is never returned.
         ''' </summary>
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As PERPAY.M_AUDIT_LOG Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As PERPAY.M_AUDIT_LOG
             Try
                 ' All three arrays are written at indexes 0 through 29 below. Whatever this
                 ' constructor builds must therefore hold at least 30 elements in each. Otherwise

@@ -230,7 +230,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim formattedString As String = Trim(UCase(DataFormatString))
             If formattedString = "QDBI" Then
                 Try

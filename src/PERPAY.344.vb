@@ -173,7 +173,7 @@ Partial Public Class PERPAY
 
         End Structure
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim str As String
             ' Matching ignores case and surrounding spaces, so " qdbi" selects QDBI. Any other
             ' text selects the HP layout.

@@ -17,7 +17,7 @@ Partial Public Class PERPAY
         ''' Builds the record text in the QDBI layout or the host layout. PadRight only lengthens a
         ''' value, so a value longer than its width reaches the converter unshortened.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim s As String
 
             ' The format name is trimmed and upper-cased, so " qdbi " also selects QDBI. Any other

@@ -15,7 +15,7 @@ Partial Public Class PERPAY
         ''' whatever the source. This method does not set the receiver's own record fields; the
         ''' result is only in the returned value.
         ''' </summary>
-        Public Function FromString(str As String, DataFormatString As String) As M_PN_DEF_PAY Implements TELTANORNetBase.IMasterfileRetriever.FromString
+        Public Function FromString(str As String, DataFormatString As String) As M_PN_DEF_PAY
             Try
                 ' The indexed writes below rely on this constructor leaving Ps with at least 10
                 ' slots, PcNo with at least 100 and YrNo with at least 10. A shorter or unset

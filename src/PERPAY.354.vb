@@ -195,7 +195,7 @@ Partial Public Class PERPAY
         '''''''''''''''''''''''
         ' AsString
         '''''''''''''''''''''''
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim strRtn As String
             ' Format names are trimmed and compared case-insensitively. Any name other than QDBI,
             ' including an empty one, selects the HP layout.

@@ -374,7 +374,7 @@ Partial Public Class PERPAY
         ''' </summary>
         ''' <param name="DataFormatString">"QDBI", Any other value ASSUMED to be MPE.</param>
         ''' <returns>String</returns>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Format matching ignores case and surrounding blanks. Any value other than QDBI, an
             ' empty string included, uses the MPE layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -212,7 +212,7 @@ Partial Public Class PERPAY
 
         End Structure
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The format name is trimmed and upper-cased, so " qdbi" selects QDBI. Any other
             ' value, including an empty one, selects the HP layout.
             Dim DataFormat As String = Trim(UCase(DataFormatString))

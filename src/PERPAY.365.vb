@@ -298,7 +298,7 @@ Partial Public Class PERPAY
                 End Try
             End If
         End Function
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             'Pass the DataFormatSting appropriate to the target system.
             'Options are QDBI for the AOSVS and HP3000 file systems.
             'HP3000 will be the default.

@@ -280,7 +280,7 @@ Partial Public Class PERPAY
 
 #Region "Other"
 
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
       ' Format names are trimmed and uppercased, so " qdbi " selects the QDBI layout. Every other
       ' value, including empty, selects the HP layout.
       Dim strDatabaseFormatUCase As String = Trim(UCase(DataFormatString))

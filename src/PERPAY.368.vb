@@ -311,7 +311,7 @@ Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
     End Function
 
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
         'Set Database Structure
         Select Case Trim(UCase(DataFormatString))
             Case "QDBI"

@@ -14,7 +14,7 @@ Partial Public Class PERPAY
         ''' key is converted here. The method either returns text or shows a message box and throws
         ''' an ApplicationException.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim retstr As String
 
             ' The match ignores case and surrounding blanks, so " qdbi" also selects the full

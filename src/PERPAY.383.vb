@@ -54,7 +54,7 @@ Partial Public Class PERPAY
         Public PcfRfu As String 'RFU
         '
         '
-        Public Overloads Function AsString(ByVal DataFormatString As String) As String
+        Public Overloads Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Case and surrounding blanks are ignored, so " qdbi " also selects QDBI. Nothing or
             ' an empty string falls through to Case Else.
             Select Case Trim(UCase(DataFormatString))

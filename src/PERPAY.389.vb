@@ -18,7 +18,7 @@ Partial Public Class PERPAY
         ''' DataFormatString. "QDBI" selects the QDBI layout and anything else selects the HP
         ''' layout. Both layouts write the same fields in the same order.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim sReturnValue As String
 
             ' Format names are matched after trimming and upper-casing. Only "QDBI" picks that

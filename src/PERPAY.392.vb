@@ -77,7 +77,7 @@ Partial Public Class PERPAY
 		'These fields are Database Independent
 
 		'Database independent version of the AsString method
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			' The format name is normalized once here so both branches compare the same text.
 			Dim FN As String = Trim(UCase(DataFormatString))
 

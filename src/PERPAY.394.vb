@@ -15,7 +15,7 @@ Partial Public Class PERPAY
         ''' a local, so each call overwrites that member's fields on this instance before returning
         ''' the text.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' The format name is upper-cased and trimmed before the compare, so " qdbi " also
             ' selects this branch. Any other value, including Nothing, falls through to the sHPInt

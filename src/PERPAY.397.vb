@@ -258,7 +258,7 @@ Partial Public Class PERPAY
 
         End Structure
 
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             '*******************************************************************************
             '*  Gets a string that is the aggregate of the other variables as defined in the data file.
             '*  The string contained within is suitable for passing to a data file.

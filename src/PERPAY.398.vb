@@ -10,7 +10,7 @@ Partial Public Class PERPAY
 
         '* Masterfile record for D-FORMAT file
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Only "QDBI" selects the QDBI layout, ignoring case and surrounding spaces. Every
             ' other value, including an empty string, selects the COBOL/HP layout.
             Select Case Trim(UCase(DataFormatString))

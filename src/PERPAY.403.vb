@@ -161,7 +161,7 @@ Partial Public Class PERPAY
         End Function
 
         Public Shadows Function FromString(ByVal str As String, ByVal DataFormatString As String) As PHST_M_DI_FORMAT _
-            Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.FromString
+
             Try
                 ' The result is a new structure. This instance is not changed, so callers must use
                 ' the returned value.

@@ -107,7 +107,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Trimming and uppercasing means " qdbi " selects QDBI here. Every other value falls
             ' through to the HP layout.
             Dim dataFormat As String = Trim(UCase(DataFormatString))

@@ -12,7 +12,7 @@ Partial Public Class PERPAY
         ''' Builds the fixed-width text for the chosen layout. "QDBI" selects that layout; any other
         ''' value, including empty, gives the HP layout.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Const cMe As String = "public AsString"
             ' The format name is matched ignoring case and surrounding spaces, so " qdbi " selects
             ' QDBI.

@@ -10,7 +10,7 @@ Partial Public Class PERPAY
         ''' falls to the second layout. The two layouts differ in field set, widths and number
         ''' encodings, so a change to one field usually has to be made in both branches.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Trim runs after UCase, so leading or trailing blanks around the code still match
             ' "QDBI".
             Select Case Trim(UCase(DataFormatString))

@@ -160,7 +160,7 @@ Partial Public Class PERPAY
 
         REM Convert Current Structure to string
         REM Return String
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Format names are trimmed and uppercased. Anything other than QDBI, including Nothing
             ' or an empty string, produces the HP layout.
             Select Case Trim(UCase(DataFormatString))

@@ -190,7 +190,7 @@ Partial Public Class PERPAY
         End Function
 
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any value other than QDBI, including an empty string, selects the standard layout.
             Select Case Trim(UCase(DataFormatString))
 

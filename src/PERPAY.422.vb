@@ -118,7 +118,7 @@ Partial Public Class PERPAY
 
 #Region " Public class-dependent code "
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' The name is trimmed and uppercased, so " qdbi " selects QDBI. Any other value,
             ' including an empty name, selects the HP layout.

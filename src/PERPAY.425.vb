@@ -18,7 +18,7 @@ Partial Public Class PERPAY
         ''' layout has its own widths and numeric converters, so a change to one entry or one layout
         ''' is not carried over to the others.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim MsgString As String
             ' Only "QDBI", in any letter case and with surrounding blanks ignored, selects the
             ' QDBI layout. Every other value, including an empty string or a misspelling, falls

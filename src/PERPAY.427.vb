@@ -29,7 +29,7 @@ Partial Public Class PERPAY
 
 #Region " AsString, FromString and ObjectToString Functions"
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim strDataFormat As String
 

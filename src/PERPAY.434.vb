@@ -155,10 +155,10 @@ Partial Public Class PERPAY
                             ' The district code is 3 wide in QDBI and 2 in MPE. PadRight only
                             ' lengthens, so a longer value reaches the helper whole, and its width
                             ' argument decides the length.
-                            If Not StsuSubDiNo Is Nothing Then .StsuSubDiNo = LorroZo.TELTANORNetBase.QSSHPNET.InflateString(StsuSubDiNo.PadRight(3), 3, "0", False) Else .StsuSubDiNo = LorroZo.QSSnetBase.QSSHPNET.InflateString(Microsoft.VisualBasic.Strings.Space(3), 3, "0", False) 'REQUIRED NUMERIC
+                            If Not StsuSubDiNo Is Nothing Then .StsuSubDiNo = LorroZo.TELTANORNetBase.QSSHPNET.InflateString(StsuSubDiNo.PadRight(3), 3, "0", False) Else .StsuSubDiNo = LorroZo.TELTANORNetBase.QSSHPNET.InflateString(Microsoft.VisualBasic.Strings.Space(3), 3, "0", False) 'REQUIRED NUMERIC
                             ' QDBI writes only the 9-digit number. StsuSubSsn0, StsuDiNo and
                             ' StsuYrNo are carried only by the MPE layout.
-                            .StsuSubSsn = LorroZo.QSSnetBase.QSSHPNET.VarToHPUnsignedNum(StsuSubSsn, 9, 0) 'REQUIRED NUMERIC
+                            .StsuSubSsn = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(StsuSubSsn, 9, 0) 'REQUIRED NUMERIC
                             ' The fiscal year is 4 wide here but 2 in MPE, so the same value does
                             ' not fill both layouts alike.
                             If Not StsuSubFy Is Nothing Then .StsuSubFy = vbStrToQDBIYear(StsuSubFy.PadRight(4), "XXXX") Else .StsuSubFy = vbStrToQDBIYear(Microsoft.VisualBasic.Strings.Space(4), "XXXX") 'QDBI FY
@@ -168,25 +168,25 @@ Partial Public Class PERPAY
                             ' Day counts pass 4 and 1, and pay counts pass 4 and 0, the same pairs
                             ' as the MPE branch. Keep the two branches matched when a width
                             ' changes.
-                            .StsuDayCurr = LorroZo.QSSnetBase.QSSHPNET.VarToQDBISignedNum(CType(StsuDayCurr, Double), 4, 1)
-                            .StsuDayPrior = LorroZo.QSSnetBase.QSSHPNET.VarToQDBISignedNum(CType(StsuDayPrior, Double), 4, 1)
-                            .StsuDayTotal = LorroZo.QSSnetBase.QSSHPNET.VarToQDBISignedNum(CType(StsuDayTotal, Double), 4, 1)
-                            .StsuDayCurrLt = LorroZo.QSSnetBase.QSSHPNET.VarToQDBISignedNum(CType(StsuDayCurrLt, Double), 4, 1)
-                            .StsuDayPriorLt = LorroZo.QSSnetBase.QSSHPNET.VarToQDBISignedNum(CType(StsuDayPriorLt, Double), 4, 1)
-                            .StsuDayTotalLt = LorroZo.QSSnetBase.QSSHPNET.VarToQDBISignedNum(CType(StsuDayTotalLt, Double), 4, 1)
-                            .StsuPerCurr = LorroZo.QSSnetBase.QSSHPNET.VarToHPUnsignedNum(StsuPerCurr, 4, 0)
-                            .StsuPerPrior = LorroZo.QSSnetBase.QSSHPNET.VarToHPUnsignedNum(StsuPerPrior, 4, 0)
-                            .StsuPerTotal = LorroZo.QSSnetBase.QSSHPNET.VarToHPUnsignedNum(StsuPerTotal, 4, 0)
-                            .StsuPerCurrLt = LorroZo.QSSnetBase.QSSHPNET.VarToHPUnsignedNum(StsuPerCurrLt, 4, 0)
-                            .StsuPerPriorLt = LorroZo.QSSnetBase.QSSHPNET.VarToHPUnsignedNum(StsuPerPriorLt, 4, 0)
-                            .StsuPerTotalLt = LorroZo.QSSnetBase.QSSHPNET.VarToHPUnsignedNum(StsuPerTotalLt, 4, 0)
+                            .StsuDayCurr = LorroZo.TELTANORNetBase.QSSHPNET.VarToQDBISignedNum(CType(StsuDayCurr, Double), 4, 1)
+                            .StsuDayPrior = LorroZo.TELTANORNetBase.QSSHPNET.VarToQDBISignedNum(CType(StsuDayPrior, Double), 4, 1)
+                            .StsuDayTotal = LorroZo.TELTANORNetBase.QSSHPNET.VarToQDBISignedNum(CType(StsuDayTotal, Double), 4, 1)
+                            .StsuDayCurrLt = LorroZo.TELTANORNetBase.QSSHPNET.VarToQDBISignedNum(CType(StsuDayCurrLt, Double), 4, 1)
+                            .StsuDayPriorLt = LorroZo.TELTANORNetBase.QSSHPNET.VarToQDBISignedNum(CType(StsuDayPriorLt, Double), 4, 1)
+                            .StsuDayTotalLt = LorroZo.TELTANORNetBase.QSSHPNET.VarToQDBISignedNum(CType(StsuDayTotalLt, Double), 4, 1)
+                            .StsuPerCurr = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(StsuPerCurr, 4, 0)
+                            .StsuPerPrior = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(StsuPerPrior, 4, 0)
+                            .StsuPerTotal = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(StsuPerTotal, 4, 0)
+                            .StsuPerCurrLt = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(StsuPerCurrLt, 4, 0)
+                            .StsuPerPriorLt = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(StsuPerPriorLt, 4, 0)
+                            .StsuPerTotalLt = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(StsuPerTotalLt, 4, 0)
                             If Not StsuActiveFlag Is Nothing Then .StsuActiveFlag = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(StsuActiveFlag.PadRight(1), 1) Else .StsuActiveFlag = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Microsoft.VisualBasic.Strings.Space(1), 1)
                             If Not StsuRfu Is Nothing Then .StsuRfu = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(StsuRfu.PadRight(9), 9) Else .StsuRfu = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Microsoft.VisualBasic.Strings.Space(9), 9)
                             ' The audit id is 8 wide here, while the MPE layout gives it 4.
                             If Not StsuAuditId Is Nothing Then .StsuAuditId = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(StsuAuditId.PadRight(8), 8) Else .StsuAuditId = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Microsoft.VisualBasic.Strings.Space(8), 8)
-                            .StsuAuditDate = LorroZo.QSSnetBase.QSSHPNET.VBDateToHPUnsignedNum(StsuAuditDate)
+                            .StsuAuditDate = LorroZo.TELTANORNetBase.QSSHPNET.VBDateToHPUnsignedNum(StsuAuditDate)
                             ' The audit time is 8 digits with no decimals in both layouts.
-                            .StsuAuditTime = LorroZo.QSSnetBase.QSSHPNET.VarToHPUnsignedNum(StsuAuditTime, 8, 0)
+                            .StsuAuditTime = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(StsuAuditTime, 8, 0)
                             Return sQDBIInt.AsString
                         End With
                     Catch ex As Exception
@@ -199,8 +199,8 @@ Partial Public Class PERPAY
                             If Not StsuSubDiNo Is Nothing Then .StsuSubDiNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(StsuSubDiNo.PadRight(2), 2) Else .StsuSubDiNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Microsoft.VisualBasic.Strings.Space(2), 2)
                             ' The leading SSN part is written as 1 digit, and only the MPE layout
                             ' has this field.
-                            .StsuSubSsn0 = LorroZo.QSSnetBase.QSSHPNET.VarToHPUnsignedNum(StsuSubSsn0, 1, 0) 'REQUIRED NUMERIC
-                            .StsuSubSsn = LorroZo.QSSnetBase.QSSHPNET.VarToHPUnsignedNum(StsuSubSsn, 9, 0) 'REQUIRED NUMERIC
+                            .StsuSubSsn0 = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(StsuSubSsn0, 1, 0) 'REQUIRED NUMERIC
+                            .StsuSubSsn = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(StsuSubSsn, 9, 0) 'REQUIRED NUMERIC
                             If Not StsuSubFy Is Nothing Then .StsuSubFy = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(StsuSubFy.PadRight(2), 2) Else .StsuSubFy = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Microsoft.VisualBasic.Strings.Space(2), 2)
                             ' StsuDiNo and StsuYrNo are written only in this layout.
                             If Not StsuDiNo Is Nothing Then .StsuDiNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(StsuDiNo.PadRight(2), 2) Else .StsuDiNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Microsoft.VisualBasic.Strings.Space(2), 2)
@@ -210,25 +210,25 @@ Partial Public Class PERPAY
                             If Not StsuMidInit Is Nothing Then .StsuMidInit = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(StsuMidInit.PadRight(2), 2) Else .StsuMidInit = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Microsoft.VisualBasic.Strings.Space(2), 2)
                             ' MPE uses one conversion for days and pays alike, and only the digit
                             ' arguments differ.
-                            .StsuDayCurr = LorroZo.QSSnetBase.QSSHPNET.VarToCOMP(CType(StsuDayCurr, Double), 4, 1)
-                            .StsuDayPrior = LorroZo.QSSnetBase.QSSHPNET.VarToCOMP(CType(StsuDayPrior, Double), 4, 1)
-                            .StsuDayTotal = LorroZo.QSSnetBase.QSSHPNET.VarToCOMP(CType(StsuDayTotal, Double), 4, 1)
-                            .StsuDayCurrLt = LorroZo.QSSnetBase.QSSHPNET.VarToCOMP(CType(StsuDayCurrLt, Double), 4, 1)
-                            .StsuDayPriorLt = LorroZo.QSSnetBase.QSSHPNET.VarToCOMP(CType(StsuDayPriorLt, Double), 4, 1)
-                            .StsuDayTotalLt = LorroZo.QSSnetBase.QSSHPNET.VarToCOMP(CType(StsuDayTotalLt, Double), 4, 1)
-                            .StsuPerCurr = LorroZo.QSSnetBase.QSSHPNET.VarToCOMP(StsuPerCurr, 4, 0)
-                            .StsuPerPrior = LorroZo.QSSnetBase.QSSHPNET.VarToCOMP(StsuPerPrior, 4, 0)
-                            .StsuPerTotal = LorroZo.QSSnetBase.QSSHPNET.VarToCOMP(StsuPerTotal, 4, 0)
-                            .StsuPerCurrLt = LorroZo.QSSnetBase.QSSHPNET.VarToCOMP(StsuPerCurrLt, 4, 0)
-                            .StsuPerPriorLt = LorroZo.QSSnetBase.QSSHPNET.VarToCOMP(StsuPerPriorLt, 4, 0)
-                            .StsuPerTotalLt = LorroZo.QSSnetBase.QSSHPNET.VarToCOMP(StsuPerTotalLt, 4, 0)
+                            .StsuDayCurr = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(CType(StsuDayCurr, Double), 4, 1)
+                            .StsuDayPrior = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(CType(StsuDayPrior, Double), 4, 1)
+                            .StsuDayTotal = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(CType(StsuDayTotal, Double), 4, 1)
+                            .StsuDayCurrLt = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(CType(StsuDayCurrLt, Double), 4, 1)
+                            .StsuDayPriorLt = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(CType(StsuDayPriorLt, Double), 4, 1)
+                            .StsuDayTotalLt = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(CType(StsuDayTotalLt, Double), 4, 1)
+                            .StsuPerCurr = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(StsuPerCurr, 4, 0)
+                            .StsuPerPrior = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(StsuPerPrior, 4, 0)
+                            .StsuPerTotal = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(StsuPerTotal, 4, 0)
+                            .StsuPerCurrLt = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(StsuPerCurrLt, 4, 0)
+                            .StsuPerPriorLt = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(StsuPerPriorLt, 4, 0)
+                            .StsuPerTotalLt = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(StsuPerTotalLt, 4, 0)
                             If Not StsuActiveFlag Is Nothing Then .StsuActiveFlag = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(StsuActiveFlag.PadRight(1), 1) Else .StsuActiveFlag = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Microsoft.VisualBasic.Strings.Space(1), 1)
                             If Not StsuRfu Is Nothing Then .StsuRfu = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(StsuRfu.PadRight(9), 9) Else .StsuRfu = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Microsoft.VisualBasic.Strings.Space(9), 9)
                             ' Only 4 characters of the audit id fit the MPE layout, against 8 in
                             ' QDBI.
                             If Not StsuAuditId Is Nothing Then .StsuAuditId = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(StsuAuditId.PadRight(4), 4) Else .StsuAuditId = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Microsoft.VisualBasic.Strings.Space(4), 4)
-                            .StsuAuditDate = LorroZo.QSSnetBase.QSSHPNET.VBDateToCOMP(StsuAuditDate)
-                            .StsuAuditTime = LorroZo.QSSnetBase.QSSHPNET.VarToCOMP(StsuAuditTime, 8, 0)
+                            .StsuAuditDate = LorroZo.TELTANORNetBase.QSSHPNET.VBDateToCOMP(StsuAuditDate)
+                            .StsuAuditTime = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(StsuAuditTime, 8, 0)
                             Return sHPInt.AsString
                         End With
                     Catch ex As Exception

@@ -137,7 +137,7 @@ Partial Public Class PERPAY
                 End Try
             End If
         End Function
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any value that is not QDBI after trimming and uppercasing, including Nothing or
             ' an empty string, falls to the HP branch.
             Dim UCaseDataFormatString As String = Trim(UCase(DataFormatString))

@@ -219,7 +219,7 @@ Partial Public Class PERPAY
 
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Any value other than QDBI after trimming and uppercasing, including empty or
             ' Nothing, selects the HP layout.

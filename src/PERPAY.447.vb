@@ -209,7 +209,7 @@ Partial Public Class PERPAY
 
 		End Function
 
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
 			Dim sTempDataFormatString As String
 			' Trimming and uppercasing lets " qdbi " select the QDBI layout. Any other value,

@@ -185,7 +185,7 @@ Partial Public Class PERPAY
         ''' two branches list the same fields in the same order, so a field added or resized in
         ''' one belongs in the other as well.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim psRtnString As String
             ' Matching ignores case and surrounding spaces, so " qdbi " selects the QDBI
             ' layout. Any other value, including an empty string, falls through to the HP

@@ -27,7 +27,7 @@ Partial Public Class PERPAY
     Public AuditDate As Date
     Public AuditTime As Integer
 
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
       ' Trim and UCase let " qdbi" select QDBI. Every other value falls through to the HP layout,
       ' including a misspelled one.
       Select Case Trim(UCase(DataFormatString))

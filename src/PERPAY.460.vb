@@ -13,7 +13,7 @@ Partial Public Class PERPAY
         ''' converted per layout. Any failure is shown to the user and then raised as an
         ''' ApplicationException.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Matching ignores case and surrounding spaces, so " qdbi" selects the QDBI layout.
             ' Every other value, including an empty string or an unknown name, falls through to
             ' the HP layout below instead of failing.

@@ -57,7 +57,7 @@ Partial Public Class PERPAY
         ''' spaces, selects the QDBI layout; every other value, including an empty one, selects the
         ''' HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

@@ -8,7 +8,7 @@ Partial Public Class PERPAY
         ''' Any format string other than "QDBI" (compared after trimming and upper-casing, so " qdbi
         ''' " also matches) selects the host layout, including an empty string.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim sTrimmedBuf As String = Trim(UCase(DataFormatString))
             If sTrimmedBuf = "QDBI" Then
                 Try

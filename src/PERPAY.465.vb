@@ -203,7 +203,7 @@ Partial Public Structure TXI_D_W2_Record
     ''' QDBI: Each numeric field is translated as follows: x(n), is translated in n*2 bytes length Net alphabet.  x is translated in a 2 bytes length Net alphabet. x(n) is translated in n*2 bytes length Net Alphabet
     ''' If the current structure has a substructure and DataFormatString is set to MPE then the data contained into the substructure is copied "as is" into the resulting array.
     ''' If the current structure has an array and DataFormatString is set to MPE then the data contained into the array is copied "as is" into the resulting array.</remarks>
-    Public Function AsString(DataFormatString As String) As String
+    Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 		' Only "QDBI" after trimming and upper-casing selects the QDBI layout; every other value,
 		' "MPE" included, writes the HP layout.
 		Dim t As String = Trim(UCase(DataFormatString))

@@ -42,7 +42,7 @@ Partial Public Class PERPAY
         '''     <para>
         '''     6/28/2003 7:05:54 AM
         '''     </para>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim str As String
             Dim DataFormat As String

@@ -14,7 +14,7 @@ Partial Public Class PERPAY
         ''' Builds one fixed-width record from this instance. The format name is trimmed and
         ''' upper-cased, so " qdbi " picks the QDBI layout; every other value uses the HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim strValue As String
             'Fill string with fields
             Select Case Trim(UCase(DataFormatString))

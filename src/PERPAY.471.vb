@@ -21,7 +21,7 @@ Partial Public Class PERPAY
         ' by the application programmer.
         '-----------------------------------------------
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Const cQDBIString As String = "QDBI"
             Dim myDataFormat As String = Trim(UCase(DataFormatString))
 

@@ -243,7 +243,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Because the format is trimmed and upper-cased, " qdbi" selects QDBI. Any other
             ' value, including an empty string, falls through to the HP layout.
             Dim DataFormat As String = Trim(UCase(DataFormatString))

@@ -210,7 +210,7 @@ Partial Public Class PERPAY
 		''' must therefore yield exactly the field width: 8, 8, 8, 30, 4, 4 for QDBI and 4, 4, 4,
 		''' 30, 2, 2 for the other layout.
 		''' </summary>
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			' The format is trimmed and upper-cased, so " qdbi " selects the QDBI layout. Every
 			' other value, empty included, selects the HP layout.
 			Dim strFormat As String = Trim(UCase(DataFormatString))

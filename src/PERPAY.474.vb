@@ -96,7 +96,7 @@ Partial Public Class PERPAY
 
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' The format name is trimmed and upper-cased, so " qdbi " selects QDBI. Any other
             ' value, including empty or Nothing, falls through to the MPE layout.

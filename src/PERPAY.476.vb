@@ -11,7 +11,7 @@ Partial Public Class PERPAY
 
 #Region "Utility Methods"
 
-        Function AsString(ByVal DataFormatString As String) As String
+        Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The format name is trimmed and upper-cased, so " qdbi " picks the extended layout.
             ' Any other text, including an empty string, falls to the compact layout.
             Select Case Trim(UCase(DataFormatString))

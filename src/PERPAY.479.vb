@@ -277,7 +277,7 @@ Partial Public Class PERPAY
             End Select
         End Function
 
-        Public Overloads Function AsString(ByVal DataFormatString As String) As String
+        Public Overloads Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any value other than QDBI after trimming and upper-casing, including an empty value,
             ' selects the HP layout.
             Select Case Trim(UCase(DataFormatString))

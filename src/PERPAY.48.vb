@@ -138,7 +138,7 @@ Partial Public Class PERPAY
 
         End Structure
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The format name is trimmed and upper-cased, so " qdbi " selects the QDBI layout.
             ' Nothing, an empty name or any other text falls through to the HP layout.
             Select Case Trim(UCase(DataFormatString))

@@ -9,17 +9,17 @@ Partial Public Class PERPAY
         ''' The upper bound is 11, which gives twelve slots (0 to 11) matching the stored fields
         ''' numbered 1 to 12. The same holds for the other five arrays.
         ''' </summary>
-        <LorroZo.TELTANORNetBase.ArraySize(11)> _
+        <ArraySize(11)> _
         Public TxohstrsAc() As String
-        <LorroZo.TELTANORNetBase.ArraySize(11)> _
+        <ArraySize(11)> _
         Public TxohstrsTs() As String
-        <LorroZo.TELTANORNetBase.ArraySize(11)> _
+        <ArraySize(11)> _
         Public TxohstrsIc() As String
-        <LorroZo.TELTANORNetBase.ArraySize(11)> _
+        <ArraySize(11)> _
         Public TxohstrsEmpeRate() As Object
-        <LorroZo.TELTANORNetBase.ArraySize(11)> _
+        <ArraySize(11)> _
         Public TxohstrsEmprRate() As Object
-        <LorroZo.TELTANORNetBase.ArraySize(11)> _
+        <ArraySize(11)> _
         Public TxohstrsBuyRate() As Object
 
 #End Region
@@ -29,7 +29,7 @@ Partial Public Class PERPAY
         ''' never read or changed, so callers must use the return value. Any conversion failure ends
         ''' in the Catch, and no partly filled record is returned.
         ''' </summary>
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As TXOHSTRS Implements TELTANORNetBase.IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As TXOHSTRS
             Try
                 ' The assignments below use indexes 0 to 11 on six arrays, so this constructor
                 ' must leave each array with at least twelve slots, as ArraySize(11) declares.

@@ -369,7 +369,7 @@ Partial Public Class PERPAY
         ''' Produce and return a fixed length string for the structure for network transfer.
         ''' </summary>
         ''' <remarks>This structure can be cast back to a structure of the listed type by using FromString.</remarks>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' After trimming and upper-casing, anything other than QDBI, including an empty or
             ' Nothing format, writes the HP layout.

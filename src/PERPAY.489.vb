@@ -308,7 +308,7 @@ Partial Public Class PERPAY
         ''' The format name is trimmed and upper-cased, so " qdbi " selects QDBI. Any other value,
         ''' including Nothing, writes the HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim Temp As String = Trim(UCase(DataFormatString))
             If Temp = "QDBI" Then
                 Try

@@ -240,7 +240,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Only the QDBI name selects the QDBI layout, for example " qdbi ". Every other value,
             ' including an empty string, uses the HP layout.

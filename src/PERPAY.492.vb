@@ -6,7 +6,7 @@ Partial Public Class PERPAY
     Partial Public Structure TXSIT05
         Implements TELTANORNetBase.IMasterfileRetriever
         ' From String
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As TXSIT05 Implements TELTANORNetBase.IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As TXSIT05
             ' FromString builds a new TXSIT05 from one stored record. DataFormatString chooses the
             ' layout: "QDBI" or the other one. Both branches fill the same fields, including
             ' thirty brackets of status code, lower and upper limit, base amount and percentage.

@@ -173,7 +173,7 @@ Partial Public Class PERPAY
                 Return ret
             End Function
 
-            Public Function AsString(ByVal DataFormatString As String) As String
+            Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
                 Dim ret As String
                 ' Trimmed and uppercased, so " qdbi " selects the QDBI layout. Any other value,
                 ' including an empty one, selects the HP layout.

@@ -106,7 +106,7 @@ Partial Public Class PERPAY
         End Function
 
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Trimmed and upper-cased, so " qdbi" also selects QDBI. Any other value, including an
             ' empty one, selects the HP layout.
             Dim sFormat As String = Trim(UCase(DataFormatString))

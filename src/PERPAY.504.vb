@@ -14,7 +14,7 @@ Partial Public Class PERPAY
         ''' fill the same result fields, at the same array indexes and with the same scales, so
         ''' callers see one shape whichever layout was read.
         ''' </summary>
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As TXSIT41 Implements TELTANORNetBase.IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As TXSIT41
             Try
                 ' Every result starts as a fresh value, and any field not assigned below keeps
                 ' whatever this constructor gives it. The five bracket arrays are written at

@@ -12,7 +12,7 @@ Partial Public Class PERPAY
         ''' QDBI layout; every other name is read as the HP layout. The structure this is called on
         ''' does not receive the converted values; they are in the returned copy only.
         ''' </summary>
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As PERPAY.TXSIT45 Implements IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As PERPAY.TXSIT45
             ' The Try covers both branches and the format check. Any failure in any field
             ' conversion ends in the same Catch.
             Try

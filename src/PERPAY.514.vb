@@ -153,7 +153,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The name is matched trimmed and case-insensitively. Any value other than QDBI
             ' selects the HP layout, including an empty or unknown name.
             Dim fmt As String = Trim(UCase(DataFormatString))

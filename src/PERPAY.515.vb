@@ -103,7 +103,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any value other than QDBI, including an empty or missing format, selects the HP
             ' layout.
             Dim fmt As String = Trim(UCase(DataFormatString))

@@ -32,7 +32,7 @@ Partial Public Class PERPAY
         ''' failure the user is shown a message and an ApplicationException is thrown, so no value
         ''' is returned.
         ''' </summary>
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As TXUTRET Implements IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As TXUTRET
             ' The Try covers the layout parse as well as every conversion, so a bad str in either
             ' layout ends in the same message and rethrow.
             Try

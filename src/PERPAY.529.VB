@@ -13,7 +13,7 @@ Partial Public Class PERPAY
         Implements IMasterfileRetriever
         'VATIF-2506 Changes for NQP Reportable for 457B
         Public Function FromString(ByVal str As String,
-                          ByVal DataFormatString As String) As W2REC09 Implements IMasterfileRetriever.FromstrING
+                          ByVal DataFormatString As String) As W2REC09
             Try
                 Dim NewObject As New W2REC09(Nothing)
 

@@ -365,7 +365,7 @@ Partial Public Class PERPAY
         ''' Only "QDBI" after trimming and upper-casing selects the QDBI layout; any other
         ''' value, blank included, selects the HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim strFormat As String = Trim(UCase(DataFormatString))
             If strFormat = "QDBI" Then
                 Try

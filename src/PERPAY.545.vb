@@ -29,7 +29,7 @@ Partial Public Class PERPAY
         ''' and then throws ApplicationException, so the caller never receives a partly converted
         ''' record.
         ''' </summary>
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As W2REC13 Implements IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As W2REC13
             ' The result is always a fresh record built from New W2REC13(Nothing). The instance
             ' this method is called on is not filled, so callers must use the return value. Any
             ' field that neither branch assigns keeps the value the constructor gave it.

@@ -17,7 +17,7 @@ Partial Public Class PERPAY
         ''' blanked to its width before the layout structure's own AsString joins them, so the
         ''' output length comes from that structure and not from the data.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim OutputString As String = ""
             ' The match ignores case and surrounding spaces, so " qdbi " also picks the QDBI
             ' layout. A misspelt format name raises no error; it quietly produces the HP

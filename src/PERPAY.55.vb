@@ -8,7 +8,7 @@ Partial Public Class PERPAY
         ''' become blanks of their field width. Numeric members are always encoded, so an unset
         ''' Double goes out as 0.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim sDataType As String
 

@@ -15,7 +15,7 @@ Partial Public Class PERPAY
         ''' branches list the same fields in the same order, so a field added to one branch must be
         ''' added to the other.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim FormatUCase As String
             ' UCase runs before Trim, so " qdbi " and "Qdbi" both match. The result is used only
             ' for the test below.

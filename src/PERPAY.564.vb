@@ -12,7 +12,7 @@ Partial Public Class PERPAY
         ''' message box and then raised again as an ApplicationException, so callers never get back
         ''' a partly filled record.
         ''' </summary>
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As W2REC18 Implements TELTANORNetBase.IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As W2REC18
             Try
                 ' Fields that the chosen branch does not assign keep their default values. A field
                 ' present in only one layout therefore reads as zero or Nothing when the record

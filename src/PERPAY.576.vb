@@ -241,7 +241,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             'Returns stuctures fields in string
             'Different formats are supported and will be indicated by the optional parm
             Dim DataFormat As String

@@ -231,7 +231,7 @@ Partial Public Class PERPAY
         ''' Encodes this record into the fixed-width HP host layout and returns it as a string with
         ''' one character per byte.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The key is trimmed and uppercased, so " qdbi " is rejected the same way as "QDBI".
             ' Every other value falls through to the HP encoding.
             Dim Key As String = Trim(UCase(DataFormatString))
@@ -245,195 +245,195 @@ Partial Public Class PERPAY
                     ' never reaches VBStrTOHPStr. PadRight does not shorten a value already longer
                     ' than the width.
                     If PilbDiNo IsNot Nothing Then
-                        .PilbDiNo = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbDiNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbDiNo.PadRight(2), 2)
                     Else
-                        .PilbDiNo = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbDiNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(2), 2)
                     End If
                     If PilbYrNo IsNot Nothing Then
-                        .PilbYrNo = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbYrNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbYrNo.PadRight(2), 2)
                     Else
-                        .PilbYrNo = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbYrNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(2), 2)
                     End If
                     If PilbIdNo IsNot Nothing Then
-                        .PilbIdNo = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbIdNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbIdNo.PadRight(4), 4)
                     Else
-                        .PilbIdNo = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbIdNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(4), 4)
                     End If
                     If PilbSsn0 IsNot Nothing Then
-                        .PilbSsn0 = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbSsn0 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbSsn0.PadRight(1), 1)
                     Else
-                        .PilbSsn0 = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbSsn0 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(1), 1)
                     End If
                     If PilbSsn IsNot Nothing Then
-                        .PilbSsn = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbSsn = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbSsn.PadRight(9), 9)
                     Else
-                        .PilbSsn = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbSsn = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(9), 9)
                     End If
                     If PilbWrNo IsNot Nothing Then
-                        .PilbWrNo = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbWrNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbWrNo.PadRight(8), 8)
                     Else
-                        .PilbWrNo = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbWrNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(8), 8)
                     End If
                     If PilbSeqNo IsNot Nothing Then
-                        .PilbSeqNo = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbSeqNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbSeqNo.PadRight(2), 2)
                     Else
-                        .PilbSeqNo = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbSeqNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(2), 2)
                     End If
                     ' Date fields have no null check. A Date is a value type, so an unset date is
                     ' passed on as its default value.
-                    .PilbDateStart = LorroZo.QSSNETBase.QSSHPNET.VBDateTOCOMP _
+                    .PilbDateStart = LorroZo.TELTANORNetBase.QSSHPNET.VBDateTOCOMP _
                         (PilbDateStart)
-                    .PilbDateEnd = LorroZo.QSSNETBase.QSSHPNET.VBDateTOCOMP _
+                    .PilbDateEnd = LorroZo.TELTANORNetBase.QSSHPNET.VBDateTOCOMP _
                         (PilbDateEnd)
                     If PilbJobClass IsNot Nothing Then
-                        .PilbJobClass = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbJobClass = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbJobClass.PadRight(6), 6)
                     Else
-                        .PilbJobClass = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbJobClass = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(6), 6)
                     End If
                     If PilbEarnType IsNot Nothing Then
-                        .PilbEarnType = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbEarnType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbEarnType.PadRight(4), 4)
                     Else
-                        .PilbEarnType = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbEarnType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(4), 4)
                     End If
                     ' Numeric fields are passed to VarToCOMP3 with the digit arguments the layout
                     ' expects. Those arguments must stay in step with the HPStruct field they
                     ' fill.
-                    .PilbUnits = LorroZo.QSSNETBase.QSSHPNET.VarToCOMP3 _
+                    .PilbUnits = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP3 _
                         (PilbUnits, 5, 2)
-                    .PilbPayRate = LorroZo.QSSNETBase.QSSHPNET.VarToCOMP3 _
+                    .PilbPayRate = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP3 _
                         (PilbPayRate, 5, 2)
-                    .PilbEarnAmount = LorroZo.QSSNETBase.QSSHPNET.VarToCOMP3 _
+                    .PilbEarnAmount = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP3 _
                         (PilbEarnAmount, 5, 2)
                     If PilbEarnTransCode IsNot Nothing Then
-                        .PilbEarnTransCode = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbEarnTransCode = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbEarnTransCode.PadRight(2), 2)
                     Else
-                        .PilbEarnTransCode = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbEarnTransCode = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(2), 2)
                     End If
                     If PilbRetPlanCode IsNot Nothing Then
-                        .PilbRetPlanCode = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbRetPlanCode = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbRetPlanCode.PadRight(2), 2)
                     Else
-                        .PilbRetPlanCode = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbRetPlanCode = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(2), 2)
                     End If
                     ' PilbRetAnnualBase is the only numeric field encoded with 9 rather than 5 as
                     ' its first size argument.
-                    .PilbRetAnnualBase = LorroZo.QSSNETBase.QSSHPNET.VarToCOMP3 _
+                    .PilbRetAnnualBase = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP3 _
                         (PilbRetAnnualBase, 9, 2)
-                    .PilbRetEarnAmount = LorroZo.QSSNETBase.QSSHPNET.VarToCOMP3 _
+                    .PilbRetEarnAmount = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP3 _
                         (PilbRetEarnAmount, 5, 2)
                     If PilbEarningMonths IsNot Nothing Then
-                        .PilbEarningMonths = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbEarningMonths = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbEarningMonths.PadRight(2), 2)
                     Else
-                        .PilbEarningMonths = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbEarningMonths = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(2), 2)
                     End If
                     If PilbPayBasis IsNot Nothing Then
-                        .PilbPayBasis = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbPayBasis = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbPayBasis.PadRight(1), 1)
                     Else
-                        .PilbPayBasis = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbPayBasis = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(1), 1)
                     End If
                     If PilbRetStatus IsNot Nothing Then
-                        .PilbRetStatus = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbRetStatus = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbRetStatus.PadRight(1), 1)
                     Else
-                        .PilbRetStatus = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbRetStatus = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(1), 1)
                     End If
                     If PilbRetSpecInd IsNot Nothing Then
-                        .PilbRetSpecInd = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbRetSpecInd = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbRetSpecInd.PadRight(1), 1)
                     Else
-                        .PilbRetSpecInd = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbRetSpecInd = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(1), 1)
                     End If
                     If PilbTypeCd IsNot Nothing Then
-                        .PilbTypeCd = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbTypeCd = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbTypeCd.PadRight(1), 1)
                     Else
-                        .PilbTypeCd = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbTypeCd = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(1), 1)
                     End If
                     If PilbSessionType IsNot Nothing Then
-                        .PilbSessionType = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbSessionType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbSessionType.PadRight(1), 1)
                     Else
-                        .PilbSessionType = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbSessionType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(1), 1)
                     End If
                     If PilbSubInd IsNot Nothing Then
-                        .PilbSubInd = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbSubInd = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbSubInd.PadRight(1), 1)
                     Else
-                        .PilbSubInd = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbSubInd = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(1), 1)
                     End If
                     If PilbMiscFlagRfu IsNot Nothing Then
-                        .PilbMiscFlagRfu = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbMiscFlagRfu = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbMiscFlagRfu.PadRight(4), 4)
                     Else
-                        .PilbMiscFlagRfu = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbMiscFlagRfu = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(4), 4)
                     End If
                     If PilbFiller IsNot Nothing Then
-                        .PilbFiller = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbFiller = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbFiller.PadRight(6), 6)
                     Else
-                        .PilbFiller = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbFiller = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(6), 6)
                     End If
                     If PilbDSeqNo IsNot Nothing Then
-                        .PilbDSeqNo = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbDSeqNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbDSeqNo.PadRight(2), 2)
                     Else
-                        .PilbDSeqNo = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbDSeqNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(2), 2)
                     End If
-                    .PilbPercent = LorroZo.QSSNETBase.QSSHPNET.VarToCOMP3 _
+                    .PilbPercent = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP3 _
                         (PilbPercent, 5, 2)
                     ' PilbRfu is the widest text field, padded to 50 characters.
                     If PilbRfu IsNot Nothing Then
-                        .PilbRfu = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbRfu = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbRfu.PadRight(50), 50)
                     Else
-                        .PilbRfu = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbRfu = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(50), 50)
                     End If
                     If PilbAuditId IsNot Nothing Then
-                        .PilbAuditId = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbAuditId = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                         (PilbAuditId.PadRight(4), 4)
                     Else
-                        .PilbAuditId = LorroZo.QSSNETBase.QSSHPNET.VBStrTOHPStr _
+                        .PilbAuditId = LorroZo.TELTANORNetBase.QSSHPNET.VBStrTOHPStr _
                             (Space(4), 4)
                     End If
-                    .PilbAuditDate = LorroZo.QSSNETBase.QSSHPNET.VBDateTOCOMP _
+                    .PilbAuditDate = LorroZo.TELTANORNetBase.QSSHPNET.VBDateTOCOMP _
                         (PilbAuditDate)
                     ' PilbAuditTime is the only field encoded with VarToCOMP rather than
                     ' VarToCOMP3. Its size arguments are 8 and 0.
-                    .PilbAuditTime = LorroZo.QSSNETBase.QSSHPNET.VarToCOMP _
+                    .PilbAuditTime = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP _
                         (PilbAuditTime, 8, 0)
                     ' Serialization reads the shared sHPInt, so all assignments above must finish
                     ' before this call.

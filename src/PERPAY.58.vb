@@ -66,7 +66,7 @@ Partial Public Class PERPAY
         ''' Uses optional parameter to specify how the structure should be formatted.
         ''' Defaults to QSSHP data format if invalid data format is given.
         ''' </remarks>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The format name is trimmed and compared in upper case, so " qdbi " selects QDBI. Any
             ' other text falls through to the HP layout instead of raising an error.
             Select Case Trim(UCase(DataFormatString))

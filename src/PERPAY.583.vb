@@ -7,14 +7,14 @@ Partial Public Class PERPAY
 
     Partial Structure XPI_D_BELRERA_RET_PCA
 
-        Implements LorroZo.QSSNETBase.IMasterfileRetriever
+        Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
         '''<summary>
         ''' Contains the string content a PERPAY.XPI_D_BELRERA_RET_PCA
         ''' </summary>
         ''' <param name="DataFormatString">Data format string HPSTR (Host Friendly String) or QDBI (Normal Println)</param>
         ''' <returns>An HPFriendly string which can be written to Nova</returns>
-        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.QSSNETBase.IMasterfileRetriever.AsString
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Builds the host record for this structure. Each string field is right-padded with
             ' spaces to its fixed width, and a Nothing string becomes all spaces. Numeric and date
             ' fields go through the COMP and packed conversions. The format name is upper-cased

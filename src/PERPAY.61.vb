@@ -17,7 +17,7 @@ Partial Public Class PERPAY
         ''' the QDBI layout (3 + 8 + 2 + 10 × (8 + 2) + 8) and 116 in the HP layout (2 + 8 + 2 + 10
         ''' × (8 + 2) + 4). The audit date and time are added after these.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			Dim sStr As String
             ' Only "QDBI" after trimming and upper-casing picks the QDBI layout, so " qdbi "
             ' matches too. Any other value, including an empty one, falls to the HP layout below.

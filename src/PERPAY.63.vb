@@ -147,7 +147,7 @@ Partial Public Class PERPAY
 
         End Function
 
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim DataFormatType As String
 

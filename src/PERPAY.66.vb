@@ -9,7 +9,7 @@ Partial Public Class PERPAY
         ''' used to split str. The instance this is called on gives only the raw-layout holder; the
         ''' returned value is a fresh record.
         ''' </summary>
-        Public Function FromString(str As String, DataFormatString As String) As D_AT_BATCH_TRAN Implements TELTANORNetBase.IMasterfileRetriever.FromString
+        Public Function FromString(str As String, DataFormatString As String) As D_AT_BATCH_TRAN
             Try
                 ' Entries 0 to 24 of DatArNo, DatHoursAbsent and DatDateAbsent are written below,
                 ' so after construction each array must already hold at least 25 slots. Otherwise

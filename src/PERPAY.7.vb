@@ -9,7 +9,7 @@ Partial Public Class PERPAY
         ''' parsed-layout member of the branch taken. Any failure is shown in a message box and
         ''' rethrown as ApplicationException, so a partly filled record is never returned.
         ''' </summary>
-        Public Function FromString(str As String, DataFormatString As String) As W2REC23 Implements TELTANORNetBase.IMasterfileRetriever.FromString
+        Public Function FromString(str As String, DataFormatString As String) As W2REC23
             Dim RETVAL As W2REC23
             Try
                 ' Fields that the chosen branch does not assign keep the value this constructor

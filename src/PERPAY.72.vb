@@ -11,7 +11,7 @@ Partial Public Class PERPAY
         ''' message box and then raised as ApplicationException, so nothing partial is ever
         ''' returned.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

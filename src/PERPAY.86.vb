@@ -29,7 +29,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The format is trimmed and upper-cased, so " qdbi" also selects the QDBI layout. Any
             ' other value falls through to the HP layout.
             Dim fmt As String = Trim(UCase(DataFormatString))

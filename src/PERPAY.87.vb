@@ -118,7 +118,7 @@ Partial Public Class PERPAY
             Return Size
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim TempString As String
 
             ' Trimming and uppercasing makes " qdbi " select the QDBI layout. An empty or

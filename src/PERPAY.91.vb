@@ -23,7 +23,7 @@ Partial Public Class PERPAY
         ''' <param name="DataFormatString">Should be either "HP3000" or "QDBI" indicating format of string.</param>
         ''' <returns>Returns structure composed from data in string passed.</returns>
         ''' <remarks>When QDBI is specified with this function the selected masterfile to retrieve is returned.</remarks>
-        Public Function FromString(str As String, DataFormatString As String) As D_DED_HISTORY Implements IMasterfileRetriever.FromString
+        Public Function FromString(str As String, DataFormatString As String) As D_DED_HISTORY
             Try
                 ' A new structure is built on every call, so any field the chosen branch does not
                 ' set keeps the value it got here.

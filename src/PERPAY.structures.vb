@@ -177,7 +177,7 @@ Partial Public Structure D_EMP_COMMENT
         End Function
     End Structure
     ' <summary> AsString:  Returns a string according to the format of the structure, one of QDBI or COBOL/Server </summary>
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
         Dim RetStr As String
         ' The format name ignores case and surrounding spaces, so " qdbi " selects QDBI. Any other
         ' value, including an empty one, selects the COBOL/server layout.

@@ -116,7 +116,7 @@ Partial Public Class PERPAY
 		Public EmployerHealthAdj As Double
 		Public StateNtxGross As Double
 		Public StateOtherNtx As Double
-		<TELTANORNetBase.ArraySize(3)>
+		<ArraySize(3)>
 		Public RfuAmt() As Double
 		Public SsnChgDiSsn As String
 		Public ActualSsn As Integer

@@ -60,7 +60,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim tmpString As String
             ' After this step " qdbi " selects QDBI. Any other value, including an empty one,
             ' selects the HP layout.

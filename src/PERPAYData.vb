@@ -380,7 +380,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Trimmed and upper-cased, so " qdbi " selects QDBI. Every other format writes the HP
             ' layout.
             Select Case Trim$(UCase$(DataFormatString))

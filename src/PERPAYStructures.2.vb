@@ -71,7 +71,7 @@ Partial Public Class PERPAY
         ''' <summary>
         ''' Returns the structure requested as a string.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Trimming and uppercasing let " qdbi " select QDBI; any other value, including an
             ' empty string, selects the HP layout. Neither branch reads or changes IsDirty.
             Dim strFormatString As String = Trim(UCase(DataFormatString))

@@ -179,7 +179,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The format is trimmed and upper-cased, and any value other than "QDBI", including
             ' Nothing or an empty string, selects the HP layout.
             Dim sFormat As String = Trim(UCase(DataFormatString))

@@ -366,7 +366,7 @@ Partial Public Class PERPAY
             End If
             Return retVal
         End Function
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim retStr As String
             ' Case and surrounding spaces are ignored. Any value other than QDBI, including an
             ' empty one, selects the HP layout.

@@ -229,7 +229,7 @@ Partial Public Class PERPAY
             Return iReturn
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim sReturn As String
             ' " qdbi " becomes "QDBI". Every other value, including an empty string, falls through
             ' to the HP layout.

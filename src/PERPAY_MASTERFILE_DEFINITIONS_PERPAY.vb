@@ -212,7 +212,7 @@ Partial Public Class PERPAY
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Case and surrounding spaces are ignored, so " qdbi " selects the QDBI layout. Any
             ' other value, including Nothing, falls through to the HP layout.
             Dim FormatStr As String = Trim(UCase(DataFormatString))

@@ -11,7 +11,7 @@ Partial Public Structure BENEFIT_DEF
     ''' on which fields are set. On any failure the error is shown to the user and then raised as an
     ''' ApplicationException.
     ''' </summary>
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
         Dim mResponse As String 'Required return value for AsString function.
         ' The format name is upper-cased and trimmed before matching, so " qdbi " also selects the
         ' QDBI layout. Every other value, including an empty string, falls through to the layout

@@ -53,7 +53,7 @@ Partial Public Class PERPAY
         ''' Each text field is padded to its width, and a Nothing field becomes spaces of that
         ''' width.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"

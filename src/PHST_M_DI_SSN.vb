@@ -63,7 +63,7 @@ Partial Public Class PERPAY
                 End Try
             End If
         End Function
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim dataFormat As String
 
             ' Case and surrounding spaces are ignored, so " qdbi " picks the QDBI layout; any

@@ -81,7 +81,7 @@ Partial Public Class PERPAY
 
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any format name other than QDBI, after trimming and uppercasing, selects the HP
             ' layout.
             Select Case Trim(UCase(DataFormatString))

@@ -67,7 +67,7 @@ Partial Public Class PERPAY
             Return oRetVal
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim oRetString As String
             ' Case and surrounding blanks are ignored. Any value other than QDBI, including
             ' Nothing or an empty string, selects the HP layout.

@@ -183,7 +183,7 @@ Partial Public Class PERPAY
                 End Try
             End If
         End Function
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Only "QDBI", after trimming and upper-casing, selects the QDBI layout. Any other
             ' value, including Nothing, selects the HP layout.
             Dim uc = Trim(UCase(DataFormatString))

@@ -43,7 +43,7 @@ Partial Public Class PERPAY
                 End Try
             End If
         End Function
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim tmp As String
             ' Trim and UCase let " qdbi " choose the QDBI layout. Any other value, including an
             ' empty string, falls through to the HP layout.

@@ -174,7 +174,7 @@ Partial Public Class PERPAY
 #End Region
 
 #Region " Public FromString and AsString "
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Only "QDBI", after trimming and upper-casing, selects the QDBI record. Any other
             ' value, including an empty string or Nothing, writes the HP record.
             Select Case Trim(UCase(DataFormatString))

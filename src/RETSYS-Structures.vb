@@ -40,7 +40,7 @@ Partial Public Class RETSYS
         ''' need 3 elements, DprgRfuRates 4 and DprgRfuAmounts 6 before this is called, or the
         ''' indexing below throws and the error path runs.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             'Routine to load data into a structure and return it as a string.
             'Parameters are:
             ' passed:  name = and the id of the DataFormatString. 

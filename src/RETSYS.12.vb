@@ -13,7 +13,7 @@ Partial Public Class RETSYS
 
 
 #Region "AsString"
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			' The layout name is matched after trimming and upper-casing, so " qdbi " selects
 			' QDBI. Any other value, including an empty string or Nothing, falls through to the HP
 			' layout.

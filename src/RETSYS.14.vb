@@ -78,7 +78,7 @@ Partial Public Class RETSYS
             ''' Builds the fixed-width record for the chosen format. Any format other than QDBI,
             ''' after Trim and UCase, produces the 32-character HP record.
             ''' </summary>
-            Public Function AsString(ByVal DataFormatString As String) As String
+            Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
                 Dim format As String = Trim(UCase(DataFormatString))
 
                 If format = "QDBI" Then

@@ -27,7 +27,7 @@ Partial Public Class RETSYS
         ''' any failure it shows a message box and throws an ApplicationException that carries only
         ''' the text and stack trace of the first error.
         ''' </summary>
-        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As D_PERS_RATES Implements IMasterfileRetriever.FromString
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As D_PERS_RATES
             Dim ThisT As D_PERS_RATES
             Try
                 ThisT = New D_PERS_RATES(Nothing)

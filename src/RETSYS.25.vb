@@ -150,7 +150,7 @@ Partial Public Class RETSYS
 
 		End Function
 
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			' Case and surrounding spaces are ignored, so " qdbi " selects the QDBI layout; any
 			' other value falls through to the HP layout.
 			Dim sDataFmtStrLocal As String = Trim(UCase(DataFormatString))

@@ -266,7 +266,7 @@ Partial Public Class RETSYS
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Only "QDBI", after trimming and upper-casing, selects the QDBI layout. Every other
             ' value falls through to the HP layout.
             Select Case Trim(UCase(DataFormatString))

@@ -268,7 +268,7 @@ Partial Public Class RETSYS
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Only QDBI, after trimming and upper-casing, selects the QDBI layout. Every other
             ' value, including empty, takes the HP branch.
             Select Case Trim(UCase(DataFormatString))

@@ -33,7 +33,7 @@ Partial Public Class RETSYS
                 End Try
             End If
         End Function
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim DataFormat As String = Trim(UCase(DataFormatString))
             If DataFormat = "QDBI" Then
                 Try

@@ -18,7 +18,7 @@ Partial Public Class RETSYS
         ''' empty string, selects the legacy HP layout. The two layouts differ in field set, widths
         ''' and numeric encodings, so a change to one branch does not carry over to the other.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim lDataFormatString As String = Trim(UCase(DataFormatString))
             Select Case lDataFormatString
                 Case "QDBI"

@@ -222,7 +222,7 @@ Partial Public Class RETSYS
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Case and surrounding spaces are ignored, so " qdbi " selects QDBI. Any other value,
             ' including an empty one, selects MPE.
             Dim R As String = Trim(UCase(DataFormatString))

@@ -96,7 +96,7 @@ Partial Public Class RETSYS
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim sFormat As String = Trim(UCase(DataFormatString))
             If sFormat = "QDBI" Then
                 Try

@@ -41,7 +41,7 @@ Partial Public Class RETSYS
 		''' Builds the QDBI layout when DataFormatString is "QDBI" in any case or with surrounding
 		''' blanks, and the HP layout for any other value.
 		''' </summary>
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					With sQDBIInt

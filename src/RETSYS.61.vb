@@ -148,7 +148,7 @@ Partial Public Class RETSYS
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim format As String
             format = Trim(UCase(DataFormatString))
             ' After trimming and upper-casing, only "QDBI" selects the QDBI layout. Any other

@@ -78,7 +78,7 @@ Partial Public Class RETSYS
         ''' layout. The output follows the layout's declared field order, not the order of the
         ''' assignments below.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim fmt As String = Trim(UCase(DataFormatString))
             If fmt = "QDBI" Then
                 Try

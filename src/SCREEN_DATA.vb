@@ -252,7 +252,7 @@ Partial Public Class MENU
         ''' The QDBI throw is outside the Try and shows no message box. Any other format, including
         ''' Nothing and empty, writes the HP record.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Throw New ApplicationException("This Data format " & DataFormatString & " is not yet supported")

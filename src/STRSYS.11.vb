@@ -104,9 +104,9 @@ Partial Public Class STRSYS
         Public DateOpen As Date
         Public DateClosed As Date
         Public Status As String
-        <TELTANORNetBase.ArraySize(11)> Public TransType() As String
-        <TELTANORNetBase.ArraySize(11)> Public TrStartDate() As Date
-        <TELTANORNetBase.ArraySize(11)> Public TrEndDate() As Date
+        <ArraySize(11)> Public TransType() As String
+        <ArraySize(11)> Public TrStartDate() As Date
+        <ArraySize(11)> Public TrEndDate() As Date
         Public DateAdded As Date
         Public DateChged As Date
         Public OprIdAdd As String

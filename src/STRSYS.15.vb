@@ -11,7 +11,7 @@ Partial Public Class STRSYS
         ''' that is Nothing is written as spaces of its field width. On any failure a message
         ''' box is shown and an ApplicationException is raised.
         ''' </summary>
-        Public Overloads Function AsString(ByVal DataFormatString As String) As String
+        Public Overloads Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The name is trimmed and upper-cased first, so " qdbi " also selects QDBI. Any
             ' other spelling, including an empty name, falls through to the HP layout.
             Dim s As String = Trim(UCase(DataFormatString))

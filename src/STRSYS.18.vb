@@ -9,7 +9,7 @@ Partial Public Class STRSYS
         ''' Builds the record for the layout named by DataFormatString: "QDBI" selects the QDBI
         ''' layout and any other name selects the HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The name is trimmed and upper-cased before matching, so " qdbi " also selects the
             ' QDBI layout.
             Select Case Trim(UCase(DataFormatString))

@@ -256,7 +256,7 @@ Partial Public Class STRSYS
         ''' message box there and a second one here. It then surfaces as an ApplicationException
         ''' that carries only the message and stack text.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

@@ -10,7 +10,7 @@ Partial Public Class STRSYS
         ''' Returns the record text for the named layout. This instance is not changed; only the
         ''' shared scratch record is overwritten.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim X As String
 
             ' Format names match case-insensitively and ignore surrounding blanks. Every value

@@ -20,7 +20,7 @@ Partial Public Class STRSYS
         ''' also selects QDBI. Any other value, including an empty string, falls through to the
         ''' second layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim RetVal As String
             'Select the IMFS picture for data
             Select Case Trim(UCase(DataFormatString))

@@ -120,7 +120,7 @@ Partial Public Class STRSYS
 		''' chosen layout does not set keep their defaults, so Rfu stays Nothing after a QDBI
 		''' read.
 		''' </summary>
-		Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As STOCK_SITE Implements IMasterfileRetriever.FromString
+		Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As STOCK_SITE
 
 			Try
 

@@ -10,7 +10,7 @@ Partial Public Class STRSYS
         ''' format string picks the HP layout. The QDBI layout skips Zero, RefDiNo1, RefWhNo1,
         ''' RefYrNo1, SoNo1, DiNo, WhNo, YrNo, SkDiNo, SkWhNo, SkYrNo and Rfu.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim RetStr As String
             ' The match ignores case and surrounding spaces, so " qdbi " also selects the QDBI
             ' layout.

@@ -11,7 +11,7 @@ Partial Public Class STRSYS
         ''' to the converters without a Nothing check. Any failure shows a message box and then
         ''' throws an ApplicationException, so the method never returns a partial record.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim strReturn As String
             Dim TempString As String
 

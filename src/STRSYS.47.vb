@@ -25,7 +25,7 @@ Partial Public Class STRSYS
         Public TimeStamp As Integer
         Public Rfu As String
 #Region "Public Interfaces"
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim strTemp As String
             strTemp = Trim(UCase(DataFormatString))
             ' The format name is trimmed and upper-cased first, so " qdbi " also selects QDBI. Any

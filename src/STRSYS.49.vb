@@ -206,7 +206,7 @@ Partial Public Class STRSYS
             End If
         End Function
 
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' " qdbi " selects the QDBI layout. Anything else, including an empty or missing
             ' format, falls through to the HP layout.
             Dim sFormat As String = Trim(UCase(DataFormatString))

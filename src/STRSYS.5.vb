@@ -150,7 +150,7 @@ Partial Public Class STRSYS
         ''' The format name is trimmed and upper-cased, so " qdbi" selects QDBI. Any other value,
         ''' including an empty string, produces the HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim sFormat As String
             sFormat = Trim(UCase(DataFormatString))
             If sFormat = "QDBI" Then

@@ -79,7 +79,7 @@ Partial Public Class STRSYS
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim formatString As String = Trim(UCase(DataFormatString))
 

@@ -217,7 +217,7 @@ Partial Public Class STRSYS
         ''' The format match ignores case and surrounding spaces. Every format other than QDBI is
         ''' encoded in the HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

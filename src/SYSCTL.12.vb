@@ -156,7 +156,7 @@ Partial Public Class SYSCTL
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Any value that is not QDBI after trimming and uppercasing falls through to the HP
             ' layout.
             Select Case Trim(UCase(DataFormatString))

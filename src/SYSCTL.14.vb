@@ -197,7 +197,7 @@ Partial Public Class SYSCTL
 
         'functions
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Input is trimmed and upper-cased, so " qdbi " selects the QDBI layout. Any other
             ' value, including Nothing or empty, selects the HP layout.
             Dim dtFmt As String = Trim(UCase(DataFormatString))

@@ -256,7 +256,7 @@ Partial Public Class SYSCTL
         ''' that buffer as one fixed-width record string. The result reflects only the fields
         ''' assigned on this call path.
         ''' </summary>
-        Public Overloads Function AsString(ByVal DataFormatString As String) As String
+        Public Overloads Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim strDataFormatString As String
             strDataFormatString = Trim(UCase(DataFormatString))

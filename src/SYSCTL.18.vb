@@ -25,7 +25,7 @@ Partial Public Class SYSCTL
         ''' Serializes this record into the fixed-width string of the layout named by
         ''' DataFormatString.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim fstr As String
             Dim oStr As String
             oStr = Trim(UCase(DataFormatString))

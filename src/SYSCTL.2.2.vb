@@ -80,7 +80,7 @@ Partial Public Class SYSCTL
         ''' string. Every format other than QDBI, after trimming and upper-casing, uses the HP
         ''' layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

@@ -205,7 +205,7 @@ Partial Public Class SYSCTL
 
 			End If
 		End Function
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 			'**********************************************************************
 			' Convert from D_ACC_TASK (@ACC/TASK) structure to string
 			'**********************************************************************

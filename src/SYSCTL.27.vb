@@ -99,7 +99,7 @@ Partial Public Class SYSCTL
         ''' selects the QDBI layout, and every other value, including an empty one, selects the
         ''' HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Trim and UCase let " qdbi " select the QDBI layout here.
             Dim sTmp As String = Trim(UCase(DataFormatString))
             If sTmp = "QDBI" Then

@@ -385,7 +385,7 @@ Partial Public Class SYSCTL
         ''' blank when Nothing. PadRight never shortens, so a value longer than its field reaches
         ''' VBStrToHPStr at its full length.
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim answer As String
             Select Case Trim(UCase(DataFormatString))
                     '*******************************************************************

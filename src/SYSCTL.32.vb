@@ -157,7 +157,7 @@ Partial Public Class SYSCTL
 		''' <remarks>
 		''' Raw Format uses HP data types
 		''' </remarks>
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
 
 			' Trimmed and upper-cased, so " qdbi " selects QDBI. Every other value, including an

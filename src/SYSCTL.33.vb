@@ -331,7 +331,7 @@ Partial Public Class SYSCTL
             End If
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Trim and UCase let " qdbi " select the QDBI layout. Every other value, including
             ' Nothing or an empty string, falls through to the HP layout.
             Dim sFormat As String = Trim(UCase(DataFormatString))

@@ -16,7 +16,7 @@ Partial Public Class SYSCTL
         ''' Each text field is right-padded to its width, a missing text becomes spaces, and any
         ''' failure is reported and raised again.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim mDataFormat As String
 

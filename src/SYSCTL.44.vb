@@ -38,7 +38,7 @@ Partial Public Class SYSCTL
             End If
         End Function
 
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim DBTypeToGet As String
             ' Any format other than QDBI after trimming and uppercasing, including an empty
             ' string, gets the HP layout.

@@ -26,7 +26,7 @@ Partial Public Class SYSCTL
         ''' <param name="DataFormatString"></param>
         ''' <returns>String - returns the string used by the FilePut method in the ComponentObject.</returns>
         ''' <remarks></remarks>
-        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.QSSNETBase.IMasterfileRetriever.AsString
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Temp receives the finished record from whichever branch ran; each branch assigns it
             ' once, after all members are set.
             Dim Temp As String

@@ -117,7 +117,7 @@ Partial Public Class SYSCTL
         ''' Builds the fixed-width record for this instance. Any format other than QDBI after
         ''' trimming and upper-casing, including an empty one, produces the HP layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim fmt As String = Trim(UCase(DataFormatString))
             If fmt = "QDBI" Then
                 Try

@@ -28,7 +28,7 @@ Partial Public Class SYSCTL
         ''' filled buffer. Any failure inside either branch is shown in a message box and then
         ''' raised as an ApplicationException.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim RetStr As String
 
             ' Matching ignores case and surrounding blanks, so " qdbi " selects the QDBI

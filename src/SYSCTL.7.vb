@@ -32,7 +32,7 @@ Partial Public Class SYSCTL
         ''' DataFormatString is "QDBI", otherwise HP. The two layouts differ in AuditId width and in
         ''' how AuditDate and AuditTime are encoded. Text and flag widths are the same in both.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim LRawType As String
 
             ' Case and surrounding spaces are ignored, so " qdbi " picks the QDBI layout. Any

@@ -16,7 +16,7 @@ Partial Public Class SYSCTL
 		'  D_APPLICATION.DESC
 		'  D_APPLICATION.ABBR
 		'  D_APPLICATION.MISCFLAGS(20)
-		<LorroZo.TELTANORNetBase.ArraySize(19)> Public MiscFlags20() As String
+		<ArraySize(19)> Public MiscFlags20() As String
 		'    D_APPLICATION.BOUNDA
 		'      D_APPLICATION.BOUNDA.BOUNDA(1)
 		Private Structure HPStruct
@@ -447,7 +447,7 @@ Partial Public Class SYSCTL
 		''' This has the same ArraySize(19) as D_APPLICATION.MiscFlags20, whose twenty flags are
 		''' filled at indexes 0 through 19.
 		''' </summary>
-		<LorroZo.TELTANORNetBase.ArraySize(19)> Public MiscFlags20() As String
+		<ArraySize(19)> Public MiscFlags20() As String
 		Public CtlParms As String
 		Public CtlParmsRfu As String
 		Public SeqNo As Int32

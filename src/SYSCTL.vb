@@ -82,7 +82,7 @@ Partial Public Class SYSCTL
 
         End Function
 
-        Public Overloads Function AsString(ByVal DataFormatString As String) As String
+        Public Overloads Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Any value other than QDBI, after trimming and upper-casing, selects the HP layout,
             ' so " qdbi " is read as QDBI.

@@ -10,7 +10,7 @@ Partial Public Class SYSCTL
       ''' Every string field is blank-padded to its width, and a null field is written as
       ''' blanks.
       ''' </summary>
-      Public Function AsString(ByVal DataFormatString As String) As String
+      Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
         ' Matching ignores case and surrounding blanks, so " qdbi " selects the QDBI layout.
         ' Null, empty or any other text falls through to the HP layout.
         Dim lDataFormatString As String = Trim(UCase(DataFormatString))

@@ -134,7 +134,7 @@ Partial Public Class SYSCTL
         ''' Turns this record into one fixed-width line in the named format. Each field is
         ''' padded to its width before conversion.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             'Post all code changes to both the HP and the QDBI
             Dim datafmt As String
             Dim returnstring As String

@@ -237,7 +237,7 @@ Partial Public Class PERPAY
 
         End Function
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             ' Case and surrounding blanks are ignored. Any value other than QDBI, including an
             ' empty one, selects the compact layout.

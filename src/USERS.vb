@@ -469,7 +469,7 @@ Partial Public Class MENU
         ''' Nothing and the empty string. A Nothing string field is written as spaces of its field
         ''' width.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

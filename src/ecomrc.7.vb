@@ -36,7 +36,7 @@ Partial Public Class ECOMRC
 		''' Nothing string field becomes spaces of that field's width. Any conversion failure raises
 		''' ApplicationException, and no partial text is returned.
 		''' </summary>
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
         Dim lDataFormatString As String
 

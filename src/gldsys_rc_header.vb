@@ -14,7 +14,7 @@ Partial Public Class GLDSYS
         ' ***************************
         ' ***** Public Methods  *****
         ' ***************************
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' Builds the fixed-width record for the current field values. A format of "QDBI" uses
             ' the QDBI layout, and any other value uses the HP layout. Nothing strings are written
             ' as spaces of the field's width. PadRight only pads, so a longer value reaches the

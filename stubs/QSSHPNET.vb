@@ -1,0 +1,257 @@
+' Stand-in for the conversion module of the maker's base library, which can't be had. Written
+' from the library's own callers and the field widths they fill: the HP layout holds text,
+' display digits, COBOL COMP (big-endian binary) and COMP-3 (packed decimal); the QDBI layout
+' holds characters only. One char per byte, by Chr/Asc, as the records' ByteArrayToString does.
+Namespace LorroZo.TELTANORNetBase
+    Public Module QSSHPNET
+
+        ''' <summary>Text left-justified in a field of the given width: padded with blanks or cut.</summary>
+        Public Function VBStrToHPStr(ByVal str As String, ByVal length As Integer) As String
+            If str Is Nothing Then str = ""
+            If str.Length > length Then Return str.Substring(0, length)
+            Return str.PadRight(length)
+        End Function
+
+        ''' <summary>A text field read back: trailing blanks and NULs dropped.</summary>
+        Public Function HPStrToVBStr(ByVal str As String) As String
+            If str Is Nothing Then Return ""
+            Return str.TrimEnd(" "c, Chr(0))
+        End Function
+
+        Public Function QDBIChStrToVBStr(ByVal str As String) As String
+            Return HPStrToVBStr(str)
+        End Function
+
+        ''' <summary>The value scaled by 10^decimals and rounded, as a whole number.</summary>
+        Private Function Scaled(ByVal value As Object, ByVal decimals As Integer) As Decimal
+            If value Is Nothing OrElse IsDBNull(value) Then Return 0
+            If TypeOf value Is String AndAlso Trim(CStr(value)) = "" Then Return 0
+            Return Math.Round(CDec(value) * CDec(10 ^ decimals), MidpointRounding.AwayFromZero)
+        End Function
+
+        ''' <summary>The rightmost digits of a whole number, zero-filled to the width.</summary>
+        Private Function Digits(ByVal number As Decimal, ByVal width As Integer) As String
+            Dim s As String = Math.Abs(number).ToString("0")
+            If s.Length > width Then Return s.Substring(s.Length - width)
+            Return s.PadLeft(width, "0"c)
+        End Function
+
+        Private Function Unscaled(ByVal number As Decimal, ByVal decimals As Integer) As Decimal
+            Return number / CDec(10 ^ decimals)
+        End Function
+
+        ''' <summary>PIC 9(n) display: the unsigned digits of the value, n wide, decimals implied.</summary>
+        Public Function VarToHPUnsignedNum(ByVal value As Object, ByVal length As Integer, Optional ByVal decimals As Integer = 0) As String
+            Return Digits(Scaled(value, decimals), length)
+        End Function
+
+        Public Function HPUnsignedNumToVar(ByVal str As String, Optional ByVal decimals As Integer = 0) As Decimal
+            Dim s As String = If(str, "").Replace(Chr(0), " ").Trim()
+            If s = "" OrElse Not IsNumeric(s) Then Return 0
+            Return Unscaled(CDec(s), decimals)
+        End Function
+
+        ' PIC S9(n) display: the sign is carried over the last digit ("{" and A-I positive,
+        ' "}" and J-R negative), so the field is n wide.
+        Private Const PositiveOverpunch As String = "{ABCDEFGHI"
+        Private Const NegativeOverpunch As String = "}JKLMNOPQR"
+
+        Public Function VarToHPSignedNum(ByVal value As Object, ByVal length As Integer, Optional ByVal decimals As Integer = 0) As String
+            Dim number As Decimal = Scaled(value, decimals)
+            Dim s As String = Digits(number, length)
+            Dim last As Integer = Asc(s(length - 1)) - Asc("0"c)
+            Return s.Substring(0, length - 1) & If(number < 0, NegativeOverpunch, PositiveOverpunch)(last)
+        End Function
+
+        Public Function HPSignedNumToVar(ByVal str As String, Optional ByVal decimals As Integer = 0) As Decimal
+            Dim s As String = If(str, "").Trim()
+            If s = "" Then Return 0
+            Dim sign As Integer = 1
+            Dim last As Char = s(s.Length - 1)
+            If PositiveOverpunch.IndexOf(last) >= 0 Then
+                s = s.Substring(0, s.Length - 1) & PositiveOverpunch.IndexOf(last).ToString()
+            ElseIf NegativeOverpunch.IndexOf(last) >= 0 Then
+                s = s.Substring(0, s.Length - 1) & NegativeOverpunch.IndexOf(last).ToString()
+                sign = -1
+            End If
+            If Not IsNumeric(s) Then Return 0
+            Return sign * Unscaled(CDec(s), decimals)
+        End Function
+
+        ''' <summary>QDBI signed number: a sign ("-" or "+") then integer and decimal digits, decimals implied.</summary>
+        Public Function VarToQDBISignedNum(ByVal value As Object, ByVal integers As Integer, Optional ByVal decimals As Integer = 0) As String
+            Dim number As Decimal = Scaled(value, decimals)
+            Return If(number < 0, "-", "+") & Digits(number, integers + decimals)
+        End Function
+
+        Public Function QDBISignedNumToVar(ByVal str As String, Optional ByVal decimals As Integer = 0) As Decimal
+            Dim s As String = If(str, "").Replace(Chr(0), " ").Trim()
+            If s = "" OrElse Not IsNumeric(s) Then Return 0
+            Return Unscaled(CDec(s), decimals)
+        End Function
+
+        ''' <summary>A QDBI number with no implied decimals; a blank field gives whenBlank.</summary>
+        Public Function QDBINumToVar(ByVal str As String, Optional ByVal whenBlank As Object = 0) As Object
+            Dim s As String = If(str, "").Replace(Chr(0), " ").Trim()
+            If s = "" OrElse Not IsNumeric(s) Then Return whenBlank
+            Return CDec(s)
+        End Function
+
+        ''' <summary>Bytes of a COMP field: PIC S9(1-4) is 2, S9(5-9) is 4, S9(10-18) is 8.</summary>
+        Private Function CompLength(ByVal digitCount As Integer) As Integer
+            If digitCount <= 4 Then Return 2
+            If digitCount <= 9 Then Return 4
+            Return 8
+        End Function
+
+        ''' <summary>COMP: the scaled value as big-endian two's complement binary.</summary>
+        Public Function VarToCOMP(ByVal value As Object, ByVal digitCount As Integer, Optional ByVal decimals As Integer = 0) As String
+            Dim number As Long = CLng(Scaled(value, decimals))
+            Dim length As Integer = CompLength(digitCount)
+            Dim chars(length - 1) As Char
+            For i As Integer = length - 1 To 0 Step -1
+                chars(i) = Chr(CInt(number And &HFF))
+                number >>= 8
+            Next
+            Return New String(chars)
+        End Function
+
+        ''' <summary>A COMP field read back; its width sets the size.</summary>
+        Public Function COMPToVar(ByVal str As String, Optional ByVal decimals As Integer = 0) As Decimal
+            If str Is Nothing OrElse str.Length = 0 Then Return 0
+            Dim number As Long = If(Asc(str(0)) >= &H80, -1L, 0L)
+            For Each c As Char In str
+                number = (number << 8) Or (Asc(c) And &HFF)
+            Next
+            Return Unscaled(number, decimals)
+        End Function
+
+        ''' <summary>COMP-3: two digits a byte, the last nibble the sign (C plus, D minus).</summary>
+        Public Function VarToCOMP3(ByVal value As Object, ByVal integers As Integer, Optional ByVal decimals As Integer = 0) As String
+            Dim number As Decimal = Scaled(value, decimals)
+            Dim length As Integer = (integers + decimals) \ 2 + 1
+            Dim nibbles As String = Digits(number, length * 2 - 1)
+            Dim chars(length - 1) As Char
+            For i As Integer = 0 To length - 1
+                Dim high As Integer = Asc(nibbles(2 * i)) - Asc("0"c)
+                Dim low As Integer = If(i = length - 1, If(number < 0, &HD, &HC), Asc(nibbles(2 * i + 1)) - Asc("0"c))
+                chars(i) = Chr(high * 16 + low)
+            Next
+            Return New String(chars)
+        End Function
+
+        Public Function COMP3ToVar(ByVal str As String, Optional ByVal integers As Integer = 0, Optional ByVal decimals As Integer = 0) As Decimal
+            If str Is Nothing OrElse str.Length = 0 Then Return 0
+            Dim number As Decimal = 0
+            Dim sign As Integer = 1
+            For i As Integer = 0 To str.Length - 1
+                Dim b As Integer = Asc(str(i)) And &HFF
+                Dim high As Integer = b >> 4, low As Integer = b And &HF
+                If high <= 9 Then number = number * 10 + high
+                If i = str.Length - 1 Then
+                    If low = &HD OrElse low = &HB Then sign = -1
+                ElseIf low <= 9 Then
+                    number = number * 10 + low
+                End If
+            Next
+            Return sign * Unscaled(number, decimals)
+        End Function
+
+        Public Function HPPackedToVar(ByVal str As String, ByVal integers As Integer, ByVal decimals As Integer) As Decimal
+            Return COMP3ToVar(str, integers, decimals)
+        End Function
+
+        ''' <summary>A date as the number YYYYMMDD; the empty date is 0.</summary>
+        Private Function DateNumber(ByVal value As Date) As Integer
+            If value = Date.MinValue Then Return 0
+            Return value.Year * 10000 + value.Month * 100 + value.Day
+        End Function
+
+        Private Function NumberDate(ByVal number As Decimal) As Date
+            Dim n As Integer = CInt(number)
+            If n <= 0 Then Return Nothing
+            Try
+                Return New Date(n \ 10000, (n \ 100) Mod 100, n Mod 100)
+            Catch ex As ArgumentOutOfRangeException
+                Return Nothing
+            End Try
+        End Function
+
+        ''' <summary>A date as S9(8) COMP: YYYYMMDD in 4 bytes of binary.</summary>
+        Public Function VBDateToCOMP(ByVal value As Date) As String
+            Return VarToCOMP(DateNumber(value), 8, 0)
+        End Function
+
+        Public Function COMPToVBDate(ByVal str As String) As Date
+            Return NumberDate(COMPToVar(str, 0))
+        End Function
+
+        ''' <summary>A date as 9(8) display: YYYYMMDD, "00000000" for the empty date.</summary>
+        Public Function VBDateToHPUnsignedNum(ByVal value As Date) As String
+            Return VarToHPUnsignedNum(DateNumber(value), 8, 0)
+        End Function
+
+        Public Function HPUnsignedNumToVBDate(ByVal str As String) As Date
+            Return NumberDate(HPUnsignedNumToVar(str, 0))
+        End Function
+
+        Public Function QDBINumToVBDate(ByVal str As String) As Date
+            Return HPUnsignedNumToVBDate(str)
+        End Function
+
+        ''' <summary>A date as X(n) text: YYYYMMDD, blank for the empty date.</summary>
+        Public Function VBDateToHPStr(ByVal value As Date, ByVal length As Integer) As String
+            If value = Date.MinValue Then Return Space(length)
+            Return VBStrToHPStr(DateNumber(value).ToString(), length)
+        End Function
+
+        Public Function HPStrToVBDate(ByVal str As String) As Date
+            Return HPUnsignedNumToVBDate(str)
+        End Function
+
+        ''' <summary>
+        ''' Widens a code such as a district number: blanks are cut, and the rest is filled with
+        ''' padChar to the width, on the right when PadRight, else on the left ("05" gives "005").
+        ''' A blank code stays blank.
+        ''' </summary>
+        Public Function InflateString(ByVal str As String, ByVal length As Integer, ByVal padChar As String, Optional ByVal PadRight As Boolean = True) As String
+            Dim s As String = If(str, "").Trim()
+            If s = "" Then Return Space(length)
+            If s.Length >= length Then Return s.Substring(0, length)
+            Return If(PadRight, s.PadRight(length, CChar(padChar)), s.PadLeft(length, CChar(padChar)))
+        End Function
+
+        ''' <summary>
+        ''' The reverse of InflateString: padChar fill is dropped from the left when FromLeft, else
+        ''' from the right, while the code is wider than length ("005" gives "05").
+        ''' </summary>
+        Public Function DeflateString(ByVal str As String, ByVal length As Integer, ByVal padChar As String, Optional ByVal FromLeft As Boolean = True) As String
+            Dim s As String = If(str, "").Trim()
+            Dim pad As Char = CChar(padChar)
+            While s.Length > length AndAlso If(FromLeft, s(0), s(s.Length - 1)) = pad
+                s = If(FromLeft, s.Substring(1), s.Substring(0, s.Length - 1))
+            End While
+            Return s
+        End Function
+
+        ''' <summary>
+        ''' A year in the width of the pattern ("XXXX" or "XX"). A two-digit year widened to four
+        ''' takes the century from a fixed window: 00-49 are 2000-2049, 50-99 are 1950-1999. A
+        ''' blank year stays blank.
+        ''' </summary>
+        Public Function VBStrToQDBIYear(ByVal str As String, Optional ByVal pattern As String = "XXXX") As String
+            Dim s As String = If(str, "").Trim()
+            Dim width As Integer = pattern.Length
+            If s = "" OrElse Not IsNumeric(s) Then Return VBStrToHPStr(s, width)
+            Dim year As Integer = CInt(s)
+            If s.Length <= 2 AndAlso width >= 4 Then year += If(year < 50, 2000, 1900)
+            Return Digits(year, width)
+        End Function
+
+        ''' <summary>A stored year read back in the width of the pattern: "2024" with "XX" gives "24".</summary>
+        Public Function QDBIYearToVBStr(ByVal str As String, Optional ByVal pattern As String = "XX") As String
+            Return HPStrToVBStr(VBStrToQDBIYear(str, pattern))
+        End Function
+
+    End Module
+End Namespace
