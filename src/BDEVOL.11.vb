@@ -181,7 +181,7 @@ Partial Public Class BDEVOL
       End Function
     End Structure
 
-    Public Function AsString(ByVal DataFormatString As String) As String
+    Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
         ' Only "QDBI", after trimming and upper-casing, selects the QDBI layout. Any other value
         ' writes the HP layout.
         Dim sDataFormat As String = Trim(UCase(DataFormatString))

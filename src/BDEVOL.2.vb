@@ -13,7 +13,7 @@ Partial Public Class BDEVOL
         ''' A bound of 9 means ten elements, 0 to 9. FromString maps Flag_1 to Flag(0) through
         ''' Flag_10 to Flag(9).
         ''' </summary>
-        <VBFixedArray(9)> Public Flag() As String
+        <ArraySize(9), VBFixedArray(9)> Public Flag() As String
 
         ''' <summary>
         ''' Fixed-width HP record layout, read by position in declaration order. The SizeConst

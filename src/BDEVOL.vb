@@ -28,8 +28,6 @@ Partial Public Class BDEVOL
         Public AuditId As String
         Public AuditDate As Date
         Public AuditTime As Integer
-        <ArraySize(9)>
-        Public Flag() As String
 
         'dimension the buffers
         Private Shared sHPInt As HPStruct = New HPStruct

@@ -316,7 +316,6 @@ Partial Public Class FASSET
 		Private Shared sHPInt As New HPStruct
 		Private Shared sQDBIInt As New QDBIStruct
 		Public Sub New(dummy As String)
-			Me = New ASSET_UDF()
 			Tag = New Object
 			ExtraData = New Dictionary(Of String, Object)
 			ReDim Udf2(4)

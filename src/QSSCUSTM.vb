@@ -86,9 +86,9 @@ Public Class QSSCUSTM
                     ' With block.
                     With sQDBIInt
                         If Me.DistNo IsNot Nothing Then
-                            .DistNo = VBStrToHPStr(Right(Me.DistNo.PadRight(3), 2), 2)
+                            .DistNo = VBStrToHPStr(Me.DistNo.PadRight(3), 3)
                         Else
-                            .DistNo = VBStrToHPStr(Right(Space(3), 2), 2)
+                            .DistNo = VBStrToHPStr(Space(3), 3)
                         End If
                         If Me.Description IsNot Nothing Then
                             ' PadRight only lengthens. A null Description becomes 30 spaces, a

@@ -225,7 +225,7 @@ Namespace LorroZo.TELTANORNetBase
         ''' The reverse of InflateString: padChar fill is dropped from the left when FromLeft, else
         ''' from the right, while the code is wider than length ("005" gives "05").
         ''' </summary>
-        Public Function DeflateString(ByVal str As String, ByVal length As Integer, ByVal padChar As String, Optional ByVal FromLeft As Boolean = True) As String
+        Public Function DeflateString(ByVal str As String, ByVal length As Integer, Optional ByVal padChar As String = "0", Optional ByVal FromLeft As Boolean = True) As String
             Dim s As String = If(str, "").Trim()
             Dim pad As Char = CChar(padChar)
             While s.Length > length AndAlso If(FromLeft, s(0), s(s.Length - 1)) = pad
@@ -251,6 +251,44 @@ Namespace LorroZo.TELTANORNetBase
         ''' <summary>A stored year read back in the width of the pattern: "2024" with "XX" gives "24".</summary>
         Public Function QDBIYearToVBStr(ByVal str As String, Optional ByVal pattern As String = "XX") As String
             Return HPStrToVBStr(VBStrToQDBIYear(str, pattern))
+        End Function
+
+        ' The readers below are the same conversions under the names that D_MDL_CONTROL's
+        ' FromString calls them by; the length and pattern arguments are the field's own.
+        Public Function QSSNETStrToVBStr(ByVal str As String, ByVal length As Integer) As String
+            Return HPStrToVBStr(str)
+        End Function
+
+        Public Function QSSNETStrToQDBIString(ByVal str As String, ByVal length As Integer, ByVal pattern As String) As String
+            Return HPStrToVBStr(str)
+        End Function
+
+        Public Function QSSNETDecToQDBIString(ByVal str As String, ByVal length As Integer, ByVal width As Integer, ByVal pattern As String, ByVal FromLeft As Boolean) As String
+            Return DeflateString(str, width, "0", FromLeft)
+        End Function
+
+        Public Function QSSNETYearToQDBIString(ByVal str As String, ByVal pattern As String) As String
+            Return QDBIYearToVBStr(str, pattern)
+        End Function
+
+        Public Function QSSNETIntegerToQDBIString_Unsigned(ByVal str As String, ByVal length As Integer, ByVal pattern As String) As Decimal
+            Return HPUnsignedNumToVar(str, 0)
+        End Function
+
+        Public Function QSSNETDateToQDBIString_Unsigned(ByVal str As String, ByVal length As Integer, ByVal pattern As String) As Date
+            Return HPUnsignedNumToVBDate(str)
+        End Function
+
+        Public Function QSSNETFixedPointToQDBIString_Signed(ByVal str As String, ByVal integers As Integer, ByVal decimals As Integer, ByVal pattern As String) As Decimal
+            Return QDBISignedNumToVar(str, decimals)
+        End Function
+
+        Public Function HPCompressedToVar(ByVal str As String, ByVal length As Integer) As Decimal
+            Return COMPToVar(str, 0)
+        End Function
+
+        Public Function HPDateCompressedToVBDate(ByVal str As String, ByVal length As Integer) As Date
+            Return COMPToVBDate(str)
         End Function
 
     End Module
