@@ -186,8 +186,13 @@ Partial Public Class BENMGT
         Public BdsDiSsn As String
         Public BdsSsn0 As String
         Public BdsSsn As String
-        <ArraySize(19)> Public BdsEmpeDs() As String
-        <ArraySize(19)> Public BdsEmprDs() As String
+        ''' <summary>
+        ''' VBFixedArray(19) sets the upper bound to 19, giving 20 codes at indexes 0-19. The
+        ''' attribute does not allocate the array, so the writes in FromString need it already sized
+        ''' to 20 elements.
+        ''' </summary>
+        <ArraySize(19), VBFixedArray(19)> Public BdsEmpeDs() As String
+        <ArraySize(19), VBFixedArray(19)> Public BdsEmprDs() As String
         Public BdsAuditDate As Date
         Public BdsAuditTime As Integer
         Public BdsAuditId As String

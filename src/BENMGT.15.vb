@@ -4,14 +4,6 @@ Partial Public Class BENMGT
         Implements TELTANORNetBase.IMasterfileRetriever
 
         ''' <summary>
-        ''' VBFixedArray(19) sets the upper bound to 19, giving 20 codes at indexes 0-19. The
-        ''' attribute does not allocate the array, so the writes in FromString need it already sized
-        ''' to 20 elements.
-        ''' </summary>
-        <VBFixedArray(19)> Public BdsEmpeDs() As String
-        <VBFixedArray(19)> Public BdsEmprDs() As String
-
-        ''' <summary>
         ''' Builds and returns a new value from a fixed-width record. The fields of the instance it
         ''' is called on are left unchanged, so callers must use the return value.
         ''' </summary>

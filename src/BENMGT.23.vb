@@ -402,9 +402,9 @@ Partial Public Class BENMGT
         ''' <remarks></remarks>
         Public Sub New(ByVal dummy As String)
             ' Structures cannot declare a parameterless constructor, so dummy is ignored and only
-            ' selects this one. Assigning Me first resets every field to its default before Tag
+            ' selects this one. MyClass.New() first resets every field to its default before Tag
             ' and ExtraData are created.
-            Me = New M_DEPENDENT_CODE
+            MyClass.New()
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
         End Sub

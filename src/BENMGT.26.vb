@@ -83,7 +83,7 @@ Partial Public Class BENMGT
         Public BpkDftSalCalc As String
         Public BpkDftSalLock As String
         Public BpkDftRfu As String
-        <ArraySize(19)> Public BpkPlan() As String
+        <ArraySize(19), VBFixedArray(19)> Public BpkPlan() As String
         Public BpkAuditDate As Date
         Public BpkAuditTime As Integer
         Public BpkAuditId As String

@@ -12,9 +12,6 @@ Partial Public Class BENMGT
 
         'Code Name: BPK
 
-        'UPGRADE_WARNING: Lower bound of array BpkPlan was changed from 1,1 to 0,0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE3-D8F3-479D-A9FA-E93169891653"'
-        <VBFixedArray(19)> Public BpkPlan() As String
-
         ''' <summary>
         ''' Byte image of one HP-format record. Fields are laid out in declaration order with no
         ''' gaps, so order and every SizeConst must match the copybook line above each field. The
@@ -190,8 +187,7 @@ Partial Public Class BENMGT
         End Structure
 
 		''' <summary>
-		''' Builds an M_PACKAGE_CODE from one raw record. The shared FetchIntegrationPoint setting
-		''' picks the record format, not the DataFormatString argument.
+		''' Builds an M_PACKAGE_CODE from one raw record in the layout named by DataFormatString.
 		''' </summary>
 		Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As BENMGT.M_PACKAGE_CODE
 
@@ -225,11 +221,9 @@ Partial Public Class BENMGT
             Try
                 Dim result As LorroZo.Databases.BENMGT.M_PACKAGE_CODE
 
-                ' Any other integration point matches neither case. The result then keeps the
-                ' default value of the structure: every string is Nothing, BpkPlan is Nothing, and
-                ' BpkAuditDate is the zero Date.
-                Select Case LorroZo.TELTANORNetBase.TELTANORRecordBaseClass.FetchIntegrationPoint
-                    Case LorroZo.TELTANORNetBase.TELTANORRecordBaseClass.enumFetchIntegrationPoint.FetchIntegrationPointHP
+                ' " qdbi " selects the QDBI layout; any other value, an empty one included, the HP.
+                Select Case Trim(UCase(DataFormatString))
+                    Case Is <> "QDBI"
                         'Create new structure
                         result = New LorroZo.Databases.BENMGT.M_PACKAGE_CODE(Nothing)
                         'Parse string into complex mixed record defined as binary only
@@ -286,7 +280,7 @@ Partial Public Class BENMGT
                     ' The same target fields are filled here, but parsed through QDBIStruct
                     ' instead of HPStruct. BpkRfu is not assigned in this branch, so it keeps the
                     ' value the constructor gave it.
-                    Case LorroZo.TELTANORNetBase.TELTANORRecordBaseClass.enumFetchIntegrationPoint.FetchIntegrationPointQDBI
+                    Case "QDBI"
                         'Create new structure
                         result = New LorroZo.Databases.BENMGT.M_PACKAGE_CODE(Nothing)
                         'Parse string into complex mixed record defined as binary only

@@ -301,13 +301,6 @@ Partial Public Class BENMGT
         Public BpcRfu As String   '	BpcRfu           VARCHAR2  40
         '	BPC_KEY		   BPC_DIST_NO, BPC_PLAN_NO    
 
-        Private Shared sHPInt As New HPStruct
-        ''' <summary>
-        ''' These shared instances serve as size templates for GetSize and the byte helpers.
-        ''' Their field values are not read.
-        ''' </summary>
-        Private Shared sQDBIInt As New QDBIStruct
-
         ''' <summary>
         ''' The argument is ignored. Its purpose is to give the structure a constructor that
         ''' also creates Tag and ExtraData.
@@ -315,7 +308,7 @@ Partial Public Class BENMGT
         Public Sub New(ByVal dummy As String)
             ' Resetting Me first clears every field to its default before the two reference
             ' fields are created.
-            Me = New M_PLAN_CODE
+            MyClass.New()
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
         End Sub

@@ -3,36 +3,6 @@ Partial Public Class BENMGT
 
 	Partial Public Structure M_PLAN_CODE
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
-        Public BpcDist As String
-        Public BpcPlan As String
-        Public BpcName As String
-        Public BpcNameAbbr As String
-        Public BpcPayeeName As String
-        Public BpcAddr1 As String
-        Public BpcAddr2 As String
-        Public BpcAddr3 As String
-        Public BpcCity As String
-        Public BpcState As String
-        Public BpcZipCode As String
-        Public BpcDateStart As Date
-        Public BpcDateEnd As Date
-        Public BpcSection125 As String
-        Public BpcPlanType As String
-        Public BpcRfuFlag3 As String
-        Public BpcRfuFlag4 As String
-        Public BpcAuditDate As Date
-        Public BpcAuditTime As Integer
-        Public BpcAuditId As String
-        Public BpcDftLevel As String
-        Public BpcVeDist As String
-        Public BpcVeNo As String
-        Public BpcVdNo As String
-        Public BpcBillingBasis As String
-        Public BpcMinBenefit As Integer
-        Public BpcMaxBenefit As Integer
-        Public BpcMaxBenMulti As String
-        Public BpcIncrement As Integer
-        Public BpcRfu As String
 
         ''' <summary>
         ''' Parses one record string into a new M_PLAN_CODE using the layout chosen by

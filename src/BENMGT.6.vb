@@ -342,10 +342,6 @@ Partial Public Structure D_EMP_BEN_DTL : Implements IMasterfileRetriever
 	Public BedOverUnits As String
 	Public BedRfu As String
 
-	Private Shared sHPInt As New HPStruct
-
-	Private Shared sQDBIInt As New QDBIStruct
-
 	''' <summary>
 	''' VB structures cannot declare a parameterless Sub New, so this constructor takes an argument
 	''' it never reads. Instances made without it, including default ones, keep Tag and ExtraData as

@@ -21,31 +21,6 @@ Partial Public Class BENMGT
     Partial Public Structure D_EMP_BEN_DTL
         Implements IMasterfileRetriever
 
-        Public BedDi As String
-        Public BedSsn0 As String
-        Public BedSsn As String
-        Public BedHdrSeq As String
-        Public BedAuditDate As Date
-        Public BedAuditTime As Integer
-        Public BedAuditId As String
-        Public BedLineNo As String
-        Public BedPlan As String
-        Public BedLevel As String
-        Public BedOverLevel As String
-        Public BedEmpeAmount As Double
-        Public BedEmpeRule As String
-        Public BedEmprAmount As Double
-        Public BedEmprRule As String
-        Public BedEmpeAmtFlag As String
-        Public BedEmprAmtFlag As String
-        Public BedFlag1 As String
-        Public BedDatePost As Date
-        Public BedBenRate As Double
-        Public BedIncrement As Integer
-        Public BedBenUnits As Double
-        Public BedOverUnits As String
-        Public BedRfu As String
-
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
