@@ -33,16 +33,6 @@ Partial Public Structure D_PERS_RATES
 	Public ExtraData As Dictionary(Of String, Object)
 	Public IsDirty As Boolean
 	''' <summary>
-	''' ArraySize holds the upper bound used in Sub New: 2 gives indices 0 to 2, three elements for
-	''' OCCURS 3.
-	''' </summary>
-	<ArraySize(2)>
-	Public DprMaxRateType() As String           ' PIC X(02). OCCURS 3 TIMES.
-    <ArraySize(2)>
-    Public DprMaxAmount() As Double             ' PIC S9(08)V99 COMP. OCCURS 2 TIMES.
-    <ArraySize(5)>
-    Public DprRfuAmounts() As Double            ' PIC S9(08)V99 COMP. OCCURS 6 TIMES.
-	''' <summary>
 	''' Structures cannot declare a parameterless Sub New, so this argument only selects the
 	''' constructor and is never read. A D_PERS_RATES created without it has ExtraData and all four
 	''' arrays set to Nothing.

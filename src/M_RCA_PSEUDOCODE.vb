@@ -1,4 +1,3 @@
-#If COMP_HP Then
 Imports System.Text
 Imports System.IO.MemoryStream
 Imports System.IO.BinaryWriter
@@ -321,4 +320,3 @@ Partial Public Class RETSYS
     End Structure
 
 End Class
-#End If

@@ -19,16 +19,12 @@ Partial Public Class RETSYS
         'DPRG_SURV_BEN_RATE S9(01)V9(06)
         'DPRG_ER_RATE S9(01)V9(06)
         'DPRG_MAX_RATE_TYPE O2 OCCURS 3
-        <VBFixedArray(2)> Public DprgMaxRateType() As String
         'DPRG_MAX_AMOUNT O2 OCCURS 3
-        <VBFixedArray(2)> Public DprgMaxAmount() As Double
         'DPRG_RFU_X36 X(36)
         'DPRG_REV_LIMIT_RATE S9(01)V9(06)
         'DPRG_REV_LIMIT_RED_RATE S9(01)V9(06)
         'DPRG_RFU_RATES S9(01)V9(06) OCCURS 4
-        <VBFixedArray(3)> Public DprgRfuRates() As Object
         'DPRG_RFU_AMOUNTS S9(05)V9(02) OCCURS 6
-        <VBFixedArray(5)> Public DprgRfuAmounts() As Double
         'DPRG_AUDIT_ID X(08)
         'DPRG_AUDIT_DATE 9(08)
         'DPRG_AUDIT_TIME S9(08)

@@ -21,19 +21,19 @@ Partial Public Class RETSYS
         ''' to _3 in both layouts. The attribute does not create the array; it must be allocated
         ''' before AsString, or indexing it throws and is reported through the Catch.
         ''' </summary>
-        <VBFixedArray(2)> Public DprMaxRateType() As String
-        <VBFixedArray(2)> Public DprMaxAmount() As Double
+        <VBFixedArray(2), ArraySize(2)> Public DprMaxRateType() As String
+        <VBFixedArray(2), ArraySize(2)> Public DprMaxAmount() As Double
         Public DprRfuX36 As String
         Public DprRevLimitRate As Object
         Public DprRevLimitRedRate As Object
         ''' <summary>
         ''' Upper bound 3, so four elements feed _1 to _4.
         ''' </summary>
-        <VBFixedArray(3)> Public DprRfuRates() As Object
+        <VBFixedArray(3), ArraySize(3)> Public DprRfuRates() As Object
         ''' <summary>
         ''' Upper bound 5, so six elements feed _1 to _6.
         ''' </summary>
-        <VBFixedArray(5)> Public DprRfuAmounts() As Double
+        <VBFixedArray(5), ArraySize(5)> Public DprRfuAmounts() As Double
         Public DprAuditId As String
         Public DprAuditDate As Date
         Public DprAuditTime As Integer

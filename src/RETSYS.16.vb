@@ -7,22 +7,6 @@ Partial Public Class RETSYS
         Implements IMasterfileRetriever
 
         ''' <summary>
-        ''' FromString writes indices 0 through 2, so this array must already hold three elements
-        ''' when the structure is built. DprRfuRates likewise needs four and DprRfuAmounts six.
-        ''' </summary>
-        <ArraySize(2)>
-        Public DprMaxRateType As String()
-
-        <ArraySize(2)>
-        Public DprMaxAmount As Double()
-
-        <ArraySize(3)>
-        Public DprRfuRates As Object()
-
-        <ArraySize(5)>
-        Public DprRfuAmounts As Double()
-
-        ''' <summary>
         ''' This returns a new value built from str and leaves the current instance unchanged. On
         ''' any failure it shows a message box and throws an ApplicationException that carries only
         ''' the text and stack trace of the first error.

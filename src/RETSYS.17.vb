@@ -246,14 +246,16 @@ Partial Public Structure D_PERS_RATES_GRP
   Public DprgEeMinFactor As Object
   Public DprgSurvBenRate As Double
   Public DprgErRate As Object
-  <ArraySize(2)> _
+  <VBFixedArray(2), ArraySize(2)> _
   Public DprgMaxRateType() As String
-  <ArraySize(2)> _
+  <VBFixedArray(2), ArraySize(2)> _
   Public DprgMaxAmount() As Double
   Public DprgRfuX36 As String
   Public DprgRevLimitRate As Object
   Public DprgRevLimitRedRate As Object
-  <ArraySize(5)> _
+  <VBFixedArray(3), ArraySize(3)> _
+  Public DprgRfuRates() As Object
+  <VBFixedArray(5), ArraySize(5)> _
   Public DprgRfuAmounts() As Double
   Public DprgAuditId As String
   Public DprgAuditDate As Date

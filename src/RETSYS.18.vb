@@ -13,12 +13,6 @@ Partial Public Class RETSYS
 
 
 		''' <summary>
-		''' RFU
-		''' </summary>
-		<ArraySize(3)>
-		Public DprgRfuRates As Object()
-
-		''' <summary>
 		''' Parses one raw record into typed fields. The format name is trimmed and upper-cased, so
 		''' only "QDBI" in any case selects the QDBI layout; every other value, empty included, is
 		''' read as the HP layout. On any failure the user sees a message box first, then an

@@ -137,9 +137,7 @@ Partial Public Class RETSYS
         ''' gives callers a constructor to call. Its value is ignored.
         ''' </summary>
         Public Sub New(dummy As String)
-            ' All fields are reset before Tag and ExtraData are allocated. A structure made with
-            ' plain New leaves both of them Nothing.
-            Me = New D_PERS_SC_MAP
+            ' A structure made with plain New leaves Tag and ExtraData Nothing.
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
         End Sub

@@ -43,7 +43,7 @@ Partial Public Class RETSYS
                         aRec.DptStatus = TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.DptStatus))
                         aRec.DptPersCoverageCode = TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.DptPersCoverageCode))
                         aRec.DptServMonth = TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.DptServMonth))
-                        aRec.DptServYear = TELTANORNetBase.CoreRoutines.getFullYear(TELTANORNetBase.QSSHPNET.QDBIYearToVBStr(New String(sQDBIInt.DptServYear), "XXXX"))
+                        aRec.DptServYear = TELTANORNetBase.QSSHPNET.getFullYear(TELTANORNetBase.QSSHPNET.QDBIYearToVBStr(New String(sQDBIInt.DptServYear), "XXXX"))
                         aRec.DptRetPayCode = TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.DptRetPayCode))
                         aRec.DptRetBaseSalary = Convert.ToDouble(TELTANORNetBase.QSSHPNET.QDBISignedNumToVar(New String(sQDBIInt.DptRetBaseSalary), 2))
                         aRec.DptRetGross = Convert.ToDouble(TELTANORNetBase.QSSHPNET.QDBISignedNumToVar(New String(sQDBIInt.DptRetGross), 2))

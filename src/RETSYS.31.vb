@@ -502,19 +502,19 @@ Partial Public Class RETSYS
         Dim DsrEeRate As Object
         Dim DsrErNormalRate As Object
         Dim DsrErRedwldRate As Object
-        <ArraySize(2)> Dim DsrMaxRateType() As String
-        <ArraySize(2)> Dim DsrMaxAmount() As Double
+        <VBFixedArray(2), ArraySize(2)> Dim DsrMaxRateType() As String
+        <VBFixedArray(2), ArraySize(2)> Dim DsrMaxAmount() As Double
         Dim DsrRfuX36 As String
         ''' <summary>
         ''' Each element is packed S9(09)V9(02) in the layout above: 11 digits plus sign, so (11 +
         ''' 1) / 2 = 6 bytes, times 5 elements = 30 bytes.
         ''' </summary>
-        <ArraySize(5)> Dim DsrRfuRates() As Object
+        <VBFixedArray(5), ArraySize(5)> Dim DsrRfuRates() As Object
         ''' <summary>
         ''' Each element is packed S9(11)V99 in the layout above: 13 digits plus sign, so (13 + 1) /
         ''' 2 = 7 bytes.
         ''' </summary>
-        <ArraySize(5)> Dim DsrRfuAmounts() As Double
+        <VBFixedArray(5), ArraySize(5)> Dim DsrRfuAmounts() As Double
         Dim DsrAuditId As String
         Dim DsrAuditDate As Date
         Dim DsrAuditTime As Integer

@@ -11,20 +11,6 @@ Partial Public Class RETSYS
     Partial Public Structure D_STRS_RATES
         Implements IMasterfileRetriever
 
-#Region "Properties"
-
-        ''' <summary>
-        ''' VBFixedArray only declares a bound for file I/O and does not allocate. Bound 2 means
-        ''' three slots, matching the _1 to _3 fields, and bound 5 means six slots for the _1 to _6
-        ''' fields.
-        ''' </summary>
-        <VBFixedArray(2)> Public DsrMaxRateType() As String
-        <VBFixedArray(2)> Public DsrMaxAmount() As Double
-        <VBFixedArray(5)> Public DsrRfuRates() As Object
-        <VBFixedArray(5)> Public DsrRfuAmounts() As Double
-
-#End Region
-
 #Region "AsString and FromString"
 
         ''' <summary>

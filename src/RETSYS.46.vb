@@ -491,9 +491,7 @@ Partial Public Class RETSYS
         ''' </summary>
         Public Sub New(ByVal dummy As String)
             ' Structures cannot declare a parameterless Sub New, so the string argument exists
-            ' only to allow a constructor, and its value is ignored. Assigning Me first resets
-            ' every field to its default before the reference members are created.
-            Me = New M_RCA_DISTRICT()
+            ' only to allow a constructor, and its value is ignored.
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
             ' An upper bound of 9 gives ten elements, indices 0 to 9. A record made with New

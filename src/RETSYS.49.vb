@@ -101,7 +101,7 @@ Partial Public Class RETSYS
         Public MrdgStrsOption As String
         Public MrdgPersBoPercent As Object
         Public MrdgStrsBoPercent As Object
-        <ArraySize(9)> Public MrdgControlRs() As String
+        <VBFixedArray(9), ArraySize(9)> Public MrdgControlRs() As String '+2^48^20^T10^CONTROL R'S
         Public MrdgStrsAc58Pc As String
         Public MrdgStrsRepCcClass As String
         Public MrdgPersDivisionId As String

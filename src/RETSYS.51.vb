@@ -9,7 +9,6 @@ Partial Public Class RETSYS
         ''CHANGED FROM OCCURS 10 TIMES, X(02 ) 09/07/01
 
         
-        <VBFixedArray(9)> Public MrdgControlRs() As String '+2^48^20^T10^CONTROL R'S
         'UPGRADE_WARNING: Fixed-length string size must fit in the buffer. Click for Low requirements. 1.0.1187.24352 decreased fixed Size of Variable: 'MrdgStrsAc58Pc' within Structure: 'sStruct'.
 
         'UPGRADE_INFO (#1016): MrdgQDBI Type was added for use in QDBIServers

@@ -89,23 +89,6 @@ Partial Public Class RETSYS
         Public Tag As Object
         Public ExtraData As Dictionary(Of String, Object)
         Public IsDirty As Boolean
-        Public MrpPseudoCode As String
-        Public MrpSeqNo As String
-        <ArraySize(4)> Public MrpRs() As String
-        Public MrpAc As String
-        Public MrpPc As String
-        Public MrpCc As String
-        Public MrpListType As String
-        <ArraySize(19)> Public MrpPayType() As String
-        Public MrpAuditId As String
-        Public MrpAuditDate As Date
-        Public MrpAuditTime As Integer
-        Public MrpRfu As String
-        ''' <summary>
-        ''' These shared instances are used only by Marshal.SizeOf to measure each record layout.
-        ''' </summary>
-        Private Shared sHPInt As New HPStruct()
-        Private Shared sQDBIInt As New QDBIStruct()
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 

@@ -187,7 +187,8 @@ Partial Public Class RETSYS
         End Sub
 
         ''' <summary>
-        ''' Only "QDBI" is recognised. Any other format returns Nothing, which is 0 for an Integer.
+        ''' The record has the QDBI layout alone, which AsString writes whatever the format, so
+        ''' every format gets that size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If DataFormatString = "QDBI" Then
@@ -198,7 +199,7 @@ Partial Public Class RETSYS
                     Throw New ApplicationException("Error in GetSizeQDBI.  Class>RETSYS and structure>D_UT_RET_DETAIL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                 End Try
             Else
-                Return Nothing
+                Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
             End If
         End Function
 
@@ -252,7 +253,7 @@ Partial Public Class RETSYS
                     Else
                         .AzrdRtwType = VBStrToHPStr(Space(1), 1)
                     End If
-                    .AzrdHoursWorked = VarToQDBISignedNum(AzrdHoursWorked, 4, 2)
+                    .AzrdHoursWorked = VarToQDBISignedNum(AzrdHoursWorked, 3, 2)
                     ' The number is padded to two characters before inflating. PadRight does not
                     ' shorten, so a value of 100 or more arrives with three or more characters.
                     .AzrdPayType = InflateString(AzrdPayType.ToString.PadRight(2), 2, "0", False)
@@ -370,7 +371,8 @@ Partial Public Class RETSYS
         End Sub
 
         ''' <summary>
-        ''' Only "QDBI" gets a size, and any other format returns 0.
+        ''' The record has the QDBI layout alone, which AsString writes whatever the format, so
+        ''' every format gets that size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If DataFormatString = "QDBI" Then
@@ -381,7 +383,7 @@ Partial Public Class RETSYS
                     Throw New ApplicationException("Error in GetSizeQDBI.  Class>RETSYS and structure>D_RET_MASTER.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                 End Try
             Else
-                Return Nothing
+                Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
             End If
         End Function
 

@@ -40,9 +40,9 @@ Namespace LorroZo.TELTANORNetBase
             Return number / CDec(10 ^ decimals)
         End Function
 
-        ''' <summary>PIC 9(n) display: the unsigned digits of the value, n wide, decimals implied.</summary>
-        Public Function VarToHPUnsignedNum(ByVal value As Object, ByVal length As Integer, Optional ByVal decimals As Integer = 0) As String
-            Return Digits(Scaled(value, decimals), length)
+        ''' <summary>PIC 9(n)V9(d) display: the unsigned digits of the value, n + d wide, decimals implied.</summary>
+        Public Function VarToHPUnsignedNum(ByVal value As Object, ByVal integers As Integer, Optional ByVal decimals As Integer = 0) As String
+            Return Digits(Scaled(value, decimals), integers + decimals)
         End Function
 
         Public Function HPUnsignedNumToVar(ByVal str As String, Optional ByVal decimals As Integer = 0) As Decimal
@@ -51,13 +51,14 @@ Namespace LorroZo.TELTANORNetBase
             Return Unscaled(CDec(s), decimals)
         End Function
 
-        ' PIC S9(n) display: the sign is carried over the last digit ("{" and A-I positive,
-        ' "}" and J-R negative), so the field is n wide.
+        ' PIC S9(n)V9(d) display: the sign is carried over the last digit ("{" and A-I positive,
+        ' "}" and J-R negative), so the field is n + d wide.
         Private Const PositiveOverpunch As String = "{ABCDEFGHI"
         Private Const NegativeOverpunch As String = "}JKLMNOPQR"
 
-        Public Function VarToHPSignedNum(ByVal value As Object, ByVal length As Integer, Optional ByVal decimals As Integer = 0) As String
+        Public Function VarToHPSignedNum(ByVal value As Object, ByVal integers As Integer, Optional ByVal decimals As Integer = 0) As String
             Dim number As Decimal = Scaled(value, decimals)
+            Dim length As Integer = integers + decimals
             Dim s As String = Digits(number, length)
             Dim last As Integer = Asc(s(length - 1)) - Asc("0"c)
             Return s.Substring(0, length - 1) & If(number < 0, NegativeOverpunch, PositiveOverpunch)(last)

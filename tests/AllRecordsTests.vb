@@ -1,6 +1,9 @@
 Imports System.Reflection
 Imports System.Runtime.InteropServices
 
+' Each record type keeps one shared buffer per layout, so tests of records run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Every record type in the build: AsString in each layout is GetSize long, StringToObject reads
 ''' it back, and the record read back writes the same string again, for a record with every field
