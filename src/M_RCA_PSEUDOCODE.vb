@@ -1,3 +1,4 @@
+#If COMP_HP Then
 Imports System.Text
 Imports System.IO.MemoryStream
 Imports System.IO.BinaryWriter
@@ -320,3 +321,4 @@ Partial Public Class RETSYS
     End Structure
 
 End Class
+#End If
