@@ -10,12 +10,6 @@ Partial Public Class STRSYS
         Implements IMasterfileRetriever
 
 
-        <ArraySize(11)>
-        Public TransType() As String
-        <ArraySize(11)>
-        Public TrStartDate() As DateTime
-        <ArraySize(11)>
-        Public TrEndDate() As DateTime
         ''' <summary>
         ''' Field order and SizeConst values fix the byte offsets of the HP layout, so reordering or
         ''' resizing any field shifts every later field. With CharSet Ansi each Char takes one byte,

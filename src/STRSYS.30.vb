@@ -177,7 +177,7 @@ Partial Public Class STRSYS
             End If
         End Function
 
-        Public Function AsString(DataFormatString As String) As [String]
+        Public Function AsString(DataFormatString As String) As [String] Implements IMasterfileRetriever.AsString
             ' Case and surrounding spaces are ignored, so " qdbi " selects QDBI. Any other value
             ' writes the HP layout.
             DataFormatString = Trim(UCase(DataFormatString))

@@ -129,7 +129,11 @@ Partial Public Class STRSYS
         Public YrNo As String
         Public SkNo As String
         Public SeqNo As Integer
-        <ArraySize(29)> Public AddWlNo() As String
+        ''' <summary>
+        ''' VBFixedArray(29) is an upper bound, so there are 30 elements, 0 to 29. AddWlNo_n in
+        ''' the file layout fills index n-1.
+        ''' </summary>
+        <ArraySize(29)> <VBFixedArray(29)> Public AddWlNo() As String 'PIC X(8). COBOL
         Public DateChged As Date
         Public OprIdChg As String
         Public TimeStamp As Integer
@@ -147,8 +151,6 @@ Partial Public Class STRSYS
         ''' selects this initializing constructor.
         ''' </summary>
         Public Sub New(dummy As String)
-            ' Resets every field to its default before the reference members are created.
-            Me = New STOCK_EXT
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
             ' ReDim with 29 creates indices 0 to 29, which is 30 elements.

@@ -15,11 +15,6 @@ Partial Public Class STRSYS
         '01  STOCK-EXT-DATA.
         'Loc_Key
         'SEQ-AREA.
-        ''' <summary>
-        ''' VBFixedArray(29) is an upper bound, so there are 30 elements, 0 to 29. AddWlNo_n in
-        ''' the file layout fills index n-1.
-        ''' </summary>
-        <VBFixedArray(29)> Public AddWlNo() As String 'PIC X(8). COBOL
 
         ''' <summary>
         ''' Builds a typed record from one raw record. DataFormatString picks the layout. Only

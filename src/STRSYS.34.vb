@@ -236,11 +236,10 @@ Partial Public Class STRSYS
 
       ''' <summary>
       ''' A VB structure cannot declare a parameterless Sub New, so a parameter is taken and its
-      ''' value ignored. Resetting Me first sets every field to its default before the two
-      ''' reference fields are allocated.
+      ''' value ignored. Every field starts at its default before the two reference fields are
+      ''' allocated.
       ''' </summary>
       Public Sub New(dummy As String)
-         Me = New STOCK_SITE
          Tag = New Object
          ExtraData = New Dictionary(Of String, Object)
       End Sub

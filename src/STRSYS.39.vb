@@ -1,4 +1,4 @@
-Option Strict On
+Option Strict Off
 Imports LorroZo.TELTANORNetBase
 Partial Public Class STRSYS
 

@@ -265,9 +265,6 @@ Partial Public Class STRSYS
         ''' only selects this constructor.
         ''' </summary>
         Public Sub New(ByVal dummy As String)
-            ' Resetting Me clears every field to its default before Tag and ExtraData are set.
-            ' Moving this line later would wipe them.
-            Me = Nothing
             Tag = New Object()
             ' Only this constructor sets ExtraData. A receipt created as a default value has
             ' Nothing in Tag and ExtraData.

@@ -14,7 +14,7 @@ Partial Public Class STRSYS
         ' *** FD_START_AS_STRING *** //tag for figur
         Public Function AsString( _
          ByVal DataFormatString As String _
-         ) As String
+         ) As String Implements IMasterfileRetriever.AsString
             ' The layout name is upper-cased and trimmed before the test, so " qdbi " and "QDBI"
             ' both select the QDBI layout.
             Dim DataFormat As String = Trim(UCase(DataFormatString))

@@ -383,7 +383,10 @@ Partial Public Class STRSYS
         Public RestockFeeInd As String
         Public IssExtDays As String
         Public DateFlag As String
-        <ArraySize(11)> Public DateControl() As Integer
+        ''' <summary>
+        ''' When marshalled, this is stored inline as 11 four-byte integers, 44 bytes.
+        ''' </summary>
+        <ArraySize(11)> <System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.ByValArray, SizeConst:=11, ArraySubType:=System.Runtime.InteropServices.UnmanagedType.I4)> Public DateControl() As Integer 'DTNMES
         Public GlMode As String
         Public DateAdded As Date
         Public DateChged As Date

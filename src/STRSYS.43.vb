@@ -12,10 +12,6 @@ Partial Public Class STRSYS
             ReDim DateControl(11)
         End Sub
 
-        ''' <summary>
-        ''' When marshalled, this is stored inline as 11 four-byte integers, 44 bytes.
-        ''' </summary>
-        <System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.ByValArray, SizeConst:=11, ArraySubType:=System.Runtime.InteropServices.UnmanagedType.I4)> Public DateControl() As Integer 'DTNMES
         Private Shared sHPInt As New HPStruct
 
         Private Shared sQDBIInt As New QDBIStruct

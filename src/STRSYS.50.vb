@@ -164,6 +164,10 @@ Partial Public Class STRSYS
 
 #End Region
 
+      ''' <summary>
+      ''' DiNo, WhNo and YrNo feed both layouts. DistNo, WhouseNo, YearNo and Rfu are written
+      ''' only in the non-QDBI layout.
+      ''' </summary>
       Public DiNo As String
       Public WhNo As String
       Public YrNo As String
@@ -177,10 +181,12 @@ Partial Public Class STRSYS
       Public Level2Flag As String
       Public Level3Flag As String
       ''' <summary>
-      ''' VBFixedArray(3) gives an upper bound of 3, which means four elements, 0 to 3.
+      ''' VBFixedArray(3) gives an upper bound of 3, which means four elements, 0 to 3, and
+      ''' AsString reads indexes 0 to 3. The array must be allocated before AsString is called,
+      ''' or indexing it throws inside the Try.
       ''' </summary>
-      <VBFixedArray(3)> Public FrObject() As String
-      <VBFixedArray(3)> Public ToObject() As String
+      <ArraySize(3)> <VBFixedArray(3)> Public FrObject() As String
+      <ArraySize(3)> <VBFixedArray(3)> Public ToObject() As String
       Public GlMode As String
       Public DateAdded As Date
       Public DateChged As Date
@@ -192,8 +198,9 @@ Partial Public Class STRSYS
 #Region "Masterfile Interface"
 
       ''' <summary>
-      ''' These shared instances are used only so Marshal.SizeOf has a value to measure for each
-      ''' format.
+      ''' These shared instances are used so Marshal.SizeOf has a value to measure for each
+      ''' format. Both buffers are shared by every WHOUSE_SITE value, so each call overwrites
+      ''' what the previous call stored.
       ''' </summary>
       Private Shared sHPInt As New WHOUSE_SITE.HPStruct
       Private Shared sQDBIInt As New WHOUSE_SITE.QDBIStruct

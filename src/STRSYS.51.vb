@@ -7,48 +7,9 @@ Partial Public Class STRSYS
         Implements IMasterfileRetriever
 
         ''' <summary>
-        ''' DiNo, WhNo and YrNo feed both layouts. DistNo, WhouseNo, YearNo and Rfu are written
-        ''' only in the non-QDBI layout.
-        ''' </summary>
-        Public DiNo As String
-        Public WhNo As String
-        Public YrNo As String
-        Public SiNo As String
-        Public DistNo As String
-        Public WhouseNo As String
-        Public YearNo As String
-        Public RoutingCode As String
-        Public StopNumber As String
-        Public Level1Flag As String
-        Public Level2Flag As String
-        Public Level3Flag As String
-        ''' <summary>
-        ''' With a VB upper bound of 3 this holds four elements, and AsString reads indexes 0 to
-        ''' 3. The array must be allocated before AsString is called, or indexing it throws
-        ''' inside the Try.
-        ''' </summary>
-        <ArraySize(3)> Public FrObject As String()
-        <ArraySize(3)> Public ToObject As String()
-        Public GlMode As String
-        Public DateAdded As Date
-        Public DateChged As Date
-        Public OprIdAdd As String
-        Public OprIdChg As String
-        Public TimeStamp As Integer
-        Public Rfu As String
-
-        ''' <summary>
-        ''' Both buffers are shared by every WHOUSE_SITE value, so each call overwrites what the
-        ''' previous call stored. A field that one branch never assigns keeps whatever an
-        ''' earlier call left in it.
-        ''' </summary>
-        Private Shared sHPInt As HPStruct
-        Private Shared sQDBIInt As QDBIStruct
-
-        ''' <summary>
         ''' Writes the structure as a properly formatted string value
         ''' </summary>
-        Public Function AsString(DataFormatString As String) As String
+        Public Function AsString(DataFormatString As String) As String Implements IMasterfileRetriever.AsString
             ' On success sResult is always assigned. On failure every branch throws, so the
             ' final Return never hands back an unset record.
             Dim sResult As String

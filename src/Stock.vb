@@ -51,26 +51,26 @@ Partial Public Class STRSYS
                             ' least ten entries. If AddWlNo itself is Nothing, the
                             ' NullReferenceException ends up in the Catch below, and the user sees
                             ' a message box.
-                            If AddWlNo.Item(0) Is Nothing = False Then .AddWlNo_1 = VBStrToHPStr(AddWlNo.Item(0).PadRight(8), 8)
-                            If AddWlNo.Item(0) Is Nothing = True Then .AddWlNo_1 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(1) Is Nothing = False Then .AddWlNo_2 = VBStrToHPStr(AddWlNo.Item(1).PadRight(8), 8)
-                            If AddWlNo.Item(1) Is Nothing = True Then .AddWlNo_2 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(2) Is Nothing = False Then .AddWlNo_3 = VBStrToHPStr(AddWlNo.Item(2).PadRight(8), 8)
-                            If AddWlNo.Item(2) Is Nothing = True Then .AddWlNo_3 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(3) Is Nothing = False Then .AddWlNo_4 = VBStrToHPStr(AddWlNo.Item(3).PadRight(8), 8)
-                            If AddWlNo.Item(3) Is Nothing = True Then .AddWlNo_4 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(4) Is Nothing = False Then .AddWlNo_5 = VBStrToHPStr(AddWlNo.Item(4).PadRight(8), 8)
-                            If AddWlNo.Item(4) Is Nothing = True Then .AddWlNo_5 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(5) Is Nothing = False Then .AddWlNo_6 = VBStrToHPStr(AddWlNo.Item(5).PadRight(8), 8)
-                            If AddWlNo.Item(5) Is Nothing = True Then .AddWlNo_6 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(6) Is Nothing = False Then .AddWlNo_7 = VBStrToHPStr(AddWlNo.Item(6).PadRight(8), 8)
-                            If AddWlNo.Item(6) Is Nothing = True Then .AddWlNo_7 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(7) Is Nothing = False Then .AddWlNo_8 = VBStrToHPStr(AddWlNo.Item(7).PadRight(8), 8)
-                            If AddWlNo.Item(7) Is Nothing = True Then .AddWlNo_8 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(8) Is Nothing = False Then .AddWlNo_9 = VBStrToHPStr(AddWlNo.Item(8).PadRight(8), 8)
-                            If AddWlNo.Item(8) Is Nothing = True Then .AddWlNo_9 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(9) Is Nothing = False Then .AddWlNo_10 = VBStrToHPStr(AddWlNo.Item(9).PadRight(8), 8)
-                            If AddWlNo.Item(9) Is Nothing = True Then .AddWlNo_10 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(0) Is Nothing = False Then .AddWlNo_1 = VBStrToHPStr(AddWlNo(0).PadRight(8), 8)
+                            If AddWlNo(0) Is Nothing = True Then .AddWlNo_1 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(1) Is Nothing = False Then .AddWlNo_2 = VBStrToHPStr(AddWlNo(1).PadRight(8), 8)
+                            If AddWlNo(1) Is Nothing = True Then .AddWlNo_2 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(2) Is Nothing = False Then .AddWlNo_3 = VBStrToHPStr(AddWlNo(2).PadRight(8), 8)
+                            If AddWlNo(2) Is Nothing = True Then .AddWlNo_3 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(3) Is Nothing = False Then .AddWlNo_4 = VBStrToHPStr(AddWlNo(3).PadRight(8), 8)
+                            If AddWlNo(3) Is Nothing = True Then .AddWlNo_4 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(4) Is Nothing = False Then .AddWlNo_5 = VBStrToHPStr(AddWlNo(4).PadRight(8), 8)
+                            If AddWlNo(4) Is Nothing = True Then .AddWlNo_5 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(5) Is Nothing = False Then .AddWlNo_6 = VBStrToHPStr(AddWlNo(5).PadRight(8), 8)
+                            If AddWlNo(5) Is Nothing = True Then .AddWlNo_6 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(6) Is Nothing = False Then .AddWlNo_7 = VBStrToHPStr(AddWlNo(6).PadRight(8), 8)
+                            If AddWlNo(6) Is Nothing = True Then .AddWlNo_7 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(7) Is Nothing = False Then .AddWlNo_8 = VBStrToHPStr(AddWlNo(7).PadRight(8), 8)
+                            If AddWlNo(7) Is Nothing = True Then .AddWlNo_8 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(8) Is Nothing = False Then .AddWlNo_9 = VBStrToHPStr(AddWlNo(8).PadRight(8), 8)
+                            If AddWlNo(8) Is Nothing = True Then .AddWlNo_9 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(9) Is Nothing = False Then .AddWlNo_10 = VBStrToHPStr(AddWlNo(9).PadRight(8), 8)
+                            If AddWlNo(9) Is Nothing = True Then .AddWlNo_10 = VBStrToHPStr(Space(8), 8)
                             ' Desc is forty characters wide and DescShort is twenty-four, in both
                             ' layouts.
                             If Desc Is Nothing = False Then .Desc = VBStrToHPStr(Desc.PadRight(40), 40)
@@ -169,11 +169,11 @@ Partial Public Class STRSYS
                             ' The code reads PriorFyNetIssues indexes 0 through 4, so the list
                             ' must hold at least five entries. Unlike the text fields, these
                             ' values are passed to the converter without a Nothing check.
-                            .PriorFyNetIssues_1 = VarToQDBISignedNum(PriorFyNetIssues.Item(0), 9, 2)
-                            .PriorFyNetIssues_2 = VarToQDBISignedNum(PriorFyNetIssues.Item(1), 9, 2)
-                            .PriorFyNetIssues_3 = VarToQDBISignedNum(PriorFyNetIssues.Item(2), 9, 2)
-                            .PriorFyNetIssues_4 = VarToQDBISignedNum(PriorFyNetIssues.Item(3), 9, 2)
-                            .PriorFyNetIssues_5 = VarToQDBISignedNum(PriorFyNetIssues.Item(4), 9, 2)
+                            .PriorFyNetIssues_1 = VarToQDBISignedNum(PriorFyNetIssues(0), 9, 2)
+                            .PriorFyNetIssues_2 = VarToQDBISignedNum(PriorFyNetIssues(1), 9, 2)
+                            .PriorFyNetIssues_3 = VarToQDBISignedNum(PriorFyNetIssues(2), 9, 2)
+                            .PriorFyNetIssues_4 = VarToQDBISignedNum(PriorFyNetIssues(3), 9, 2)
+                            .PriorFyNetIssues_5 = VarToQDBISignedNum(PriorFyNetIssues(4), 9, 2)
                             ' The text comes from sQDBIInt.AsString, so the field widths set above
                             ' decide the length of the record.
                             Return sQDBIInt.AsString
@@ -234,26 +234,26 @@ Partial Public Class STRSYS
                             If ScNo Is Nothing = True Then .ScNo = VBStrToHPStr(Space(2), 2)
                             If WlNo Is Nothing = False Then .WlNo = VBStrToHPStr(WlNo.PadRight(8), 8)             'ALPHA, 8, ZONED 9(08), OFFSET  11, LENGTH 8
                             If WlNo Is Nothing = True Then .WlNo = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(0) Is Nothing = False Then .AddWlNo_1 = VBStrToHPStr(AddWlNo.Item(0).PadRight(8), 8)       '---ALPHA, 8, ZONED 9(08), OFFSET 19, LENGTH 8
-                            If AddWlNo.Item(0) Is Nothing = True Then .AddWlNo_1 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(1) Is Nothing = False Then .AddWlNo_2 = VBStrToHPStr(AddWlNo.Item(1).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 27, LENGTH 8
-                            If AddWlNo.Item(1) Is Nothing = True Then .AddWlNo_2 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(2) Is Nothing = False Then .AddWlNo_3 = VBStrToHPStr(AddWlNo.Item(2).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 35, LENGTH 8
-                            If AddWlNo.Item(2) Is Nothing = True Then .AddWlNo_3 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(3) Is Nothing = False Then .AddWlNo_4 = VBStrToHPStr(AddWlNo.Item(3).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 43, LENGTH 8
-                            If AddWlNo.Item(3) Is Nothing = True Then .AddWlNo_4 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(4) Is Nothing = False Then .AddWlNo_5 = VBStrToHPStr(AddWlNo.Item(4).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 51, LENGTH 8
-                            If AddWlNo.Item(4) Is Nothing = True Then .AddWlNo_5 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(5) Is Nothing = False Then .AddWlNo_6 = VBStrToHPStr(AddWlNo.Item(5).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 59, LENGTH 8
-                            If AddWlNo.Item(5) Is Nothing = True Then .AddWlNo_6 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(6) Is Nothing = False Then .AddWlNo_7 = VBStrToHPStr(AddWlNo.Item(6).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 67, LENGTH 8
-                            If AddWlNo.Item(6) Is Nothing = True Then .AddWlNo_7 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(7) Is Nothing = False Then .AddWlNo_8 = VBStrToHPStr(AddWlNo.Item(7).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 75, LENGTH 8
-                            If AddWlNo.Item(7) Is Nothing = True Then .AddWlNo_8 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(8) Is Nothing = False Then .AddWlNo_9 = VBStrToHPStr(AddWlNo.Item(8).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 83, LENGTH 8
-                            If AddWlNo.Item(8) Is Nothing = True Then .AddWlNo_9 = VBStrToHPStr(Space(8), 8)
-                            If AddWlNo.Item(9) Is Nothing = False Then .AddWlNo_10 = VBStrToHPStr(AddWlNo.Item(9).PadRight(8), 8)     '  ALPHA, 8, ZONED 9(08), OFFSET 91, LENGTH 8
-                            If AddWlNo.Item(9) Is Nothing = True Then .AddWlNo_10 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(0) Is Nothing = False Then .AddWlNo_1 = VBStrToHPStr(AddWlNo(0).PadRight(8), 8)       '---ALPHA, 8, ZONED 9(08), OFFSET 19, LENGTH 8
+                            If AddWlNo(0) Is Nothing = True Then .AddWlNo_1 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(1) Is Nothing = False Then .AddWlNo_2 = VBStrToHPStr(AddWlNo(1).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 27, LENGTH 8
+                            If AddWlNo(1) Is Nothing = True Then .AddWlNo_2 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(2) Is Nothing = False Then .AddWlNo_3 = VBStrToHPStr(AddWlNo(2).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 35, LENGTH 8
+                            If AddWlNo(2) Is Nothing = True Then .AddWlNo_3 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(3) Is Nothing = False Then .AddWlNo_4 = VBStrToHPStr(AddWlNo(3).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 43, LENGTH 8
+                            If AddWlNo(3) Is Nothing = True Then .AddWlNo_4 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(4) Is Nothing = False Then .AddWlNo_5 = VBStrToHPStr(AddWlNo(4).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 51, LENGTH 8
+                            If AddWlNo(4) Is Nothing = True Then .AddWlNo_5 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(5) Is Nothing = False Then .AddWlNo_6 = VBStrToHPStr(AddWlNo(5).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 59, LENGTH 8
+                            If AddWlNo(5) Is Nothing = True Then .AddWlNo_6 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(6) Is Nothing = False Then .AddWlNo_7 = VBStrToHPStr(AddWlNo(6).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 67, LENGTH 8
+                            If AddWlNo(6) Is Nothing = True Then .AddWlNo_7 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(7) Is Nothing = False Then .AddWlNo_8 = VBStrToHPStr(AddWlNo(7).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 75, LENGTH 8
+                            If AddWlNo(7) Is Nothing = True Then .AddWlNo_8 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(8) Is Nothing = False Then .AddWlNo_9 = VBStrToHPStr(AddWlNo(8).PadRight(8), 8)       '  ALPHA, 8, ZONED 9(08), OFFSET 83, LENGTH 8
+                            If AddWlNo(8) Is Nothing = True Then .AddWlNo_9 = VBStrToHPStr(Space(8), 8)
+                            If AddWlNo(9) Is Nothing = False Then .AddWlNo_10 = VBStrToHPStr(AddWlNo(9).PadRight(8), 8)     '  ALPHA, 8, ZONED 9(08), OFFSET 91, LENGTH 8
+                            If AddWlNo(9) Is Nothing = True Then .AddWlNo_10 = VBStrToHPStr(Space(8), 8)
                             If Desc Is Nothing = False Then .Desc = VBStrToHPStr(Desc.PadRight(40), 40)             'ALPHA, 40, ZONED 9(40), OFFSET  99, LENGTH 40
                             If Desc Is Nothing = True Then .Desc = VBStrToHPStr(Space(40), 40)
                             If DescShort Is Nothing = False Then .DescShort = VBStrToHPStr(DescShort.PadRight(24), 24)      'ALPHA, 24, ZONED 9(24), OFFSET 139, LENGTH 24
@@ -351,11 +351,11 @@ Partial Public Class STRSYS
                             ' These five values are read from PriorFyNetIssues indexes 0 to 4
                             ' without a Nothing check. Each is encoded as a whole number here but
                             ' with two decimals in the QDBI layout.
-                            .PriorFyNetIssues_1 = VarToCOMP(PriorFyNetIssues.Item(0), 9, 0)  '423--'COMP3, 9, ZONED 9(09), OFFSET 423, LENGTH 5
-                            .PriorFyNetIssues_2 = VarToCOMP(PriorFyNetIssues.Item(1), 9, 0)  '428--'COMP3, 9, ZONED 9(09), OFFSET 428, LENGTH 5
-                            .PriorFyNetIssues_3 = VarToCOMP(PriorFyNetIssues.Item(2), 9, 0)  '433--'COMP3, 9, ZONED 9(09), OFFSET 433, LENGTH 5
-                            .PriorFyNetIssues_4 = VarToCOMP(PriorFyNetIssues.Item(3), 9, 0)  '438--'COMP3, 9, ZONED 9(09), OFFSET 438, LENGTH 5
-                            .PriorFyNetIssues_5 = VarToCOMP(PriorFyNetIssues.Item(4), 9, 0)  '443--'COMP3, 9, ZONED 9(09), OFFSET 443, LENGTH 5
+                            .PriorFyNetIssues_1 = VarToCOMP(PriorFyNetIssues(0), 9, 0)  '423--'COMP3, 9, ZONED 9(09), OFFSET 423, LENGTH 5
+                            .PriorFyNetIssues_2 = VarToCOMP(PriorFyNetIssues(1), 9, 0)  '428--'COMP3, 9, ZONED 9(09), OFFSET 428, LENGTH 5
+                            .PriorFyNetIssues_3 = VarToCOMP(PriorFyNetIssues(2), 9, 0)  '433--'COMP3, 9, ZONED 9(09), OFFSET 433, LENGTH 5
+                            .PriorFyNetIssues_4 = VarToCOMP(PriorFyNetIssues(3), 9, 0)  '438--'COMP3, 9, ZONED 9(09), OFFSET 438, LENGTH 5
+                            .PriorFyNetIssues_5 = VarToCOMP(PriorFyNetIssues(4), 9, 0)  '443--'COMP3, 9, ZONED 9(09), OFFSET 443, LENGTH 5
                             ' Rfu exists only in this layout. When it is Nothing, twenty spaces
                             ' keep the tail of the record at its full width.
                             If Rfu Is Nothing = False Then .Rfu = VBStrToHPStr(Rfu.PadRight(20), 20)               '448--ALPHA, 20, ZONED 9(20), OFFSET 448, LENGTH 20

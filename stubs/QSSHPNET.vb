@@ -215,7 +215,7 @@ Namespace LorroZo.TELTANORNetBase
         ''' padChar to the width, on the right when PadRight, else on the left ("05" gives "005").
         ''' A blank code stays blank.
         ''' </summary>
-        Public Function InflateString(ByVal str As String, ByVal length As Integer, ByVal padChar As String, Optional ByVal PadRight As Boolean = True) As String
+        Public Function InflateString(ByVal str As String, ByVal length As Integer, ByVal padChar As String, Optional ByVal PadRight As Boolean = False) As String
             Dim s As String = If(str, "").Trim()
             If s = "" Then Return Space(length)
             If s.Length >= length Then Return s.Substring(0, length)
