@@ -228,35 +228,35 @@ Partial Public Class STRSYS
                         ' A field that is Nothing is encoded as spaces of the field width, so
                         ' the record keeps its fixed length.
                         If Me.DiNo Is Nothing Then
-                            .DiNo = CType(QSSHPNET.InflateString(str:=Space(3), _
-                                                                 length:=3, _
-                                                                 padChar:="0", _
-                                                                 PadRight:=False), Char())
+                            .DiNo = CType(QSSHPNET.InflateString(InStr:=Space(3), _
+                                                                 HPFieldLen:=3, _
+                                                                 InflatedChar:="0", _
+                                                                 RightJust:=False), Char())
                         Else
-                            .DiNo = CType(QSSHPNET.InflateString(str:=Me.DiNo.PadRight(3), _
-                                                                 length:=3, _
-                                                                 padChar:="0", _
-                                                                 PadRight:=False), Char())
+                            .DiNo = CType(QSSHPNET.InflateString(InStr:=Me.DiNo.PadRight(3), _
+                                                                 HPFieldLen:=3, _
+                                                                 InflatedChar:="0", _
+                                                                 RightJust:=False), Char())
                         End If
                         If Me.No Is Nothing Then
-                            .No = CType(QSSHPNET.VBStrToHPStr(str:=Space(3), _
+                            .No = CType(QSSHPNET.VBStrToHPStr(InStr:=Space(3), _
                                                               Length:=2), Char())
                         Else
-                            .No = CType(QSSHPNET.VBStrToHPStr(str:=Me.No.PadRight(3), _
+                            .No = CType(QSSHPNET.VBStrToHPStr(InStr:=Me.No.PadRight(3), _
                                                               Length:=2), Char())
                         End If
                         If Me.Name Is Nothing Then
-                            .Name = CType(QSSHPNET.VBStrToHPStr(str:=Space(30), _
+                            .Name = CType(QSSHPNET.VBStrToHPStr(InStr:=Space(30), _
                                                                 Length:=30), Char())
                         Else
-                            .Name = CType(QSSHPNET.VBStrToHPStr(str:=Me.Name.PadRight(30), _
+                            .Name = CType(QSSHPNET.VBStrToHPStr(InStr:=Me.Name.PadRight(30), _
                                                                 Length:=30), Char())
                         End If
                         If Me.NameAbbr Is Nothing Then
-                            .NameAbbr = CType(QSSHPNET.VBStrToHPStr(str:=Space(8), _
+                            .NameAbbr = CType(QSSHPNET.VBStrToHPStr(InStr:=Space(8), _
                                                                     Length:=8), Char())
                         Else
-                            .NameAbbr = CType(QSSHPNET.VBStrToHPStr(str:=Me.NameAbbr.PadRight(8), _
+                            .NameAbbr = CType(QSSHPNET.VBStrToHPStr(InStr:=Me.NameAbbr.PadRight(8), _
                                                                     Length:=8), Char())
                         End If
                         ' Dates are value types and are never Nothing, so they need no null
@@ -264,17 +264,17 @@ Partial Public Class STRSYS
                         .DateAdded = CType(QSSHPNET.VBDateToHPUnsignedNum(Me.DateAdded), Char())
                         .DateChged = CType(QSSHPNET.VBDateToHPUnsignedNum(Me.DateChged), Char())
                         If Me.OprIdAdd Is Nothing Then
-                            .OprIdAdd = CType(QSSHPNET.VBStrToHPStr(str:=Space(8), _
+                            .OprIdAdd = CType(QSSHPNET.VBStrToHPStr(InStr:=Space(8), _
                                                                     Length:=8), Char())
                         Else
-                            .OprIdAdd = CType(QSSHPNET.VBStrToHPStr(str:=Me.OprIdAdd.PadRight(8), _
+                            .OprIdAdd = CType(QSSHPNET.VBStrToHPStr(InStr:=Me.OprIdAdd.PadRight(8), _
                                                                     Length:=8), Char())
                         End If
                         If Me.OprIdChg Is Nothing Then
-                            .OprIdChg = CType(QSSHPNET.VBStrToHPStr(str:=Space(8), _
+                            .OprIdChg = CType(QSSHPNET.VBStrToHPStr(InStr:=Space(8), _
                                                                     Length:=8), Char())
                         Else
-                            .OprIdChg = CType(QSSHPNET.VBStrToHPStr(str:=Me.OprIdChg.PadRight(8), _
+                            .OprIdChg = CType(QSSHPNET.VBStrToHPStr(InStr:=Me.OprIdChg.PadRight(8), _
                                                                     Length:=8), Char())
                         End If
                         .TimeStamp = CType(QSSHPNET.VarToHPUnsignedNum(Me.TimeStamp, 8, 0), Char())
@@ -302,51 +302,51 @@ Partial Public Class STRSYS
                             ' The Length passed here matches the SizeConst of the target
                             ' field, and the same holds for every field in this branch. Keep
                             ' them equal when a field width changes.
-                            .DiNo = CType(QSSHPNET.VBStrToHPStr(str:=Space(2), Length:=2), Char())
+                            .DiNo = CType(QSSHPNET.VBStrToHPStr(InStr:=Space(2), Length:=2), Char())
                         Else
                             ' PadRight only lengthens, so a value longer than the field
                             ' reaches VBStrToHPStr unchanged.
-                            .DiNo = CType(QSSHPNET.VBStrToHPStr(str:=Me.DiNo.PadRight(2), Length:=2), Char())
+                            .DiNo = CType(QSSHPNET.VBStrToHPStr(InStr:=Me.DiNo.PadRight(2), Length:=2), Char())
                         End If
                         If Me.No Is Nothing Then
-                            .No = CType(QSSHPNET.VBStrToHPStr(str:=Space(2), Length:=2), Char())
+                            .No = CType(QSSHPNET.VBStrToHPStr(InStr:=Space(2), Length:=2), Char())
                         Else
-                            .No = CType(QSSHPNET.VBStrToHPStr(str:=Me.No.PadRight(2), Length:=2), Char())
+                            .No = CType(QSSHPNET.VBStrToHPStr(InStr:=Me.No.PadRight(2), Length:=2), Char())
                         End If
                         If Me.Dist Is Nothing Then
-                            .Dist = CType(QSSHPNET.VBStrToHPStr(str:=Space(2), Length:=2), Char())
+                            .Dist = CType(QSSHPNET.VBStrToHPStr(InStr:=Space(2), Length:=2), Char())
                         Else
-                            .Dist = CType(QSSHPNET.VBStrToHPStr(str:=Me.Dist.PadRight(2), Length:=2), Char())
+                            .Dist = CType(QSSHPNET.VBStrToHPStr(InStr:=Me.Dist.PadRight(2), Length:=2), Char())
                         End If
                         If Me.Name Is Nothing Then
-                            .Name = CType(QSSHPNET.VBStrToHPStr(str:=Space(30), Length:=30), Char())
+                            .Name = CType(QSSHPNET.VBStrToHPStr(InStr:=Space(30), Length:=30), Char())
                         Else
-                            .Name = CType(QSSHPNET.VBStrToHPStr(str:=Me.Name.PadRight(30), Length:=30), Char())
+                            .Name = CType(QSSHPNET.VBStrToHPStr(InStr:=Me.Name.PadRight(30), Length:=30), Char())
                         End If
                         If Me.NameAbbr Is Nothing Then
-                            .NameAbbr = CType(QSSHPNET.VBStrToHPStr(str:=Space(8), Length:=8), Char())
+                            .NameAbbr = CType(QSSHPNET.VBStrToHPStr(InStr:=Space(8), Length:=8), Char())
                         Else
-                            .NameAbbr = CType(QSSHPNET.VBStrToHPStr(str:=Me.NameAbbr.PadRight(8), Length:=8), Char())
+                            .NameAbbr = CType(QSSHPNET.VBStrToHPStr(InStr:=Me.NameAbbr.PadRight(8), Length:=8), Char())
                         End If
                         .DateAdded = CType(QSSHPNET.VBDateToCOMP(Me.DateAdded), Char())
                         .DateChged = CType(QSSHPNET.VBDateToCOMP(Me.DateChged), Char())
                         If Me.OprIdAdd Is Nothing Then
-                            .OprIdAdd = CType(QSSHPNET.VBStrToHPStr(str:=Space(4), Length:=4), Char())
+                            .OprIdAdd = CType(QSSHPNET.VBStrToHPStr(InStr:=Space(4), Length:=4), Char())
                         Else
-                            .OprIdAdd = CType(QSSHPNET.VBStrToHPStr(str:=Me.OprIdAdd.PadRight(4), Length:=4), Char())
+                            .OprIdAdd = CType(QSSHPNET.VBStrToHPStr(InStr:=Me.OprIdAdd.PadRight(4), Length:=4), Char())
                         End If
                         If Me.OprIdChg Is Nothing Then
-                            .OprIdChg = CType(QSSHPNET.VBStrToHPStr(str:=Space(4), Length:=4), Char())
+                            .OprIdChg = CType(QSSHPNET.VBStrToHPStr(InStr:=Space(4), Length:=4), Char())
                         Else
-                            .OprIdChg = CType(QSSHPNET.VBStrToHPStr(str:=Me.OprIdChg.PadRight(4), Length:=4), Char())
+                            .OprIdChg = CType(QSSHPNET.VBStrToHPStr(InStr:=Me.OprIdChg.PadRight(4), Length:=4), Char())
                         End If
                         .TimeStamp = CType(QSSHPNET.VarToCOMP(Me.TimeStamp, 8, 0), Char())
                         ' Rfu is written only in the HP layout. The QDBI branch never reads
                         ' it.
                         If Me.Rfu Is Nothing Then
-                            .Rfu = CType(QSSHPNET.VBStrToHPStr(str:=Space(40), Length:=40), Char())
+                            .Rfu = CType(QSSHPNET.VBStrToHPStr(InStr:=Space(40), Length:=40), Char())
                         Else
-                            .Rfu = CType(QSSHPNET.VBStrToHPStr(str:=Me.Rfu.PadRight(40), Length:=40), Char())
+                            .Rfu = CType(QSSHPNET.VBStrToHPStr(InStr:=Me.Rfu.PadRight(40), Length:=40), Char())
                         End If
                     End With
                     Return sHPInt.AsString
@@ -384,10 +384,10 @@ Partial Public Class STRSYS
                     ' This replaces the shared scratch record with the decoded one. The
                     ' instance is used only for its type.
                     sQDBIInt = sQDBIInt.FromString(str)
-                    wReturn.DiNo = QSSHPNET.DeflateString(str:=New String(sQDBIInt.DiNo), _
-                                                          length:=2, _
-                                                          padChar:="0", _
-                                                          FromLeft:=True)
+                    wReturn.DiNo = QSSHPNET.DeflateString(HPInStr:=New String(sQDBIInt.DiNo), _
+                                                          HPFieldLen:=2, _
+                                                          InflatedChar:="0", _
+                                                          RightJust:=True)
                     wReturn.No = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.No))
                     wReturn.Dist = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.DiNo))
                     wReturn.Name = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.Name))
@@ -399,7 +399,7 @@ Partial Public Class STRSYS
                     ' The converted value is cast to Integer. A value outside the Integer
                     ' range throws, and the Catch below rethrows it as ApplicationException.
                     wReturn.TimeStamp = CType(QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.TimeStamp), _
-                                                            decimals:=0), Integer)
+                                                            Dig:=0), Integer)
 
                 Else
 
@@ -414,7 +414,7 @@ Partial Public Class STRSYS
                     wReturn.OprIdAdd = QSSHPNET.HPStrToVBStr(New String(sHPInt.OprIdAdd))
                     wReturn.OprIdChg = QSSHPNET.HPStrToVBStr(New String(sHPInt.OprIdChg))
                     wReturn.TimeStamp = CType(QSSHPNET.COMPToVar(New String(sHPInt.TimeStamp), _
-                                                                 decimals:=0), Integer)
+                                                                 Dig:=0), Integer)
                     ' Only the HP layout carries Rfu, so a QDBI decode leaves Rfu as Nothing.
                     wReturn.Rfu = QSSHPNET.HPStrToVBStr(New String(sHPInt.Rfu))
                 End If

@@ -6,10 +6,10 @@ Namespace LorroZo.TELTANORNetBase
     Public Module QSSHPNET
 
         ''' <summary>Text left-justified in a field of the given width: padded with blanks or cut.</summary>
-        Public Function VBStrToHPStr(ByVal str As String, ByVal length As Integer) As String
-            If str Is Nothing Then str = ""
-            If str.Length > length Then Return str.Substring(0, length)
-            Return str.PadRight(length)
+        Public Function VBStrToHPStr(ByVal InStr As String, ByVal Length As Integer) As String
+            If InStr Is Nothing Then InStr = ""
+            If InStr.Length > Length Then Return InStr.Substring(0, Length)
+            Return InStr.PadRight(Length)
         End Function
 
         ''' <summary>A text field read back: trailing blanks and NULs dropped.</summary>
@@ -45,10 +45,10 @@ Namespace LorroZo.TELTANORNetBase
             Return Digits(Scaled(value, decimals), integers + decimals)
         End Function
 
-        Public Function HPUnsignedNumToVar(ByVal str As String, Optional ByVal decimals As Integer = 0) As Decimal
+        Public Function HPUnsignedNumToVar(ByVal str As String, Optional ByVal Dig As Integer = 0) As Decimal
             Dim s As String = If(str, "").Replace(Chr(0), " ").Trim()
             If s = "" OrElse Not IsNumeric(s) Then Return 0
-            Return Unscaled(CDec(s), decimals)
+            Return Unscaled(CDec(s), Dig)
         End Function
 
         ' PIC S9(n)V9(d) display: the sign is carried over the last digit ("{" and A-I positive,
@@ -118,13 +118,13 @@ Namespace LorroZo.TELTANORNetBase
         End Function
 
         ''' <summary>A COMP field read back; its width sets the size.</summary>
-        Public Function COMPToVar(ByVal str As String, Optional ByVal decimals As Integer = 0) As Decimal
+        Public Function COMPToVar(ByVal str As String, Optional ByVal Dig As Integer = 0) As Decimal
             If str Is Nothing OrElse str.Length = 0 Then Return 0
             Dim number As Long = If(Asc(str(0)) >= &H80, -1L, 0L)
             For Each c As Char In str
                 number = (number << 8) Or (Asc(c) And &HFF)
             Next
-            Return Unscaled(number, decimals)
+            Return Unscaled(number, Dig)
         End Function
 
         ''' <summary>COMP-3: two digits a byte, the last nibble the sign (C plus, D minus).</summary>
@@ -212,25 +212,25 @@ Namespace LorroZo.TELTANORNetBase
 
         ''' <summary>
         ''' Widens a code such as a district number: blanks are cut, and the rest is filled with
-        ''' padChar to the width, on the right when PadRight, else on the left ("05" gives "005").
-        ''' A blank code stays blank.
+        ''' InflatedChar to HPFieldLen, on the right when RightJust, else on the left ("05" gives
+        ''' "005"). A blank code stays blank.
         ''' </summary>
-        Public Function InflateString(ByVal str As String, ByVal length As Integer, ByVal padChar As String, Optional ByVal PadRight As Boolean = False) As String
-            Dim s As String = If(str, "").Trim()
-            If s = "" Then Return Space(length)
-            If s.Length >= length Then Return s.Substring(0, length)
-            Return If(PadRight, s.PadRight(length, CChar(padChar)), s.PadLeft(length, CChar(padChar)))
+        Public Function InflateString(ByVal InStr As String, ByVal HPFieldLen As Integer, ByVal InflatedChar As String, Optional ByVal RightJust As Boolean = False) As String
+            Dim s As String = If(InStr, "").Trim()
+            If s = "" Then Return Space(HPFieldLen)
+            If s.Length >= HPFieldLen Then Return s.Substring(0, HPFieldLen)
+            Return If(RightJust, s.PadRight(HPFieldLen, CChar(InflatedChar)), s.PadLeft(HPFieldLen, CChar(InflatedChar)))
         End Function
 
         ''' <summary>
-        ''' The reverse of InflateString: padChar fill is dropped from the left when FromLeft, else
-        ''' from the right, while the code is wider than length ("005" gives "05").
+        ''' The reverse of InflateString: InflatedChar fill is dropped from the left when RightJust,
+        ''' else from the right, while the code is wider than HPFieldLen ("005" gives "05").
         ''' </summary>
-        Public Function DeflateString(ByVal str As String, ByVal length As Integer, Optional ByVal padChar As String = "0", Optional ByVal FromLeft As Boolean = True) As String
-            Dim s As String = If(str, "").Trim()
-            Dim pad As Char = CChar(padChar)
-            While s.Length > length AndAlso If(FromLeft, s(0), s(s.Length - 1)) = pad
-                s = If(FromLeft, s.Substring(1), s.Substring(0, s.Length - 1))
+        Public Function DeflateString(ByVal HPInStr As String, ByVal HPFieldLen As Integer, Optional ByVal InflatedChar As String = "0", Optional ByVal RightJust As Boolean = True) As String
+            Dim s As String = If(HPInStr, "").Trim()
+            Dim pad As Char = CChar(InflatedChar)
+            While s.Length > HPFieldLen AndAlso If(RightJust, s(0), s(s.Length - 1)) = pad
+                s = If(RightJust, s.Substring(1), s.Substring(0, s.Length - 1))
             End While
             Return s
         End Function
