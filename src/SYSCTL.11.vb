@@ -22,8 +22,6 @@ Partial Public Class SYSCTL
         '101  4   2   Audit_Time I32 Click_Time Of Last Audit  
 
         '105.105  20  1   Misc_Flags  X20 Char 1 is Use-Def Level  
-        <ArraySize(19)>
-        Public MiscFlags20() As String
 
         '125.198  80  40  Ctl_Parms   X80 List of   Param_Values  
 

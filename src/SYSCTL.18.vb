@@ -442,7 +442,11 @@ Partial Public Class SYSCTL
         ' Magic12 = 01, MT_MAGIC12_MIN = 1, MT_MAGIC12_DEF = 1 
         Public LastRunTime As Integer
         ' Magic12 = 02, MT_MAGIC12_MIN = 1, MT_MAGIC12_DEF = 1 
-        <ArraySize(7)> Public DowFlag() As String
+        ''' <summary>
+        ''' The upper bound is 7, so there are eight entries, 0 to 7. Entry 0 holds DowFlag_1 and
+        ''' entry 7 holds DowFlag_8 in both record layouts.
+        ''' </summary>
+        <ArraySize(7), VBFixedArrayAttribute(7)> Public DowFlag() As String
         ' Magic12 = 1A, MT_MAGIC12_MIN = 1, MT_MAGIC12_DEF = 1 
         Public StartTime As Integer
         ' Magic12 = 02, MT_MAGIC12_MIN = 1, MT_MAGIC12_DEF = 1 

@@ -14,11 +14,6 @@ Partial Public Class SYSCTL
 
 
 #Region "Structure Members - D_MODULE"
-        ''' <summary>
-        ''' The upper bound is 7, so there are eight entries, 0 to 7. Entry 0 holds DowFlag_1 and
-        ''' entry 7 holds DowFlag_8 in both record layouts.
-        ''' </summary>
-        <VBFixedArrayAttribute(7)> Public DowFlag() As String
 #End Region
 
 #Region "SYSCTL D_MODULE Type HP Structure Definition"

@@ -99,7 +99,11 @@ Partial Public Class SYSCTL
         Public OppAuditId As String
         Public OppAuditDate As DateTime
         Public OppAuditTime As Integer
-        <ArraySize(19)> Public OppMiscFlag() As String
+        ''' <summary>
+        ''' VBFixedArray(19) gives bounds 0 to 19, so there are twenty flags. AsString reads all
+        ''' twenty, so the array must hold that many elements before it is called.
+        ''' </summary>
+        <ArraySize(19), VBFixedArray(19)> Public OppMiscFlag() As String '20 x 1 = 20
 
 
         ''' <summary>

@@ -12,12 +12,6 @@ Partial Public Class SYSCTL
     Partial Public Structure D_OP_PROFILE
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
-        ''' <summary>
-        ''' VBFixedArray(19) gives bounds 0 to 19, so there are twenty flags. AsString reads all
-        ''' twenty, so the array must hold that many elements before it is called.
-        ''' </summary>
-        <VBFixedArray(19)> Dim OppMiscFlag() As String '20 x 1 = 20
-
         Public Function AsString(ByVal DataFormatString As String) As String Implements TELTANORNetBase.IMasterfileRetriever.AsString
             ' Matching ignores case and surrounding spaces, so " qdbi " selects the QDBI layout.
             ' Every other value, including an empty one, gets the HP layout.

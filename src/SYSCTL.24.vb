@@ -8,14 +8,12 @@ Partial Public Class SYSCTL
         Implements IMasterfileRetriever
         Public Tag As Object               'Pointer for temp data (Not recorded on file)
         Public ExtraData As Generic.Dictionary(Of String, Object)  'Pointer for temp data (Not recorded on file)
-        <ArraySize(19)> Public OpmMiscFlag() As String 'Miscellaneous flags
         Private Shared sHPInt As HPStruct
         Private Shared sQDBIInt As QDBIStruct
 #Region " Constructors "
         Public Sub New(ByVal dummy As String)
-            ' Reset every field to its default first; the unused dummy argument exists only
-            ' because a Visual Basic structure cannot declare a parameterless constructor.
-            Me = Nothing
+            ' The unused dummy argument exists only because a Visual Basic structure cannot
+            ' declare a parameterless constructor; every other field starts at its default.
             Tag = New Object
             ExtraData = New Generic.Dictionary(Of String, Object)
             ' Upper bound 19 gives 20 elements (0 to 19), matching ArraySize(19); each element

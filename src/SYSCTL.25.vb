@@ -20,7 +20,7 @@ Partial Public Class SYSCTL
         ''' must fill it with at least twenty slots, or AsString fails with an ApplicationException
         ''' on the first flag.
         ''' </summary>
-        <VBFixedArrayAttribute(19)> Public OpmMiscFlag() As String
+        <ArraySize(19), VBFixedArrayAttribute(19)> Public OpmMiscFlag() As String
 
 
         ''' <summary>

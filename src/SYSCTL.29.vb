@@ -346,12 +346,11 @@ Partial Public Class SYSCTL
 
         ''' <summary>
         ''' A structure cannot declare a parameterless Sub New, so this one takes a parameter that
-        ''' is never read. Assigning New D_PROGRAM first resets every field to its default. Only Tag
+        ''' is never read. Every field starts at its default. Only Tag
         ''' and ExtraData are then given new objects, so a value made with New D_PROGRAM() keeps
         ''' both as Nothing.
         ''' </summary>
         Public Sub New(ByVal dummy As String)
-            Me = New D_PROGRAM
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
 

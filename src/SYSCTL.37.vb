@@ -337,9 +337,9 @@ Partial Public Class SYSCTL
         ''' The constructor sizes each of these arrays with an upper bound of 9, which gives ten
         ''' elements indexed 0 to 9.
         ''' </summary>
-        <ArraySize(9)> Public AllowedDi() As String
-        <ArraySize(9)> Public AllowedYr() As String
-        <ArraySize(9)> Public AllowedSite() As String
+        <ArraySize(9), VBFixedArray(9)> Public AllowedDi() As String
+        <ArraySize(9), VBFixedArray(9)> Public AllowedYr() As String
+        <ArraySize(9), VBFixedArray(9)> Public AllowedSite() As String
         Public LoginCount As Integer
         Public LoginError As Integer
         Public PasswordSalt As String

@@ -9,14 +9,6 @@ Partial Public Class SYSCTL
     Partial Public Structure D_USER
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
-        ''' <summary>
-        ''' VBFixedArray(9) gives an upper bound of 9, so each of these arrays holds ten entries,
-        ''' indexes 0 to 9.
-        ''' </summary>
-        <VBFixedArray(9)> Public AllowedDi() As String
-        <VBFixedArray(9)> Public AllowedYr() As String
-        <VBFixedArray(9)> Public AllowedSite() As String
-
         '   Function to convert from a client calling string to the structure
 
         Public Function FromString(str As String, DataFormatString As String) As SYSCTL.D_USER

@@ -222,7 +222,7 @@ Partial Public Class SYSCTL
 
                         ' The QDBI layout takes a four-character year through VBStrToQDBIYear,
                         ' while the other layout gives FiscalYear a width of 2.
-                        If FiscalYear IsNot Nothing Then .FiscalYear = VBStrToQDBIYear(FiscalYear.PadRight(4), "  ") Else .FiscalYear = VBStrToQDBIYear(Space(4), "  ")
+                        If FiscalYear IsNot Nothing Then .FiscalYear = VBStrToQDBIYear(FiscalYear.PadRight(4), "XXXX") Else .FiscalYear = VBStrToQDBIYear(Space(4), "XXXX")
 
                         ' AuditId is 8 wide here but 4 in the other layout.
                         If AuditId IsNot Nothing Then .AuditId = VBStrToHPStr(AuditId.PadRight(8), 8) Else .AuditId = VBStrToHPStr(Space(8), 8)

@@ -465,8 +465,12 @@ Partial Public Class SYSCTL
     Public EnabledFlag As String
     Public AccessFlag As String
     Public Pic As String
-    <ArraySize(5)> Public SecYr() As String
-    <ArraySize(5)> Public SecYrFlag() As String
+    ''' <summary>
+    ''' VBFixedArray(5) sets an upper bound of 5, so each array has six entries, indexes 0 to 5.
+    ''' These match the six numbered SecYr_n and SecYrFlag_n fields of each layout.
+    ''' </summary>
+    <ArraySize(5), VBFixedArray(5)> Public SecYr() As String
+    <ArraySize(5), VBFixedArray(5)> Public SecYrFlag() As String
     Private Shared sHPInt As New HPStruct
     Private Shared sQDBIInt As New QDBIStruct
     ''' <summary>

@@ -13,13 +13,6 @@ Partial Public Class SYSCTL
    Partial Structure M_CLASS
       Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
-      ''' <summary>
-      ''' VBFixedArray(5) sets an upper bound of 5, so each array has six entries, indexes 0 to 5.
-      ''' These match the six numbered SecYr_n and SecYrFlag_n fields of each layout.
-      ''' </summary>
-      <VBFixedArray(5)> Public SecYr() As String
-      <VBFixedArray(5)> Public SecYrFlag() As String
-
 #Region "Interface Methods"
 
       ''' <summary>

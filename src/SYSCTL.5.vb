@@ -170,7 +170,7 @@ Partial Public Class SYSCTL
 			End If
 		End Function
 
-		Public Function AsString(ByVal DataFormatString As String) As String
+		Public Function AsString(ByVal DataFormatString As String) As String Implements TELTANORNetBase.IMasterfileRetriever.AsString
 			' Case and surrounding blanks are ignored, so " qdbi " selects QDBI. Any other
 			' value, including Nothing or empty, uses the HP layout.
 			Select Case Trim(UCase(DataFormatString))

@@ -223,6 +223,11 @@ Partial Public Class SYSCTL
         Public Abbr As String
         ' 20 flags. The first flag is the application's appid AS BOOLEAN!
         ' This enables us to run with future "blank appids" who the docs won't ever know about yet.
+        ''' <summary>
+        ''' The flag array must be allocated with at least 20 elements before AsString runs. If it
+        ''' is Nothing or shorter, indexing it throws, and the Catch in AsString reports and rethrows that
+        ''' as an ApplicationException.
+        ''' </summary>
         <ArraySize(00019)> Public MiscFlags20() As String
 
         ''' <summary>

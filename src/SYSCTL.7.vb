@@ -4,29 +4,9 @@ Partial Public Class SYSCTL
 
     Partial Public Structure D_APPLICATION
         Implements TELTANORNetBase.IMasterfileRetriever
-        Public AppId As String
-        Public AuditId As String
-        Public AuditDate As Date
-        Public AuditTime As Integer
-        Public Desc As String
-        Public Abbr As String
 
 
 #Region "Simplified Density"
-        ''' <summary>
-        ''' The flag array must be allocated with at least 20 elements before AsString runs. If it
-        ''' is Nothing or shorter, indexing it throws, and the Catch below reports and rethrows that
-        ''' as an ApplicationException.
-        ''' </summary>
-        <VB6.ArraySize(19)> Dim MiscFlags20() As String
-
-        ''' <summary>
-        ''' These two buffers are shared by every D_APPLICATION value and every call. Each call
-        ''' rewrites each field below before reading AsString back, so output depends only on this
-        ''' instance's fields.
-        ''' </summary>
-        Private Shared sHPInt As HPStruct
-        Private Shared sQDBIInt As QDBIStruct
         ''' <summary>
         ''' Builds the fixed-width record for this application entry. The layout is QDBI when
         ''' DataFormatString is "QDBI", otherwise HP. The two layouts differ in AuditId width and in

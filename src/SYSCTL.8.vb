@@ -16,7 +16,6 @@ Partial Public Class SYSCTL
 		'  D_APPLICATION.DESC
 		'  D_APPLICATION.ABBR
 		'  D_APPLICATION.MISCFLAGS(20)
-		<ArraySize(19)> Public MiscFlags20() As String
 		'    D_APPLICATION.BOUNDA
 		'      D_APPLICATION.BOUNDA.BOUNDA(1)
 		Private Structure HPStruct

@@ -18,9 +18,6 @@ Partial Public Class SYSCTL
 
 #Region "Public Fields"
 
-        <ArraySize(19)> _
-        Public MiscFlags20() As String
-
 #End Region 'Public Fields
 
 #Region "Constructors"

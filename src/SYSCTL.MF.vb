@@ -193,7 +193,7 @@ Partial Public Class SYSCTL
                 End Try
             End If
         End Function
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements IMasterfileRetriever.AsString
             Dim FmtStr As String
             ' For example, " qdbi " becomes "QDBI". Any other value, including Nothing, selects
             ' the HP layout.
