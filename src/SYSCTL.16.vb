@@ -125,7 +125,7 @@ Partial Public Class SYSCTL
 
             ''' <summary>
             ''' This structure defines the HP record layout. The widths come from SizeConst, and
-            ''' the fields are marshalled in declaration order. The widths add up to 186, and
+            ''' the fields are marshalled in declaration order. The widths add up to 188, and
             ''' that total fixes the length that AsString produces and GetSize reports for this
             ''' layout. Reordering or resizing a field changes every offset after it.
             ''' </summary>
@@ -164,7 +164,7 @@ Partial Public Class SYSCTL
             Friend UrgentFlag() As Char
             <MarshalAs(UnmanagedType.ByValArray, SizeConst:=1)> _
             Friend ReadByUserFlag() As Char
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=16)> _
+            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=18)> _
             Friend Flags16() As Char
             <MarshalAs(UnmanagedType.ByValArray, SizeConst:=50)> _
             Friend Subject() As Char
@@ -444,9 +444,9 @@ Partial Public Class SYSCTL
                             End If
 
                             If Flags16 IsNot Nothing Then
-                                .Flags16 = VBStrToHPStr(Flags16.PadRight(16), 16)
+                                .Flags16 = VBStrToHPStr(Flags16.PadRight(18), 18)
                             Else
-                                .Flags16 = VBStrToHPStr(Space(16), 16)
+                                .Flags16 = VBStrToHPStr(Space(18), 18)
                             End If
 
                             If Subject IsNot Nothing Then

@@ -157,7 +157,8 @@ Public Class SysctlTests
             Dim text As String = msg.AsString(fmt)
             Assert.Equal(SYSCTL.D_MESSAGE_HDR.GetSize(fmt), text.Length)
             Dim at As Integer = If(fmt = "HP", 116, 144)
-            Assert.Equal("YFURABCDEFGHIJKLMNOPPayroll closes Friday", text.Substring(at, 41))
+            Dim flags As String = If(fmt = "HP", "ABCDEFGHIJKLMNOP  ", "ABCDEFGHIJKLMNOP")
+            Assert.Equal("YFUR" & flags & "Payroll closes Friday", text.Substring(at, 25 + flags.Length))
             Dim back As SYSCTL.D_MESSAGE_HDR = msg.FromString(text, fmt)
             Assert.Equal({"U", "R", "ABCDEFGHIJKLMNOP", "Payroll closes Friday"}, {back.UrgentFlag, back.ReadByUserFlag, back.Flags16, back.Subject})
         Next
