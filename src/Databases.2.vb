@@ -12,17 +12,6 @@ Imports LorroZo.TELTANORNetBase.QSSHPNET
 Partial Public Class PERPAY
 Partial Public Structure M_EMP_PP_EX
         Implements TELTANORNetBase.IMasterfileRetriever
-        ''' <summary>
-        ''' VBFixedArray(2) sets an upper bound of 2, so the array has three elements, indexes 0 to
-        ''' 2.
-        ''' </summary>
-        <VBFixedArray(2)> _
-        Public LcLangCode() As String 'numeric>2
-        ''' <summary>
-        ''' VBFixedArray(3) gives four elements, indexes 0 to 3, one for each MdDi column.
-        ''' </summary>
-        <VBFixedArray(3)> _
-        Public MdDi() As String 'numeric>2
 
         Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As M_EMP_PP_EX
             Try

@@ -20,8 +20,6 @@ Partial Public Class GLDSYS
         ''' both as Nothing.
         ''' </summary>
         Public Sub New(dummy As String)
-            ' Resets every field to its default before the two reference fields are set.
-            Me = New PAYROLL_ENC
             Tag = New Object
             ExtraData = New Generic.Dictionary(Of String, Object)
         End Sub

@@ -311,7 +311,11 @@ Partial Public Class GLDSYS
         Public DsdRefDist As String
         Public DsdNo As String
         Public DsdDiNo As String
-        <ArraySize(5)> Public DsdShipText As String()
+        ''' <summary>
+        ''' VBFixedArray(5) sets the upper bound to 5, giving six lines (0 to 5) that map in order
+        ''' to DsdShipText_1 through DsdShipText_6 in both record layouts.
+        ''' </summary>
+        <ArraySize(5), VBFixedArray(5)> Public DsdShipText As String()
         Public DsdAuditDate As Date
         Public DsdAuditId As String
         Public DsdAuditTime As Integer

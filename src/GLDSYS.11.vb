@@ -17,19 +17,6 @@ Partial Public Class GLDSYS
 	Partial Public Structure TEN99_MISC_ADDTL
 		Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
-        ''' <summary>
-        ''' An upper bound of 19 gives 20 slots, indexes 0 to 19. These match TnmaDesc_1 to
-        ''' TnmaDesc_20 in both layouts, so index n holds field n+1.
-        ''' </summary>
-        <VBFixedArray(19)>
-        Public TnmaDesc() As String
-        ''' <summary>
-        ''' Same 20-slot rule as TnmaDesc, and index n pairs with description n. TnmaAmount(0) is
-        ''' the amount for TnmaDesc(0).
-        ''' </summary>
-        <VBFixedArray(19)>
-        Public TnmaAmount() As Double
-
 		''' <summary>
 		''' Create a decimal/variable version of this structure from a QDBI-compatible string of this structure.
 		''' </summary>

@@ -209,7 +209,7 @@ Partial Public Class GLDSYS
         ''' Reordering or resizing a field shifts every field after it. The HP widths sum to 104
         ''' characters.
         ''' </summary>
-        <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, Pack:=1, charset:=System.Runtime.InteropServices.CharSet.Unicode)> _
+        <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, Pack:=1, charset:=System.Runtime.InteropServices.CharSet.Ansi)> _
                                     Private Structure HPStruct
             '==================================================================================================================================
             ' Internal HP/MPE record
@@ -296,7 +296,7 @@ Partial Public Class GLDSYS
         ''' <summary>
         ''' Same layout rules as HPStruct. The QDBI widths sum to 119 characters.
         ''' </summary>
-        <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, Pack:=1, charset:=System.Runtime.InteropServices.CharSet.Unicode)> _
+        <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, Pack:=1, charset:=System.Runtime.InteropServices.CharSet.Ansi)> _
                                     Private Structure QDBIStruct
             '==================================================================================================================================
             ' Internal QDBI record

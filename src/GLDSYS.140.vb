@@ -552,8 +552,7 @@ Partial Public Class GLDSYS
       'default constructor
       Public Sub New(ByVal dummy As String)
          ' Visual Basic structures cannot declare a parameterless Sub New, hence the unused
-         ' parameter. Reassigning Me first resets every field to its default.
-         Me = New M_PO_TYPE
+         ' parameter. Every other field starts at its default.
          Tag = New Object()
          ' Only this constructor gives Tag and ExtraData non-null values. A plain New M_PO_TYPE
          ' leaves both as Nothing.

@@ -296,11 +296,10 @@ Partial Public Class GLDSYS
         Private Shared sQDBIInt As New QDBIStruct
         ''' <summary>
         ''' Visual Basic structures cannot declare a parameterless constructor, so this overload
-        ''' takes an argument it ignores. Assigning a new value to Me first resets every field to
-        ''' its default, and then Tag and ExtraData are created.
+        ''' takes an argument it ignores. Every field starts at its default, and then Tag and
+        ''' ExtraData are created.
         ''' </summary>
         Public Sub New(ByVal dummy As String)
-            Me = New PO_REQ_DESC()
             Me.Tag = New Object
             Me.ExtraData = New System.Collections.Generic.Dictionary(Of String, Object)
         End Sub

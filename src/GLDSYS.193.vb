@@ -1,4 +1,3 @@
-Imports System.String
 Imports LorroZo.TELTANORNetBase
 Partial Public Class GLDSYS
     Partial Public Structure WARRANT

@@ -24,11 +24,10 @@ Partial Public Class GLDSYS
         Private Shared sQDBIInt As New QDBIStruct
         ''' <summary>
         ''' A Visual Basic structure cannot declare a parameterless constructor, so this overload
-        ''' takes an argument it never reads. It resets every field to its default first, then
+        ''' takes an argument it never reads. Every field starts at its default, and it
         ''' creates Tag and ExtraData so they are not Nothing.
         ''' </summary>
         Public Sub New(ByVal dummy As String)
-            Me = New PO_REQ_CONTROL
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
         End Sub

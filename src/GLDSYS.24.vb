@@ -371,7 +371,7 @@ Partial Public Class GLDSYS
                ' from that copy.
                sQDBIInt = sQDBIInt.FromString(str)
                item.WrNo = HPStrToVBStr(New String(sQDBIInt.WrNo))
-               item.DiNo = DeflateString(New String(sQDBIInt.DiNo))
+               item.DiNo = DeflateString(New String(sQDBIInt.DiNo), 2, "0", True)
                item.DatePaid = HPUnsignedNumToVBDate(New String(sQDBIInt.DatePaid))
                ' Scale 2 here must match the 2 used by VarToQDBISignedNum in AsString.
                item.Amount = QDBISignedNumToVar(New String(sQDBIInt.Amount), 2)

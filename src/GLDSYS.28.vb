@@ -44,9 +44,9 @@ Partial Public Class GLDSYS
                     ' unsigned numbers here and 4-character COMP values in the HP branch, so each
                     ' layout needs its own converters.
                     origdata.AuditDate = QSSHPNET.HPUnsignedNumToVBDate(sQDBIInt.AuditDate)
-                    ' The time is converted to a 32-bit integer to fit the Integer AuditTime
-                    ' field.
-                    origdata.AuditTime = QSSHPNET.HPUnsignedNumToVar(sQDBIInt.AuditTime, QSSHPNET.DATA_TYPE.Integer32BitType)
+                    ' The time is read with no decimals and converted to fit the Integer
+                    ' AuditTime field.
+                    origdata.AuditTime = QSSHPNET.HPUnsignedNumToVar(sQDBIInt.AuditTime, 0)
                     origdata.AuditId = QSSHPNET.HPStrToVBStr(sQDBIInt.AuditId)
                 Else
                     sHPInt = sHPInt.FromString(str)
@@ -65,7 +65,7 @@ Partial Public Class GLDSYS
                     origdata.GlType = QSSHPNET.HPStrToVBStr(sHPInt.GlType)
                     origdata.Usage = QSSHPNET.HPStrToVBStr(sHPInt.Usage)
                     origdata.AuditDate = QSSHPNET.COMPToVBDate(sHPInt.AuditDate)
-                    origdata.AuditTime = QSSHPNET.COMPToVar(sHPInt.AuditTime, QSSHPNET.DATA_TYPE.Integer32BitType)
+                    origdata.AuditTime = QSSHPNET.COMPToVar(sHPInt.AuditTime, 0)
                     origdata.AuditId = QSSHPNET.HPStrToVBStr(sHPInt.AuditId)
                 End If
 

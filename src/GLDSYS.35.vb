@@ -16,7 +16,7 @@ Partial Public Class GLDSYS
         ''' is sent as all spaces of that width, so an unset field still fills its whole slot.
         ''' Errors are shown in a message box and then raised again as an ApplicationException.
         ''' </summary>
-        Public Function AsString(Optional ByVal DataFormatString As String = "HP") As String Implements IMasterfileRetriever.AsString
+        Public Function AsString(ByVal DataFormatString As String) As String Implements IMasterfileRetriever.AsString
 
             ' This is assigned only at the end of a successful Try. Every failure path throws
             ' before the Return, so the Return never sees it unset.

@@ -9,10 +9,6 @@ Partial Public Class GLDSYS
     Partial Public Structure D_CONVERSION_DET
         Implements TELTANORNetBase.IMasterfileRetriever
 
-        <VBAttributes.ArraySize(5)> Public DcdToAcctclass() As String
-        <VBAttributes.ArraySize(5)> Public DcdToPercent() As Double
-        <VBAttributes.ArraySize(5)> Public DcdToRfuFlag() As String
-
         Public Function AsString(ByVal DataFormatString As String) As String Implements TELTANORNetBase.IMasterfileRetriever.AsString
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"

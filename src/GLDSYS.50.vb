@@ -211,7 +211,7 @@ Partial Public Class GLDSYS
         ''' </summary>
         Public Function AsString(
                 ByVal DataFormatString As String
-                ) As String
+                ) As String Implements IMasterfileRetriever.AsString
 
             ' Only "QDBI", after trimming and upper-casing, selects the zoned-decimal layout. Any
             ' other value, including an empty string, writes the packed layout. FromString also

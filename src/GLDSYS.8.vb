@@ -381,9 +381,17 @@ Partial Public Class GLDSYS
         Public TnmaAuditId As String
         Public TnmaAuditDate As Date
         Public TnmaAuditTime As Integer
-        <ArraySize(19)>
+        ''' <summary>
+        ''' An upper bound of 19 gives 20 slots, indexes 0 to 19. These match TnmaDesc_1 to
+        ''' TnmaDesc_20 in both layouts, so index n holds field n+1.
+        ''' </summary>
+        <ArraySize(19), VBFixedArray(19)>
         Public TnmaDesc() As String
-        <ArraySize(19)>
+        ''' <summary>
+        ''' Same 20-slot rule as TnmaDesc, and index n pairs with description n. TnmaAmount(0) is
+        ''' the amount for TnmaDesc(0).
+        ''' </summary>
+        <ArraySize(19), VBFixedArray(19)>
         Public TnmaAmount() As Double
         Public TnmaStateCode As String
         Public Tnma2ndTinNotice As String

@@ -40,11 +40,10 @@ Partial Public Class GLDSYS
             Try
                 Dim ret As New D_PO_RECEIPT(Nothing)
                 Select Case Trim(UCase(DataFormatString))
-                    ' The input is trimmed and uppercased before this compare, so this branch is
-                    ' taken only if the default format string is itself uppercase with no padding.
-                    ' Every other value, including a misspelled or empty one, falls to the MPE
-                    ' branch.
-                    Case GlobalDataDefaults.DefaultDataFormatString
+                    ' The input is trimmed and uppercased before this compare, as in AsString, so
+                    ' " qdbi" takes this branch too. Every other value, including a misspelled or
+                    ' empty one, falls to the MPE branch.
+                    Case "QDBI"
                         sQDBIInt = sQDBIInt.FromString(str)
                         ' RefDist is 3 characters in QDBI and 2 in MPE. Only this branch passes it
                         ' through DeflateString with 2 and "0" instead of the plain string

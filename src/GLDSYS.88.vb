@@ -132,11 +132,10 @@ End Structure
 		
 		''' <summary>
 		''' The parameter is ignored. It exists only so a constructor can be declared, because a
-		''' structure cannot declare one without parameters. Assigning Me first resets every field
-		''' to its default: strings become Nothing, dates become Date.MinValue and numbers become 0.
+		''' structure cannot declare one without parameters. Every field starts at its default:
+		''' strings are Nothing, dates Date.MinValue and numbers 0.
 		''' </summary>
 		Public Sub New(ByVal dummy As String)
-			Me = New D_PO_REQ_XREF ' Assign "blank" values to the structure
 			Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
         End Sub

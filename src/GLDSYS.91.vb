@@ -88,10 +88,9 @@ Partial Public Class GLDSYS
             'Master Detail Record
             '*********************
             Public Sub New(dummy As String)
-                ' Resetting Me clears every field to its default before Tag and ExtraData are
-                ' allocated. The dummy argument is ignored; it exists because a structure cannot
-                ' declare a parameterless Sub New.
-                Me = New D_REQ_APP_ROUTE
+                ' Every field starts at its default before Tag and ExtraData are allocated. The
+                ' dummy argument is ignored; it exists because a structure cannot declare a
+                ' parameterless Sub New.
                 Tag = New Object
                 ExtraData = New Generic.Dictionary(Of String, Object)
             End Sub

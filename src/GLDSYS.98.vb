@@ -125,11 +125,10 @@ Partial Public Class GLDSYS
 
 
         ''' <summary>
-        ''' The parameter is never read. Me is reset to defaults first, so only Tag and ExtraData
-        ''' end up non-empty.
+        ''' The parameter is never read. Every field starts at its default, so only Tag and
+        ''' ExtraData end up non-empty.
         ''' </summary>
         Public Sub New(ByVal dummy As String)
-            Me = New D_REQ_GRP_ROUTE()
             Tag = New Object()
             ExtraData = New Dictionary(Of String, Object)()
         End Sub

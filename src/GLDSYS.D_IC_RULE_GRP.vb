@@ -237,7 +237,7 @@ Partial Public Class GLDSYS
                     retstruct.IcgpPercent = Convert.ToDouble(QSSHPNET.QDBISignedNumToVar(New String(sQDBIInt.IcgpPercent), 4))
                     retstruct.IcgpRfu = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.IcgpRfu))
                     retstruct.IcgpAuditDate = QSSHPNET.HPUnsignedNumToVBDate(New String(sQDBIInt.IcgpAuditDate))
-                    retstruct.IcgpAuditTime = CInt(QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.IcgpAuditTime), MAXTIMESIZE))
+                    retstruct.IcgpAuditTime = CInt(QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.IcgpAuditTime), 0))
                     retstruct.IcgpAuditId = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.IcgpAuditId))
 
                 Else
@@ -252,7 +252,7 @@ Partial Public Class GLDSYS
                     retstruct.IcgpPercent = CDbl(QSSHPNET.COMP3ToVar(New String(sHPInt.IcgpPercent), 3, 4))
                     retstruct.IcgpRfu = QSSHPNET.HPStrToVBStr(New String(sHPInt.IcgpRfu))
                     retstruct.IcgpAuditDate = QSSHPNET.COMPToVBDate(New String(sHPInt.IcgpAuditDate))
-                    retstruct.IcgpAuditTime = CInt(QSSHPNET.COMPToVar(New String(sHPInt.IcgpAuditTime), MAXTIMESIZE))
+                    retstruct.IcgpAuditTime = CInt(QSSHPNET.COMPToVar(New String(sHPInt.IcgpAuditTime), 0))
                     retstruct.IcgpAuditId = QSSHPNET.HPStrToVBStr(New String(sHPInt.IcgpAuditId))
                 End If
                 Return retstruct

@@ -6,13 +6,6 @@ Partial Public Class GLDSYS
         Implements TELTANORNetBase.IMasterfileRetriever
 
         ''' <summary>
-        ''' VBFixedArray(5) sets the upper bound to 5, giving six lines (0 to 5) that map in order
-        ''' to DsdShipText_1 through DsdShipText_6 in both record layouts.
-        ''' </summary>
-        <VBFixedArray(5)>
-        Public DsdShipText() As String
-
-        ''' <summary>
         ''' Host layout. With Ansi and pack 1, each Char marshals to one byte with no padding, so
         ''' the record is 2 + 4 + 2 + 6 × 30 = 188 bytes. It has no audit fields.
         ''' </summary>

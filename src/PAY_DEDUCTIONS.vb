@@ -19,7 +19,7 @@ Partial Public Class PERPAY
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             ''Initialize the ExtraData and Tag objects that are directly exposed to the public user''
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-            Me = New PAY_DEDUCTIONS()
+            Me.New()
             Me.Tag = New Object
             Me.ExtraData = New Dictionary(Of String, Object)
         End Sub

@@ -191,7 +191,12 @@ Partial Public Class PERPAY
         Public EalcCategory As String
         Public EalcLgStartDate As Date
         Public EalcLgEndDate As Date
-        <ArraySize(9)> Public EalcBalance() As Double
+        ''' <summary>
+        ''' VBFixedArray(9) gives upper bound 9, so ten balances indexed 0 to 9. It does not
+        ''' allocate the array; a structure whose EalcBalance was never sized fails on the first
+        ''' index in AsString and ends in the Catch.
+        ''' </summary>
+        <ArraySize(9), VBFixedArray(9)> Public EalcBalance() As Double
         Public EalcAuditId As String
         Public EalcAuditDate As Date
         Public EalcAuditTime As Integer

@@ -8,13 +8,6 @@ Partial Public Class PERPAY
     Partial Public Structure D_EMP_ABT_LV_CAT
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
-        ''' <summary>
-        ''' VBFixedArray(9) gives upper bound 9, so ten balances indexed 0 to 9. It does not
-        ''' allocate the array; a structure whose EalcBalance was never sized fails on the first
-        ''' index below and ends in the Catch.
-        ''' </summary>
-        <VBFixedArray(9)> Dim EalcBalance() As Double
-
 ''' <summary>
 ''' Builds the fixed-width record for this structure. "QDBI" selects the QDBI layout and anything
 ''' else selects the HP layout, with different fields and widths.

@@ -11,8 +11,6 @@ Partial Public Class PERPAY
 
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
-        <VBFixedArray(9)> Public EalcBalance() As Double
-
         ''' <summary>
         ''' Fixed-width HP layout. Fields are read in declaration order at their SizeConst widths,
         ''' which add up to 124. Reordering, resizing or adding a field moves every field after it.

@@ -79,7 +79,7 @@ Partial Public Class PERPAY
         ''' ArraySize(5) is the declared size, but New allocates six slots, 0 to 5, and AsString
         ''' reads all six into PatEaDOW_1 to PatEaDOW_6.
         ''' </summary>
-        <ArraySize(5)>
+        <ArraySize(5), VBFixedArray(5)>
         Public PatEaDOW() As String
         Public PatEaStartDate As Date
         Public PatEaEndDate As Date

@@ -10,8 +10,6 @@ Partial Public Class PERPAY
     Partial Public Structure D_EMP_ASSIGN
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
-        <VBFixedArray(5)> Public PatEaDOW() As String
-
         Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As D_EMP_ASSIGN
             Try
                 Dim tmp As New D_EMP_ASSIGN(Nothing)

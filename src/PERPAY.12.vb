@@ -9,11 +9,11 @@ Partial Public Class PERPAY
 
         ''' <summary>
         ''' Builds one fixed-width record line from this structure. "QDBI" selects the database
-        ''' layout. Any other value, including the "HP" default, selects the host layout. Each field
+        ''' layout. Any other value, including "HP", selects the host layout. Each field
         ''' is encoded into the matching member of sQDBIInt or sHPInt, and that buffer's AsString
         ''' produces the returned line.
         ''' </summary>
-        Public Function AsString(Optional ByVal DataFormatString As String = "HP") As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim sRet As String
             ' The format name is matched after upper-casing and trimming, so " qdbi " still
             ' selects the database layout. A misspelled name does not raise an error; it quietly

@@ -180,7 +180,7 @@ Partial Public Class PERPAY
         ''' Any format other than QDBI, including an empty string or Nothing, produces the HP
         ''' layout.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             ' The match is trimmed and case-insensitive, so " qdbi " selects the QDBI layout.
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"

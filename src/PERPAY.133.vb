@@ -260,7 +260,8 @@ Partial Public Class PERPAY
         ''' <summary>
         ''' These are shared scratch structures. Every instance and every call of AsString and
         ''' GetSize use these same two values, and AsString overwrites their fields before
-        ''' serializing them.
+        ''' serializing them. FromString fills them too, and ByteArrayToString takes its fallback
+        ''' width from them.
         ''' </summary>
         Private Shared sHPInt As New HPStruct
         Private Shared sQDBIInt As New QDBIStruct

@@ -9,20 +9,6 @@ Partial Public Class PERPAY
     Partial Public Structure D_EMP_SUBJ_PREF
         Implements IMasterfileRetriever
 
-        Public DiSsn As String
-        Public Ssn0 As Integer
-        Public Ssn As Integer
-        Public Dist As String
-        Public Subject As String
-        Public Rating As Integer
-        Public GrdLo As String
-        Public GrdHi As String
-        Public ExcludeFlag As String
-        Public Rfu As String
-        Public AuditId As String
-        Public AuditDate As Date
-        Public AuditTime As Integer
-
 #Region "Native Structure (1 Items) - for internal use only."
 
         ''' <summary>
@@ -293,13 +279,6 @@ Partial Public Class PERPAY
         End Structure     'QDBIStruct
 
 #End Region
-
-        ''' <summary>
-        ''' There is one shared buffer per layout. FromString fills them, and ByteArrayToString
-        ''' takes its fallback width from them.
-        ''' </summary>
-        Private Shared sHPInt As HPStruct
-        Private Shared sQDBIInt As QDBIStruct
 
         Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As D_EMP_SUBJ_PREF
 

@@ -78,9 +78,6 @@ Partial Public Class PERPAY
         ''' run this setup. Its value is never read, and callers pass Nothing.
         ''' </summary>
         Public Sub New(ByVal dummy As String)
-            ' Resetting Me first sets every field to its default before Tag and ExtraData get
-            ' fresh objects.
-            Me = New D_LABOR_HIST
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
         End Sub

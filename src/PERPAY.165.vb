@@ -169,9 +169,9 @@ Partial Public Class PERPAY
                     tD_PAY_HISTORY.PphRfu2(1) = QDBISignedNumToVar(sQDBIInt.PphRfu2_2, 2)
                 Else
                     ' The HP layout is parsed into the sHPInt field of this structure and
-                    ' overwrites any earlier contents. If the result is not a PAYMAStruct, the
+                    ' overwrites any earlier contents. If the result is not an HPStruct, the
                     ' cast throws and the Catch below handles it.
-                    sHPInt = CType(sHPInt.FromString(str), PAYMAStruct)
+                    sHPInt = CType(sHPInt.FromString(str), HPStruct)
                     tD_PAY_HISTORY.PphDiSsn = HPStrToVBStr(sHPInt.PphDiSsn)
 
                     ' Only the HP layout carries PphSsn0. Records read in the QDBI format keep the

@@ -224,7 +224,7 @@ Partial Public Class PERPAY
                         ' The record is parsed into the shared sQDBIInt, so each call overwrites
                         ' what the previous call left there.
                         sQDBIInt = sQDBIInt.FromString(str)
-                        rtn.EobDiSsn = DeflateString(sQDBIInt.EobDiSsn, 2, "0", signed:=True)
+                        rtn.EobDiSsn = DeflateString(sQDBIInt.EobDiSsn, 2, "0", True)
                         rtn.EobSsn = HPUnsignedNumToVar(sQDBIInt.EobSsn, 0)
                         rtn.EobYear = QDBIYearToVBStr(sQDBIInt.EobYear, "XX")
                         rtn.EobSeqNo = HPStrToVBStr(sQDBIInt.EobSeqNo)
@@ -232,7 +232,7 @@ Partial Public Class PERPAY
                         ' EobYearNo and EobSeqNo2 are therefore filled from the same source fields
                         ' as EobDiSsn, EobSsn, EobYear and EobSeqNo. EobSsn0, EobSsn20 and EobRfu
                         ' have no QDBI field and are not assigned in this branch.
-                        rtn.EobDistNo = DeflateString(sQDBIInt.EobDiSsn, 2, "0", signed:=True)
+                        rtn.EobDistNo = DeflateString(sQDBIInt.EobDiSsn, 2, "0", True)
                         rtn.EobSsn2 = HPUnsignedNumToVar(sQDBIInt.EobSsn, 0)
                         rtn.EobYearNo = QDBIYearToVBStr(sQDBIInt.EobYear, "XX")
                         rtn.EobSeqNo2 = HPStrToVBStr(sQDBIInt.EobSeqNo)

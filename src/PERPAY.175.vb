@@ -43,6 +43,9 @@ Partial Public Class PERPAY
         Public EodPaidDaysAa As Double
         Public EodPaidDaysTot As Double
 
+        ''' <summary>
+        ''' FromString writes indices 0 through 6 of this array in both layouts.
+        ''' </summary>
         <ArraySize(6)> Public EodHdHoursDay() As Double
         Public EodUseHrsDayFlag As String
         Public EodFlagRfu As String

@@ -306,8 +306,8 @@ Partial Public Class PERPAY
     Partial Public Structure D_PC_POS_REQ
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
-        Public Tag As New Object
-        Public ExtraData As New Dictionary(Of String, Object)
+        Public Tag As Object
+        Public ExtraData As Dictionary(Of String, Object)
         ''' <summary>
         ''' indicates when data has been read from the table but changes have been made 
         ''' to it.
@@ -360,6 +360,8 @@ Partial Public Class PERPAY
         ''' array as Nothing, and indexing them fails until they are allocated.
         ''' </summary>
         Public Sub New(ByVal dummy As String)
+            Tag = New Object
+            ExtraData = New Dictionary(Of String, Object)
             ' ReDim with an upper bound of 2 creates three elements, indexes 0 to 2. The bound
             ' matches the number in the field's ArraySize attribute.
             ReDim ReqCredential(2)

@@ -61,7 +61,7 @@ Partial Public Class PERPAY
         Public Sub New(ByVal dummy As String)
             ' Resetting Me clears every data item to its default before Tag and ExtraData are
             ' created.
-            Me = New PYH_D_WARRANT_CHG
+            Me.New()
             Me.Tag = New Object
             Me.ExtraData = New Dictionary(Of String, Object)
         End Sub

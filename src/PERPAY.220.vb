@@ -185,9 +185,6 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Sub New(ByVal dummy As String)
 
-            ' Resets every field to its default before the reference fields are set, so fields not
-            ' assigned below start at zero, Nothing or False.
-            Me = New D_TC_BATCH_TRAN
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
             ' ReDim with bound 4 creates five elements, indices 0 through 4.
@@ -218,7 +215,11 @@ Partial Public Class PERPAY
         Public DtcPayType As String
         Public DtcStaDedProfile As String
         Public DtcPppRate As Double
-        <ArraySize(4)> Public DtcHoursWkd() As Double
+        ''' <summary>
+        ''' VBFixedArray(4) sets an upper bound of 4, which gives five day slots. Indexes 0 to 4
+        ''' are filled from HoursWkd_1 through HoursWkd_5.
+        ''' </summary>
+        <ArraySize(4), VBFixedArray(4)> Public DtcHoursWkd() As Double
         Public DtcPostedDate As DateTime
         Public DtcAuditDate As DateTime
         Public DtcAuditTime As Integer

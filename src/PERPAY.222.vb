@@ -10,11 +10,6 @@ Partial Public Class PERPAY
         ' the code that writes records.
         ' *******************************************************
         ''' <summary>
-        ''' VBFixedArray(4) sets an upper bound of 4, which gives five day slots. Indexes 0 to 4
-        ''' are filled from HoursWkd_1 through HoursWkd_5.
-        ''' </summary>
-        <VBFixedArray(4)> Public DtcHoursWkd() As Double
-        ''' <summary>
         ''' Fields marshal in declaration order, so this order is the byte order of the HP
         ''' record, and reordering a field moves its bytes. The widths add up as 2+1+9 + 2+1+9 +
         ''' 2+4+4 + 2+2+6+4+2+2 + 40+4+6 + 4 + 5×4 + 4×4 = 142 characters.

@@ -117,7 +117,7 @@ Partial Public Class PERPAY
         ''' </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function AsString(DataFormatString As String) As String 'This will return the record structure as string to be used for file writing
+        Public Function AsString(DataFormatString As String) As String Implements IMasterfileRetriever.AsString 'This will return the record structure as string to be used for file writing
 
             'Since the length of the string ( ie padded spaces) will be determined by the internal structures NOT the 
             ' public one, we will always ROUND LEFT and not truncate any data into the MPE 

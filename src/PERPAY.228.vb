@@ -204,8 +204,6 @@ Partial Public Class PERPAY
         ''' leaves them all Nothing.
         ''' </summary>
         Public Sub New(ByVal dummy As String)
-            ' Resets every field to its default before the arrays are allocated.
-            Me = New PERPAY.M_ABT_AC_RULES
             ' Tag and ExtraData start non-Nothing so callers can use them without checks.
             Me.Tag = New Object
             Me.ExtraData = New Dictionary(Of String, Object)

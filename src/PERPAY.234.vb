@@ -117,10 +117,14 @@ Partial Public Class PERPAY
         '* ACS-ABBR-NAME	PIC X(10).
         Public AcsAbbrName As String
         Public AcsRollCode As String
-        <ArraySize(19)>
+        ''' <summary>
+        ''' VBFixedArray(19) sets an upper bound of 19, giving 20 entries, indices 0 to 19, that
+        ''' match AcsLvgrp_1 to AcsLvgrp_20. Month indicators use bound 11 for 12 entries.
+        ''' </summary>
+        <ArraySize(19), VBFixedArray(19)>
         Public AcsLvgrp() As String
         '* ACS-MONTH-IND	PIC X(01) OCCURS 12.
-        <ArraySize(11)>
+        <ArraySize(11), VBFixedArray(11)>
         Public AcsMonthInd() As String
         '* METADATA INFO
         Public AcsAuditId As String
@@ -129,7 +133,8 @@ Partial Public Class PERPAY
 
         ''' <summary>
         ''' Shared instances whose marshalled sizes are read by GetSize and ByteArrayToString
-        ''' without building a record.
+        ''' without building a record. Every FromString call on any instance overwrites them; they
+        ''' only carry data between the parse and the field copies within a single call.
         ''' </summary>
         Private Shared sHPInt As New HPStruct
         Private Shared sQDBIInt As New QDBIStruct

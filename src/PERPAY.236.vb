@@ -21,20 +21,7 @@ Partial Public Class [PERPAY]
         ' ACCOUNT NAME CHAR 30
         ' ABBREVIATED NAME CHAR 8
         ' ROLL CODE CHAR 2
-        Public AcsDiNo As String                        'TYPE=CHARACTER 2                '2 ByVal Length needed
-        Public AcsCode As String                        'TYPE=CHARACTER
-        Public AcsName As String                        'TYPE=CHARACTER
-        Public AcsAbbrName As String                    'TYPE=CHARACTER
-        Public AcsRollCode As String                    'TYPE=CHARACTER
-        ''' <summary>
-        ''' VBFixedArray(19) sets an upper bound of 19, giving 20 entries, indices 0 to 19, that
-        ''' match AcsLvgrp_1 to AcsLvgrp_20. Month indicators use bound 11 for 12 entries.
-        ''' </summary>
-        <VBFixedArray(19)> Public AcsLvgrp() As String                     'NOTE does not need marshalling, must use conversion: TYPE=GROUP
-        <VBFixedArray(11)> Public AcsMonthInd() As String                  'NOTE does not need marshalling, must use conversion: TYPE=CHARACTER
-        Public AcsAuditId As String                     'TYPE=CHARACTER
-        Public AcsAuditDate As Date                     '=VARIANT
-        Public AcsAuditTime As Int32                     '=VARIANT
+        ' (the fields are declared in PERPAY.234.vb)
 
         Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As M_ABT_AC_SCHED
             Try
@@ -322,17 +309,6 @@ Partial Public Class [PERPAY]
                 End Try
             End Function
         End Structure
-
-        ''' <summary>
-        ''' Both buffers are Shared, so every FromString call on any instance overwrites them. They
-        ''' only carry data between the parse and the field copies within a single call.
-        ''' </summary>
-        Private Shared sHPInt As HPStruct
-        ''' <summary>
-        ''' The QDBI layout struct is declared outside this structure, so its field sizes are not
-        ''' fixed by HPStruct.
-        ''' </summary>
-        Private Shared sQDBIInt As QDBIStruct
 
 #End Region
 

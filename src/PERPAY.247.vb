@@ -342,7 +342,12 @@ Partial Public Class PERPAY
         ''' <summary>
         ''' An upper bound of 49 gives 50 dates, at indexes 0 to 49.
         ''' </summary>
-        <ArraySize(49)> Public MbdBoardDate() As DateTime
+        ''' <summary>
+        ''' VBFixedArray(49) sets an upper bound of 49, which gives 50 slots numbered 0 to 49, one
+        ''' for each field MbdBoardDate_1 to _50. FromString writes index 0 through 49, so the array
+        ''' must already hold 50 elements when it is filled.
+        ''' </summary>
+        <ArraySize(49), VBFixedArray(49)> Public MbdBoardDate() As DateTime
         Public MbdAuditId As String
         Public MbdAuditDate As DateTime
         Public MbdAuditTime As Integer

@@ -4,14 +4,6 @@ Partial Public Class PERPAY
     Partial Public Structure M_BOARD_DATES
         Implements IMasterfileRetriever
 
-        ''' <summary>
-        ''' VBFixedArray(49) sets an upper bound of 49, which gives 50 slots numbered 0 to 49, one
-        ''' for each field MbdBoardDate_1 to _50. FromString writes index 0 through 49, so the array
-        ''' must already hold 50 elements when it is filled.
-        ''' </summary>
-        <VBFixedArray(49)>
-        Public MbdBoardDate() As Date
-
         Partial Private Structure HPStruct
             <MarshalAs(UnmanagedType.ByValArray, SizeConst:=2)>
             Friend MbdDiNo() As Char

@@ -28,13 +28,13 @@ Partial Public Class PERPAY
 #Region "Qssdbi structure"
 
         '* Description : Declaration for Universal Sched Exp-Ter Work Dates
-        <StructLayout(LayoutKind.Sequential, Pack:=1, Charset:=CharSet.Ansi, Size:=531)>
+        <StructLayout(LayoutKind.Sequential, Pack:=1, Charset:=CharSet.Ansi, Size:=431)>
         Private Structure QDBIStruct
 
             ''' <summary>
-            ''' The declared Size of 531 is larger than the fields add up to: 3 + 4 + 50 * 8 + 3 * 8
-            ''' = 431 bytes. Marshal.SizeOf therefore reports 531, so the last 100 bytes of every
-            ''' record belong to no field. Pack 1 and CharSet.Ansi make each Char exactly one byte
+            ''' The declared Size of 431 is what the fields add up to: 3 + 4 + 50 * 8 + 3 * 8
+            ''' = 431 bytes, so every byte of a record belongs to a field (a larger Size left bytes
+            ''' that no field wrote). Pack 1 and CharSet.Ansi make each Char exactly one byte
             ''' with no gaps between fields. If you add or widen a field, recheck it against this
             ''' total.
             ''' </summary>
@@ -218,7 +218,7 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' The structure is copied byte for byte into temporary unmanaged memory, which is then
             ''' read back into a managed array. The resulting string length always equals the
-            ''' marshalled size: 531 for this layout.
+            ''' marshalled size: 431 for this layout.
             ''' </summary>
             Friend Function AsString() As String
                 Try
@@ -275,7 +275,7 @@ Partial Public Class PERPAY
                     End If
                     Dim builder As New System.Text.StringBuilder()
                     ' Chr turns each byte into one character, so the result has exactly as many
-                    ' characters as the byte array has bytes: 531 in, 531 out. FromString converts
+                    ' characters as the byte array has bytes: 431 in, 431 out. FromString converts
                     ' back with ANSI as well, which keeps field offsets aligned on a round trip.
                     For Each byteItem As Byte In byteArray
                         builder.Append(Chr(byteItem))
@@ -292,8 +292,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' UnicodeEncoding writes two bytes per character, so a 531-character record becomes
-            ''' 1062 bytes. This is not the inverse of ByteArrayToString, which takes one byte per
+            ''' UnicodeEncoding writes two bytes per character, so a 431-character record becomes
+            ''' 862 bytes. This is not the inverse of ByteArrayToString, which takes one byte per
             ''' character.
             ''' </summary>
             Private Shared Function StringToByteArray(ByVal str As String) As Byte()
@@ -488,7 +488,7 @@ Partial Public Class PERPAY
         Private Shared sHPInt As HPStruct = New HPStruct
         Private Shared sQDBIInt As QDBIStruct = New QDBIStruct
         ''' <summary>
-        ''' Only the exact, case-sensitive text "QDBI" selects the 531-byte layout. Any other value,
+        ''' Only the exact, case-sensitive text "QDBI" selects the 431-byte layout. Any other value,
         ''' including Nothing or an empty string, returns the HPStruct size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer

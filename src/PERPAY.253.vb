@@ -295,9 +295,7 @@ Partial Public Class PERPAY
         ''' parameterless Sub New. Callers pass Nothing, and the value is never read.
         ''' </summary>
         Public Sub New(ByVal dummy As String)
-            ' Resets every field to its default before the reference fields are set. Without
-            ' the explicit New, Tag and ExtraData would be Nothing.
-            Me = New M_CERTIF_TYPE()
+            ' Without the explicit New, Tag and ExtraData would be Nothing.
             Me.Tag = New Object()
             Me.ExtraData = New Dictionary(Of String, Object)
         End Sub

@@ -14,9 +14,6 @@ Partial Public Class PERPAY
     Partial Public Structure M_CREDENTIAL
         Implements IMasterfileRetriever
 
-        <ArraySize(17)> _
-        Dim Subject() As Integer
-
 
 #Region "HP-Specific Structures"
 

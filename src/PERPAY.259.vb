@@ -209,14 +209,14 @@ Partial Public Class PERPAY
 
         'MDR-BY-FTE                GROUP
         ' added to assist in proration of contributions among MULTIPLE funds feeding a STATUS
-        <ArraySize(4)> Public MdrFteLo() As Double       'MDR-FTE-LO               3 S9V99        COMP-3 OCCURS 04 TIMES.
+        <ArraySize(4), VBFixedArray(4)> Public MdrFteLo() As Double       'MDR-FTE-LO               3 S9V99        COMP-3 OCCURS 04 TIMES.
         ''' <summary>
         ''' Each of these arrays holds one value per FTE band, so the four arrays share the same
         ''' index.
         ''' </summary>
-        <ArraySize(4)> Public MdrFteHi() As Double       'MDR-FTE-HI               3 S9V99        COMP-3 OCCURS 04 TIMES.
-        <ArraySize(4)> Public MdrFte() As Double         'MDR-FTE                  3 S9(03)V99    COMP-3 OCCURS 04 TIMES.
-        <ArraySize(4)> Public MdrUseActual() As String   'MDR-USE-ACTUAL           3  X(01)       COMP-3 OCCURS 04 TIMES.
+        <ArraySize(4), VBFixedArray(4)> Public MdrFteHi() As Double       'MDR-FTE-HI               3 S9V99        COMP-3 OCCURS 04 TIMES.
+        <ArraySize(4), VBFixedArray(4)> Public MdrFte() As Double         'MDR-FTE                  3 S9(03)V99    COMP-3 OCCURS 04 TIMES.
+        <ArraySize(4), VBFixedArray(4)> Public MdrUseActual() As String   'MDR-USE-ACTUAL           3  X(01)       COMP-3 OCCURS 04 TIMES.
         '                                         'MDR-AUDIT-ID              CHAR(08)
         '                                         'MDR-AUDIT-DATE            CHAR(08)
         Public MdrAuditId As String                  'Constant STR_MDR_AUDIT_ID_SIZE = 8

@@ -9,10 +9,6 @@ Partial Public Class PERPAY
 #Region "Public Structures"
     Partial Public Structure M_DED_RATE
         Implements TELTANORNetBase.IMasterfileRetriever
-        <VBFixedArray(4)> Public MdrFteLo As Double()
-        <VBFixedArray(4)> Public MdrFteHi As Double()
-        <VBFixedArray(4)> Public MdrFte As Double()
-        <VBFixedArray(4)> Public MdrUseActual As String()
 
         ''' <summary>
         ''' Builds a new M_DED_RATE from one fixed-width record and leaves this instance unchanged.
@@ -70,9 +66,9 @@ Partial Public Class PERPAY
                     ExportData.MdrUseActual(4) = HPStrToVBStr(New String(sQDBIInt.MdrUseActual_5))
                     ExportData.MdrAuditId = HPStrToVBStr(New String(sQDBIInt.MdrAuditId))
                     ExportData.MdrAuditDate = HPUnsignedNumToVBDate(New String(sQDBIInt.MdrAuditDate))
-                    ' DoNothing is passed straight through. CInt rounds half to even and throws on
+                    ' The time has no decimals. CInt rounds half to even and throws on
                     ' a value outside the Integer range, which ends up in the catch below.
-                    ExportData.MdrAuditTime = CInt(HPUnsignedNumToVar(New String(sQDBIInt.MdrAuditTime), DoNothing))
+                    ExportData.MdrAuditTime = CInt(HPUnsignedNumToVar(New String(sQDBIInt.MdrAuditTime), 0))
                 Else
                     sHPInt = sHPInt.FromString(str)
                     ExportData.MdrDiNo = HPStrToVBStr(New String(sHPInt.MdrDiNo))
@@ -113,7 +109,7 @@ Partial Public Class PERPAY
                     ' The audit date and time are 4-byte COMP binary fields here. In the QDBI
                     ' branch they are 8-character unsigned numeric text.
                     ExportData.MdrAuditDate = COMPToVBDate(New String(sHPInt.MdrAuditDate))
-                    ExportData.MdrAuditTime = CInt(COMPToVar(New String(sHPInt.MdrAuditTime), DoNothing))
+                    ExportData.MdrAuditTime = CInt(COMPToVar(New String(sHPInt.MdrAuditTime), 0))
                 End If
 
                 Return ExportData

@@ -132,7 +132,7 @@ Partial Public Class PERPAY
         Public State As String
         Public ZipCode As String
         Public CitCountry As String
-        <ArraySize(2)> Public LcLangCode() As String
+        <ArraySize(2), VBFixedArray(2)> Public LcLangCode() As String 'numeric>2
         Public RetMemberNo As String
         Public BtpAcpFlag As String
         Public BtpCStatus As String
@@ -142,7 +142,7 @@ Partial Public Class PERPAY
         Public BtpEvalScore As String
         Public MdFlag As String
         Public Rffu As String
-        <ArraySize(3)> Public MdDi() As String
+        <ArraySize(3), VBFixedArray(3)> Public MdDi() As String 'numeric>2
         Public AuditId As String
         Public AuditDate As Date
         Public AuditTime As Integer

@@ -200,8 +200,7 @@ Partial Public Class PERPAY
         ''Constructor.
         Public Sub New(dummy As String)
             ' Structures here cannot declare a parameterless constructor, so the dummy argument is
-            ' what lets callers get Tag and ExtraData created. The reset clears every field first.
-            Me = New M_EXP_TYPE()
+            ' what lets callers get Tag and ExtraData created.
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
         End Sub

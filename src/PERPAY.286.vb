@@ -100,10 +100,9 @@ Partial Public Class PERPAY
 
 		''' <summary>
 		''' Structures cannot declare a parameterless constructor, so this takes an ignored
-		''' argument. Reassigning Me clears every field before Tag and ExtraData are created.
+		''' argument. The constructor starts from default fields and creates Tag and ExtraData.
 		''' </summary>
 		Public Sub New(ByVal dummy As String)
-			Me = New M_FREEZE_SSR
 			Tag = New Object
 			ExtraData = New Collections.Generic.Dictionary(Of String, Object)
 		End Sub

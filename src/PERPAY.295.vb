@@ -325,11 +325,10 @@ Partial Public Class PERPAY
 
         ''' <summary>
         ''' A Visual Basic structure cannot declare a parameterless Sub New, so the unused string
-        ''' argument is what lets this constructor run. It resets every field, then creates Tag and
+        ''' argument is what lets this constructor run. It creates Tag and
         ''' ExtraData. Both stay Nothing when the structure is made with New M_INSUR_CARRIER().
         ''' </summary>
         Public Sub New(ByVal dummy As String)
-            Me = New M_INSUR_CARRIER()
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
         End Sub

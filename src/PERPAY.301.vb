@@ -32,7 +32,7 @@ Partial Public Class PERPAY
                         ' layout keeps them in 4-character COMP fields, which is why the two
                         ' branches use different converters.
                         result.AuditDate = QSSHPNET.HPUnsignedNumToVBDate(sQDBIInt.AuditDate)
-                        result.AuditTime = QSSHPNET.HPUnsignedNumToVar(sQDBIInt.AuditTime, vbInteger)
+                        result.AuditTime = QSSHPNET.HPUnsignedNumToVar(sQDBIInt.AuditTime, 0)
                     Case Else
                         sHPInt = sHPInt.FromString(str)
                         result.Dist = QSSHPNET.HPStrToVBStr(sHPInt.Dist)
@@ -41,7 +41,7 @@ Partial Public Class PERPAY
                         result.NameAbbr = QSSHPNET.HPStrToVBStr(sHPInt.NameAbbr)
                         result.AuditId = QSSHPNET.HPStrToVBStr(sHPInt.AuditId)
                         result.AuditDate = QSSHPNET.COMPToVBDate(sHPInt.AuditDate)
-                        result.AuditTime = QSSHPNET.COMPToVar(sHPInt.AuditTime, vbInteger)
+                        result.AuditTime = QSSHPNET.COMPToVar(sHPInt.AuditTime, 0)
                 End Select
 
                 Return result

@@ -126,7 +126,7 @@ Partial Public Class PERPAY
         ''' VBFixedArray(5) sets the upper bound to 5, which is six elements. The attribute
         ''' itself allocates nothing, so ReDim in the constructor does that.
         ''' </summary>
-        <VBFixedArray(5)> Public DistrList() As String
+        <VBFixedArray(5), ArraySize(5)> Public DistrList() As String
         Public PrintPresetDataFlag As String
         Public Filler As String
         Public AuditId As String

@@ -7,7 +7,6 @@ Partial Public Class PERPAY
 
   Partial Public Structure M_PAF_CATEGORIES
     Implements IMasterfileRetriever
-    <ArraySize(5)> Public DistrList() As String
     ''' <summary>
     ''' Legacy fixed-width layout. Field order and SizeConst values fix every character position,
     ''' and the widths sum to 62. Changing a width or the order shifts every later field.
@@ -245,11 +244,8 @@ Partial Public Class PERPAY
         Public Code As String
         Public Name As String
         Public NameAbbr As String
-        <ArraySize(2)> Public AddDesc() As String
         Public BoardAgenda As String
         Public PafCategory As String
-        <ArraySize(5)> Public FieldName() As String
-        <ArraySize(5)> Public PafTitle() As String
         Public AuditId As String
         Public AuditDate As Date
         Public AuditTime As Integer

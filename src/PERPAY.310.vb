@@ -13,16 +13,16 @@ Partial Public Class PERPAY
         ''' allocated with at least three slots before the call, or the call fails and raises
         ''' ApplicationException.
         ''' </summary>
-        <VBFixedArray(2)> Public AddDesc() As String 'PACODE-ADD-DESC
+        <VBFixedArray(2), ArraySize(2)> Public AddDesc() As String 'PACODE-ADD-DESC
         ''' <summary>
         ''' Bounds 0 to 5 give six entries, and AsString reads all six, so this array must also be
         ''' allocated before the call.
         ''' </summary>
-        <VBFixedArray(5)> Public FieldName() As String 'PACODE-FIELD-NAME
+        <VBFixedArray(5), ArraySize(5)> Public FieldName() As String 'PACODE-FIELD-NAME
         ''' <summary>
         ''' The same six-entry rule applies as for FieldName.
         ''' </summary>
-        <VBFixedArray(5)> Public PafTitle() As String 'PACODE-PAF-TITLE
+        <VBFixedArray(5), ArraySize(5)> Public PafTitle() As String 'PACODE-PAF-TITLE
 
         ''' <summary>
         ''' Builds one fixed-width record from this value in the chosen layout. Leaving out the date

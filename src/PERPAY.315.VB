@@ -28,7 +28,7 @@ Partial Public Class PERPAY
         ''' <param name="DataFormatString">String representing a group of conversion rules.</param>
         ''' <returns>The Masterfile object created from the input string.</returns>
         Public Function StringToObject(ByVal str As String, ByVal DataFormatString As String) As TELTANORNetBase.IMasterfileRetriever Implements TELTANORNetBase.IMasterfileRetriever.StringToObject
-            Return M_PAYROLL_MASTER.FromString(str, DataFormatString)
+            Return FromString(str, DataFormatString)
         End Function
     End Structure
 

@@ -271,7 +271,7 @@ Partial Public Class PERPAY
         End Function
 
 
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
             Dim retVal As String
             ' Any name other than QDBI selects the HP layout, including an empty one or Nothing,
             ' which Trim turns into "".

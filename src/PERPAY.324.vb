@@ -355,12 +355,6 @@ Partial Public Class PERPAY
 		Public PbdStatDedProfile As String '	Payroll Deductions
 		Public PbdPayType As String '	Pay Type = "C" or "W"
 
-		''' <summary>
-		''' ArraySize is only attribute metadata, and declaring the field does not allocate the
-		''' array. On a new value both arrays are Nothing until code sizes them.
-		''' </summary>
-		<ArraySize(19)> Public PbdFieldNo() As Integer
-		<ArraySize(19)> Public PbdFieldValue() As String
 
 
 		Public PbdAuditId As String

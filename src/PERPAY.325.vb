@@ -13,8 +13,8 @@ Partial Public Class PERPAY
         ''' <summary>
         ''' VBFixedArray(19) sets the upper bound, so each array holds 20 entries, indexes 0 to 19.
         ''' </summary>
-        <VBFixedArray(19)> Public PbdFieldNo() As Integer
-        <VBFixedArray(19)> Public PbdFieldValue() As String
+        <VBFixedArray(19), ArraySize(19)> Public PbdFieldNo() As Integer     '  values 1-20, indicates which variable field num (1-20) to default..
+        <VBFixedArray(19), ArraySize(19)> Public PbdFieldValue() As String     ' TEXT 35..   holds the value of the above variable field for the replace.
 
         ''' <summary>
         ''' A structure cannot declare a parameterless Sub New, so the unused argument forces this

@@ -5,18 +5,6 @@ Imports LorroZo.TELTANORNetBase
 
 Partial Public Class PERPAY
 Partial Public Structure M_PAY_BATCH_DEF : Implements TELTANORNetBase.IMasterfileRetriever
-''' <summary>
-''' VBFixedArray(19) is an upper bound, so this holds 20 entries (0 to 19). They fill from stored
-''' fields 14 to 33 as whole numbers with no decimals.
-''' </summary>
-<VBFixedArray(19)> Dim PbdFieldNo() As Integer     '  values 1-20, indicates which variable field num (1-20) to default..
-''' <summary>
-''' This array runs parallel to PbdFieldNo by index. PbdFieldValue(i) is the default for the field
-''' named by PbdFieldNo(i). Entries come from stored fields 34 to 53, and each is sized TEXT 35 in
-''' the record.
-''' </summary>
-<VBFixedArray(19)> Dim PbdFieldValue() As String     ' TEXT 35..   holds the value of the above variable field for the replace.
-
     ''' <summary>
     ''' This fills a new record from one stored string and leaves the current instance unchanged.
     ''' The caller uses the returned value.

@@ -384,8 +384,6 @@ Partial Public Class PERPAY
         Public Tag As Object
         Public ExtraData As Dictionary(Of String, Object)
 
-        Private Shared sHPInt As HPStruct
-        Private Shared sQDBIInt As QDBIStruct
         ''' <summary>
         ''' Structures cannot declare a parameterless Sub New, so this one takes a parameter that is
         ''' never read. A default M_PAY_NAME leaves Tag, ExtraData, Ps and Pc as Nothing. Only this

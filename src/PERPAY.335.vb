@@ -608,7 +608,7 @@ Public MpsUserField() As String
 		Public Sub New(dummy As String)
 			' Resetting Me first clears every field to its default. Only the members assigned
 			' below are then given new instances.
-			Me = New M_PAY_SCHEDULE()
+			Me.New()
 			Tag = New Object()
 			ExtraData = New Dictionary(Of String, Object)()
 			' New String(12) {} has an upper bound of 12, which makes 13 elements. The DateTime

@@ -25,7 +25,7 @@ Partial Public Class PERPAY
                 Dim Data As New M_AUDIT_LOG(Nothing)
                 Select Case Microsoft.VisualBasic.Trim(UCase(DataFormatString))
                     Case "QDBI"
-                        Dim sQDBIInt As M_AUDIT_LOGQDBI
+                        Dim sQDBIInt As QDBIStruct
                         ' sQDBIInt is a structure, so it already exists with default contents
                         ' before this call. The value returned by FromString replaces it.
                         sQDBIInt = sQDBIInt.FromString(str)
@@ -147,7 +147,7 @@ Partial Public Class PERPAY
                     ' COBOL layout instead of failing. A new layout needs its own Case above this
                     ' one, because this branch takes everything that is left.
                     Case Else   '..COBOL
-                        Dim sHPInt As M_AUDIT_LOGCOB
+                        Dim sHPInt As HPStruct
                         ' sHPInt starts as a default structure, and the value parsed from str
                         ' replaces it. The COBOL fields below are passed to the converters as they
                         ' are, without the string wrapping used in the QDBI branch.

@@ -10,14 +10,6 @@ Partial Public Class PERPAY
     Partial Public Structure M_PAY_TYPE
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
-        Public Code As String
-        Public Name As String
-        Public NameAbbr As String
-        Public Kind As String
-        Public AuditId As String
-        Public AuditDate As Date
-        Public AuditTime As Integer
-
 
         ''' <summary>
         ''' The HP layout is fixed-width character slots in declaration order, 56 characters in all
@@ -196,13 +188,6 @@ Partial Public Class PERPAY
             End Function
         End Structure ' QDBIStruct
 
-        ''' <summary>
-        ''' These two records are shared by every M_PAY_TYPE value. Each AsString call must
-        ''' therefore assign every field before serializing, or values from the previously converted
-        ''' record would be written out. FromString also replaces them on every call.
-        ''' </summary>
-        Private Shared sHPInt As HPStruct
-        Private Shared sQDBIInt As QDBIStruct
 
 
         ''' <summary>
@@ -338,32 +323,6 @@ Partial Public Class PERPAY
         Public Tag As Object
         Public ExtraData As Dictionary(Of String, Object)
         Public IsDirty As Boolean
-        Public MpbDiNo As String
-        Public MpbYrNo As String
-        Public MpbCode As String 'key
-        Public MpbAuditDate As Date
-        Public MpbAuditTime As Integer
-        Public MpbAuditId As String
-        Public MpbName As String
-        Public MpbAbbr As String
-        Public MpbType As String 'per pay type enum
-        Public MpbRule As String
-        <ArraySize(19)> Public MpbAmount() As Double 'QDBIDataNum
-        <ArraySize(19)> Public MpbLevel() As String
-        <ArraySize(19)> Public MpbLevelBonusCode() As String
-        Public MpbProrateFlag As String 'bool enum
-        Public MpbUseFteFlag As String 'bool enum
-        Public MpbPayrollLoadFlag As String 'bool enum
-        Public MpbDPFlag As String 'bool enum
-        Public MpbClassFlag As String 'bool enum
-        Public MpbInclInHistFlag As String 'bool enum
-        Public MpbFlagsRfu As String
-        Public MpbDefPayBonusCode As String
-        Public MpbLoadPayType As String
-        Public MpbRfu As String
-
-        Private Shared sHPInt As HPStruct = New HPStruct()
-        Private Shared sQDBIInt As QDBIStruct = New QDBIStruct()
 
         ''' <summary>
         ''' Visual Basic structures cannot declare a parameterless Sub New, so the unused argument

@@ -402,7 +402,7 @@ Partial Public Class PERPAY
         ''' <summary>
         ''' A table which displays the terminations reasons.
         ''' </summary>
-        <ArraySize(3)> Public MprTermSeq() As String
+        <ArraySize(3), VBFixedArray(3)> Public MprTermSeq() As String
         Public Rfu As String
         Public MprAuditId As String
         Public MprAuditDate As Date

@@ -7,11 +7,6 @@ Partial Public Class PERPAY
 
 	Partial Public Structure M_PI_RULES
 		Implements IMasterfileRetriever
-		''' <summary>
-		''' VBFixedArray(3) declares bounds 0 to 3, so there are four one-character slots, mapped in
-		''' order to MprTermSeq_1 through MprTermSeq_4. The attribute does not allocate the array.
-		''' </summary>
-		<VBFixedArray(3)> Public MprTermSeq() As String
 
         ''' <summary>
         ''' Builds the record text in the QDBI layout or the host layout. PadRight only lengthens a

@@ -366,7 +366,7 @@ Partial Public Class PERPAY
         Sub New(ByVal dummy As String)
             ' Assigning a fresh default value first resets every field before Tag and
             ' ExtraData are created.
-            Me = New M_PROGRAM_GRAD
+            Me.New()
             Tag = New Object()
             ExtraData = New Dictionary(Of String, Object)
         End Sub

@@ -611,7 +611,7 @@ Partial Public Class PERPAY
         Public Sub New(ByVal dummy As String)
             ' Assigning a fresh value resets every field, including IsDirty and the audit fields,
             ' before Tag and ExtraData are created. The dummy argument is never read.
-            Me = New M_SKILL_CODE
+            Me.New()
             Me.Tag = New Object
 
             Me.ExtraData = New System.Collections.Generic.Dictionary(Of String, Object)

@@ -405,7 +405,7 @@ Partial Public Class PERPAY
         ''' overload starts from all-default fields and gives Tag and ExtraData fresh objects.
         ''' </summary>
         Public Sub New(ByVal dummy As String)
-            Me = New M_SMF_CODE
+            Me.New()
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
         End Sub

@@ -372,9 +372,9 @@ Partial Public Class PERPAY
         Public ExtraData As Dictionary(Of String, Object)
         Public IsDirty As Boolean
         Public MsdSeqNo As String                    'PIC x(01)
-        <ArraySize(9)> Public MsdStaDedCode() As String            'PIC x(02)
-        <ArraySize(9)> Public MsdStaDedName() As String            'PIC x(20)
-        <ArraySize(9)> Public MsdStaDedRefNo() As Integer           'PIC S9(8)
+        <ArraySize(9), VBFixedArray(9)> Public MsdStaDedCode() As String            'PIC x(02)
+        <ArraySize(9), VBFixedArray(9)> Public MsdStaDedName() As String            'PIC x(20)
+        <ArraySize(9), VBFixedArray(9)> Public MsdStaDedRefNo() As Integer           'PIC S9(8)
         Public MsdAuditId As String                  'PIC x(04)
         Public MsdAuditDate As Date                  'PACKED-DECIMAL(8)
         Public MsdAuditTime As Integer               'PIC S9(8)

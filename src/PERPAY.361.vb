@@ -11,14 +11,6 @@ Partial Public Class PERPAY
     Partial Public Structure M_STA_DEDUCTIONS
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
-        ''' <summary>
-        ''' VBFixedArray(9) gives bounds 0 to 9, ten entries. Index n holds record field _(n+1),
-        ''' so index 0 is MsdStaDedCode_1 and index 9 is MsdStaDedCode_10.
-        ''' </summary>
-        <VBFixedArray(9)> Public MsdStaDedCode() As String
-        <VBFixedArray(9)> Public MsdStaDedName() As String
-        <VBFixedArray(9)> Public MsdStaDedRefNo() As Integer
-
         Public Function FromString(str As String, DataFormatString As String) As M_STA_DEDUCTIONS
             '******************************************************************************
             '*  Converts a string in DataFormatString (QDBI or COBOL) to M_STA_DEDUCTIONS

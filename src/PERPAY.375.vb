@@ -139,18 +139,18 @@ Partial Public Class PERPAY
 		Public PcbNoPaid As Integer
 		Public PcbNoWork As Integer
 		Public PcbMaxSubj As Integer
-		<ArraySize(19)> Public PcbSubj() As String
+		<ArraySize(19), VBFixedArray(19)> Public PcbSubj() As String
 		Public PcbRetAdj As Object
-		<ArraySize(1)> Public PcbRetRule() As Integer
-		<ArraySize(1)> Public PcbRetOpt() As String
-		<ArraySize(1)> Public PcbRetSGross() As Double
-		<ArraySize(1)> Public PcbRetSPaid() As Double
-		<ArraySize(1)> Public PcbRetSTs() As Double
-		<ArraySize(1)> Public PcbRetSEmpr() As Double
-		<ArraySize(1)> Public PcbRetroSGross() As Double
-		<ArraySize(1)> Public PcbRetSEmprEmpr() As Double
-		<ArraySize(1)> Public PcbRetSEeRate() As Object
-		<ArraySize(1)> Public PcbRetSErRate() As Object
+		<ArraySize(1), VBFixedArray(1)> Public PcbRetRule() As Integer
+		<ArraySize(1), VBFixedArray(1)> Public PcbRetOpt() As String
+		<ArraySize(1), VBFixedArray(1)> Public PcbRetSGross() As Double
+		<ArraySize(1), VBFixedArray(1)> Public PcbRetSPaid() As Double
+		<ArraySize(1), VBFixedArray(1)> Public PcbRetSTs() As Double
+		<ArraySize(1), VBFixedArray(1)> Public PcbRetSEmpr() As Double
+		<ArraySize(1), VBFixedArray(1)> Public PcbRetroSGross() As Double
+		<ArraySize(1), VBFixedArray(1)> Public PcbRetSEmprEmpr() As Double
+		<ArraySize(1), VBFixedArray(1)> Public PcbRetSEeRate() As Object
+		<ArraySize(1), VBFixedArray(1)> Public PcbRetSErRate() As Object
 		Public PcbBalOfContract As String
 		Public PcbDateGenFlag As String
 		Public PcbWorkDays As Double

@@ -133,47 +133,6 @@ Partial Public Class PERPAY
         End Structure ' End Structure HPStruct
 
         ''' <summary>
-        ''' VBFixedArray(19) declares bounds 0 to 19, which is 20 slots, filled from PcbSubj_1
-        ''' through PcbSubj_20.
-        ''' </summary>
-        < _
-        VBFixedArray(19) _
-        > Dim PcbSubj() As String
-        ''' <summary>
-        ''' VBFixedArray(1) gives two slots, indices 0 and 1, for each of the paired retirement
-        ''' arrays below.
-        ''' </summary>
-        < _
-        VBFixedArray(1) _
-        > Dim PcbRetRule() As Integer
-        < _
-        VBFixedArray(1) _
-        > Dim PcbRetOpt() As String
-        < _
-        VBFixedArray(1) _
-        > Dim PcbRetSGross() As Double
-        < _
-        VBFixedArray(1) _
-        > Dim PcbRetSPaid() As Double
-        < _
-        VBFixedArray(1) _
-        > Dim PcbRetSTs() As Double
-        < _
-        VBFixedArray(1) _
-        > Dim PcbRetSEmpr() As Double
-        < _
-        VBFixedArray(1) _
-        > Dim PcbRetroSGross() As Double
-        < _
-        VBFixedArray(1) _
-        > Dim PcbRetSEmprEmpr() As Double
-        < _
-        VBFixedArray(1) _
-        > Dim PcbRetSEeRate() As Object
-        < _
-        VBFixedArray(1) _
-        > Dim PcbRetSErRate() As Object
-        ''' <summary>
         ''' Builds and returns a new record; Me is not modified. The shared scratch structure for
         ''' the chosen format is overwritten on every call.
         ''' </summary>

@@ -44,10 +44,10 @@ Partial Public Class PERPAY
         Public PcfPayBonusPercent As Double 'Bonus Addtl %
         Public PcfPayBonusPctAmt As Double 'Bonus Addtl % Amt
         Public PcfRetBonusPctAmt As Double 'Bonus Addtl % Amt
-        <ArraySize(7)> Public PcfFteCode As String() 'Budget Code
-        <ArraySize(9)> Public PcfBonusCode As String() 'Bonus Code
-        <ArraySize(9)> Public PcfBonusPay As Double() 'Bonus Pay
-        <ArraySize(9)> Public PcfBonusRet As Double() 'Bonus Retro
+        <ArraySize(7), VBFixedArray(7)> Public PcfFteCode As String() 'Budget Code
+        <ArraySize(9), VBFixedArray(9)> Public PcfBonusCode As String() 'Bonus Code
+        <ArraySize(9), VBFixedArray(9)> Public PcfBonusPay As Double() 'Bonus Pay
+        <ArraySize(9), VBFixedArray(9)> Public PcfBonusRet As Double() 'Bonus Retro
         Public PcfAuditValidFlag As String 'Audit Valid
         Public PcfAuditId As String 'Audit User# From PR
         Public PcfAuditDate As Date 'Date of Tran

@@ -31,16 +31,6 @@ Partial Public Class PERPAY
 
     Partial Public Structure PCFREC : Implements IMasterfileRetriever
         ''' <summary>
-        ''' VBFixedArray only records the upper bound: 7 means 8 slots (0 to 7) and 9 means 10
-        ''' slots. It does not allocate, so these arrays must exist at these sizes before the
-        ''' indexed writes in FromString run.
-        ''' </summary>
-        <VBFixedArray(7)> Public PcfFteCode() As String
-        <VBFixedArray(9)> Public PcfBonusCode() As String
-        <VBFixedArray(9)> Public PcfBonusPay() As Double
-        <VBFixedArray(9)> Public PcfBonusRet() As Double
-
-        ''' <summary>
         ''' Layout of every non-QDBI format. Only the two-character district number is read from
         ''' it.
         ''' </summary>

@@ -1,6 +1,5 @@
 Imports LorroZo.TELTANORClasses
 Imports LorroZo.TELTANORNetBase
-Imports LorroZo.TELTANORNetBase.IMasterfileRetriever
 
 
 Partial Public Class PERPAY

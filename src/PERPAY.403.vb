@@ -11,30 +11,6 @@ Partial Public Class PERPAY
     Partial Public Structure PHST_M_DI_FORMAT
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
-        ''' <summary>
-        ''' These are the program-side values. In the HP layout, DiNo and the two audit IDs are
-        ''' stored 2 and 4 wide. In QDBI they are 3 and 8 wide.
-        ''' </summary>
-        Public DiNo As String
-        Public FormatId As String
-        Public FormatName As String
-        Public ReportSize As String
-        Public ReportType As String
-        Public ActiveFlag As String
-        Public RfuFlag As String
-        Public AuditAddId As String
-        Public AuditAddDate As Date
-        Public AuditAddTime As Integer
-        Public AuditChangeId As String
-        Public AuditChangeDate As Date
-        Public AuditChangeTime As Integer
-        ''' <summary>
-        ''' These buffers are shared by every instance of the structure. AsString assigns every
-        ''' field before serializing, so no value from an earlier call is written out. FromString
-        ''' replaces the whole buffer with the decoded record.
-        ''' </summary>
-        Private Shared sHPInt As HPStruct
-        Private Shared sQDBIInt As QDBIStruct
 
 #Region "Implementation of IMasterfileRetriever"
 

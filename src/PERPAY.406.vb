@@ -384,13 +384,6 @@ Partial Public Class PERPAY
         ' for examples of handeling this since many of the characters in the class
         ' names have no correlation to English characters.
 
-        Private Structure HPStruct
-        End Structure
-
-        Private Structure QDBIStruct
-
-        End Structure
-
         ''' <summary>
         ''' Structures cannot declare a parameterless constructor, so the argument exists only to
         ''' run this initialization. A value made with New PYH_D_BEN_HISTORY() keeps Tag and

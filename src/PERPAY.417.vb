@@ -127,10 +127,10 @@ Partial Public Class PERPAY
         Private Shared sQDBIInt As QDBIStruct
         ''' <summary>
         ''' A structure cannot declare a parameterless constructor, so this one takes an unused
-        ''' argument. Me = New first resets every field, then Tag and ExtraData get fresh objects.
+        ''' argument. Me.New() first resets every field, then Tag and ExtraData get fresh objects.
         ''' </summary>
         Public Sub New(ByVal dummy As String)
-            Me = New PYH_D_WARRANT_CHG_PB
+            Me.New()
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
         End Sub

@@ -156,11 +156,11 @@ Partial Public Class PERPAY
 
         ''' <summary>
         ''' VB does not allow a parameterless constructor on a structure, so the argument only
-        ''' selects this overload. Assigning Me first resets every field before Tag and ExtraData
+        ''' selects this overload. Calling Me.New() first resets every field before Tag and ExtraData
         ''' are created.
         ''' </summary>
         Public Sub New(ByVal dummy As String)
-            Me = New PYH_D_WARRANT_PCA()
+            Me.New()
             ' Tag and ExtraData exist only on instances made through this constructor. A
             ' default-initialised structure leaves both as Nothing.
             Tag = New Object()

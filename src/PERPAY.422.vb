@@ -380,7 +380,7 @@ Partial Public Class PERPAY
 
         End Structure
 
-        <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode, Pack:=1)> _
+        <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Ansi, Pack:=1)> _
         Partial Private Structure QDBIStruct
 
             ''' <summary>

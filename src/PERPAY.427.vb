@@ -21,7 +21,7 @@ Partial Public Class PERPAY
         ''' VBFixedArray(6) gives an upper bound of 6, which is seven elements. The attribute does
         ''' not allocate the array by itself, and both conversions index Sd(0) through Sd(6).
         ''' </summary>
-        <VBFixedArray(6)> Public Sd() As String
+        <VBFixedArray(6), ArraySize(6)> Public Sd() As String
         Public Filler As String
         Public AuditId As String
         Public AuditDate As Date

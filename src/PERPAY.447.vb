@@ -168,7 +168,7 @@ Partial Public Class PERPAY
 
 			' Resets every field to its default before Tag and ExtraData are created, so no
 			' earlier value carries over.
-			Me = Nothing
+			Me.New()
 
 			Tag = New Object
 			ExtraData = New Dictionary(Of String, Object)

@@ -8,7 +8,6 @@ Imports System.Runtime.InteropServices
 Partial Public Class PERPAY
 
     Partial Public Structure TXFIT00
-        Implements IMasterfileRetriever
 
         Partial Private Structure HPStruct
 

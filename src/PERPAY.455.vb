@@ -9,7 +9,6 @@ Imports System.Transactions
 Partial Public Class PERPAY
 
     Partial Public Structure TXFIT00
-        Implements IMasterfileRetriever
 
         Partial Private Structure HPStruct
             ''' <summary>

@@ -127,7 +127,7 @@ Partial Public Class PERPAY
         ''' <param name="DataFormatString"></param>
         ''' <returns>structure of data as formatted string</returns>
         ''' <remarks></remarks>
-        Public Function ObjectToString(obj As LorroZo.TELTANORNetBase.IMasterfileRetriever, DataFormatString As String) As String
+        Public Function ObjectToString(obj As LorroZo.TELTANORNetBase.IMasterfileRetriever, DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.ObjectToString
 
             ' obj is not read, so the record written is always this value's.
             Return AsString(DataFormatString)
@@ -141,7 +141,7 @@ Partial Public Class PERPAY
         ''' <param name="DataFormatString"></param>
         ''' <returns>structure</returns>
         ''' <remarks></remarks>
-        Public Function StringToObject(str As String, DataFormatString As String) As LorroZo.TELTANORNetBase.IMasterfileRetriever
+        Public Function StringToObject(str As String, DataFormatString As String) As LorroZo.TELTANORNetBase.IMasterfileRetriever Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.StringToObject
 
             ' The result is the boxed record built from str, and this value is unchanged.
             Return FromString(str, DataFormatString)

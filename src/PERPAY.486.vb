@@ -3,27 +3,6 @@ Partial Public Class PERPAY
     Partial Public Structure TXOHSTRS
         Implements TELTANORNetBase.IMasterfileRetriever
 
-#Region " Structure Record Definitions "
-
-        ''' <summary>
-        ''' The upper bound is 11, which gives twelve slots (0 to 11) matching the stored fields
-        ''' numbered 1 to 12. The same holds for the other five arrays.
-        ''' </summary>
-        <ArraySize(11)> _
-        Public TxohstrsAc() As String
-        <ArraySize(11)> _
-        Public TxohstrsTs() As String
-        <ArraySize(11)> _
-        Public TxohstrsIc() As String
-        <ArraySize(11)> _
-        Public TxohstrsEmpeRate() As Object
-        <ArraySize(11)> _
-        Public TxohstrsEmprRate() As Object
-        <ArraySize(11)> _
-        Public TxohstrsBuyRate() As Object
-
-#End Region
-
         ''' <summary>
         ''' Builds and returns a new record from the text buffer. The instance this is called on is
         ''' never read or changed, so callers must use the return value. Any conversion failure ends

@@ -9,6 +9,7 @@ Partial Public Class PERPAY
         Implements IMasterfileRetriever
 
         Partial Private Structure HPStruct
+            Private Const mstrModQsnType As String = "PERPAY"
 
             Friend Function AsString() As String
                 Try

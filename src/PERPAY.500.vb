@@ -415,19 +415,19 @@ Partial Public Class PERPAY
         ''' ArraySize(9) gives the upper bound, so the constructor allocates ten elements, indices 0
         ''' through 9.
         ''' </summary>
-        <ArraySize(9)>
+        <ArraySize(9), VBFixedArray(9)>
         Public Txsit36Over() As Double
         ' 9x
 
-        <ArraySize(9)>
+        <ArraySize(9), VBFixedArray(9)>
         Public Txsit36NotOver() As Double
         ' 9x
 
-        <ArraySize(9)>
+        <ArraySize(9), VBFixedArray(9)>
         Public Txsit36TaxBase() As Double
         ' 9x
 
-        <ArraySize(9)>
+        <ArraySize(9), VBFixedArray(9)>
         Public Txsit36TaxPct() As Object
         ' 9x
 

@@ -6,20 +6,6 @@ Imports LorroZo.TELTANORNetBase
 Partial Public Class PERPAY
 
 	Partial Public Structure TXSIT36 : Implements IMasterfileRetriever
-		''' <summary>
-		''' VBFixedArray(9) gives bounds 0 to 9, which is ten elements. It only records the size for
-		''' VB file I/O and allocates nothing. Element n-1 holds record field _n, and the same index
-		''' in all four bracket arrays describes one bracket.
-		''' </summary>
-		<VBFixedArray(9)> Dim Txsit36Over() As Double
-		<VBFixedArray(9)> Dim Txsit36NotOver() As Double
-		<VBFixedArray(9)> Dim Txsit36TaxBase() As Double
-		''' <summary>
-		''' Unlike the other bracket arrays this one is Object, so each element keeps the type its
-		''' converter returns instead of being narrowed to Double.
-		''' </summary>
-		<VBFixedArray(9)> Dim Txsit36TaxPct() As _
-		 Object
 
         Partial Private Structure HPStruct
 

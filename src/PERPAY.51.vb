@@ -272,12 +272,11 @@ Partial Public Class PERPAY
 #Region "Create"
         ''' <summary>
         ''' A structure cannot declare a parameterless Sub New, so the string argument exists only
-        ''' to allow a constructor. It resets every field to its default, then creates Tag and
+        ''' to allow a constructor. The other fields start at their defaults; it creates Tag and
         ''' ExtraData.
         ''' </summary>
         Sub New(ByVal dummy As String)
             'This Sub New is only used to initialize the DataStructure
-            Me = New D_ABS_BATCH_DET
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
         End Sub

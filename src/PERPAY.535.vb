@@ -930,7 +930,7 @@ Partial Public Class PERPAY
         ''' leaves Tag, ExtraData and RfuAmt as Nothing.
         ''' </summary>
         Public Sub New(dummy As String)
-            Me = New W2REC11
+            Me.New()
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
             ' ReDim takes an upper bound, so this creates seven elements, indexes 0 to 6, each

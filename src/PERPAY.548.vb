@@ -35,7 +35,7 @@ Partial Public Class PERPAY
                             ' In this layout DiNo is written as a single field of width 3. The
                             ' HP layout below writes it as a 2-digit number followed by a
                             ' separate 1-digit Filler.
-                            .DiNo = QSSHPNET.InflateString(DiNo, 3)
+                            .DiNo = QSSHPNET.InflateString(DiNo, 3, "0")
                             ' Ssn, ExtrefNo and ControlDi are numeric fields, so there is no
                             ' Nothing check here. How an empty or non-numeric value is handled
                             ' is left to VarToHPUnsignedNum.

@@ -28,7 +28,7 @@ Partial Public Class PERPAY
                             ' built by InflateString. The HP branch writes it as a two-digit
                             ' unsigned number followed by a one-position Filler, so both layouts
                             ' give it three positions before Ssn.
-                            .DiNo = QSSHPNet.InflateString(DiNo, 3).ToCharArray
+                            .DiNo = QSSHPNet.InflateString(DiNo, 3, "0").ToCharArray
                             ' Ssn, ExtrefNo and ControlDi go through the unsigned numeric
                             ' converter, not the text path, so they get no null test here. What a
                             ' Nothing value becomes is decided by VarToHPUnsignedNum.

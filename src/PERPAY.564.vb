@@ -5,6 +5,7 @@ Partial Public Class PERPAY
 	
     Partial Public Structure W2REC18
         Implements TELTANORNetBase.IMasterfileRetriever
+        Private Const msFile As String = "PERPAY"
 
         ''' <summary>
         ''' Converts one stored year-end record into a W2REC18, with the source layout chosen by
@@ -17,7 +18,7 @@ Partial Public Class PERPAY
                 ' Fields that the chosen branch does not assign keep their default values. A field
                 ' present in only one layout therefore reads as zero or Nothing when the record
                 ' came through the other branch.
-                Dim retval As W2REC18 = New W2REC18
+                Dim retval As W2REC18 = New W2REC18(Nothing)
                 ' The format name is matched after trimming and uppercasing, so " qdbi " selects
                 ' the same layout as "QDBI". Only that name selects the first layout, and every
                 ' other value goes to Case Else.

@@ -15,7 +15,7 @@ Partial Public Class PERPAY
 #Region "Private variables"
 #End Region
 #Region "Public Methods"
-        Public Shadows Function AsString(ByVal DataFormatString As String) As String
+        Public Shadows Function AsString(ByVal DataFormatString As String) As String Implements IMasterfileRetriever.AsString
             Dim strRet As String
             Dim str03 As String
             str03 = Trim(UCase$(DataFormatString))

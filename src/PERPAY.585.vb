@@ -22,7 +22,7 @@ Partial Public Class PERPAY
         ''' returned boxed as the interface.
         ''' </summary>
         Public Function StringToObject(ByVal str As String, ByVal DataFormatString As String) As LorroZo.TELTANORNetBase.IMasterfileRetriever Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.StringToObject
-            Return XPI_D_BELRERA_RET_PCA.FromString(str, DataFormatString)
+            Return FromString(str, DataFormatString)
         End Function
     End Structure
 #End Region

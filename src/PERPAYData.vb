@@ -335,11 +335,10 @@ Partial Public Class PERPAY
 
         ''' <summary>
         ''' A structure cannot declare a parameterless Sub New, so this overload is the way to
-        ''' create Tag and ExtraData; the argument is never read. Me = New first resets every other
-        ''' field to its default.
+        ''' create Tag and ExtraData; the argument is never read. Every other field starts at its
+        ''' default.
         ''' </summary>
         Public Sub New(dummy As String)
-            Me = New M_COMMENT_TYPE
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
         End Sub

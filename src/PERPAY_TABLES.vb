@@ -17,7 +17,7 @@ Partial Public Class PERPAY
         ''' Tag and ExtraData get fresh objects.
         ''' </summary>
         Public Sub New(dummy As String)
-            Me = New M_PI_TABLE()
+            Me.New()
             Me.Tag = New Object()
             Me.ExtraData = New Dictionary(Of String, Object)
         End Sub

@@ -8,10 +8,7 @@ Partial Public Class PERPAY
         Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
 
-        ''' <summary>
-        ''' FromString writes indices 0 through 6 of this array in both layouts.
-        ''' </summary>
-        <ArraySize(6)> Public EodHdHoursDay() As Double         ' Comp-3          2            131
+        ' EodHdHoursDay (declared with the other fields)            ' Comp-3          2            131
         '                                                    Total bytes       244
 
         Partial Private Structure HPStruct

@@ -51,9 +51,9 @@ Partial Public Class PERPAY
         ' Blank Constructor is required by the compiler,
         Public Sub New(ByVal dummy As String)
             ' Visual Basic structures cannot declare a parameterless constructor, hence the unused
-            ' dummy argument. Assigning Me first resets every field to its default before Tag and
+            ' dummy argument. Calling Me.New() first resets every field to its default before Tag and
             ' ExtraData are created.
-            Me = New PHST_D_COMMENTS
+            Me.New()
             Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
 

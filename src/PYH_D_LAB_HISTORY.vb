@@ -25,7 +25,7 @@ Partial Public Class PERPAY
     ''' value, has both as Nothing.
     ''' </summary>
     Public Sub New(ByVal dummy As String)
-        Me = New PYH_D_LAB_HISTORY()
+        Me.New()
         Me.Tag = New Object
         Me.ExtraData = New Dictionary(Of String, Object)
     End Sub

@@ -15,9 +15,6 @@ Partial Public Class PERPAY
         Public ExtraData As Dictionary(Of String, Object) '-not marshalled to file
         Public IsDirty As Boolean '-not marshalled to file
 
-        <ArraySize(6)> _
-        Public Sd() As String
-
         ''' <summary>
         ''' These are shared instances, so GetSize can measure each layout without the caller
         ''' supplying one.

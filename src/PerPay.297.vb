@@ -80,27 +80,6 @@ Partial Public Class PERPAY
         ''' </summary>
         Private Structure HPStruct
 
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=2)>
-            Friend Dist() As Char
-
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=4)>
-            Friend Code() As Char
-
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=30)>
-            Friend Name() As Char
-
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=8)>
-            Friend NameAbbr() As Char
-
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=4)>
-            Friend AuditId() As Char
-
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=4)>
-            Friend AuditDate() As Char
-
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=4)>
-            Friend AuditTime() As Char
-
             Friend Function AsString() As String
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
@@ -169,27 +148,6 @@ Partial Public Class PERPAY
         ''' so a record is 3+4+30+8+8+8+8 = 69 characters.
         ''' </summary>
         Private Structure QDBIStruct
-
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=3)>
-            Friend Dist() As Char
-
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=4)>
-            Friend Code() As Char
-
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=30)>
-            Friend Name() As Char
-
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=8)>
-            Friend NameAbbr() As Char
-
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=8)>
-            Friend AuditId() As Char
-
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=8)>
-            Friend AuditDate() As Char
-
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=8)>
-            Friend AuditTime() As Char
 
             Friend Function AsString() As String
                 Try

@@ -315,9 +315,6 @@ Partial Public Class PERPAY
         ''' without it leaves Tag and ExtraData as Nothing.
         ''' </summary>
         Public Sub New(ByVal dummy As String)
-            ' Assigning a fresh default value first resets every field before Tag and ExtraData
-            ' are allocated.
-            Me = New D_BFTE_CTL_HDR
             Me.Tag = New Object
             ExtraData = New Dictionary(Of String, Object)
         End Sub

@@ -34,10 +34,10 @@ Partial Public Class PERPAY
                         ' call overwrites the raw parse kept on the instance. Because W2REC11 is a
                         ' Structure, that change lands only on the copy the call was made on.
                         sQDBIInt = Me.sQDBIInt.FromString(str)
-                        ' In the QDBI layout, DiNo goes through DeflateString with the raw field's
-                        ' length and sHPDifferentials(0). The HP layout reads DiNo as plain text,
+                        ' In the QDBI layout, DiNo goes through DeflateString to the 2 digits kept
+                        ' in DiNo, with the "0" pad. The HP layout reads DiNo as plain text,
                         ' so the same field is decoded differently depending on DataFormatString.
-                        rv.DiNo = QSSHPNET.DeflateString(CStr(sQDBIInt.DiNo), Len(sQDBIInt.DiNo), sHPDifferentials(0), True)
+                        rv.DiNo = QSSHPNET.DeflateString(CStr(sQDBIInt.DiNo), 2, "0", True)
                         ' Whole-number fields pass scale 0 and go through CInt. A decoded value
                         ' above 2,147,483,647 raises an OverflowException, which the Catch turns
                         ' into an ApplicationException. The same applies to ExtrefNo and, in the
@@ -69,7 +69,7 @@ Partial Public Class PERPAY
                         ' ControlDi follows the same rule as DiNo: DeflateString here, plain
                         ' HPStrToVBStr in the HP branch. A change to either field's decoding must
                         ' be made in both places.
-                        rv.ControlDi = QSSHPNET.DeflateString(CStr(sQDBIInt.ControlDi), Len(sQDBIInt.ControlDi), sHPDifferentials(0), True)
+                        rv.ControlDi = QSSHPNET.DeflateString(CStr(sQDBIInt.ControlDi), 2, "0", True)
                         rv.ControlSeq = QSSHPNET.HPStrToVBStr(CStr(sQDBIInt.ControlSeq))
                         rv.StateCode = QSSHPNET.HPStrToVBStr(CStr(sQDBIInt.StateCode))
                         rv.HandEnteredFlag = QSSHPNET.HPStrToVBStr(CStr(sQDBIInt.HandEnteredFlag))

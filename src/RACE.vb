@@ -246,7 +246,7 @@ Partial Public Class PERPAY
             End If
             Return ReturnValue
         End Function
-        Public Shadows Function AsString(DataFormatString As String) As String
+        Public Shadows Function AsString(DataFormatString As String) As String Implements TELTANORNetBase.IMasterfileRetriever.AsString
             Dim ReturnValue As String
             ' Any format other than QDBI, after trimming and uppercasing, is written in the HP
             ' layout.

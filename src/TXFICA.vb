@@ -39,7 +39,7 @@ Partial Public Class PERPAY
         ''' Packs this record into the fixed-width text of the chosen layout. Both layouts take
         ''' their values from the same public fields.
         ''' </summary>
-        Public Function AsString(ByVal DataFormatString As String) As String
+        Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
 
             Dim AsStringValue As String
 

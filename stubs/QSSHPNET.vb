@@ -91,24 +91,22 @@ Namespace LorroZo.TELTANORNetBase
             Return Unscaled(CDec(s), decimals)
         End Function
 
-        ''' <summary>A QDBI number with no implied decimals; a blank field gives whenBlank.</summary>
-        Public Function QDBINumToVar(ByVal str As String, Optional ByVal whenBlank As Object = 0) As Object
-            Dim s As String = If(str, "").Replace(Chr(0), " ").Trim()
-            If s = "" OrElse Not IsNumeric(s) Then Return whenBlank
-            Return CDec(s)
+        ''' <summary>An unsigned QDBI number with implied decimals; a blank field is 0.</summary>
+        Public Function QDBINumToVar(ByVal str As String, Optional ByVal decimals As Integer = 0) As Decimal
+            Return HPUnsignedNumToVar(str, decimals)
         End Function
 
-        ''' <summary>Bytes of a COMP field: PIC S9(1-4) is 2, S9(5-9) is 4, S9(10-18) is 8.</summary>
+        ''' <summary>Bytes of a COMP field of so many digits: S9(1-4) is 2, S9(5-9) is 4, S9(10-18) is 8.</summary>
         Private Function CompLength(ByVal digitCount As Integer) As Integer
             If digitCount <= 4 Then Return 2
             If digitCount <= 9 Then Return 4
             Return 8
         End Function
 
-        ''' <summary>COMP: the scaled value as big-endian two's complement binary.</summary>
-        Public Function VarToCOMP(ByVal value As Object, ByVal digitCount As Integer, Optional ByVal decimals As Integer = 0) As String
+        ''' <summary>COMP, PIC S9(n)V9(d): the scaled value as big-endian two's complement binary.</summary>
+        Public Function VarToCOMP(ByVal value As Object, ByVal integers As Integer, Optional ByVal decimals As Integer = 0) As String
             Dim number As Long = CLng(Scaled(value, decimals))
-            Dim length As Integer = CompLength(digitCount)
+            Dim length As Integer = CompLength(integers + decimals)
             Dim chars(length - 1) As Char
             For i As Integer = length - 1 To 0 Step -1
                 chars(i) = Chr(CInt(number And &HFF))
@@ -141,7 +139,7 @@ Namespace LorroZo.TELTANORNetBase
             Return New String(chars)
         End Function
 
-        Public Function COMP3ToVar(ByVal str As String, Optional ByVal integers As Integer = 0, Optional ByVal decimals As Integer = 0) As Decimal
+        Public Function COMP3ToVar(ByVal str As String, Optional ByVal range_digits As Integer = 0, Optional ByVal numDec As Integer = 0) As Decimal
             If str Is Nothing OrElse str.Length = 0 Then Return 0
             Dim number As Decimal = 0
             Dim sign As Integer = 1
@@ -155,7 +153,7 @@ Namespace LorroZo.TELTANORNetBase
                     number = number * 10 + low
                 End If
             Next
-            Return sign * Unscaled(number, decimals)
+            Return sign * Unscaled(number, numDec)
         End Function
 
         Public Function HPPackedToVar(ByVal str As String, ByVal integers As Integer, ByVal decimals As Integer) As Decimal
@@ -215,7 +213,7 @@ Namespace LorroZo.TELTANORNetBase
         ''' InflatedChar to HPFieldLen, on the right when RightJust, else on the left ("05" gives
         ''' "005"). A blank code stays blank.
         ''' </summary>
-        Public Function InflateString(ByVal InStr As String, ByVal HPFieldLen As Integer, ByVal InflatedChar As String, Optional ByVal RightJust As Boolean = False) As String
+        Public Function InflateString(ByVal InStr As String, ByVal HPFieldLen As Integer, Optional ByVal InflatedChar As String = "0", Optional ByVal RightJust As Boolean = False) As String
             Dim s As String = If(InStr, "").Trim()
             If s = "" Then Return Space(HPFieldLen)
             If s.Length >= HPFieldLen Then Return s.Substring(0, HPFieldLen)
@@ -236,22 +234,25 @@ Namespace LorroZo.TELTANORNetBase
         End Function
 
         ''' <summary>
-        ''' A year in the width of the pattern ("XXXX" or "XX"). A two-digit year widened to four
-        ''' takes the century from a fixed window: 00-49 are 2000-2049, 50-99 are 1950-1999. A
-        ''' blank year stays blank.
+        ''' A year in its four-digit QDBI form, from a VB year in the form of the pattern ("XX" or
+        ''' "XXXX"). A two-digit year takes the century from a fixed window: 00-49 are 2000-2049,
+        ''' 50-99 are 1950-1999. A blank year stays blank.
         ''' </summary>
         Public Function VBStrToQDBIYear(ByVal str As String, Optional ByVal pattern As String = "XXXX") As String
-            Dim s As String = If(str, "").Trim()
-            Dim width As Integer = pattern.Length
-            If s = "" OrElse Not IsNumeric(s) Then Return VBStrToHPStr(s, width)
-            Dim year As Integer = CInt(s)
-            If s.Length <= 2 AndAlso width >= 4 Then year += If(year < 50, 2000, 1900)
-            Return Digits(year, width)
+            Return YearOfWidth(str, 4)
         End Function
 
         ''' <summary>A stored year read back in the width of the pattern: "2024" with "XX" gives "24".</summary>
         Public Function QDBIYearToVBStr(ByVal str As String, Optional ByVal pattern As String = "XX") As String
-            Return HPStrToVBStr(VBStrToQDBIYear(str, pattern))
+            Return HPStrToVBStr(YearOfWidth(str, pattern.Length))
+        End Function
+
+        Private Function YearOfWidth(ByVal str As String, ByVal width As Integer) As String
+            Dim s As String = If(str, "").Trim()
+            If s = "" OrElse Not IsNumeric(s) Then Return VBStrToHPStr(s, width)
+            Dim year As Integer = CInt(s)
+            If s.Length <= 2 AndAlso width >= 4 Then year += If(year < 50, 2000, 1900)
+            Return Digits(year, width)
         End Function
 
         ' The readers below are the same conversions under the names that D_MDL_CONTROL's
