@@ -217,11 +217,9 @@ Partial Public Class FASSET
                             .DiNo = QSSHPNET.InflateString(Space(3), 3, "0", False)
                         End If
                         If Not SiNo Is Nothing Then
-                            ' SiNo goes through the year conversion with a "XXXX" mask on write
-                            ' and a "XX" mask on read. The two must stay paired.
-                            .SiNo = QSSHPNET.VBStrToQDBIYear(CStr(SiNo).PadRight(4), "XXXX")
+                            .SiNo = QSSHPNET.VBStrToHPStr(CStr(SiNo).PadRight(4), 4)
                         Else
-                            .SiNo = QSSHPNET.VBStrToQDBIYear(Space(4), "XXXX")
+                            .SiNo = QSSHPNET.VBStrToHPStr(Space(4), 4)
                         End If
                         If Not Department Is Nothing Then
                             .Department = QSSHPNET.VBStrToHPStr(CStr(Department).PadRight(8), 8)
@@ -331,7 +329,7 @@ Partial Public Class FASSET
                     With rFASSET_D_BC_LOCATION
                         .BcLocn = QSSHPNET.HPStrToVBStr(sQDBIInt.BcLocn)
                         .DiNo = QSSHPNET.DeflateString(sQDBIInt.DiNo, 2, "0", True)
-                        .SiNo = QSSHPNET.QDBIYearToVBStr(sQDBIInt.SiNo, "XX")
+                        .SiNo = QSSHPNET.HPStrToVBStr(sQDBIInt.SiNo)
                         .Department = QSSHPNET.HPStrToVBStr(sQDBIInt.Department)
                         .Building = QSSHPNET.HPStrToVBStr(sQDBIInt.Building)
                         .Floor = QSSHPNET.HPStrToVBStr(sQDBIInt.Floor)
