@@ -365,6 +365,138 @@ Partial Public Class PERPAY
                     End Try
             End Select
         End Function
+
+        ''' <summary>
+        ''' Reads one RATE back from the fixed-width text AsString writes, each field with the
+        ''' converter that matches how that layout wrote it. The QDBI layout has no BigLimitOk or
+        ''' LimitBig, so those stay unset when it is read.
+        ''' </summary>
+        Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As RATE
+            Try
+                ' The result is a new value, so the fields of Me are left unchanged.
+                Dim ReturnValue As New RATE(Nothing)
+                Select Case Trim(UCase(DataFormatString))
+                    Case "QDBI"
+                        sQDBIInt = sQDBIInt.FromString(str)
+                        With ReturnValue
+                            ' DiNo was widened to 3 with "0" on the left and FyNo written as a 4-digit
+                            ' year, so both are narrowed back to the 2 characters the HP layout holds.
+                            .DiNo = DeflateString(sQDBIInt.DiNo, 2, "0", True)
+                            .FyNo = QDBIYearToVBStr(sQDBIInt.FyNo, "XX")
+                            .RecType = HPStrToVBStr(sQDBIInt.RecType)
+                            .SeqNo = HPUnsignedNumToVar(sQDBIInt.SeqNo, 0)
+                            .Name1 = HPStrToVBStr(sQDBIInt.Name1)
+                            .BenType1 = HPStrToVBStr(sQDBIInt.BenType1)
+                            .PrjType1 = HPStrToVBStr(sQDBIInt.PrjType1)
+                            .BaseAmt1 = QDBISignedNumToVar(sQDBIInt.BaseAmt1, 2)
+                            .LimitAmt1 = QDBISignedNumToVar(sQDBIInt.LimitAmt1, 2)
+                            .ProjAmt1 = QDBISignedNumToVar(sQDBIInt.ProjAmt1, 2)
+                            .BenNo1 = HPUnsignedNumToVar(sQDBIInt.BenNo1, 0)
+                            .VdNo1 = HPUnsignedNumToVar(sQDBIInt.VdNo1, 0)
+                            .Rfu1 = HPStrToVBStr(sQDBIInt.Rfu1)
+                            .Name2 = HPStrToVBStr(sQDBIInt.Name2)
+                            .BenType2 = HPStrToVBStr(sQDBIInt.BenType2)
+                            .PrjType2 = HPStrToVBStr(sQDBIInt.PrjType2)
+                            .BaseAmt2 = QDBISignedNumToVar(sQDBIInt.BaseAmt2, 2)
+                            .LimitAmt2 = QDBISignedNumToVar(sQDBIInt.LimitAmt2, 2)
+                            .ProjAmt2 = QDBISignedNumToVar(sQDBIInt.ProjAmt2, 2)
+                            .BenNo2 = HPUnsignedNumToVar(sQDBIInt.BenNo2, 0)
+                            .VdNo2 = HPUnsignedNumToVar(sQDBIInt.VdNo2, 0)
+                            .Rfu2 = HPStrToVBStr(sQDBIInt.Rfu2)
+                            .Name3 = HPStrToVBStr(sQDBIInt.Name3)
+                            .BenType3 = HPStrToVBStr(sQDBIInt.BenType3)
+                            .PrjType3 = HPStrToVBStr(sQDBIInt.PrjType3)
+                            .BaseAmt3 = QDBISignedNumToVar(sQDBIInt.BaseAmt3, 2)
+                            .LimitAmt3 = QDBISignedNumToVar(sQDBIInt.LimitAmt3, 2)
+                            .ProjAmt3 = QDBISignedNumToVar(sQDBIInt.ProjAmt3, 2)
+                            .BenNo3 = HPUnsignedNumToVar(sQDBIInt.BenNo3, 0)
+                            .VdNo3 = HPUnsignedNumToVar(sQDBIInt.VdNo3, 0)
+                            .Rfu3 = HPStrToVBStr(sQDBIInt.Rfu3)
+                            .Name4 = HPStrToVBStr(sQDBIInt.Name4)
+                            .BenType4 = HPStrToVBStr(sQDBIInt.BenType4)
+                            .PrjType4 = HPStrToVBStr(sQDBIInt.PrjType4)
+                            .BaseAmt4 = QDBISignedNumToVar(sQDBIInt.BaseAmt4, 2)
+                            .LimitAmt4 = QDBISignedNumToVar(sQDBIInt.LimitAmt4, 2)
+                            .ProjAmt4 = QDBISignedNumToVar(sQDBIInt.ProjAmt4, 2)
+                            .BenNo4 = HPUnsignedNumToVar(sQDBIInt.BenNo4, 0)
+                            .VdNo4 = HPUnsignedNumToVar(sQDBIInt.VdNo4, 0)
+                            .Rfu4 = HPStrToVBStr(sQDBIInt.Rfu4)
+                            .AuditId = HPStrToVBStr(sQDBIInt.AuditId)
+                            .AuditDate = HPUnsignedNumToVBDate(sQDBIInt.AuditDate)
+                            .AuditTime = HPUnsignedNumToVar(sQDBIInt.AuditTime, 0)
+                        End With
+                    Case Else
+                        sHPInt = sHPInt.FromString(str)
+                        With ReturnValue
+                            .DiNo = HPStrToVBStr(sHPInt.DiNo)
+                            .FyNo = HPStrToVBStr(sHPInt.FyNo)
+                            .RecType = HPStrToVBStr(sHPInt.RecType)
+                            .SeqNo = HPUnsignedNumToVar(sHPInt.SeqNo, 0)
+                            .Name1 = HPStrToVBStr(sHPInt.Name1)
+                            .BenType1 = HPStrToVBStr(sHPInt.BenType1)
+                            .PrjType1 = HPStrToVBStr(sHPInt.PrjType1)
+                            .BaseAmt1 = COMP3ToVar(sHPInt.BaseAmt1, 5, 2)
+                            .LimitAmt1 = COMP3ToVar(sHPInt.LimitAmt1, 5, 2)
+                            .ProjAmt1 = COMP3ToVar(sHPInt.ProjAmt1, 5, 2)
+                            .BenNo1 = HPUnsignedNumToVar(sHPInt.BenNo1, 0)
+                            .VdNo1 = HPUnsignedNumToVar(sHPInt.VdNo1, 0)
+                            .BigLimitOk1 = HPStrToVBStr(sHPInt.BigLimitOk1)
+                            .LimitBig1 = COMP3ToVar(sHPInt.LimitBig1, 9, 2)
+                            .Rfu1 = HPStrToVBStr(sHPInt.Rfu1)
+                            .Name2 = HPStrToVBStr(sHPInt.Name2)
+                            .BenType2 = HPStrToVBStr(sHPInt.BenType2)
+                            .PrjType2 = HPStrToVBStr(sHPInt.PrjType2)
+                            .BaseAmt2 = COMP3ToVar(sHPInt.BaseAmt2, 5, 2)
+                            .LimitAmt2 = COMP3ToVar(sHPInt.LimitAmt2, 5, 2)
+                            .ProjAmt2 = COMP3ToVar(sHPInt.ProjAmt2, 5, 2)
+                            .BenNo2 = HPUnsignedNumToVar(sHPInt.BenNo2, 0)
+                            .VdNo2 = HPUnsignedNumToVar(sHPInt.VdNo2, 0)
+                            .BigLimitOk2 = HPStrToVBStr(sHPInt.BigLimitOk2)
+                            .LimitBig2 = COMP3ToVar(sHPInt.LimitBig2, 9, 2)
+                            .Rfu2 = HPStrToVBStr(sHPInt.Rfu2)
+                            .Name3 = HPStrToVBStr(sHPInt.Name3)
+                            .BenType3 = HPStrToVBStr(sHPInt.BenType3)
+                            .PrjType3 = HPStrToVBStr(sHPInt.PrjType3)
+                            .BaseAmt3 = COMP3ToVar(sHPInt.BaseAmt3, 5, 2)
+                            .LimitAmt3 = COMP3ToVar(sHPInt.LimitAmt3, 5, 2)
+                            .ProjAmt3 = COMP3ToVar(sHPInt.ProjAmt3, 5, 2)
+                            .BenNo3 = HPUnsignedNumToVar(sHPInt.BenNo3, 0)
+                            .VdNo3 = HPUnsignedNumToVar(sHPInt.VdNo3, 0)
+                            .BigLimitOk3 = HPStrToVBStr(sHPInt.BigLimitOk3)
+                            .LimitBig3 = COMP3ToVar(sHPInt.LimitBig3, 9, 2)
+                            .Rfu3 = HPStrToVBStr(sHPInt.Rfu3)
+                            .Name4 = HPStrToVBStr(sHPInt.Name4)
+                            .BenType4 = HPStrToVBStr(sHPInt.BenType4)
+                            .PrjType4 = HPStrToVBStr(sHPInt.PrjType4)
+                            .BaseAmt4 = COMP3ToVar(sHPInt.BaseAmt4, 5, 2)
+                            .LimitAmt4 = COMP3ToVar(sHPInt.LimitAmt4, 5, 2)
+                            .ProjAmt4 = COMP3ToVar(sHPInt.ProjAmt4, 5, 2)
+                            .BenNo4 = HPUnsignedNumToVar(sHPInt.BenNo4, 0)
+                            .VdNo4 = HPUnsignedNumToVar(sHPInt.VdNo4, 0)
+                            .BigLimitOk4 = HPStrToVBStr(sHPInt.BigLimitOk4)
+                            .LimitBig4 = COMP3ToVar(sHPInt.LimitBig4, 9, 2)
+                            .Rfu4 = HPStrToVBStr(sHPInt.Rfu4)
+                            .AuditId = HPStrToVBStr(sHPInt.AuditId)
+                            .AuditDate = COMPToVBDate(sHPInt.AuditDate)
+                            .AuditTime = COMPToVar(sHPInt.AuditTime, 0)
+                        End With
+                End Select
+                Return ReturnValue
+            Catch ex As System.Exception
+                MsgBox("Error in Public FromString.  Class>PERPAY and structure>RATE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
+                Throw New System.ApplicationException("Error in Public FromString.  Class>PERPAY and structure>RATE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
+            End Try
+        End Function
+
+        'IMasterfileRetriever
+        Public Function ObjectToString(obj As IMasterfileRetriever, DataFormatString As String) As String Implements IMasterfileRetriever.ObjectToString
+            ' The obj argument is not used. The record written is this value.
+            Return Me.AsString(DataFormatString)
+        End Function
+        Public Function StringToObject(str As String, DataFormatString As String) As IMasterfileRetriever Implements IMasterfileRetriever.StringToObject
+            ' Returns a new RATE built from str. This value is not changed.
+            Return Me.FromString(str, DataFormatString)
+        End Function
 #End Region
 
 #Region "Misc Functions"

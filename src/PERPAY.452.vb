@@ -144,6 +144,7 @@ Partial Public Class PERPAY
     End Structure
 
     Partial Public Structure TXFIT00
+        Implements IMasterfileRetriever
 
         ''' <summary>
         ''' These shared instances exist only because the generic Marshal.SizeOf overload takes

@@ -8,6 +8,7 @@ Imports System.Runtime.InteropServices
 Partial Public Class PERPAY
 
     Partial Public Structure TXFIT00
+        Implements IMasterfileRetriever
 
         Partial Private Structure HPStruct
 

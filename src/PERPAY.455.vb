@@ -9,6 +9,7 @@ Imports System.Transactions
 Partial Public Class PERPAY
 
     Partial Public Structure TXFIT00
+        Implements IMasterfileRetriever
 
         Partial Private Structure HPStruct
             ''' <summary>

@@ -8,6 +8,7 @@ Partial Public Class PERPAY
 #Region " TXFIT00 Definitions @502"
 
     Partial Public Structure TXFIT00
+        Implements TELTANORNetBase.IMasterfileRetriever
 
 #Region " DBI Definitions "
         <StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, CharSet:=System.Runtime.InteropServices.CharSet.Ansi)>

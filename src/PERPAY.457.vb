@@ -5,6 +5,7 @@ Imports LorroZo.TELTANORNetBase.QSSHPNET
 
 Partial Public Class PERPAY
     Partial Public Structure TXFIT00
+        Implements IMasterfileRetriever
 
         Private Partial Structure QDBIStruct
             ''' <summary>
