@@ -166,11 +166,14 @@ Namespace LorroZo.TELTANORNetBase
             Return value.Year * 10000 + value.Month * 100 + value.Day
         End Function
 
+        ''' <summary>A date from YYYYMMDD, or from YYMMDD with the century of the year window.</summary>
         Private Function NumberDate(ByVal number As Decimal) As Date
             Dim n As Integer = CInt(number)
             If n <= 0 Then Return Nothing
+            Dim year As Integer = n \ 10000
+            If year < 100 Then year = FullYear(year)
             Try
-                Return New Date(n \ 10000, (n \ 100) Mod 100, n Mod 100)
+                Return New Date(year, (n \ 100) Mod 100, n Mod 100)
             Catch ex As ArgumentOutOfRangeException
                 Return Nothing
             End Try
@@ -198,10 +201,10 @@ Namespace LorroZo.TELTANORNetBase
             Return HPUnsignedNumToVBDate(str)
         End Function
 
-        ''' <summary>A date as X(n) text: YYYYMMDD, blank for the empty date.</summary>
+        ''' <summary>A date as X(n) text: YYYYMMDD, or its last n digits (YYMMDD in six); blank for the empty date.</summary>
         Public Function VBDateToHPStr(ByVal value As Date, ByVal length As Integer) As String
             If value = Date.MinValue Then Return Space(length)
-            Return VBStrToHPStr(DateNumber(value).ToString(), length)
+            Return VBStrToHPStr(Digits(DateNumber(value), Math.Min(length, 8)), length)
         End Function
 
         Public Function HPStrToVBDate(ByVal str As String) As Date
@@ -247,11 +250,16 @@ Namespace LorroZo.TELTANORNetBase
             Return HPStrToVBStr(YearOfWidth(str, pattern.Length))
         End Function
 
+        ''' <summary>The century window of two-digit years: 00-49 are 2000-2049, 50-99 are 1950-1999.</summary>
+        Private Function FullYear(ByVal twoDigitYear As Integer) As Integer
+            Return twoDigitYear + If(twoDigitYear < 50, 2000, 1900)
+        End Function
+
         Private Function YearOfWidth(ByVal str As String, ByVal width As Integer) As String
             Dim s As String = If(str, "").Trim()
             If s = "" OrElse Not IsNumeric(s) Then Return VBStrToHPStr(s, width)
             Dim year As Integer = CInt(s)
-            If s.Length <= 2 AndAlso width >= 4 Then year += If(year < 50, 2000, 1900)
+            If s.Length <= 2 AndAlso width >= 4 Then year = FullYear(year)
             Return Digits(year, width)
         End Function
 

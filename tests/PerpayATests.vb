@@ -157,4 +157,20 @@ Public Class PerpayATests
         Dim text As String = "X" & New PERPAY.D_PAY_DED_EFT(Nothing).AsString("QDBI").Substring(1)
         Assert.ThrowsAny(Of Exception)(Function() New PERPAY.D_PAY_DED_EFT(Nothing).FromString(text, "QDBI"))
     End Sub
+    <Fact>
+    Public Sub SixWideHpDatesHoldTwoDigitYears()
+        Dim evaluation As New PERPAY.D_EMP_EVALUATION(Nothing)
+        evaluation.DateStamp = #1/1/2000#
+        evaluation.Rating = 258
+        evaluation.AuditDate = #1/1/2000#
+        evaluation.AuditTime = 16909060
+        evaluation.Date1 = #3/14/2001#
+        evaluation.Date2 = #12/31/1998#
+        Dim hp As String = evaluation.AsString("HP")
+        Assert.Contains("010314981231", hp)
+        Dim back As PERPAY.D_EMP_EVALUATION = evaluation.FromString(hp, "HP")
+        Assert.Equal(#3/14/2001#, back.Date1)
+        Assert.Equal(#12/31/1998#, back.Date2)
+        Assert.Equal(Date.MinValue, back.Date3)
+    End Sub
 End Class
