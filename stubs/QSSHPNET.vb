@@ -85,10 +85,9 @@ Namespace LorroZo.TELTANORNetBase
             Return If(number < 0, "-", "+") & Digits(number, integers + decimals)
         End Function
 
+        ''' <summary>A QDBI signed number read back: its sign is part of the digits' text.</summary>
         Public Function QDBISignedNumToVar(ByVal str As String, Optional ByVal decimals As Integer = 0) As Decimal
-            Dim s As String = If(str, "").Replace(Chr(0), " ").Trim()
-            If s = "" OrElse Not IsNumeric(s) Then Return 0
-            Return Unscaled(CDec(s), decimals)
+            Return HPUnsignedNumToVar(str, decimals)
         End Function
 
         ''' <summary>An unsigned QDBI number with implied decimals; a blank field is 0.</summary>
