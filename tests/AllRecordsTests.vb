@@ -98,3 +98,11 @@ Public Class AllRecordsTests
         Next
     End Sub
 End Class
+
+''' <summary>Test helpers shared by the record tests.</summary>
+Public Module RecordText
+    ''' <summary>A string of the given byte values, one char each, as a record holds binary fields.</summary>
+    Public Function Bytes(ParamArray values() As Integer) As String
+        Return New String(Array.ConvertAll(values, Function(v) ChrW(v)))
+    End Function
+End Module

@@ -8,10 +8,6 @@ Imports System.Reflection
 ''' </summary>
 Public Class BdevolTests
 
-    Private Shared Function Bytes(ParamArray values() As Integer) As String
-        Return New String(Array.ConvertAll(values, Function(v) ChrW(v)))
-    End Function
-
     ''' <summary>20000101, as S9(8) COMP the bytes 01 31 2D 65.</summary>
     Private Shared ReadOnly Jan1 As Date = #1/1/2000#
     Private Shared ReadOnly Jan1Comp As String = Bytes(1, &H31, &H2D, &H65)

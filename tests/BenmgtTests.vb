@@ -10,10 +10,6 @@ Public Class BenmgtTests
     Private Shared ReadOnly Jan1 As New Date(2000, 1, 1)
     Private Const SafeTime As Integer = &H1020304
 
-    Private Shared Function Bytes(ParamArray b() As Integer) As String
-        Return New String(b.Select(Function(x) ChrW(x)).ToArray())
-    End Function
-
     Private Shared Function NewPlan() As BENMGT.M_PLAN_CODE
         Dim p As New BENMGT.M_PLAN_CODE(Nothing)
         p.BpcDist = "05" : p.BpcPlan = "MED1" : p.BpcName = "Blue Shield Medical" : p.BpcNameAbbr = "BLUESHLD"

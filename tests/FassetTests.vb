@@ -8,10 +8,6 @@ Imports System.Reflection
 ''' </summary>
 Public Class FassetTests
 
-    Private Shared Function Bytes(ParamArray values() As Integer) As String
-        Return New String(Array.ConvertAll(values, Function(v) ChrW(v)))
-    End Function
-
     ''' <summary>2000-01-n, as S9(8) COMP the bytes 01 31 2D (&amp;H64 + n).</summary>
     Private Shared Function Day(ByVal n As Integer) As Date
         Return New Date(2000, 1, n)

@@ -30,10 +30,6 @@ Public Class PerpayRateTests
         Return CDbl(CDec(pct) + i * unit)
     End Function
 
-    Private Shared Function Bytes(ParamArray values() As Integer) As String
-        Return New String(values.Select(Function(v) Chr(v)).ToArray())
-    End Function
-
     Private Shared Function FilledRate() As PERPAY.RATE
         Dim r As New PERPAY.RATE(Nothing)
         r.DiNo = "05" : r.FyNo = "24" : r.RecType = "BN" : r.SeqNo = 42

@@ -8,10 +8,6 @@ Imports System.Reflection
 ''' </summary>
 Public Class RetsysTests
 
-    Private Shared Function Bytes(ParamArray values() As Integer) As String
-        Return New String(Array.ConvertAll(values, Function(v) ChrW(v)))
-    End Function
-
     ''' <summary>Every public field of the two records is equal; numbers by value.</summary>
     Private Shared Sub AssertSameFields(ByVal expected As Object, ByVal actual As Object, ParamArray skip() As String)
         For Each f As FieldInfo In expected.GetType().GetFields(BindingFlags.Public Or BindingFlags.Instance)
