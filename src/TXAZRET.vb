@@ -338,11 +338,11 @@ Partial Public Class PERPAY
                         .TxazretAuditDate = QSSHPNET.HPUnsignedNumToVBDate(New String(sQDBIInt.TxazretAuditDate)) 
                         .TxazretAuditId = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.TxazretAuditId)) 
                         .TxazretComment = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.TxazretComment)) 
-                        .TxazretCeRate = QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.TxazretCeRate)) 
-                        .TxazretCrRate = QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.TxazretCrRate)) 
-                        .TxazretLtdERate = QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.TxazretLtdERate)) 
-                        .TxazretLtdRRate = QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.TxazretLtdRRate)) 
-                        .TxazretACRRate = QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.TxazretACRRate)) 
+                        .TxazretCeRate = QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.TxazretCeRate), 6) 
+                        .TxazretCrRate = QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.TxazretCrRate), 6) 
+                        .TxazretLtdERate = QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.TxazretLtdERate), 6) 
+                        .TxazretLtdRRate = QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.TxazretLtdRRate), 6) 
+                        .TxazretACRRate = QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.TxazretACRRate), 6) 
 
                     End With
                 Else  'MPE
@@ -355,11 +355,11 @@ Partial Public Class PERPAY
                         .TxazretAuditDate = QSSHPNET.COMPToVBDate(New String(sHPInt.TxazretAuditDate)) 
                         .TxazretAuditId = QSSHPNET.HPStrToVBStr(New String(sHPInt.TxazretAuditId)) 
                         .TxazretComment = QSSHPNET.HPStrToVBStr(New String(sHPInt.TxazretComment)) 
-                        .TxazretCeRate = QSSHPNET.COMPToVar(New String(sHPInt.TxazretCeRate)) 
-                        .TxazretCrRate = QSSHPNET.COMPToVar(New String(sHPInt.TxazretCrRate)) 
-                        .TxazretLtdERate = QSSHPNET.COMPToVar(New String(sHPInt.TxazretLtdERate)) 
-                        .TxazretLtdRRate = QSSHPNET.COMPToVar(New String(sHPInt.TxazretLtdRRate)) 
-                        .TxazretACRRate = QSSHPNET.COMPToVar(New String(sHPInt.TxazretACRRate)) 
+                        .TxazretCeRate = QSSHPNET.COMPToVar(New String(sHPInt.TxazretCeRate), 6) 
+                        .TxazretCrRate = QSSHPNET.COMPToVar(New String(sHPInt.TxazretCrRate), 6) 
+                        .TxazretLtdERate = QSSHPNET.COMPToVar(New String(sHPInt.TxazretLtdERate), 6) 
+                        .TxazretLtdRRate = QSSHPNET.COMPToVar(New String(sHPInt.TxazretLtdRRate), 6) 
+                        .TxazretACRRate = QSSHPNET.COMPToVar(New String(sHPInt.TxazretACRRate), 6) 
 
                     End With
                 End If 

@@ -1,8 +1,9 @@
 ''' <summary>
 ''' PERPAY.RATE and PERPAY.TXFIT00, the two PERPAY records whose layouts were completed last,
-''' written and read back as a caller does. HP binary values are picked so that every byte stays
-''' within 1..&amp;H7F, which is all that Mono marshals whole; an HP string is read only up to its
-''' first NUL here, so the HP records are filled in every numeric field.
+''' and the rates of the tax table TXAZRET, written and read back as a caller does. HP binary
+''' values are picked so that every byte stays within 1..&amp;H7F, which is all that Mono marshals
+''' whole; an HP string is read only up to its first NUL here, so the HP records are filled in
+''' every numeric field.
 ''' </summary>
 Public Class PerpayRateTests
 
@@ -228,5 +229,24 @@ Public Class PerpayRateTests
         Assert.Equal(Small(28), back.Txfit0020WCWageExcd(28))
 
         Assert.ThrowsAny(Of Exception)(Function() New PERPAY.TXFIT00().AsString("QDBI"))
+    End Sub
+
+    ''' <summary>
+    ''' TXAZRET writes its five rates with six implied decimals and reads them back with the same.
+    ''' </summary>
+    <Fact>
+    Public Sub ArizonaRatesReadBackWithTheirDecimals()
+        Dim t As New PERPAY.TXAZRET(Nothing)
+        t.TxazretEffDate = AuditDate : t.TxazretAuditDate = AuditDate
+        t.TxazretCeRate = 0.01 : t.TxazretCrRate = 0.1155 : t.TxazretLtdERate = 0.0017
+        t.TxazretLtdRRate = 0.000123 : t.TxazretACRRate = 0.999999
+        Dim qdbi As String = t.AsString("QDBI")
+        Assert.Equal("010000115500001700000123999999", qdbi.Substring(54, 30))
+        Dim back As PERPAY.TXAZRET = t.FromString(qdbi, "QDBI")
+        Assert.Equal(0.01D, back.TxazretCeRate)
+        Assert.Equal(0.1155D, back.TxazretCrRate)
+        Assert.Equal(0.0017D, back.TxazretLtdERate)
+        Assert.Equal(0.000123D, back.TxazretLtdRRate)
+        Assert.Equal(0.999999D, back.TxazretACRRate)
     End Sub
 End Class
