@@ -1,11 +1,11 @@
 #!/bin/bash
-# Builds the library and its tests, then runs the tests under Mono with no display.
+# Builds the library and its tests, then runs the tests under Mono (Boehm collector, see README) with no display.
 set -eo pipefail
 cd "$(dirname "$0")"
 dotnet build -nologo -v q LorroZoDatabases.Tests.vbproj
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
 set +e
-env -u DISPLAY mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
+env -u DISPLAY mono --gc=boehm "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
     bin/Debug/net48/LorroZoDatabases.Tests.dll -noshadow "$@" | tee /tmp/lorrozo-tests.log
 status=${PIPESTATUS[0]}
 set -e
