@@ -45,7 +45,7 @@ Partial Public Class BDEVOL
 	''' callers can size reads and writes.
 	''' </summary>
 	Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-		Select Case DataFormatString
+		Select Case Trim(UCase(DataFormatString))
 			Case "QDBI"
 				Try
 					' The size comes from the shared QDBI buffer, so it follows that
