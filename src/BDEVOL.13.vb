@@ -48,11 +48,14 @@ Partial Public Class BDEVOL
                     Dim Size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arr(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Size)
-                    ' The fields go through the unmanaged buffer so that each Char array is laid
-                    ' out at its declared length and position.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, Size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        ' The fields go through the unmanaged buffer so that each Char array is laid
+                        ' out at its declared length and position.
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, Size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>BDEVOL and structure>D_BUDGET.  message>" & ex.Message.ToString &
@@ -158,9 +161,12 @@ Partial Public Class BDEVOL
                     Dim Size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arr(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Size)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, Size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, Size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>BDEVOL and structure>D_BUDGET.  message>" & ex.Message.ToString &
