@@ -121,10 +121,10 @@ Partial Public Class BDEVOL
            End Sub
 
            Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-               ' This comparison is exact and case-sensitive, unlike AsString, which trims and
-               ' upper-cases first. So "qdbi" or " QDBI" gets the HP size here but the QDBI
-               ' layout from AsString. Nothing gets the HP size in both.
-               If DataFormatString = "QDBI" Then
+               ' Like AsString, this trims and upper-cases first, so "qdbi" or " QDBI" gets
+               ' the QDBI size here and the QDBI layout from AsString. Nothing gets the HP
+               ' size in both.
+               If Trim(UCase(DataFormatString)) = "QDBI" Then
                    Try
                        GetSize = Marshal.SizeOf(sQDBIInt)
                    Catch myEx As Exception
