@@ -194,10 +194,10 @@ Partial Public Class BDEVOL
                     Dim iLen As Integer = Marshal.SizeOf(Me)
                     ' Each character becomes one ANSI code-page byte before the layout is read, so
                     ' the input should hold one character per record byte.
-                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim obj As Object
-                    ' PtrToStructure reads Marshal.SizeOf bytes: 108 for HP, 123 for QDBI. The
-                    ' input must be at least that long, and any extra characters are ignored.
+                    ' PtrToStructure reads Marshal.SizeOf bytes: 108 for HP, 123 for QDBI. Shorter
+                    ' input is padded with spaces to that length, and any extra characters are ignored.
                     obj = Marshal.PtrToStructure(iPtr, Me.GetType)
                     ' PtrToStructure hands back a boxed copy. If it is Nothing, an empty struct
                     ' with Nothing arrays is used instead.
@@ -341,9 +341,9 @@ Partial Public Class BDEVOL
                 Try
                     Dim t As QDBIStruct
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    ' Each character becomes one ANSI code-page byte, so the input must hold at
-                    ' least 123 characters for QDBI; extra characters are ignored.
-                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' Each character becomes one ANSI code-page byte, so shorter input is padded
+                    ' with spaces to 123 characters for QDBI; extra characters are ignored.
+                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim obj As Object
                     obj = Marshal.PtrToStructure(iPtr, Me.GetType)
                     ' A Nothing result is replaced by an empty QDBIStruct with Nothing arrays.
