@@ -14,10 +14,10 @@ Partial Public Class BDEVOL
 
             Dim size As Integer
 
-            ' Unlike AsString and FromString, the format name is not trimmed or upper-cased here,
-            ' so "qdbi" or " QDBI" returns the HP size. Any name other than the exact text QDBI
+            ' As in AsString and FromString, the format name is trimmed and upper-cased here,
+            ' so "qdbi" or " QDBI" returns the QDBI size. Any name other than QDBI
             ' gives the HP size.
-            If (DataFormatString = "QDBI") Then
+            If (Trim(UCase(DataFormatString)) = "QDBI") Then
 
                 Try
 
