@@ -85,8 +85,8 @@ Partial Public Class BDEVOL
                     Call System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Each character is narrowed to the ANSI code page and a null terminator is
                     ' added. PtrToStructure then fills the fields from the first byte onward, so
-                    ' the input should hold the full 166-character record.
-                    Tmp = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ' shorter input is padded with spaces to the full 166-character record.
+                    Tmp = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me)))
                     FromString = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(Tmp, Me.GetType), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(Tmp)
 
@@ -208,8 +208,8 @@ Partial Public Class BDEVOL
                     Call System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Each character is narrowed to the ANSI code page and a null terminator is
                     ' added. PtrToStructure then fills the fields from the first byte onward, so
-                    ' the input should hold the full 195-character record.
-                    Tmp = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ' shorter input is padded with spaces to the full 195-character record.
+                    Tmp = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me)))
                     FromString = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(Tmp, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(Tmp)
 
