@@ -409,11 +409,11 @@ Partial Public Class BDEVOL
     End Sub
 
     ''' <summary>
-    ''' Only the exact string "QDBI" selects the QDBI size. Any other value, including lower case,
-    ''' padded text or Nothing, gives the HP size.
+    ''' The value is trimmed and upper-cased as in AsString, so " qdbi " also selects the QDBI
+    ''' size. Any other value, including Nothing, gives the HP size.
     ''' </summary>
     Public Shared Function GetSize(DataFormatString As String) As Integer
-      If DataFormatString = "QDBI" Then
+      If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
         Catch ex As Exception
