@@ -113,13 +113,12 @@ Partial Public Class BDEVOL
 
 
     ''' <summary>
-    ''' The format name is compared exactly as passed here. AsString and FromString trim and
-    ''' uppercase it first, so a caller passing " qdbi " gets the QDBI layout from them but the HP
-    ''' size from this method.
+    ''' The format name is trimmed and uppercased before it is compared, as in AsString and
+    ''' FromString, so a caller passing " qdbi " gets the QDBI size here as well.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-      If DataFormatString = "QDBI" Then
+      If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           GetSize = Marshal.SizeOf(sQDBIInt)
         Catch ex As Exception
