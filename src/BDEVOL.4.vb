@@ -97,9 +97,12 @@ Partial Public Class BDEVOL
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim tmpArr(0 To Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, tmpArr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, tmpArr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     returnValue = ByteArrayToString(tmpArr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>BDEVOL and structure>D_ACTUALS.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())
@@ -112,10 +115,10 @@ Partial Public Class BDEVOL
                 Dim returnValue As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' The buffer holds only the characters of str plus a terminator, in the system
-                    ' ANSI code page, while PtrToStructure reads a full record. str must be at
-                    ' least the record length.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' The buffer holds the characters of str, padded with spaces to the record
+                    ' length, plus a terminator, in the system ANSI code page, and PtrToStructure
+                    ' reads a full record.
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, Nothing, str.PadRight(size)))
 
                     Dim tmp As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
