@@ -13,14 +13,17 @@ Partial Public Class BDEVOL
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    ' Every Char array must hold exactly its SizeConst chars here. A field of the
-                    ' wrong length makes StructureToPtr throw, which is why the public AsString
-                    ' pads each field before converting it.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes are copied out before FreeHGlobal, because the buffer is invalid
-                    ' once it is freed.
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        ' Every Char array must hold exactly its SizeConst chars here. A field of the
+                        ' wrong length makes StructureToPtr throw, which is why the public AsString
+                        ' pads each field before converting it.
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes are copied out before FreeHGlobal, because the buffer is invalid
+                        ' once it is freed.
+                        Marshal.Copy(ptr, bytes, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     ' The user sees the message box before the rethrow. The original exception
@@ -226,10 +229,9 @@ Partial Public Class BDEVOL
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Only the exact, case-sensitive text "QDBI" selects the QDBI size here. AsString and
-            ' FromString trim and upper-case the format first, so "qdbi" gets the QDBI layout
-            ' there but the HP size here.
-            If DataFormatString = "QDBI" Then
+            ' The format is trimmed and upper-cased here as in AsString and FromString, so "qdbi"
+            ' gets the QDBI layout and the QDBI size alike.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
