@@ -11,11 +11,14 @@ Partial Public Class BDEVOL
                    Dim iSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                    Dim buffer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                    Dim pt As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
-                   ' The unmanaged copy is the record as the marshaller lays it out, so the
-                   ' string's length always equals Marshal.SizeOf of this structure.
-                   Runtime.InteropServices.Marshal.StructureToPtr(Me, pt, True)
-                   System.Runtime.InteropServices.Marshal.Copy(pt, buffer, 0, iSize)
-                   System.Runtime.InteropServices.Marshal.FreeHGlobal(pt)
+                   Try
+                       ' The unmanaged copy is the record as the marshaller lays it out, so the
+                       ' string's length always equals Marshal.SizeOf of this structure.
+                       Runtime.InteropServices.Marshal.StructureToPtr(Me, pt, True)
+                       System.Runtime.InteropServices.Marshal.Copy(pt, buffer, 0, iSize)
+                   Finally
+                       System.Runtime.InteropServices.Marshal.FreeHGlobal(pt)
+                   End Try
                    Return ByteArrayToString(buffer)
                Catch e As Exception
                    ' The dialog blocks until dismissed; the rethrow still makes the caller see
@@ -103,9 +106,12 @@ Partial Public Class BDEVOL
                    Dim iSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                    Dim buffer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                    Dim pt As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
-                   Runtime.InteropServices.Marshal.StructureToPtr(Me, pt, True)
-                   System.Runtime.InteropServices.Marshal.Copy(pt, buffer, 0, iSize)
-                   System.Runtime.InteropServices.Marshal.FreeHGlobal(pt)
+                   Try
+                       Runtime.InteropServices.Marshal.StructureToPtr(Me, pt, True)
+                       System.Runtime.InteropServices.Marshal.Copy(pt, buffer, 0, iSize)
+                   Finally
+                       System.Runtime.InteropServices.Marshal.FreeHGlobal(pt)
+                   End Try
                    Return ByteArrayToString(buffer)
                Catch e As Exception
                    MsgBox("Error in Internal AsString.  Class>BDEVOL and structure>D_BEN_COL_MAP.  message>" + e.Message.ToString + "<stacktrace>" + e.StackTrace.ToString)
