@@ -138,9 +138,12 @@ Partial Public Class BDEVOL
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     ' Every method here shows a message box before it rethrows. The caller gets
@@ -158,10 +161,10 @@ Partial Public Class BDEVOL
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
-                    Marshal.SizeOf(Me)
+                    Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI, so each character becomes one byte to match
                     ' the one-byte layout above.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return result
