@@ -48,9 +48,9 @@ Partial Public Class BDEVOL
         Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim ReturnSize As Integer
 
-            ' Unlike AsString, this name is not trimmed or upper-cased, so only an exact "QDBI"
-            ' selects that size. Any other value, including "qdbi" or Nothing, gives the HP size.
-            If DataFormatString = "QDBI" Then
+            ' As in AsString, this name is trimmed and upper-cased before the comparison. Any
+            ' other value, including Nothing, gives the HP size.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ReturnSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
