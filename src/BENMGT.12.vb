@@ -101,9 +101,12 @@ Partial Public Class BENMGT
                     ' The unmanaged buffer is exactly one record long, and StructureToPtr fills
                     ' all of it.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(lSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, lSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, lSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' The conversion runs after the buffer is freed because byteArray already
                     ' holds its own copy of the bytes.
                     AsString = ByteArrayToString(byteArray)
