@@ -31,10 +31,13 @@ Partial Public Class BENMGT
                     hpsSize = Marshal.SizeOf(Me)
                     Dim databuffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim p As IntPtr = Marshal.AllocHGlobal(hpsSize)
-                    Marshal.StructureToPtr(Me, p, True)
-                    Marshal.Copy(p, databuffer, 0, hpsSize)
-                    ' Freed only after Marshal.Copy has taken the bytes into the managed buffer.
-                    Marshal.FreeHGlobal(p)
+                    Try
+                        Marshal.StructureToPtr(Me, p, True)
+                        Marshal.Copy(p, databuffer, 0, hpsSize)
+                    Finally
+                        ' Freed only after Marshal.Copy has taken the bytes into the managed buffer.
+                        Marshal.FreeHGlobal(p)
+                    End Try
                     Return ByteArrayToString(databuffer)
                 Catch ex As Exception
                     ' The message box is shown and must be dismissed before the
@@ -50,8 +53,9 @@ Partial Public Class BENMGT
                 Try
                     Dim hpsSize As Integer
                     hpsSize = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the full record size from this ANSI copy, so str should
-                    ' hold at least that many characters, one byte each.
+                    ' PtrToStructure reads the full record size from this ANSI copy, so a shorter
+                    ' str is first padded with spaces to that many characters, one byte each.
+                    If str IsNot Nothing AndAlso str.Length < hpsSize Then str = str.PadRight(hpsSize)
                     Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
                     Dim retValue As HPStruct = CType(Marshal.PtrToStructure(p, Me.GetType), HPStruct)
                     ' The returned structure was already copied out of unmanaged memory, so
@@ -118,9 +122,12 @@ Partial Public Class BENMGT
                     sqlSize = Marshal.SizeOf(Me)
                     Dim databuffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim p As IntPtr = Marshal.AllocHGlobal(sqlSize)
-                    Marshal.StructureToPtr(Me, p, True)
-                    Marshal.Copy(p, databuffer, 0, sqlSize)
-                    Marshal.FreeHGlobal(p)
+                    Try
+                        Marshal.StructureToPtr(Me, p, True)
+                        Marshal.Copy(p, databuffer, 0, sqlSize)
+                    Finally
+                        Marshal.FreeHGlobal(p)
+                    End Try
                     Return ByteArrayToString(databuffer)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>BENMGT and structure>D_EMP_CUSTOMER.  message>" _
@@ -133,6 +140,7 @@ Partial Public Class BENMGT
                 Try
                     Dim sqlSize As Integer
                     sqlSize = Marshal.SizeOf(Me)
+                    If str IsNot Nothing AndAlso str.Length < sqlSize Then str = str.PadRight(sqlSize)
                     Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
                     Dim retValue As QDBIStruct = CType(Marshal.PtrToStructure(p, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(p)
