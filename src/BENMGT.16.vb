@@ -160,9 +160,9 @@ Partial Public Class BENMGT
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes with a trailing null. The record is
-                    ' read from the start of this block, so str is expected to hold at least the
-                    ' full record width.
-                    Dim ptr As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' read from the start of this block, so a shorter str is padded with spaces
+                    ' to the full record width.
+                    Dim ptr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     ' A Nothing result from PtrToStructure falls back to a default record, so
                     ' callers always get a value.
