@@ -230,8 +230,9 @@ Partial Public Class BENMGT
             End Function
 
             ''' <summary>
-            ''' str must hold at least Size characters (146). PtrToStructure reads that many bytes
-            ''' from the copy that StringToHGlobalAnsi makes, one byte per character.
+            ''' A str shorter than Size characters (146) is padded with spaces to that width.
+            ''' PtrToStructure reads that many bytes from the copy that StringToHGlobalAnsi makes,
+            ''' one byte per character.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -239,7 +240,7 @@ Partial Public Class BENMGT
                     ' StringToHGlobalAnsi writes one byte per character through the system ANSI
                     ' code page, the same mapping Chr uses in ByteArrayToString. Packed bytes
                     ' above 127 therefore depend on that page being the same at both ends.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str.PadRight(Size))
                     ' The result is a copy, so freeing ptr on the next line leaves the returned
                     ' record intact.
                     Dim mystruct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
