@@ -309,15 +309,18 @@ Partial Public Class BENMGT
                     Dim tSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim buffer As IntPtr = Marshal.AllocHGlobal(tSize)
-                    ' This marshals each ByValArray field into its fixed slot. The order of the
-                    ' fields above decides where each value lands in the buffer.
-                    Marshal.StructureToPtr(Me, buffer, True)
-                    ' The bytes are copied into a managed array so the unmanaged buffer can be
-                    ' released before the string is built.
-                    Marshal.Copy(buffer, byteArray, 0, tSize)
-                    ' The buffer is freed only after the copy, because byteArray is the only copy
-                    ' of the record bytes.
-                    Marshal.FreeHGlobal(buffer)
+                    Try
+                        ' This marshals each ByValArray field into its fixed slot. The order of the
+                        ' fields above decides where each value lands in the buffer.
+                        Marshal.StructureToPtr(Me, buffer, True)
+                        ' The bytes are copied into a managed array so the unmanaged buffer can be
+                        ' released before the string is built.
+                        Marshal.Copy(buffer, byteArray, 0, tSize)
+                    Finally
+                        ' The buffer is freed only after the copy, because byteArray is the only copy
+                        ' of the record bytes.
+                        Marshal.FreeHGlobal(buffer)
+                    End Try
                     ' Each byte becomes one char through Chr, so the line length equals the
                     ' marshaled byte count. Bytes above 127 map through the system ANSI code page.
                     mStr = ByteArrayToString(byteArray)
@@ -343,8 +346,8 @@ Partial Public Class BENMGT
                     Dim mSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes the string as ANSI bytes plus a terminating null.
                     ' PtrToStructure then reads a full record's worth of bytes from that buffer,
-                    ' so str should hold at least the full record length.
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' so a shorter str is padded with blanks to the full record length.
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mSize)))
                     ' PtrToStructure copies the unmanaged bytes into new managed char arrays, so
                     ' the result does not depend on the buffer after this call.
                     mDStruct = CType(Marshal.PtrToStructure(buffer, Me.[GetType]), QDBIStruct)
