@@ -136,12 +136,15 @@ Partial Public Class BENMGT
                     strLen = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim bytes As Byte() = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(strLen)
-                    ' Each array field must hold exactly its declared count of characters, or
-                    ' StructureToPtr throws.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes must be copied out before FreeHGlobal releases the block.
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, strLen)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        ' Each array field must hold exactly its declared count of characters, or
+                        ' StructureToPtr throws.
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes must be copied out before FreeHGlobal releases the block.
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, strLen)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Returned text has one character per record byte, so it can be passed
                     ' back to FromString.
                     Return ByteArrayToString(bytes)
@@ -159,11 +162,11 @@ Partial Public Class BENMGT
             ''' <returns></returns>
             ''' <remarks></remarks>
             Friend Function FromString(ByVal str As String) As QDBIStruct
-                ' Same rule as the host form: the string must cover all 81 bytes of this
-                ' layout.
+                ' Unlike the host form, a string shorter than the 81 bytes of this layout is
+                ' padded with blanks before marshalling.
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim i As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim i As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(size))
                     Dim z As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(i, Me.GetType), LorroZo.Databases.BENMGT.M_PKG_ASSIGN.QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(i)
                     Return z
