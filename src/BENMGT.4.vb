@@ -87,9 +87,10 @@ Partial Public Class BENMGT
             Friend Function FromString(ByVal str As String) As D_DED_CLASS_LIST.QDBIStruct
                 Try
                     Dim strLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
+                    If str IsNot Nothing AndAlso str.Length < strLen Then str = str.PadRight(strLen)
                     Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
-                    ' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy, so str needs to be
-                    ' at least as long as the record. Each Char array is filled from its own fixed
+                    ' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy, so a shorter str is
+                    ' padded with spaces to the record length. Each Char array is filled from its own fixed
                     ' slice, in declaration order.
                     Dim ms As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(strPtr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(strPtr)
