@@ -85,10 +85,10 @@ Partial Public Class BENMGT
         Private Shared sQDBIInt As QDBIStruct = New QDBIStruct
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact, with no trimming or upper-casing, so only "QDBI" in
-            ' capitals measures the QDBI record. Every other value measures the HP record, which
-            ' is 100 characters.
-            If DataFormatString = "QDBI" Then
+            ' This comparison ignores case and surrounding blanks, as AsString and FromString do,
+            ' so "QDBI" in any case measures the QDBI record. Every other value measures the HP
+            ' record, which is 100 characters.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As System.Exception
@@ -351,9 +351,9 @@ Partial Public Class BENMGT
                 Try
                     Dim ReturnHPStruct As New HPStruct
                     Dim RecSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' The ANSI copy is read back as a whole record. The input is expected to hold
-                    ' at least the full 100 characters of the HP layout.
-                    Dim pBuffer As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ' The ANSI copy is read back as a whole record. A shorter input is padded with
+                    ' blanks to the full 100 characters of the HP layout.
+                    Dim pBuffer As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(RecSize))
                     ReturnHPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(pBuffer, Me.GetType), HPStruct)
                     ' The unmanaged copy is released only after PtrToStructure has copied its
                     ' contents into the managed value.
