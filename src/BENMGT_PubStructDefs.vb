@@ -157,9 +157,12 @@ Partial Public Class BENMGT
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' Each field array is marshaled into a slot of its declared SizeConst
                     ' width, so the bytes land at the offsets set by the field order above.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     ' The user sees the failure in a modal box first. The caller then gets an
