@@ -307,7 +307,7 @@ Partial Public Class PERPAY
                     obj.DlogAuditDetKeyModule = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.DlogAuditDetKeyModule))
                     ' QDBI carries no second key, so DlogDiNo2 and DlogSsn2 are copied from the
                     ' first key. DlogSsn0 and DlogSsn02 stay 0.
-                    obj.DlogDiNo2 = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.DlogDiNo))
+                    obj.DlogDiNo2 = QSSHPNET.DeflateString(New String(sQDBIInt.DlogDiNo), 2, "0", True)
                     obj.DlogSsn2 = CInt(QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.DlogSsn), 0))
                     obj.DlogAuditDetUser = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.DlogAuditDetUser))
                     obj.DlogAuditDetId = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.DlogAuditDetId))
