@@ -595,8 +595,8 @@ Partial Public Class PERPAY
 
                     ' PtrToStructure below reads iSize bytes from a buffer that
                     ' StringToHGlobalAnsi sizes from str itself, its ANSI bytes plus a terminating
-                    ' zero. So str is expected to carry at least iSize characters, 176 for this
-                    ' layout.
+                    ' zero. So str is padded with blanks to at least iSize characters, 176 for
+                    ' this layout.
                     iSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
                     '  Create a pointer and allocate memory for
@@ -605,7 +605,7 @@ Partial Public Class PERPAY
                     '  string to the pointer(pArea) with the
                     '  StringToHGlobalAnsi method.
 
-                    pArea = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    pArea = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(iSize))
 
                     '  Assign the values held at the pointer (pArea)
                     '  to the HPStruct with the PtrToStructure
