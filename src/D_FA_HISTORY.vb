@@ -96,11 +96,14 @@ Partial Public Class FASSET
                     Dim ByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim iPtr As IntPtr =
                         Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, iPtr, True)
-                    ' The bytes are copied out before FreeHGlobal, because iPtr must not be read
-                    ' once it is released.
-                    Marshal.Copy(iPtr, ByteArray, 0, iSize)
-                    Marshal.FreeHGlobal(iPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, iPtr, True)
+                        ' The bytes are copied out before FreeHGlobal, because iPtr must not be read
+                        ' once it is released.
+                        Marshal.Copy(iPtr, ByteArray, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(iPtr)
+                    End Try
                     ' Each byte becomes one character, so the returned string is exactly one
                     ' record wide.
                     Return ByteArrayToString(ByteArray)
