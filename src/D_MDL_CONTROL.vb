@@ -227,11 +227,14 @@ Partial Public Class BDEVOL
                     Dim arr(CInt(SizeOf(Me) - 1)) As Byte
                     Dim ptr As IntPtr
                     ptr = AllocHGlobal(len)
-                    StructureToPtr(Me, ptr, True)
-                    ' The bytes are copied into the managed array before the buffer is released on
-                    ' the next line. Reading after FreeHGlobal would touch freed memory.
-                    Copy(ptr, arr, 0, len)
-                    FreeHGlobal(ptr)
+                    Try
+                        StructureToPtr(Me, ptr, True)
+                        ' The bytes are copied into the managed array before the buffer is released
+                        ' below. Reading after FreeHGlobal would touch freed memory.
+                        Copy(ptr, arr, 0, len)
+                    Finally
+                        FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes exactly one character, so the stored string is as long as
                     ' the record: 578 characters.
                     Return ByteArrayToString(arr)
@@ -256,9 +259,9 @@ Partial Public Class BDEVOL
                 Try
                     Dim len As Integer = SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating null.
-                    ' PtrToStructure then reads SizeOf(Me) bytes (578), so str must carry at least
-                    ' the full record width for every field to come from the string.
-                    Dim ptr As IntPtr = StringToHGlobalAnsi(str)
+                    ' PtrToStructure then reads SizeOf(Me) bytes (578), so a shorter str is first
+                    ' padded with spaces to the full record width.
+                    Dim ptr As IntPtr = StringToHGlobalAnsi(If(str Is Nothing, Nothing, str.PadRight(len)))
                     Dim tmpobj = PtrToStructure(ptr, Me.GetType())
                     ' If PtrToStructure yields nothing, a default HPStruct whose arrays are all
                     ' Nothing is returned instead of failing.
