@@ -28,11 +28,11 @@ Partial Public Class SYSCTL
 
 #Region "Sizeof"
         ''' <summary>
-        ''' The comparison here is exact and case-sensitive, unlike AsString, which trims and
-        ''' uppercases. "qdbi" or Nothing therefore returns the HP size.
+        ''' The comparison trims and uppercases, as AsString does, so " qdbi " selects QDBI.
+        ''' Nothing therefore returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer 'IMasterFileStructure.GetSize
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
