@@ -146,13 +146,16 @@ Partial Public Class PERPAY
                     Dim InfoSize As Integer = Marshal.SizeOf(Me)
                     Dim Buffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pInfo As IntPtr = Marshal.AllocHGlobal(InfoSize)
-                    ' Each Char array is written as SizeConst single bytes at its sequential
-                    ' offset.
-                    Marshal.StructureToPtr(Me, pInfo, True)
-                    Marshal.Copy(pInfo, Buffer, 0, InfoSize)
-                    ' The unmanaged block is freed only after Marshal.Copy has copied its bytes
-                    ' into Buffer.
-                    Marshal.FreeHGlobal(pInfo)
+                    Try
+                        ' Each Char array is written as SizeConst single bytes at its sequential
+                        ' offset.
+                        Marshal.StructureToPtr(Me, pInfo, True)
+                        Marshal.Copy(pInfo, Buffer, 0, InfoSize)
+                    Finally
+                        ' The unmanaged block is freed after Marshal.Copy has copied its bytes
+                        ' into Buffer, or when marshalling fails.
+                        Marshal.FreeHGlobal(pInfo)
+                    End Try
                     Return ByteArrayToString(Buffer)
                 Catch ex As Exception
                     ' MsgBox blocks until a user dismisses it, and only then is the exception
@@ -172,7 +175,7 @@ Partial Public Class PERPAY
                     ' Each char of str is narrowed to one ANSI byte, which mirrors the one char
                     ' per byte that AsString produces. A terminating null follows the copied
                     ' chars.
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str.PadRight(size))
                     ' Passing Me.GetType makes the unmanaged bytes be read back with this same
                     ' HPStruct layout.
                     Dim npd As HPStruct = CType(Marshal.PtrToStructure(i, Me.GetType), HPStruct)
