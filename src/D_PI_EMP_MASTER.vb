@@ -48,11 +48,13 @@ Partial Public Class PERPAY
                     Marshal.Copy(HPPtr, BuildBytes, 0, HPSize)
                     ' Release the unmanaged memory.
                     Marshal.FreeHGlobal(HPPtr)
+                    HPPtr = IntPtr.Zero
 
                     ' Convert the byte array to a string.
                     Return ByteArrayToString(BuildBytes)
 
                 Catch TheError As Exception
+                    If HPPtr <> IntPtr.Zero Then Marshal.FreeHGlobal(HPPtr)
                     ' MsgBox blocks until the user dismisses it. The rethrown
                     ' ApplicationException carries the original message and stack trace only
                     ' as text, not as InnerException.
@@ -223,11 +225,13 @@ Partial Public Class PERPAY
                     Marshal.Copy(HPPtr, BuildBytes, 0, HPSize)
                     ' Release the unmanaged memory.
                     Marshal.FreeHGlobal(HPPtr)
+                    HPPtr = IntPtr.Zero
 
                     ' Convert the byte array to a string.
                     Return ByteArrayToString(BuildBytes)
 
                 Catch TheError As Exception
+                    If HPPtr <> IntPtr.Zero Then Marshal.FreeHGlobal(HPPtr)
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_PI_EMP_MASTER.  message>" & TheError.Message.ToString & "<stacktrace>" & TheError.StackTrace.ToString)
                     Throw New System.ApplicationException("Error in Internal AsString.  Class>PERPAY and structure>D_PI_EMP_MASTER.  message>" & TheError.Message.ToString & "<stacktrace>" & TheError.StackTrace.ToString)
                 End Try
