@@ -40,11 +40,14 @@ Partial Public Class SYSCTL
                     Dim mySize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim Buffer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim myPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(mySize)
-                    ' The buffer must be freed only after Copy has read it, so these three steps
-                    ' stay in this order.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myPtr, Buffer, 0, mySize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myPtr)
+                    Try
+                        ' The buffer must be freed only after Copy has read it, so these three steps
+                        ' stay in this order.
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myPtr, Buffer, 0, mySize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myPtr)
+                    End Try
                     AsString = ByteArrayToString(Buffer)
                 Catch ex As Exception
                     ' The message is shown and then raised as an ApplicationException that holds
@@ -141,9 +144,12 @@ Partial Public Class SYSCTL
                     Dim mySize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim Buffer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim myPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(mySize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myPtr, Buffer, 0, mySize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myPtr, Buffer, 0, mySize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myPtr)
+                    End Try
                     AsString = ByteArrayToString(Buffer)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>D_PROGRAM.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
