@@ -71,7 +71,7 @@ Partial Public Class RETSYS
                     ' The string is converted with the system default ANSI code page and
                     ' null-terminated. PtrToStructure then reads the layout from the start of that
                     ' buffer.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(StructureSize))
                     Dim tmpssn As HPStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     ' free the unmanaged memory.
                     Marshal.FreeHGlobal(ptr)
@@ -164,7 +164,7 @@ Partial Public Class RETSYS
                 Try
                     Dim StructureSize As Integer
                     StructureSize = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(StructureSize))
                     Dim tmpssn As QDBIStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     ' free the unmanaged memory.
                     Marshal.FreeHGlobal(ptr)
