@@ -205,11 +205,12 @@ Partial Public Structure M_EMP_PP_EX
                     ' characters outside that page may be altered before the columns are read. The
                     ' returned structure gets its own managed arrays, which is why the buffer can
                     ' be freed right after the copy.
+                    If str IsNot Nothing AndAlso str.Length < sl Then str = str.PadRight(sl)
                     ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
                     Dim aStructure As New HPStruct
                     ' PtrToStructure fills the fields in declaration order, one byte per Char
                     ' under the default ANSI marshalling, so the input is cut into columns only by
-                    ' the sizeconst values. This layout needs at least 136 characters in str.
+                    ' the sizeconst values. A shorter str is padded with blanks to 136 characters.
                     ' Inserting, removing or reordering a field shifts every column after it.
                     aStructure = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
