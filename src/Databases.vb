@@ -44,9 +44,12 @@ Implements IMasterfileRetriever
                 size = Marshal.SizeOf(Me)
                 Dim MyByteArray(Marshal.SizeOf(Me) - 1) As Byte
                 Dim nHandle = Marshal.AllocHGlobal(size)
-                Marshal.StructureToPtr(Me, nHandle, True)
-                Marshal.Copy(nHandle, MyByteArray, 0, size)
-                Marshal.FreeHGlobal(nHandle)
+                Try
+                    Marshal.StructureToPtr(Me, nHandle, True)
+                    Marshal.Copy(nHandle, MyByteArray, 0, size)
+                Finally
+                    Marshal.FreeHGlobal(nHandle)
+                End Try
                 Return ByteArrayToString(MyByteArray)
             Catch ex As Exception
                 ' The message box appears before the wrapped exception is thrown, so every failure
