@@ -80,9 +80,9 @@ Partial Public Class ECOMRC
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The text is copied as one ANSI byte per character, which matches the
-                    ' one-byte-per-char layout. The string must be at least the record length
-                    ' (1062 characters for HP), because PtrToStructure reads that many bytes.
-                    Dim zeroPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' one-byte-per-char layout. A shorter string is padded with blanks to the record
+                    ' length (1062 characters for HP), because PtrToStructure reads that many bytes.
+                    Dim zeroPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tmp As HPStruct = CType(Marshal.PtrToStructure(zeroPtr, Me.GetType), HPStruct)
                     ' This free has to come after PtrToStructure. That call has already copied the
                     ' bytes into tmp's managed arrays, so nothing in tmp points at the freed
