@@ -51,11 +51,14 @@ Partial Public Class ECOMRC
                     Dim s As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim b(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(s)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, b, 0, s)
-                    ' The unmanaged copy is released here; b already holds the bytes, so ptr must
-                    ' not be used after this line.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, b, 0, s)
+                    Finally
+                        ' The unmanaged copy is released here on every path, so ptr must
+                        ' not be used after this line.
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(b)
                 Catch ex As Exception
                     ' Every catch in these files works the same way: it shows the message, then
