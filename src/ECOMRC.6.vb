@@ -74,9 +74,12 @@ Partial Public Class ECOMRC
 					Dim arr(Marshal.SizeOf(Me) - 1) As Byte
 					Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
 
-					Marshal.StructureToPtr(Me, ptr, True)
-					Marshal.Copy(ptr, arr, 0, size)
-					Marshal.FreeHGlobal(ptr)
+					Try
+						Marshal.StructureToPtr(Me, ptr, True)
+						Marshal.Copy(ptr, arr, 0, size)
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 
 					' Chr maps each byte through the current ANSI code page, so bytes above 127
 					' depend on the machine's settings.
@@ -98,7 +101,7 @@ Partial Public Class ECOMRC
 			Friend Function FromString(ByVal str As String) As HPStruct
 				Try
 					Dim size As Integer = Marshal.SizeOf(Me)
-					Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing OrElse str.Length >= size, str, str.PadRight(size)))
 					Dim entry As HPStruct = DirectCast(Marshal.PtrToStructure(pnt, [GetType]()), HPStruct)
 					Marshal.FreeHGlobal(pnt)
 
@@ -193,9 +196,12 @@ Partial Public Class ECOMRC
 					Dim arr(Marshal.SizeOf(Me) - 1) As Byte
 					Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
 
-					Marshal.StructureToPtr(Me, ptr, True)
-					Marshal.Copy(ptr, arr, 0, size)
-					Marshal.FreeHGlobal(ptr)
+					Try
+						Marshal.StructureToPtr(Me, ptr, True)
+						Marshal.Copy(ptr, arr, 0, size)
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 
 					Return ByteArrayToString(arr)
 				Catch ex As Exception
