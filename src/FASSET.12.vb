@@ -259,8 +259,8 @@ Partial Public Class FASSET
             End Function
 
             ''' <summary>
-            ''' str must hold at least one full record of 362 characters. PtrToStructure reads
-            ''' Marshal.SizeOf bytes from the ANSI copy of str, however long str is. Characters
+            ''' A str shorter than one full record of 362 characters is padded with spaces first.
+            ''' PtrToStructure reads Marshal.SizeOf bytes from the ANSI copy of str. Characters
             ''' outside the system ANSI code page change when that copy is made.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
@@ -270,7 +270,7 @@ Partial Public Class FASSET
                 Try
                     Dim ptr As IntPtr
                     Dim size = Marshal.SizeOf(Me)
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(str.PadRight(CInt(size)))
                     hStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
 
