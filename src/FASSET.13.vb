@@ -130,12 +130,14 @@ Partial Public Class FASSET
 					Dim intSize As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
 					Dim arr(Marshal.SizeOf(Of QDBIStruct)(Me) - 1) As Byte
 					Dim ptr As IntPtr = Marshal.AllocHGlobal(intSize)
-
-					' Every array field must already hold exactly its SizeConst length before this
-					' call, because the marshaler rejects an embedded array of a different length.
-					Marshal.StructureToPtr(Of QDBIStruct)(Me, ptr, True)
-					Marshal.Copy(ptr, arr, 0, intSize)
-					Marshal.FreeHGlobal(ptr)
+					Try
+						' Every array field must already hold exactly its SizeConst length before this
+						' call, because the marshaler rejects an embedded array of a different length.
+						Marshal.StructureToPtr(Of QDBIStruct)(Me, ptr, True)
+						Marshal.Copy(ptr, arr, 0, intSize)
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 					Return ByteArrayToString(arr)
 				Catch ex As Exception
 					' MsgBox blocks until the user dismisses it, and only then is the exception
@@ -303,11 +305,11 @@ Partial Public Class FASSET
 
 #Region "Public Methods"
 		''' <summary>
-		''' This compares against "QDBI" exactly, with no trimming or case change, unlike AsString.
-		''' Any other value, including Nothing or "qdbi", returns the HP record size.
+		''' This trims and upper-cases the format before comparing against "QDBI", as AsString does.
+		''' Any other value, including Nothing, returns the HP record size.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Marshal.SizeOf(sQDBIInt)
 				Catch ex As Exception
