@@ -110,11 +110,14 @@ Partial Public Class FASSET
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    ' The structure is written into unmanaged memory so it can be read back as the
-                    ' raw fixed-width byte image.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        ' The structure is written into unmanaged memory so it can be read back as the
+                        ' raw fixed-width byte image.
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' The returned text holds one character per byte of the marshalled record.
                     Return ByteArrayToString(arr)
