@@ -45,9 +45,9 @@ Partial Public Class FASSET
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact, so "qdbi" or " QDBI" get the HP size, while AsString and
-            ' FromString trim and upper-case the token first.
-            If DataFormatString = "QDBI" Then
+            ' The token is trimmed and upper-cased first, as AsString and FromString do, so
+            ' "qdbi" or " QDBI" get the QDBI size.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
