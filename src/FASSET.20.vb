@@ -255,11 +255,11 @@ Partial Public Class FASSET
             Friend Function FromString(str As String) As HPStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' str must be at least as long as the layout (230 characters here),
-                    ' because PtrToStructure reads that many bytes from the ANSI copy whatever
-                    ' the string length. Characters outside the ANSI code page are replaced
-                    ' during the copy.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' A shorter str is padded with spaces to the layout width (230 characters
+                    ' here), because PtrToStructure reads that many bytes from the ANSI copy
+                    ' whatever the string length. Characters outside the ANSI code page are
+                    ' replaced during the copy.
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str?.PadRight(size))
                     Dim retObject As HPStruct = CType(Marshal.PtrToStructure(ptr, [GetType]), HPStruct)
                     ' The memory is freed only after PtrToStructure has copied the fields into
                     ' managed arrays, so freeing it cannot affect retObject.
