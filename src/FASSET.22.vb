@@ -49,11 +49,14 @@ Partial Public Class FASSET
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    ' The struct is copied into unmanaged memory because Marshal.Copy can only
-                    ' read the packed bytes from a pointer.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        ' The struct is copied into unmanaged memory because Marshal.Copy can only
+                        ' read the packed bytes from a pointer.
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>FASSET and structure>D_RCPT_GRP_DESC.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
@@ -145,9 +148,12 @@ Partial Public Class FASSET
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>FASSET and structure>D_RCPT_GRP_DESC.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
