@@ -420,7 +420,7 @@ Partial Public Class FASSET
 				Try
 					Dim lix As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' Allocate an unmanaged memory buffer 
-					Dim lptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim lptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lix)))
 					' This value is replaced by the PtrToStructure result. The New only
 					' declares the type.
 					Dim lobj As New HPStruct
