@@ -57,6 +57,7 @@ Partial Public Class FASSET
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim SizeOf As Integer = Marshal.SizeOf(Me)
+                    If str IsNot Nothing AndAlso str.Length < SizeOf Then str = str.PadRight(SizeOf)
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
                     ' PtrToStructure reads exactly one record length from the ANSI copy of str,
                     ' regardless of how long str is.
