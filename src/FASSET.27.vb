@@ -238,15 +238,16 @@ Partial Public Class FASSET
                     ' bytes because one-byte fields leave no padding, so nothing stale reaches
                     ' the copy.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
+                    Try
+                        'copy the structure to unmanaged memory
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
 
-                    'copy the structure to unmanaged memory
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-
-                    'copy from unmanaged to managed memory
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, size)
-
-                    'free unmanaged memory
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                        'copy from unmanaged to managed memory
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, size)
+                    Finally
+                        'free unmanaged memory
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     'call user-defined function to put everything together as a string
                     Return ByteArrayToString(bytes)
