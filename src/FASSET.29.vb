@@ -261,13 +261,13 @@ Partial Public Class FASSET
                 End Try
             End Function
             ''' <summary>
-            ''' The input must hold at least the 14-character record, and anything after that length
-            ''' is not read.
+            ''' A shorter input is padded with blanks to the 14-character record, and anything after
+            ''' that length is not read.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str.PadRight(iSize))
                     Dim aStruct As HPStruct = Marshal.PtrToStructure(ptr, Me.GetType)
                     Marshal.FreeHGlobal(ptr)
                     Return aStruct
@@ -319,12 +319,11 @@ Partial Public Class FASSET
         End Sub
 
         ''' <summary>
-        ''' The format match here is exact and case-sensitive, unlike AsString and FromString, which
-        ''' trim and uppercase first. " qdbi" returns the HP size here but selects the QDBI layout
-        ''' there. Any other value, including Nothing, gives the HP size.
+        ''' The format name is trimmed and uppercased, as in AsString and FromString, so " qdbi"
+        ''' returns the QDBI size. Any other value, including Nothing, gives the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
