@@ -165,11 +165,14 @@ Partial Public Class FASSET
                     Dim byteArray(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrForMarshal As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(nSize)
 
-                    ' Field order fixes the offsets, so reordering or resizing a field moves every
-                    ' field after it in the record.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrForMarshal, True)
-                    Runtime.InteropServices.Marshal.Copy(ptrForMarshal, byteArray, 0, nSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptrForMarshal)
+                    Try
+                        ' Field order fixes the offsets, so reordering or resizing a field moves every
+                        ' field after it in the record.
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrForMarshal, True)
+                        Runtime.InteropServices.Marshal.Copy(ptrForMarshal, byteArray, 0, nSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptrForMarshal)
+                    End Try
 
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception
