@@ -312,14 +312,14 @@ Partial Public Class FASSET
         End Sub
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the 67-byte size. AsString and FromString trim and
-        ''' upper-case the format, but this value is compared as given, so "qdbi" or Nothing gives
-        ''' the 42-byte HP size.
+        ''' The format is trimmed and upper-cased as in AsString and FromString, so "QDBI" in any
+        ''' case selects the 67-byte size, and any other value, including Nothing, gives the
+        ''' 42-byte HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'This function determines the size of the given record and 
             'returns as integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 'QDBI size
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
