@@ -53,9 +53,10 @@ Partial Public Class FASSET
         ''' sizeof calls to match the argument needed for the compiler
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The match is exact and case-sensitive with no Trim, unlike AsString and FromString,
-            ' so " qdbi" here returns the MPE size. Char is marshaled as one ANSI byte, so MPE is
+            ' The match ignores case and surrounding spaces, like AsString and FromString,
+            ' so " qdbi" here returns the QDBI size. Char is marshaled as one ANSI byte, so MPE is
             ' 44 bytes (2 + 10 + 30 + 2) and QDBI is 71 (3 + 10 + 30 + 4 + 8 + 8 + 8).
+            DataFormatString = Trim(UCase(DataFormatString))
             If DataFormatString = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
@@ -538,7 +539,7 @@ Partial Public Class FASSET
         ''' sizeof calls to match the argument needed for the compiler
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The comparison is exact and case-sensitive with no Trim, as in ASSET_DESC.GetSize.
+            ' The comparison is exact and case-sensitive with no Trim.
             ' Any other value gives the MPE size.
             If DataFormatString = "QDBI" Then
                 Try
