@@ -342,9 +342,9 @@ Partial Public Class FASSET
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact and case-sensitive, unlike the one in AsString and
-            ' FromString. "qdbi" or " QDBI" returns the MPE size.
-            If DataFormatString = "QDBI" Then
+            ' The format name is trimmed and upper-cased, as in AsString and FromString, so
+            ' "qdbi" or " QDBI" returns the QDBI size.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
