@@ -55,11 +55,11 @@ Partial Public Class GLDSYS
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Unlike AsString and FromString, this compares the format exactly, without trimming or
-        ''' upper-casing, so "qdbi" or " QDBI" get the HP size.
+        ''' Like AsString and FromString, this trims and upper-cases the format before comparing,
+        ''' so "qdbi" or " QDBI" get the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As System.Exception
@@ -253,9 +253,12 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arr(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As System.Exception
                     Global.Microsoft.VisualBasic.MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_REQ_RULE_ACCT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -265,9 +268,9 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As GLDSYS.D_REQ_RULE_ACCT.HPStruct
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str IsNot Nothing, str.PadRight(size), Nothing))
                     ' PtrToStructure reads the full layout size from the ANSI copy of str, so str
-                    ' must hold at least the whole HP layout of 68 characters.
+                    ' is padded with spaces to the whole HP layout of 68 characters.
                     Dim hpRecord As GLDSYS.D_REQ_RULE_ACCT.HPStruct = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return hpRecord
