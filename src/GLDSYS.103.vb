@@ -96,16 +96,15 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' Returns the marshalled record length for the layout; only the exact text "QDBI"
-        ''' selects the database size.
+        ''' Returns the marshalled record length for the layout; "QDBI" in any case and with
+        ''' surrounding spaces selects the database size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim size As Integer
 
-            ' Only the exact text "QDBI" selects the database size here. AsString and
-            ' FromString trim and upper-case the format first, so a value such as "qdbi "
-            ' picks QDBI there but the HP size here.
-            If DataFormatString = "QDBI" Then
+            ' The format is trimmed and upper-cased as in AsString and FromString, so a value
+            ' such as "qdbi " picks the QDBI size here as it picks QDBI there.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     size = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
