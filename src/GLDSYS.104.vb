@@ -40,9 +40,12 @@ Partial Public Class GLDSYS
                     Dim arrSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(arrSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, arrSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, arrSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes one character, so the string length always equals the
                     ' record's byte size.
                     Return ByteArrayToString(byteArray)
@@ -61,9 +64,9 @@ Partial Public Class GLDSYS
                 Try
                     Dim arrSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' PtrToStructure reads SizeOf(Me) bytes whatever the string length, so str
-                    ' must be at least one full record long. StringToHGlobalAnsi adds only a
-                    ' terminator, not padding.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ' is padded with spaces to at least one full record. StringToHGlobalAnsi adds
+                    ' only a terminator, not padding.
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(arrSize))
                     ' This returns a new value and leaves Me unchanged, so callers must use the
                     ' result.
                     Dim retstruct As QDBIStruct = CType(
@@ -182,9 +185,9 @@ Partial Public Class GLDSYS
         '// this returns the maximum data size for this structure with no views
         Public Shared Function GetSize(DataFormatString As String) As Int32
 
-            ' This is an exact, case-sensitive match. "qdbi", " QDBI" and Nothing all get the HP
-            ' size here, while AsString trims and upper-cases before comparing.
-            If DataFormatString = "QDBI" Then
+            ' Like AsString, this trims and upper-cases before comparing, so " qdbi " gets the
+            ' QDBI size, while Nothing gets the HP size.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
