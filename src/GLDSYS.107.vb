@@ -102,9 +102,8 @@ Partial Public Class GLDSYS
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The format is compared exactly as given, while AsString trims and upper-cases it
-            ' first, so "qdbi" here returns the HP size.
-            If DataFormatString = "QDBI" Then
+            ' The format is trimmed and upper-cased before the comparison, as in AsString.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
