@@ -77,9 +77,9 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim length As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
                     ' PtrToStructure copies a full SizeOf(Me) bytes, 178 here, from the ANSI copy
-                    ' of str. So str is expected to hold at least one whole record with one
+                    ' of str. So a shorter str is first padded with spaces to one whole record, with one
                     ' character per byte, as AsString produces. Binary COMP and COMP-3 bytes
                     ' travel inside the string as characters.
                     Dim tmp = System.Runtime.InteropServices.Marshal.PtrToStructure(IntPtr, (Me).GetType())
@@ -175,9 +175,9 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim length As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
-                    ' Reads SizeOf(Me), 227 bytes, so str is expected to hold a full QDBI record
-                    ' of one character per byte.
+                    Dim IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
+                    ' Reads SizeOf(Me), 227 bytes, so a shorter str is first padded with spaces to a
+                    ' full QDBI record of one character per byte.
                     Dim tmp = System.Runtime.InteropServices.Marshal.PtrToStructure(IntPtr, (Me).GetType())
                     Dim ret = If(tmp Is Nothing, CType((New QDBIStruct()), QDBIStruct), CType(tmp, QDBIStruct))
                     ' Must stay after PtrToStructure, which has already copied the data out.
