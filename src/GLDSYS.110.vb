@@ -110,9 +110,9 @@ Partial Public Class GLDSYS
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI, one byte per character. PtrToStructure
-                    ' reads a full layout's worth of bytes from this buffer, so str must
-                    ' supply at least that many characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' reads a full layout's worth of bytes from this buffer, so str is
+                    ' padded with spaces to at least that many characters.
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str.PadRight(iSize))
                     Dim obj As Object
                     obj = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim dummy As HPStruct
