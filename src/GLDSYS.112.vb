@@ -216,7 +216,7 @@ Partial Public Class GLDSYS
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
@@ -234,8 +234,8 @@ Partial Public Class GLDSYS
         End Function
 
         Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
-            ' AsString and FromString trim and upper-case the format name. GetSize compares it
-            ' exactly, so "qdbi" or " QDBI" gives the HP size there but the QDBI layout here.
+            ' AsString and FromString trim and upper-case the format name. GetSize does the
+            ' same, so "qdbi" or " QDBI" gives the QDBI size there and the QDBI layout here.
             Dim strFormat As String = Trim(UCase(DataFormatString))
             If strFormat = "QDBI" Then
                 Try
