@@ -199,10 +199,10 @@ Partial Public Class GLDSYS
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The format is compared exactly as given, without the Trim and UCase that AsString
-            ' and FromString apply, so " qdbi " returns the HP size here. Any other value,
-            ' including Nothing or an empty string, also returns the HP size.
-            If DataFormatString = "QDBI" Then
+            ' Case and surrounding spaces are ignored, as in AsString and FromString, so " qdbi "
+            ' returns the QDBI size here. Any other value, including Nothing or an empty string,
+            ' returns the HP size.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
@@ -384,9 +384,12 @@ Partial Public Class GLDSYS
                     Dim mySize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim myBytes As Byte() = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(mySize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myIntPtr, myBytes, 0, mySize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myIntPtr, myBytes, 0, mySize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    End Try
                     Return ByteArrayToString(myBytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_VENDOR_COMMENT.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
