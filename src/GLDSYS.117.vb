@@ -125,13 +125,16 @@ Partial Public Class GLDSYS
                     bytLen = Marshal.SizeOf(Me)
                     Dim ar(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(bytLen)
-                    ' Each Char array is written as its fixed number of ANSI bytes at its offset
-                    ' in the unmanaged block.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, ar, 0, bytLen)
-                    ' The block is released only after Marshal.Copy has taken the bytes. Freeing
-                    ' it earlier would copy from released memory.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        ' Each Char array is written as its fixed number of ANSI bytes at its offset
+                        ' in the unmanaged block.
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, ar, 0, bytLen)
+                    Finally
+                        ' The block is released only after Marshal.Copy has taken the bytes. Freeing
+                        ' it earlier would copy from released memory.
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(ar)
                 Catch excp As Exception
                     ' The message box waits for the user before the exception is raised.
@@ -300,11 +303,14 @@ Partial Public Class GLDSYS
                     bytLen = Marshal.SizeOf(Me)
                     Dim ar(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(bytLen)
-                    ' The fields are written at the offsets of this layout, so the same data lands
-                    ' at different positions than in HPStruct.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, ar, 0, bytLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        ' The fields are written at the offsets of this layout, so the same data lands
+                        ' at different positions than in HPStruct.
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, ar, 0, bytLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(ar)
                 Catch excp As Exception
                     ' The message text names D_VENDOR_EXT and does not say which of the two
