@@ -217,9 +217,12 @@ Partial Public Class GLDSYS
                         Dim myBuff(Marshal.SizeOf(Me) - 1) As Byte
                         Dim myPtr As IntPtr = Marshal.AllocHGlobal(myLen)
 
-                        Marshal.StructureToPtr(Me, myPtr, True)
-                        Marshal.Copy(myPtr, myBuff, 0, myLen)
-                        Marshal.FreeHGlobal(myPtr)
+                        Try
+                            Marshal.StructureToPtr(Me, myPtr, True)
+                            Marshal.Copy(myPtr, myBuff, 0, myLen)
+                        Finally
+                            Marshal.FreeHGlobal(myPtr)
+                        End Try
                         Return ByteArrayToString(myBuff)
                     Catch ex As Exception
                         ' Same handling as FromString: a blocking message box first, then an
@@ -231,12 +234,15 @@ Partial Public Class GLDSYS
 
                 ''' <summary>
                 ''' Me only supplies the type, and the result is a new structure. str is copied as
-                ''' ANSI bytes and read from its start, so it must hold one whole record of 218
-                ''' characters, one byte each.
+                ''' ANSI bytes and read from its start. A shorter string is padded with blanks to one
+                ''' whole record of 218 characters, one byte each.
                 ''' </summary>
                 Friend Function FromString(ByVal str As String) As HPStruct
                     Try
                         Dim myLen As Integer = Marshal.SizeOf(Me)
+                        If str IsNot Nothing AndAlso str.Length < myLen Then
+                            str = str.PadRight(myLen)
+                        End If
                         Dim myBuff As IntPtr = Marshal.StringToHGlobalAnsi(str)
                         Dim newHPStruct As HPStruct
                         newHPStruct = CType(Marshal.PtrToStructure(myBuff, Me.GetType()), HPStruct)
