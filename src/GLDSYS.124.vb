@@ -21,9 +21,9 @@ Partial Public Class GLDSYS
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' This is an exact, case-sensitive match, unlike AsString and FromString, which trim
-            ' and upper-case first. Any other value, including "qdbi", gets the HP size.
-            If DataFormatString = "QDBI" Then
+            ' The value is trimmed and upper-cased first, as in AsString and FromString. Any other
+            ' value gets the HP size.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' The size comes from the marshalling layout of QDBIStruct: 3+4+2+8+8+8+8+8 =
                     ' 49 chars.
@@ -245,7 +245,7 @@ Partial Public Class GLDSYS
                     Dim lSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts str to ANSI bytes before the record is read
                     ' from them. str is expected to hold one full record of GetSize chars.
-                    Dim lIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim lIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str?.PadRight(lSize))
                     ' PtrToStructure returns a boxed object, and Option Strict Off lets it be
                     ' assigned to HPStruct without an explicit cast.
                     Dim lStuff As HPStruct = Marshal.PtrToStructure(lIntPtr, Me.GetType)
@@ -338,7 +338,7 @@ Partial Public Class GLDSYS
 
                 Try
                     Dim lSize As Integer = Marshal.SizeOf(Me)
-                    Dim lIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim lIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str?.PadRight(lSize))
                     ' PtrToStructure returns a boxed object, and Option Strict Off allows the
                     ' implicit conversion to QDBIStruct.
                     Dim lStuff As QDBIStruct = Marshal.PtrToStructure(lIntPtr, Me.GetType)
