@@ -4,8 +4,8 @@ Partial Public Class GLDSYS
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim intSize As Integer
-            ' Any value other than "QDBI", including Nothing, takes the HP layout branch.
-            If DataFormatString = "QDBI" Then
+            ' Any value other than "QDBI" (ignoring case and surrounding spaces), including Nothing, takes the HP layout branch.
+            If String.Equals(Trim(DataFormatString), "QDBI", StringComparison.OrdinalIgnoreCase) Then
                 Try
                     ' Marshal.SizeOf reports the unmanaged, marshaled byte size of the layout,
                     ' which can differ from the managed size.
