@@ -89,9 +89,9 @@ Partial Public Class GLDSYS
         End Sub
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim Size As Integer
-            ' This comparison is exact. Unlike AsString and FromString, it does not trim or
-            ' upper-case, so "qdbi" or "QDBI " returns the 78-byte MPE size.
-            If DataFormatString = "QDBI" Then
+            ' Like AsString and FromString, this comparison trims and upper-cases, so "qdbi" or
+            ' "QDBI " returns the 93-byte QDBI size.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Size = Marshal.SizeOf(sQDBIInt)
                 Catch ex1 As Exception
