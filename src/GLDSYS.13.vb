@@ -58,9 +58,9 @@ Partial Public Class GLDSYS
 		''' Returns the size of the packed structure for the given format
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			' This is an exact, case-sensitive match, unlike AsString, which trims and
-			' upper-cases. "qdbi" or " QDBI" here reports the HP layout size.
-			If DataFormatString = "QDBI" Then
+			' This trims and upper-cases, as AsString does, so "qdbi" or " QDBI" here
+			' reports the QDBI layout size.
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Marshal.SizeOf(sQDBIInt)
 				Catch ex As Exception
