@@ -150,9 +150,9 @@ Partial Public Class GLDSYS
                     Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi copies str into unmanaged memory through the ANSI code
                     ' page, adding one terminating null. PtrToStructure then reads a full record
-                    ' from that buffer, so str must hold at least one whole record of 64
-                    ' characters.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ' from that buffer, so a shorter str is first padded with blanks to the full
+                    ' 64 characters.
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(Runtime.InteropServices.Marshal.SizeOf(Me)))
                     Dim rec As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     FromString = rec
@@ -251,9 +251,9 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' PtrToStructure reads a full record from this buffer, so str must hold at
-                    ' least one whole QDBI record of 77 characters.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ' PtrToStructure reads a full record from this buffer, so a shorter str is
+                    ' first padded with blanks to one whole QDBI record of 77 characters.
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(Runtime.InteropServices.Marshal.SizeOf(Me)))
                     Dim rec As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     FromString = rec
@@ -352,10 +352,9 @@ Partial Public Class GLDSYS
         ''' <param name="DataFormatString"></param>
         ''' <returns></returns>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact and case-sensitive, while AsString and FromString trim and
-            ' uppercase the format first. Any other text, including "qdbi" or " QDBI", returns the
-            ' HP size.
-            If DataFormatString = "QDBI" Then
+            ' The format is trimmed and uppercased, as in AsString and FromString. Any other text
+            ' returns the HP size.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
