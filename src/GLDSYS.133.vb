@@ -27,9 +27,9 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim retVal As Integer
 
-            ' Unlike AsString and FromString, the code is compared as given, without Trim or
-            ' UCase. A value such as "qdbi" therefore gets the 72-character size here.
-            If DataFormatString = "QDBI" Then
+            ' As in AsString and FromString, case and surrounding blanks are ignored, so a value
+            ' such as "qdbi" gets the QDBI size here.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     retVal = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception
@@ -287,9 +287,12 @@ Partial Public Class GLDSYS
                     Dim a(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(size)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, a, 0, size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, a, 0, size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes one character through Chr, so the string has exactly as
                     ' many characters as the record has bytes. Bytes above 127 are mapped through
                     ' the current ANSI code page.
