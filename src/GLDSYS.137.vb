@@ -287,11 +287,14 @@ Partial Public Class GLDSYS
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     Dim Buffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim Ptr As IntPtr = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    ' The bytes are copied out before the unmanaged block is freed on the next
-                    ' line.
-                    Marshal.Copy(Ptr, Buffer, 0, Size)
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        ' The bytes are copied out before the unmanaged block is freed in the
+                        ' Finally block.
+                        Marshal.Copy(Ptr, Buffer, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
                     ' Because each byte becomes one character, the returned string is as long as
                     ' the record, 182 characters.
                     Return ByteArrayToString(Buffer)
