@@ -156,12 +156,15 @@ Partial Public Class GLDSYS
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iLength)
+                    Try
                     ' StructureToPtr writes the fixed arrays as ANSI bytes into the unmanaged
                     ' buffer. Copy then moves exactly iLength bytes into arr.
                     Marshal.StructureToPtr(Me, ptr, True)
                     Marshal.Copy(ptr, arr, 0, iLength)
-                    ' The buffer is freed only after the copy, since arr is the only copy kept.
+                    Finally
+                    ' The buffer is freed after the copy, or if marshaling fails, since arr is the only copy kept.
                     Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(arr)
                 Catch ex As System.Exception
