@@ -122,15 +122,16 @@ Partial Public Class GLDSYS
 
                     '' Allocate some memory for the structure
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iLen)
+                    Try
+                        '' Marshall it
+                        Marshal.StructureToPtr(Me, ptr, True)
 
-                    '' Marshall it
-                    Marshal.StructureToPtr(Me, ptr, True)
-
-                    '' Copy to the byte array just created
-                    Marshal.Copy(ptr, arr, 0, iLen)
-
-                    '' Deallocate memory 
-                    Marshal.FreeHGlobal(ptr)
+                        '' Copy to the byte array just created
+                        Marshal.Copy(ptr, arr, 0, iLen)
+                    Finally
+                        '' Deallocate memory 
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     '' Give back the string representation of this structure
                     Return ByteArrayToString(arr)
