@@ -245,9 +245,12 @@ Partial Public Class GLDSYS
                     Dim ptrCallStack As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(lenCallStack)
                     ' The fields are marshalled into unmanaged memory and then copied back into a
                     ' byte array. The buffer is freed only after Copy has read it.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrCallStack, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptrCallStack, arrbCallStack, 0, lenCallStack)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrCallStack)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrCallStack, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptrCallStack, arrbCallStack, 0, lenCallStack)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrCallStack)
+                    End Try
 
                     Return ByteArrayToString(arrbCallStack)
 
