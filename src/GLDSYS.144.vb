@@ -111,13 +111,16 @@ Partial Public Class GLDSYS
                     Dim bufferSize = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim buffer As Byte() = New Byte(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim pBuffer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(bufferSize)
-                    ' The marshaller writes each character array as exactly SizeConst bytes at its
-                    ' field offset.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, pBuffer, True)
-                    Runtime.InteropServices.Marshal.Copy(pBuffer, buffer, 0, bufferSize)
-                    ' The unmanaged buffer is released before the conversion. Only the managed
-                    ' copy is used from here on.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(pBuffer)
+                    Try
+                        ' The marshaller writes each character array as exactly SizeConst bytes at its
+                        ' field offset.
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, pBuffer, True)
+                        Runtime.InteropServices.Marshal.Copy(pBuffer, buffer, 0, bufferSize)
+                    Finally
+                        ' The unmanaged buffer is released before the conversion. Only the managed
+                        ' copy is used from here on.
+                        Runtime.InteropServices.Marshal.FreeHGlobal(pBuffer)
+                    End Try
 
                     AsString = ByteArrayToString(buffer)
 
