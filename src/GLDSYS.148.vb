@@ -80,7 +80,7 @@ Partial Public Class GLDSYS
                     Dim hpsize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is copied as one ANSI byte per character, followed by a
                     ' terminating null.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(hpsize))
                     ' Me supplies only the type to read. The structure is filled from the ANSI
                     ' copy of str in declaration order.
                     Dim result As HPStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
@@ -133,13 +133,13 @@ Partial Public Class GLDSYS
 
         ''' <summary>
         ''' Returns the fixed record length in characters for the named layout. Any name other than
-        ''' exactly "QDBI" gives the host size.
+        ''' "QDBI", after trimming and ignoring case, gives the host size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim size As Integer
-            ' This comparison is exact and case-sensitive, unlike AsString and FromString. For
-            ' example, "qdbi" returns the host size of 116, not 129.
-            If DataFormatString = "QDBI" Then
+            ' Trimmed and upper-cased before comparing, as in AsString and FromString. For
+            ' example, " qdbi" returns the database size of 129.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     size = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
