@@ -254,10 +254,10 @@ Partial Public Class GLDSYS
 #Region "File/Form Common Functions"
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The name is not trimmed or upper-cased here, unlike in AsString and FromString.
-            ' Only the exact text "QDBI" picks the QDBI size, and anything else, including
+            ' The name is trimmed and upper-cased here, as in AsString and FromString.
+            ' Only "QDBI" picks the QDBI size, and anything else, including
             ' Nothing, gives the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
