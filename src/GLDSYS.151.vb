@@ -145,14 +145,17 @@ Partial Public Class GLDSYS
                     Dim mySize As Integer = Marshal.SizeOf(Me)
                     Dim myBytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim myBuffer As IntPtr = Marshal.AllocHGlobal(mySize)
-                    ' Each Char array must hold exactly SizeConst elements for the marshaller
-                    ' to fill its slot. A shorter array raises an exception here rather than
-                    ' producing a short record.
-                    Marshal.StructureToPtr(Me, myBuffer, True)
-                    Marshal.Copy(myBuffer, myBytes, 0, mySize)
-                    ' The buffer is freed only after its bytes are copied out; reading
-                    ' myBuffer after this line would touch released memory.
-                    Marshal.FreeHGlobal(myBuffer)
+                    Try
+                        ' Each Char array must hold exactly SizeConst elements for the marshaller
+                        ' to fill its slot. A shorter array raises an exception here rather than
+                        ' producing a short record.
+                        Marshal.StructureToPtr(Me, myBuffer, True)
+                        Marshal.Copy(myBuffer, myBytes, 0, mySize)
+                    Finally
+                        ' The buffer is freed only after its bytes are copied out; reading
+                        ' myBuffer after this line would touch released memory.
+                        Marshal.FreeHGlobal(myBuffer)
+                    End Try
                     Return ByteArrayToString(myBytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>M_REQ_USER.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
@@ -165,8 +168,8 @@ Partial Public Class GLDSYS
                     ' The ANSI copy adds a terminating null, and PtrToStructure then reads
                     ' Marshal.SizeOf bytes from it. The caller must pass at least 182
                     ' characters, each within the ANSI code page, so the read stays within the
-                    ' copied text.
-                    Dim myBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' copied text; shorter text is padded with spaces to the layout width.
+                    Dim myBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                     Dim myTempObj As Object = Marshal.PtrToStructure(myBuffer, Me.GetType)
                     Dim myObj As HPStruct = CType(myTempObj, HPStruct)
                     ' PtrToStructure has already copied the data into a managed value, so
@@ -256,9 +259,12 @@ Partial Public Class GLDSYS
                     Dim mySize As Integer = Marshal.SizeOf(Me)
                     Dim myBytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim myBuffer As IntPtr = Marshal.AllocHGlobal(mySize)
-                    Marshal.StructureToPtr(Me, myBuffer, True)
-                    Marshal.Copy(myBuffer, myBytes, 0, mySize)
-                    Marshal.FreeHGlobal(myBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, myBuffer, True)
+                        Marshal.Copy(myBuffer, myBytes, 0, mySize)
+                    Finally
+                        Marshal.FreeHGlobal(myBuffer)
+                    End Try
                     Return ByteArrayToString(myBytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>M_REQ_USER.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
