@@ -58,7 +58,7 @@ Partial Public Class GLDSYS
                     Dim StructSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' ANSI conversion gives one byte per character. This mirrors
                     ' ByteArrayToString, which turns each byte into one character.
-                    Dim tempPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim tempPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, Nothing, str.PadRight(StructSize)))
                     Dim tempObject As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(tempPtr, Me.GetType())
                     ' If nothing comes back, a blank structure is used; its arrays are Nothing,
                     ' not filled with spaces.
