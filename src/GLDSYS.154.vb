@@ -34,6 +34,8 @@ Partial Public Class GLDSYS
 			Friend Function FromString(str As String) As QDBIStruct
 				Try
 					Dim numbytes As Integer = Marshal.SizeOf(Me)
+					' Short text is padded with blanks so the buffer covers the whole layout.
+					If str IsNot Nothing AndAlso str.Length < numbytes Then str = str.PadRight(numbytes)
 					' The text is turned back into bytes through the ANSI code page, which pairs
 					' with the per-byte Chr used in ByteArrayToString.
 					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
