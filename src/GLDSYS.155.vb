@@ -43,9 +43,12 @@ Partial Public Class GLDSYS
                     Dim lSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(lSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, lSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, lSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch excep As Exception
                     ' The dialog is shown before rethrowing. The new exception carries the
@@ -130,9 +133,12 @@ Partial Public Class GLDSYS
                     Dim lSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(lSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, lSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, lSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch excep As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>PAYROLL_ENC.  message>" & excep.Message.ToString & "<stacktrace>" & excep.StackTrace.ToString)
