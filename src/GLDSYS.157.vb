@@ -278,9 +278,8 @@ Partial Public Class GLDSYS
             'Return the record size of the structure for the requested data format
             Dim returnSize As Integer
 
-            ' No trimming or uppercasing is applied here, unlike in AsString. A value that
-            ' AsString treats as QDBI, such as " qdbi ", can still get the HP size here.
-            If DataFormatString = "QDBI" Then
+            ' The value is trimmed and uppercased as in AsString, so " qdbi " gets the QDBI size.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     returnSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
