@@ -131,13 +131,16 @@ Partial Public Class GLDSYS
                     Dim ByteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim mPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(StructSize)
-                    ' Copies the fields into unmanaged memory as one-byte ANSI characters in
-                    ' declared order. That byte image is what becomes the record text.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, mPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(mPtr, ByteArray, 0, StructSize)
-                    ' Freed only after the bytes are copied out, since ByteArray is the only copy
-                    ' that survives.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(mPtr)
+                    Try
+                        ' Copies the fields into unmanaged memory as one-byte ANSI characters in
+                        ' declared order. That byte image is what becomes the record text.
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, mPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(mPtr, ByteArray, 0, StructSize)
+                    Finally
+                        ' Freed only after the bytes are copied out, since ByteArray is the only copy
+                        ' that survives.
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(mPtr)
+                    End Try
 
                     Return ByteArrayToString(ByteArray)
 
