@@ -92,9 +92,12 @@ Partial Public Class GLDSYS
                     Dim intPtr As IntPtr = Marshal.AllocHGlobal(size)
                     ' Each Char array must be exactly its SizeConst length. Otherwise marshaling
                     ' throws because the embedded array does not match the declared layout.
-                    Marshal.StructureToPtr(Me, intPtr, True)
-                    Marshal.Copy(intPtr, Str, 0, size)
-                    Marshal.FreeHGlobal(intPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, intPtr, True)
+                        Marshal.Copy(intPtr, Str, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(intPtr)
+                    End Try
                     AsString = ByteArrayToString(Str)
                 Catch exc As Exception
                     ' The error is shown to the user first, then raised again as an
