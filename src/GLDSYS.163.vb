@@ -56,8 +56,8 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' The input must hold at least the full record width, because PtrToStructure reads
-            ''' that many bytes from the ANSI copy of the string.
+            ''' Shorter input is padded with spaces to the full record width, because PtrToStructure
+            ''' reads that many bytes from the ANSI copy of the string.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -68,7 +68,7 @@ Partial Public Class GLDSYS
 
                     ' The string is converted to one byte per character, which matches the
                     ' one-byte-per-Char layout that AsString writes.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
 
                     myobj = Marshal.PtrToStructure(ptr, Me.GetType())
 
