@@ -49,11 +49,14 @@ Partial Public Class GLDSYS
                     Dim myBuffer(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iTypeSize)
-                    ' Writes each char array at its fixed offset, so the buffer is the record in
-                    ' field order.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, myBuffer, 0, iTypeSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        ' Writes each char array at its fixed offset, so the buffer is the record in
+                        ' field order.
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, myBuffer, 0, iTypeSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes exactly one character, so the text is as long as the
                     ' buffer and positions in the text match record offsets.
                     ReturnValue = ByteArrayToString(myBuffer)
@@ -162,9 +165,12 @@ Partial Public Class GLDSYS
                     Dim myBuffer(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iTypeSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, myBuffer, 0, iTypeSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, myBuffer, 0, iTypeSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ReturnValue = ByteArrayToString(myBuffer)
                 Catch objException As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>PO_HEADER.  message>" + objException.Message.ToString + "<stacktrace>" + objException.StackTrace.ToString)
