@@ -141,9 +141,9 @@ Partial Public Class GLDSYS
         ''' <returns>Returns the size of the structure in bytes including any filler bytes</returns>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' The match here is exact and case-sensitive, so "qdbi" or " QDBI" gets the HP size.
-            ' AsString and FromString trim and upper-case the format before matching.
-            If DataFormatString = "QDBI" Then
+            ' The format is trimmed and upper-cased before matching, as in AsString and
+            ' FromString, so "qdbi" or " QDBI" gets the QDBI size.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
