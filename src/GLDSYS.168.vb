@@ -185,9 +185,9 @@ Partial Public Class GLDSYS
         End Sub
         ''' <summary>Return the size of the record in the given data format.</summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact, without the Trim and UCase that AsString applies. So
-            ' "qdbi" here returns the HP size, while AsString would produce the QDBI layout.
-            If DataFormatString = "QDBI" Then
+            ' This comparison applies the same Trim and UCase as AsString, so both choose the
+            ' same layout for a given format name.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
