@@ -135,13 +135,13 @@ Partial Public Class GLDSYS
             End Function
             '_______________________________________________
             Friend Function FromString(ByVal str As String) As HPStruct
-                ' str must hold a full record. StringToHGlobalAnsi copies it one byte per
+                ' str shorter than a full record is padded with spaces. StringToHGlobalAnsi copies it one byte per
                 ' character in the system ANSI code page, and PtrToStructure then reads
                 ' Marshal.SizeOf(Me) bytes from that copy. Characters outside that code page do
                 ' not come back unchanged.
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
-                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(str.PadRight(structSize))
                     Dim functionReturnValue As HPStruct = Marshal.PtrToStructure(pStr, Me.[GetType]())
                     Marshal.FreeHGlobal(pStr)
                     Return functionReturnValue
@@ -230,10 +230,10 @@ Partial Public Class GLDSYS
             End Function
             '_______________________________________________
             Friend Function FromString(ByVal str As String) As QDBIStruct
-                ' Same precondition as HPStruct.FromString: str must cover the whole QDBI record.
+                ' Same as HPStruct.FromString: str shorter than the QDBI record is padded with spaces.
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
-                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(str.PadRight(structSize))
                     Dim functionReturnValue As QDBIStruct = Marshal.PtrToStructure(pStr, Me.[GetType]())
                     Marshal.FreeHGlobal(pStr)
                     Return functionReturnValue
