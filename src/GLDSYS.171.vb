@@ -82,13 +82,13 @@ Partial Public Class GLDSYS
 
             ''' <summary>
             ''' Rebuilds a record from text. The string is converted to ANSI bytes, and the first
-            ''' record-width bytes are read back as the fields, so str must be at least as long as
-            ''' the record.
+            ''' record-width bytes are read back as the fields. A str shorter than the record is
+            ''' padded with spaces to the record width first.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim structsize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim pointer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pointer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(structsize))
                     Dim test As HPStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(pointer, Me.GetType()), HPStruct)
                     ' Freed only after PtrToStructure has copied the fields into the returned
                     ' value.
@@ -305,12 +305,12 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' Returns the record width for a layout name. Only the exact text "QDBI" selects the
-        ''' database layout. Lowercase text, text with spaces or Nothing all give the host width.
-        ''' AsString, by contrast, trims and uppercases the name before it compares.
+        ''' Returns the record width for a layout name. The name is trimmed and uppercased before
+        ''' it is compared with "QDBI", which selects the database layout. Any other text or Nothing
+        ''' gives the host width. AsString compares the name the same way.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Dim structsize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                     Return structsize
