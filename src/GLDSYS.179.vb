@@ -40,9 +40,12 @@ Partial Public Class GLDSYS
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     Dim Arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Arr, 0, Size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Arr, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
                 Catch ex As Exception
                     ' The dialog blocks until dismissed. The exception is then replaced by an
@@ -55,9 +58,10 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim s As Integer = Marshal.SizeOf(Me)
-                    ' The text is converted to the system ANSI code page with a trailing null, so
-                    ' str should hold at least the full record length for every field to be read
-                    ' from it.
+                    ' The text is converted to the system ANSI code page with a trailing null. A
+                    ' shorter str is first padded with spaces to the full record length so every
+                    ' field is read from it.
+                    If str IsNot Nothing AndAlso str.Length < s Then str = str.PadRight(s)
                     Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
                     ' Fields are filled by position from the start of the buffer: RefDist takes
                     ' characters 0 to 2, RefYear 3 to 6, PrNo 7 to 12, and so on through
@@ -146,9 +150,12 @@ Partial Public Class GLDSYS
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     Dim Arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Arr, 0, Size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Arr, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>PO_REQ_ITEM.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -158,6 +165,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim s As Integer = Marshal.SizeOf(Me)
+                    If str IsNot Nothing AndAlso str.Length < s Then str = str.PadRight(s)
                     Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
                     ' Same positional read with the narrower widths: RefDist takes characters 0 to
                     ' 1, RefYear 2 to 3, PrNo 4 to 9.
