@@ -110,9 +110,9 @@ Partial Public Class GLDSYS
                     Dim iHPLen As Int32 = Marshal.SizeOf(Me)
                     Dim i As Object
                     ' PtrToStructure reads the full layout width from this buffer, so the string
-                    ' passed in must be at least that wide (38 here). Characters past the width
-                    ' are not read.
-                    Dim myPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' passed in is space-padded to at least that wide (38 here). Characters past
+                    ' the width are not read.
+                    Dim myPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iHPLen)))
 
                     i = Marshal.PtrToStructure(myPtr, Me.GetType)
                     If i Is Nothing Then obj2 = New HPStruct Else obj2 = CType(i, HPStruct)
