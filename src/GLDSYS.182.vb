@@ -58,9 +58,12 @@ Partial Public Class GLDSYS
                     ' fills it exactly.
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' Each byte becomes one character, so the text is always as long as the
                     ' record, e.g. 136 bytes give 136 characters.
