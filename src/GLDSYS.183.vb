@@ -118,7 +118,7 @@ Partial Public Class GLDSYS
 				Try
 					Dim Size As Integer = Marshal.SizeOf(Me)
 					'Get a pointer to new data for Type HPStruct
-					Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 					'Copy the string data at Ptr copy into this new structure
 					Dim NewHPStruct As HPStruct = CType(Marshal.PtrToStructure(Ptr,Me.GetType),HPStruct)
 					' PtrToStructure has already copied the data, so freeing Ptr does not affect
