@@ -91,9 +91,12 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arr(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As System.IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch err As System.Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>REV_CASH.  message>" _
@@ -115,9 +118,9 @@ Partial Public Class GLDSYS
                 Try
                     Dim tamanio As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes. PtrToStructure then reads a full
-                    ' record's worth of bytes from this buffer, so str must supply at least 165
-                    ' characters.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ' record's worth of bytes from this buffer, so a shorter str is first padded
+                    ' with blanks to 165 characters.
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, Nothing, str.PadRight(tamanio)))
                     Dim obj As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
                     ' PtrToStructure on a structure type returns a boxed copy. The fallback would
                     ' give a record whose arrays are all Nothing.
