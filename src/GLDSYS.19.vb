@@ -40,10 +40,13 @@ Partial Public Class GLDSYS
                     Dim BytesNeeded As Int32 = Marshal.SizeOf(Me)
                     Dim r(Marshal.SizeOf(Me) - 1) As Byte
                     Dim tmpPtr As IntPtr = Marshal.AllocHGlobal(BytesNeeded)
-                    Marshal.StructureToPtr(Me, tmpPtr, True)
-                    Marshal.Copy(tmpPtr, r, 0, BytesNeeded)
-                    ' Freed only after Marshal.Copy has moved the bytes into r.
-                    Marshal.FreeHGlobal(tmpPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, tmpPtr, True)
+                        Marshal.Copy(tmpPtr, r, 0, BytesNeeded)
+                    Finally
+                        ' Freed only after Marshal.Copy has moved the bytes into r.
+                        Marshal.FreeHGlobal(tmpPtr)
+                    End Try
                     ' Each byte becomes one character, so the string is exactly as long as the
                     ' layout in bytes.
                     Return ByteArrayToString(r)
@@ -60,10 +63,10 @@ Partial Public Class GLDSYS
                     Dim ptr As IntPtr
                     ' The ANSI copy uses one byte per character in the current code page, matching
                     ' the byte layout that AsString writes.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim st As HPStruct
                     ' PtrToStructure reads the full layout from the start of the buffer, so str
-                    ' should hold at least as many characters as the layout is wide (192 for this
+                    ' is padded to at least as many characters as the layout is wide (192 for this
                     ' one).
                     st = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     ' Freed only after PtrToStructure, because the returned structure is copied
@@ -135,9 +138,12 @@ Partial Public Class GLDSYS
                     Dim BytesNeeded As Int32 = Marshal.SizeOf(Me)
                     Dim r(Marshal.SizeOf(Me) - 1) As Byte
                     Dim tmpPtr As IntPtr = Marshal.AllocHGlobal(BytesNeeded)
-                    Marshal.StructureToPtr(Me, tmpPtr, True)
-                    Marshal.Copy(tmpPtr, r, 0, BytesNeeded)
-                    Marshal.FreeHGlobal(tmpPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, tmpPtr, True)
+                        Marshal.Copy(tmpPtr, r, 0, BytesNeeded)
+                    Finally
+                        Marshal.FreeHGlobal(tmpPtr)
+                    End Try
                     Return ByteArrayToString(r)
                 Catch ex As Exception
                     ' The text names AR_EXPECTED as in the HP layout, so it does not tell the two
@@ -152,7 +158,7 @@ Partial Public Class GLDSYS
                     Dim ptr As IntPtr
                     ' One byte per character in the current ANSI code page. A record must cover
                     ' all 185 positions of this layout.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim st As QDBIStruct
                     st = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     ' Freed after the structure has been copied out of the buffer.
