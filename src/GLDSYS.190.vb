@@ -124,10 +124,9 @@ Implements TELTANORNetBase.IMasterfileRetriever
 					Dim Length As Integer = Marshal.SizeOf(Me)
 
 					' StringToHGlobalAnsi writes one byte per character plus a terminating null.
-					' PtrToStructure then reads the full structure size from that buffer, so str
-					' must hold at least that many characters for every field to come from the
-					' input.
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					' PtrToStructure then reads the full structure size from that buffer, so a
+					' shorter str is first padded with spaces to that many characters.
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Length)))
 					Dim ss = Marshal.PtrToStructure(ptr, Me.GetType())
 
 					' When PtrToStructure returns Nothing, a default HPStruct with unset arrays is
