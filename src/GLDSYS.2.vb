@@ -166,9 +166,9 @@ Partial Public Class GLDSYS
 		End Structure
 		'New object required for mastefile dictionary in TELTANORDatabaseserver.
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			' This is an exact, case-sensitive match, so "qdbi" or "QDBI " get the HP size here.
+			' The format is trimmed and upper-cased here, so "qdbi" or "QDBI " get the QDBI size.
 			' AsString and FromString trim and upper-case the format before comparing.
-			If DataFormatString = "QDBI" Then
+			If Microsoft.VisualBasic.Trim(Microsoft.VisualBasic.UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
 				Catch Excp As Exception
