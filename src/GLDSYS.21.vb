@@ -127,9 +127,12 @@ Partial Public Class GLDSYS
 					Dim data(Marshal.SizeOf(Me) - 1) As Byte
 					Dim i As System.IntPtr
 					i = Marshal.AllocHGlobal(size)
-					Marshal.StructureToPtr(Me, i, True)
-					Marshal.Copy(i, data, 0, size)
-					Marshal.FreeHGlobal(i)
+					Try
+						Marshal.StructureToPtr(Me, i, True)
+						Marshal.Copy(i, data, 0, size)
+					Finally
+						Marshal.FreeHGlobal(i)
+					End Try
 					Return ByteArrayToString(data)
 				Catch e As System.Exception
 					' The message box blocks until the user closes it, and then the error is
@@ -143,10 +146,11 @@ Partial Public Class GLDSYS
 				Try
 					Dim size As Integer = Marshal.SizeOf(Me)
 					Dim i As System.IntPtr
-					' The string must hold at least one full record, 166 characters for this
-					' layout, because PtrToStructure reads that many bytes from an ANSI copy
-					' that is only the string length plus a terminator. Characters outside the
+					' A shorter string is padded with spaces to one full record, 166 characters
+					' for this layout, because PtrToStructure reads that many bytes from an ANSI
+					' copy that is only the string length plus a terminator. Characters outside the
 					' ANSI code page do not survive the conversion.
+					If str IsNot Nothing AndAlso str.Length < size Then str = str.PadRight(size)
 					i = Marshal.StringToHGlobalAnsi(str)
 					' This returns a new value and leaves Me unchanged, so callers must keep
 					' the result.
@@ -302,9 +306,12 @@ Partial Public Class GLDSYS
 					Dim data(Marshal.SizeOf(Me) - 1) As Byte
 					Dim i As System.IntPtr
 					i = Marshal.AllocHGlobal(size)
-					Marshal.StructureToPtr(Me, i, True)
-					Marshal.Copy(i, data, 0, size)
-					Marshal.FreeHGlobal(i)
+					Try
+						Marshal.StructureToPtr(Me, i, True)
+						Marshal.Copy(i, data, 0, size)
+					Finally
+						Marshal.FreeHGlobal(i)
+					End Try
 					Return ByteArrayToString(data)
 				Catch e As System.Exception
 					' These messages are the same as the HP version's, so the text alone does
@@ -317,6 +324,7 @@ Partial Public Class GLDSYS
 				Try
 					Dim size As Integer = Marshal.SizeOf(Me)
 					Dim i As System.IntPtr
+					If str IsNot Nothing AndAlso str.Length < size Then str = str.PadRight(size)
 					i = Marshal.StringToHGlobalAnsi(str)
 					Dim MyStruct1 As QDBIStruct = CType(Marshal.PtrToStructure(i, Me.GetType), QDBIStruct)
 					Marshal.FreeHGlobal(i)
