@@ -77,13 +77,16 @@ Partial Public Class GLDSYS
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    ' Each Char array is written as SizeConst single ANSI bytes at its fixed
-                    ' offset.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, iSize)
-                    ' arr already holds the copy, so freeing the buffer here does not affect the
-                    ' returned string.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        ' Each Char array is written as SizeConst single ANSI bytes at its fixed
+                        ' offset.
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, iSize)
+                    Finally
+                        ' arr already holds the copy, so freeing the buffer here does not affect the
+                        ' returned string.
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     ' The message box blocks until it is dismissed, and only then is the exception
@@ -213,9 +216,12 @@ Partial Public Class GLDSYS
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>BATCH.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
