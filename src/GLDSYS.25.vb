@@ -24,9 +24,12 @@ Partial Public Class GLDSYS
                     Dim arr(0 To Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' A failure in ByteArrayToString shows its own message box and throws. The
                     ' catch below then shows a second box and wraps that exception again.
@@ -175,12 +178,11 @@ Partial Public Class GLDSYS
 #End Region
 #Region " GetSize"
         ''' <summary>
-        ''' Unlike AsString and FromString, this test is exact. Only "QDBI" in capitals with no
-        ''' surrounding spaces returns the QDBI size. Any other value, including "qdbi" or "
-        ''' QDBI", returns the HP size.
+        ''' As in AsString and FromString, the format name is trimmed and upper-cased, so
+        ''' "qdbi" or " QDBI" returns the QDBI size. Any other value returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
 
                     GetSize = Marshal.SizeOf(sQDBIInt)
