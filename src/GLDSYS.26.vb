@@ -33,8 +33,8 @@ Partial Public Class GLDSYS
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero,
                     ' and PtrToStructure reads the structure's full width from that buffer, so str
-                    ' is expected to hold at least as many characters as the layout is wide.
-                    Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' is padded with blanks to at least as many characters as the layout is wide.
+                    Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(str.PadRight(Size))
                     RetVar = CType(Marshal.PtrToStructure(pointer, Me.GetType), BUDGET_CONTROL.HPStruct)
                     Marshal.FreeHGlobal(pointer)
                     FromString = RetVar
