@@ -41,9 +41,12 @@ Partial Public Class GLDSYS
                     Dim managedArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pointer As IntPtr = Marshal.AllocHGlobal(size)
 
-                    Marshal.StructureToPtr(Me, pointer, True)
-                    Marshal.Copy(pointer, managedArray, 0, size)
-                    Marshal.FreeHGlobal(pointer)
+                    Try
+                        Marshal.StructureToPtr(Me, pointer, True)
+                        Marshal.Copy(pointer, managedArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(pointer)
+                    End Try
 
                     ' Each byte becomes one character, so a 42-byte record gives a 42-character
                     ' string.
@@ -147,9 +150,12 @@ Partial Public Class GLDSYS
                     Dim managedArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pointer As IntPtr = Marshal.AllocHGlobal(size)
 
-                    Marshal.StructureToPtr(Me, pointer, True)
-                    Marshal.Copy(pointer, managedArray, 0, size)
-                    Marshal.FreeHGlobal(pointer)
+                    Try
+                        Marshal.StructureToPtr(Me, pointer, True)
+                        Marshal.Copy(pointer, managedArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(pointer)
+                    End Try
 
                     Return ByteArrayToString(managedArray)
                 Catch ex As Exception
@@ -259,13 +265,12 @@ Partial Public Class GLDSYS
 
 
         ''' <summary>
-        ''' Unlike AsString, this test is exact. Only "QDBI" in upper case with no spaces returns
-        ''' the QDBI size, so " qdbi " gets the HP size while AsString writes the QDBI layout for
-        ''' it.
+        ''' Like AsString, this test trims and ignores case, so " qdbi " gets the QDBI size,
+        ''' matching the layout AsString writes for it.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Returns the size of the structure.  Used for Allocating arrays of structures
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
