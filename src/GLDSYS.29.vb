@@ -352,9 +352,9 @@ Partial Public Class GLDSYS
 
           Dim iPtr As IntPtr
           ' StringToHGlobalAnsi writes one byte per character, which matches the one-byte-per-Char
-          ' layout. PtrToStructure then reads SizeOf bytes, so str should be at least that long
-          ' (122 characters for this layout).
-          iPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+          ' layout. PtrToStructure then reads SizeOf bytes, so str is padded with blanks to at least
+          ' that length (122 characters for this layout).
+          iPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(p1))
           Dim tObj As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(iPtr, Me.GetType), HPStruct)
           Runtime.InteropServices.Marshal.FreeHGlobal(iPtr)
 
