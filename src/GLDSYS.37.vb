@@ -217,11 +217,14 @@ Partial Public Class GLDSYS
                Dim bytArray(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 
                Dim nArrayPtr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(lSize)
-               Runtime.InteropServices.Marshal.StructureToPtr(Me, nArrayPtr, True)
-               ' The bytes are copied into a managed array so the unmanaged block can be freed
-               ' before the string is built.
-               Runtime.InteropServices.Marshal.Copy(nArrayPtr, bytArray, 0, lSize)
-               Runtime.InteropServices.Marshal.FreeHGlobal(nArrayPtr)
+               Try
+                  Runtime.InteropServices.Marshal.StructureToPtr(Me, nArrayPtr, True)
+                  ' The bytes are copied into a managed array so the unmanaged block can be freed
+                  ' before the string is built.
+                  Runtime.InteropServices.Marshal.Copy(nArrayPtr, bytArray, 0, lSize)
+               Finally
+                  Runtime.InteropServices.Marshal.FreeHGlobal(nArrayPtr)
+               End Try
 
                ' Each byte becomes one character, so the returned string is as long as the
                ' record, 1010 characters.
@@ -251,10 +254,10 @@ Partial Public Class GLDSYS
                ' a terminating null. Each character of a string made by AsString therefore goes
                ' back to one byte. Characters that code page cannot represent may not come back
                ' unchanged.
-               Dim nPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+               Dim nPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lSize)))
                ' PtrToStructure always reads the full structure size, 1010 bytes, from the
-               ' buffer. The input is expected to be at least that many characters long so that
-               ' every field is filled from the string.
+               ' buffer. A shorter input is padded with spaces to that length so that every
+               ' field is filled from the string.
                Dim o As Object = Runtime.InteropServices.Marshal.PtrToStructure(nPtr, Me.GetType)
                ' The fallback is a default HPStruct whose field arrays are Nothing, not
                ' blank-filled.
