@@ -134,8 +134,9 @@ Partial Public Class GLDSYS
                 Try
                     Dim passedSize As Integer = Marshal.SizeOf(Me)
                     ' The text is copied out as ANSI bytes plus a terminating zero. PtrToStructure
-                    ' then reads the full record length from that buffer, so str must carry at
-                    ' least 588 single-byte characters.
+                    ' then reads the full record length from that buffer, so a shorter str is
+                    ' padded with spaces to the record length first.
+                    str = str.PadRight(passedSize)
                     Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
                     ' Fields are filled in declaration order from consecutive bytes, so the line
                     ' must follow the same layout that AsString produces.
