@@ -70,10 +70,10 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' str should hold at least a full record, 280 characters for this layout.
-                    ' PtrToStructure reads the whole structure size from a buffer that holds only
-                    ' the string's characters plus a terminating zero.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' A shorter str is padded with spaces to a full record, 280 characters for
+                    ' this layout, because PtrToStructure reads the whole structure size from the
+                    ' buffer.
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str.PadRight(size))
                     Dim rStruct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return rStruct
@@ -164,9 +164,9 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' str should hold at least a full QDBI record, 283 characters, because
-                    ' PtrToStructure reads that many bytes from the buffer.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' A shorter str is padded with spaces to a full QDBI record, 283 characters,
+                    ' because PtrToStructure reads that many bytes from the buffer.
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str.PadRight(size))
                     Dim rStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return rStruct
