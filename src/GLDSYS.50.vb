@@ -184,9 +184,9 @@ Partial Public Class GLDSYS
                 ) As Integer
 
             Dim iLen As Integer
-            ' This comparison is exact and case-sensitive with no trimming, unlike AsString and
-            ' FromString. "qdbi" or " QDBI" returns the packed-layout size.
-            If DataFormatString = "QDBI" Then
+            ' The name is trimmed and upper-cased, and the same names as in AsString and
+            ' FromString select the zoned-layout size.
+            If Array.IndexOf(New String() {"QDBI", "DISKHP_IMAGE", "DISKWIN", "MSSQL", "INFORMIX"}, Trim(UCase(DataFormatString))) >= 0 Then
                 Try
                     iLen = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
@@ -213,12 +213,12 @@ Partial Public Class GLDSYS
                 ByVal DataFormatString As String
                 ) As String Implements IMasterfileRetriever.AsString
 
-            ' Only "QDBI", after trimming and upper-casing, selects the zoned-decimal layout. Any
-            ' other value, including an empty string, writes the packed layout. FromString also
-            ' reads DISKHP_IMAGE, DISKWIN, MSSQL and INFORMIX as the zoned layout, but here those
-            ' names produce the packed layout.
+            ' QDBI, DISKHP_IMAGE, DISKWIN, MSSQL and INFORMIX, after trimming and upper-casing,
+            ' select the zoned-decimal layout, as in FromString. Any other value, including an
+            ' empty string, writes the packed layout.
             Select Case Trim(UCase(DataFormatString))
-                Case "QDBI"
+                Case "QDBI", "DISKHP_IMAGE", "DISKWIN", "MSSQL",
+                        "INFORMIX"
                     Try
                         With sQDBIInt
                             ' A string field is first padded to at least its width, and a missing
