@@ -147,11 +147,13 @@ Partial Public Class GLDSYS
                     System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
                     System.Runtime.InteropServices.Marshal.Copy(ptr, bteBuf, 0, sng)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    ptr = IntPtr.Zero
 
                     ' The bytes are widened to characters here, not decoded as text, so the layout
                     ' offsets carry over unchanged into string positions.
                     AsString = ByteArrayToString(bteBuf)
                 Catch exc As Exception
+                    If ptr <> IntPtr.Zero Then System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     ' MsgBox blocks the calling thread until the dialog is closed, and only then
                     ' is the exception thrown. The caller gets an ApplicationException whose text
                     ' holds the original message and stack trace, but the original exception is
