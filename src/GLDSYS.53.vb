@@ -36,9 +36,12 @@ Partial Public Class GLDSYS
                     Dim QDBISize As Integer = Marshal.SizeOf(Me)
                     Dim byteData(System.Runtime.InteropServices.Marshal.SizeOf(Of GLDSYS.D_ACCT_SUM_CTL.QDBIStruct)(Me) - 1) As Byte
                     Dim nStruct As IntPtr = Marshal.AllocHGlobal(QDBISize)
-                    Marshal.StructureToPtr(Me, nStruct, True)
-                    Marshal.Copy(nStruct, byteData, 0, QDBISize)
-                    Marshal.FreeHGlobal(nStruct)
+                    Try
+                        Marshal.StructureToPtr(Me, nStruct, True)
+                        Marshal.Copy(nStruct, byteData, 0, QDBISize)
+                    Finally
+                        Marshal.FreeHGlobal(nStruct)
+                    End Try
                     ' Each byte becomes one character, so the string length always equals the
                     ' record width.
                     AsString = ByteArrayToString(byteData)
@@ -60,9 +63,9 @@ Partial Public Class GLDSYS
                     'Convert the string into the struct
                     Dim QDBISize As Integer = Marshal.SizeOf(Me)
                     ' The string goes into ANSI memory, one byte per character. PtrToStructure
-                    ' then reads the full record width from that memory, so str must be at least
-                    ' that long.
-                    Dim ptrQDBI As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' then reads the full record width from that memory, so a shorter str is
+                    ' first padded with blanks to that width.
+                    Dim ptrQDBI As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, Nothing, str.PadRight(QDBISize)))
                     ' PtrToStructure builds a new struct from the bytes, so the memory can be
                     ' freed straight after.
                     Dim newStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptrQDBI, (Me).GetType), QDBIStruct)
@@ -169,11 +172,11 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' This test is exact and case-sensitive, unlike AsString and FromString, which trim and
-        ''' uppercase first. Any other value, including "qdbi", reports the HP layout size.
+        ''' Like AsString and FromString, this test trims and uppercases first. Any other value
+        ''' reports the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If (DataFormatString = "QDBI") Then
+            If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch exception As Exception
