@@ -413,7 +413,7 @@ Partial Public Class GLDSYS
                     ' SizeOf(HPStruct) bytes from that buffer, so str is expected to carry the
                     ' full 284-character record.
                     Dim ptrBuf As IntPtr = System.Runtime.InteropServices.Marshal. _
-                        StringToHGlobalAnsi(str)
+                        StringToHGlobalAnsi(str.PadRight(iStrSize))
                     Dim tStructure As HPStruct = _
                        CType(System.Runtime.InteropServices.Marshal.PtrToStructure( _
                             ptrBuf, Me.GetType()), HPStruct)
