@@ -207,8 +207,9 @@ Partial Public Class GLDSYS
                 Try
                     Dim FixedSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is copied out as ANSI bytes, one per character, and
-                    ' PtrToStructure reads a full record's width from that buffer, so the input
-                    ' should hold at least 186 characters.
+                    ' PtrToStructure reads a full record's width from that buffer, so a shorter
+                    ' input is first padded with spaces to 186 characters.
+                    If str IsNot Nothing Then str = str.PadRight(FixedSize)
                     Dim pd As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
                     ' Me supplies only the target type here; its own field values are not read.
                     Dim tramp As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(pd, Me.GetType)
