@@ -48,11 +48,11 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' Unlike AsString and FromString, this compares the format name exactly, so " qdbi" gets
-        ''' the MPE size while the other methods treat it as QDBI.
+        ''' Like AsString and FromString, this trims and uppercases the format name before
+        ''' comparing it, so " qdbi" gets the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
