@@ -76,9 +76,9 @@ Partial Public Class GLDSYS
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim res As Integer
-            ' This test is exact and case-sensitive, unlike AsString. "qdbi" therefore reports the
-            ' HP size here even though AsString would build a QDBI record for it.
-            If DataFormatString = "QDBI" Then
+            ' The layout name is trimmed and upper-cased as in AsString, so "qdbi" reports the
+            ' QDBI size here just as AsString would build a QDBI record for it.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     res = Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                 Catch ex As Exception
