@@ -312,6 +312,7 @@ Partial Public Class GLDSYS
 
                     'Allocates a block of memory that is the length of the structure
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(len)
+                    Try
 
                     'Copies the C-style structure to the reference pointer location
                     Marshal.StructureToPtr(Me, ptr, True)
@@ -320,8 +321,10 @@ Partial Public Class GLDSYS
                     'byte array (values are now transposed)
                     Marshal.Copy(ptr, arr, 0, len)
 
+                    Finally
                     'Free global ptr
                     Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     'takes a pre-encoded byte array and returns the subset
                     'needed to copy it back to a structure.  This is a byte copy.
