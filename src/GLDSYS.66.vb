@@ -207,7 +207,7 @@ Partial Public Class GLDSYS
                 Try
                     Dim ArraySize As Integer = Marshal.SizeOf(Me)
                     'Buffering the structure into unmanaged memory
-                    Dim theStructPointer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim theStructPointer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(ArraySize))
                     'Converting a pointer to a structure into the structure
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(theStructPointer, Me.GetType), QDBIStruct)
                     ' Freed after PtrToStructure has copied the bytes into the managed result.
