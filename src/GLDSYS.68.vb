@@ -133,9 +133,12 @@ Partial Public Class GLDSYS
                     Dim tempSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(tempSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, tempSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, tempSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_FLDREL_DETAIL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -146,10 +149,10 @@ Partial Public Class GLDSYS
                 Try
                     Dim tempSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes and a terminator is added.
-                    ' PtrToStructure then reads SizeOf(Me) bytes from it, so str must be at least
-                    ' the full record width: 122 characters for HP and 126 for QDBI. Characters
+                    ' PtrToStructure then reads SizeOf(Me) bytes from it, so str is padded with
+                    ' spaces to at least the full record width of 122 characters. Characters
                     ' outside the ANSI code page do not survive the conversion.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str.PadRight(tempSize))
                     Dim tempObject As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim myStructure As HPStruct = If(tempObject Is Nothing, New HPStruct, DirectCast(tempObject, HPStruct))
                     ' Freed only after PtrToStructure has copied the bytes into the managed
@@ -228,9 +231,12 @@ Partial Public Class GLDSYS
                     Dim tempSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(tempSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, tempSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, tempSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_FLDREL_DETAIL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
