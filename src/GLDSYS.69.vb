@@ -16,10 +16,9 @@ Partial Public Class GLDSYS
         ''' structure's declared fields and not these public ones.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The format is compared exactly here, without the Trim and UCase that AsString and
-            ' FromString apply. So " qdbi" gets the HP size here but the QDBI layout there. Any
+            ' The format is trimmed and upper-cased here, as AsString and FromString do. Any
             ' value other than "QDBI" gives the HP size.
-            If (DataFormatString = "QDBI") Then
+            If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch excep As Exception
