@@ -164,10 +164,10 @@ Partial Public Class GLDSYS
 
         End Sub
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The comparison is exact and case-sensitive, while AsString trims and uppercases. So
-            ' "qdbi" sizes the HP layout here but builds a QDBI record there. Any other value,
+            ' The comparison trims and uppercases, as AsString does, so " qdbi " sizes the QDBI
+            ' layout here as it builds a QDBI record there. Any other value,
             ' including Nothing, selects HP.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                 Catch ex As Exception
