@@ -215,11 +215,11 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' Unlike AsString, this compares the format name exactly and case-sensitively. So "qdbi"
-        ''' or "QDBI " gets the HP size, while AsString would build a QDBI record for it.
+        ''' Like AsString, this ignores case and surrounding blanks in the format name, so "qdbi"
+        ''' or "QDBI " gets the QDBI size, matching the record AsString builds for it.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
