@@ -65,9 +65,12 @@ Partial Public Class GLDSYS
                     Dim TheSize As Integer = Marshal.SizeOf(Me)
                     Dim TheBytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(TheSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, TheBytes, 0, TheSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, TheBytes, 0, TheSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes exactly one character, so the string length equals
                     ' TheSize.
                     sTmp = ByteArrayToString(TheBytes)
@@ -297,15 +300,15 @@ Partial Public Class GLDSYS
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Returns the fixed record length for the chosen format. Any value other than "QDBI" gets
-        ''' the HP length.
+        ''' Returns the fixed record length for the chosen format. Any value that is not "QDBI"
+        ''' after trimming and upper-casing gets the HP length.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
 
             Dim recordLength As Integer
-            ' The match is exact here. Unlike AsString, the argument is not trimmed or
-            ' upper-cased, so "qdbi" returns the HP size.
-            If DataFormatString = "QDBI" Then
+            ' As in AsString, the argument is trimmed and upper-cased before the match, so
+            ' "qdbi" returns the QDBI size.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     recordLength = Marshal.SizeOf(GLDSYS.D_NOTEPAD.sQDBIInt)
                 Catch ex As Exception
