@@ -192,8 +192,8 @@ Partial Public Class GLDSYS
                     Dim DriverSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Each character becomes one ANSI byte, followed by a terminator.
                     ' PtrToStructure then reads the struct's full marshalled size from this
-                    ' buffer, so str is expected to hold a whole record.
-                    Dim TmpPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    ' buffer, so str is padded with spaces to at least a whole record.
+                    Dim TmpPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DriverSize)))
                     Dim Tmp As Object
                     Dim ReturnStruct As HPStruct
                     Tmp = Marshal.PtrToStructure(TmpPtr, Me.GetType)
@@ -320,7 +320,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim DriverSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim TmpPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim TmpPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DriverSize)))
                     Dim Tmp As Object
                     Dim ReturnStruct As QDBIStruct
                     Tmp = Marshal.PtrToStructure(TmpPtr, Me.GetType)
