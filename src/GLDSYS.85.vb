@@ -313,9 +313,12 @@ Partial Public Class GLDSYS
                     ' layout. The bytes are copied into the managed array before the buffer is
                     ' freed, and the string is built from that copy.
                     ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(structSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, tbyte, 0, structSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, tbyte, 0, structSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(tbyte)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_PO_REQ_CHG_HDR.  message>" + ex.Message.ToString() + "<stacktrace>" + ex.StackTrace.ToString())
