@@ -27,6 +27,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim RecSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
+                    If str IsNot Nothing Then str = str.PadRight(RecSize)
                     ' The string is converted to ANSI bytes in unmanaged memory that only
                     ' FreeHGlobal releases.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
@@ -134,9 +135,12 @@ Partial Public Class GLDSYS
 
                     ' The unmanaged buffer must be filled and copied into Arr before FreeHGlobal
                     ' runs. Arr is sized to Size so the copy takes the whole record.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(Ptr, Arr, 0, Size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(Ptr, Arr, 0, Size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    End Try
                     ' The resulting string has one character per record byte, so its length equals
                     ' the 231-byte record size.
                     Return ByteArrayToString(Arr)
@@ -157,6 +161,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim RecSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
+                    If str IsNot Nothing Then str = str.PadRight(RecSize)
                     ' StringToHGlobalAnsi converts through the system ANSI code page, the same one
                     ' Chr uses in ByteArrayToString, so bytes above 127 return to their original
                     ' value.
