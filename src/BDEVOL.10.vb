@@ -218,11 +218,14 @@ Partial Public Class BDEVOL
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As System.IntPtr = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, Size)
-                    ' The unmanaged block is freed before the conversion below, so the string is
-                    ' built only from the managed copy.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, Size)
+                        ' The unmanaged block is freed before the conversion below, so the string is
+                        ' built only from the managed copy.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>BDEVOL and structure>D_BEN_ROW_AMT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

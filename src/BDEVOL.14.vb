@@ -301,12 +301,15 @@ Partial Public Class BDEVOL
                     Dim StrByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrResult As IntPtr = Marshal.AllocHGlobal(size)
                     ' Copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptrResult, True)
-                    ' un-Marshal.Copy means to copy unmanaged memory to managed memory.
-                    Marshal.Copy(ptrResult, StrByteArray, 0, size)
-                    ' The unmanaged copy is freed once its bytes have been copied into the
-                    ' managed array.
-                    Marshal.FreeHGlobal(ptrResult)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrResult, True)
+                        ' un-Marshal.Copy means to copy unmanaged memory to managed memory.
+                        Marshal.Copy(ptrResult, StrByteArray, 0, size)
+                        ' The unmanaged copy is freed once its bytes have been copied into the
+                        ' managed array.
+                    Finally
+                        Marshal.FreeHGlobal(ptrResult)
+                    End Try
                     ' Each byte becomes one character, so the string length equals the record
                     ' size.
                     AsString = ByteArrayToString(StrByteArray)
@@ -425,10 +428,13 @@ Partial Public Class BDEVOL
                     Dim StrByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrResult As IntPtr = Marshal.AllocHGlobal(size)
                     ' Copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptrResult, True)
-                    ' Marshal.Copy means to copy unmanaged memory to managed memory.
-                    Marshal.Copy(ptrResult, StrByteArray, 0, size)
-                    Marshal.FreeHGlobal(ptrResult)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrResult, True)
+                        ' Marshal.Copy means to copy unmanaged memory to managed memory.
+                        Marshal.Copy(ptrResult, StrByteArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptrResult)
+                    End Try
                     ' ByteArrayToString is the same conversion HPStruct uses: one character
                     ' per byte.
                     AsString = ByteArrayToString(StrByteArray)

@@ -176,9 +176,12 @@ Partial Public Class BDEVOL
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim iPtr As IntPtr = Marshal.AllocHGlobal(iLen)
                     'Copy to pointer
-                    Marshal.StructureToPtr(Me, iPtr, True)
-                    Marshal.Copy(iPtr, arr, 0, iLen)
-                    Marshal.FreeHGlobal(iPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, iPtr, True)
+                        Marshal.Copy(iPtr, arr, 0, iLen)
+                    Finally
+                        Marshal.FreeHGlobal(iPtr)
+                    End Try
                     ' ByteArrayToString turns each byte into one character, so string length
                     ' equals byte count.
                     Return ByteArrayToString(arr)
@@ -327,9 +330,12 @@ Partial Public Class BDEVOL
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim iPtr As IntPtr = Marshal.AllocHGlobal(iLen)
                     'Copy to pointer
-                    Marshal.StructureToPtr(Me, iPtr, True)
-                    Marshal.Copy(iPtr, arr, 0, iLen)
-                    Marshal.FreeHGlobal(iPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, iPtr, True)
+                        Marshal.Copy(iPtr, arr, 0, iLen)
+                    Finally
+                        Marshal.FreeHGlobal(iPtr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>BDEVOL and structure>D_ENROLLMENT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

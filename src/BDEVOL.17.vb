@@ -383,9 +383,12 @@ Partial Public Class BDEVOL
                     ' StructureToPtr writes each char array at its SizeConst width into the
                     ' unmanaged buffer. That buffer is the fixed-width record copied into arrByte
                     ' next.
-                    Marshal.StructureToPtr(Me, intptrStruct, True)
-                    Marshal.Copy(intptrStruct, arrByte, 0, intSize)
-                    Marshal.FreeHGlobal(intptrStruct)
+                    Try
+                        Marshal.StructureToPtr(Me, intptrStruct, True)
+                        Marshal.Copy(intptrStruct, arrByte, 0, intSize)
+                    Finally
+                        Marshal.FreeHGlobal(intptrStruct)
+                    End Try
                     Return ByteArrayToString(arrByte)
 
                 Catch ex As Exception

@@ -21,9 +21,12 @@ Partial Public Class BDEVOL
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Chr maps each byte to one character, so a 120-byte layout yields a
                     ' 120-character string.
                     AsString = ByteArrayToString(bytes)

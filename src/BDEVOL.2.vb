@@ -65,9 +65,12 @@ Partial Public Class BDEVOL
                     ' indices 0 to 165.
                     ReDim Bytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     Tmp = System.Runtime.InteropServices.Marshal.AllocHGlobal(sz)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Tmp, True)
-                    System.Runtime.InteropServices.Marshal.Copy(Tmp, Bytes, 0, sz)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(Tmp)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Tmp, True)
+                        System.Runtime.InteropServices.Marshal.Copy(Tmp, Bytes, 0, sz)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(Tmp)
+                    End Try
                     Return ByteArrayToString(Bytes)
 
                 Catch ex As Exception
@@ -190,9 +193,12 @@ Partial Public Class BDEVOL
                     ' is indices 0 to 194.
                     ReDim Bytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     Tmp = System.Runtime.InteropServices.Marshal.AllocHGlobal(sz)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Tmp, True)
-                    System.Runtime.InteropServices.Marshal.Copy(Tmp, Bytes, 0, sz)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(Tmp)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Tmp, True)
+                        System.Runtime.InteropServices.Marshal.Copy(Tmp, Bytes, 0, sz)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(Tmp)
+                    End Try
                     Return ByteArrayToString(Bytes)
 
                 Catch ex As Exception

@@ -304,9 +304,12 @@ Partial Public Class BDEVOL
           Dim sz As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
           Dim arr(sz - 1) As Byte
           Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(sz)
-          System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-          System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, sz)
-          System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          Try
+            System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+            System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, sz)
+          Finally
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          End Try
           AsString = ByteArrayToString(arr)
         Catch ex As Exception
           MsgBox("Error in Internal AsString.  Class>BDEVOL and structure>D_MDL_CONTROL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

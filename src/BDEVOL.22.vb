@@ -78,9 +78,12 @@ Partial Public Class BDEVOL
                     Dim mystring As String
                     Dim p As IntPtr
                     p = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, p, True)
-                    Marshal.Copy(p, b, 0, Size)
-                    Marshal.FreeHGlobal(p)
+                    Try
+                        Marshal.StructureToPtr(Me, p, True)
+                        Marshal.Copy(p, b, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(p)
+                    End Try
                     ' Each byte becomes one character through Chr, so the returned string has
                     ' exactly Size characters: 24 for this layout.
                     mystring = ByteArrayToString(b)
@@ -165,9 +168,12 @@ Partial Public Class BDEVOL
                     Dim mystring As String
                     Dim p As IntPtr
                     p = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, p, True)
-                    Marshal.Copy(p, b, 0, Size)
-                    Marshal.FreeHGlobal(p)
+                    Try
+                        Marshal.StructureToPtr(Me, p, True)
+                        Marshal.Copy(p, b, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(p)
+                    End Try
                     ' Each byte becomes one character, so the returned string has exactly 40
                     ' characters.
                     mystring = ByteArrayToString(b)

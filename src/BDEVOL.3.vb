@@ -63,9 +63,12 @@ Partial Public Class BDEVOL
           Dim bytearray(Marshal.SizeOf(Me) - 1) As Byte
           Dim structureptr As IntPtr = New IntPtr
           structureptr = Marshal.AllocHGlobal(tSize)
-          Marshal.StructureToPtr(Me, structureptr, True)
-          Marshal.Copy(structureptr, bytearray, 0, tSize)
-          Marshal.FreeHGlobal(structureptr)
+          Try
+            Marshal.StructureToPtr(Me, structureptr, True)
+            Marshal.Copy(structureptr, bytearray, 0, tSize)
+          Finally
+            Marshal.FreeHGlobal(structureptr)
+          End Try
           AsString = ByteArrayToString(bytearray)
 
         Catch ex As Exception

@@ -114,9 +114,12 @@ Partial Public Class BDEVOL
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>BDEVOL and structure>D_BA_HEADER.  message>" + ex.Message.ToString + "<stacktrace>" +

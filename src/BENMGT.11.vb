@@ -260,11 +260,14 @@ Partial Public Class BENMGT
                     i = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ReDim b(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(i)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes must be copied out before FreeHGlobal. After that call the
-                    ' unmanaged block is no longer valid.
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, b, 0, i)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes must be copied out before FreeHGlobal. After that call the
+                        ' unmanaged block is no longer valid.
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, b, 0, i)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(b)
 

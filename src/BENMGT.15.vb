@@ -216,11 +216,14 @@ Partial Public Class BENMGT
                     Dim myIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(bytesize)
                     ' The unmanaged block holds SizeOf bytes, exactly what StructureToPtr writes
                     ' for this layout.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-                    ' The block is copied into a managed array before it is freed on the next
-                    ' line, because the pointer is invalid after FreeHGlobal.
-                    System.Runtime.InteropServices.Marshal.Copy(myIntPtr, MyBuffer, 0, bytesize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+                        ' The block is copied into a managed array before it is freed on the next
+                        ' line, because the pointer is invalid after FreeHGlobal.
+                        System.Runtime.InteropServices.Marshal.Copy(myIntPtr, MyBuffer, 0, bytesize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    End Try
                     ' Each byte becomes one character, so the resulting string is as long as the
                     ' marshaled record.
                     AsString = ByteArrayToString(MyBuffer)

@@ -139,9 +139,12 @@ Partial Public Class BENMGT
                     Dim ptr As System.IntPtr = Marshal.AllocHGlobal(size)
                     ' The structure has to be written to unmanaged memory before Marshal.Copy can
                     ' read it as bytes.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' One character per byte, so the returned string is exactly the marshaled size
                     ' long.
                     rtn = ByteArrayToString(arr)

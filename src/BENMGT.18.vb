@@ -217,9 +217,12 @@ Partial Public Class BENMGT
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     Dim mybyte(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, mybyte, 0, Size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, mybyte, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(mybyte)
 
                 Catch ex As Exception

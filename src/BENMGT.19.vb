@@ -19,11 +19,14 @@ Partial Public Class BENMGT
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes are copied into a managed array before the block is freed, so the
-                    ' returned string does not depend on the freed memory.
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes are copied into a managed array before the block is freed, so the
+                        ' returned string does not depend on the freed memory.
+                        Marshal.Copy(ptr, bytes, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     ' The dialog is shown before the rethrow. The ApplicationException carries the

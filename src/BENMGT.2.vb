@@ -18,9 +18,12 @@ Partial Public Class BENMGT
                     ' The upper bound is SizeOf - 1, so the array holds exactly SizeOf bytes.
                     Dim byteArray((Runtime.InteropServices.Marshal.SizeOf(Me) - 1)) As Byte
                     Dim buffer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(structureByteSize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
-                    Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, structureByteSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
+                        Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, structureByteSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    End Try
                     Return (ByteArrayToString(byteArray))
                 Catch ex As Exception
                     ' The dialog waits for the user before the throw; the ApplicationException
@@ -134,9 +137,12 @@ Partial Public Class BENMGT
                     Dim structureByteSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArray((Runtime.InteropServices.Marshal.SizeOf(Me) - 1)) As Byte
                     Dim buffer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(structureByteSize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
-                    Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, structureByteSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
+                        Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, structureByteSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    End Try
                     Return (ByteArrayToString(byteArray))
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>BENMGT and structure>D_CAP_AMOUNT.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

@@ -196,11 +196,14 @@ Partial Public Class BENMGT
                     ' initialize unsafe memory block
                     Dim structBlockPtr As IntPtr = Marshal.AllocHGlobal(intStructLen)
                     ' copy managed structure into unsafe memory block
-                    Marshal.StructureToPtr(Me, structBlockPtr, True)
-                    ' copy unsafe memory block into byte array
-                    Marshal.Copy(structBlockPtr, byteStruct, 0, intStructLen)
-                    ' free previously allocated unsafe memory block
-                    Marshal.FreeHGlobal(structBlockPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, structBlockPtr, True)
+                        ' copy unsafe memory block into byte array
+                        Marshal.Copy(structBlockPtr, byteStruct, 0, intStructLen)
+                        ' free previously allocated unsafe memory block
+                    Finally
+                        Marshal.FreeHGlobal(structBlockPtr)
+                    End Try
                     ' Each byte becomes one character, so the string length equals the record
                     ' length, 54 here.
                     ResultString = ByteArrayToString(byteStruct)
@@ -298,11 +301,14 @@ Partial Public Class BENMGT
                     ' initialize unsafe memory block
                     Dim structBlockPtr As IntPtr = Marshal.AllocHGlobal(intStructLen)
                     ' copy managed structure into unsafe memory block
-                    Marshal.StructureToPtr(Me, structBlockPtr, True)
-                    ' copy unsafe memory block into byte array
-                    Marshal.Copy(structBlockPtr, byteStruct, 0, intStructLen)
-                    ' free previously allocated unsafe memory block
-                    Marshal.FreeHGlobal(structBlockPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, structBlockPtr, True)
+                        ' copy unsafe memory block into byte array
+                        Marshal.Copy(structBlockPtr, byteStruct, 0, intStructLen)
+                        ' free previously allocated unsafe memory block
+                    Finally
+                        Marshal.FreeHGlobal(structBlockPtr)
+                    End Try
                     ResultString = ByteArrayToString(byteStruct)
                     Return ResultString
                 Catch ex As Exception

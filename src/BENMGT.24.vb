@@ -194,9 +194,12 @@ Partial Public Class BENMGT
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim buffer As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, buffer, True)
-                    Marshal.Copy(buffer, byteArray, 0, size)
-                    Marshal.FreeHGlobal(buffer)
+                    Try
+                        Marshal.StructureToPtr(Me, buffer, True)
+                        Marshal.Copy(buffer, byteArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(buffer)
+                    End Try
                     ' Each byte becomes one character through Chr, so the string length equals the
                     ' record size, 104 here.
                     AsString = ByteArrayToString(byteArray)
@@ -281,9 +284,12 @@ Partial Public Class BENMGT
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim buffer As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, buffer, True)
-                    Marshal.Copy(buffer, byteArray, 0, size)
-                    Marshal.FreeHGlobal(buffer)
+                    Try
+                        Marshal.StructureToPtr(Me, buffer, True)
+                        Marshal.Copy(buffer, byteArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(buffer)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch Ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>BENMGT and structure>M_DEPENDENT_CODE.  message>" & Ex.Message.ToString & "<stacktrace>" & Ex.StackTrace.ToString)

@@ -282,12 +282,15 @@ Partial Public Class BENMGT
                     Dim stractualsize As Integer = Marshal.SizeOf(Me)
                     Dim bytestruct(Marshal.SizeOf(Me) - 1) As Byte
                     Dim myIntPtr As IntPtr = Marshal.AllocHGlobal(stractualsize) ' allocate some unmanaged memory ... 
-                    Marshal.StructureToPtr(Me, myIntPtr, True) ' move data from managed to unmanaged memory ...
-                    Marshal.Copy(myIntPtr, bytestruct, 0, stractualsize) ' move data from unmanaged back to managed memory ...
-                    ' The bytes are already copied into bytestruct, so the unmanaged block is
-                    ' released before conversion; an exception between allocation and this line
-                    ' skips the release.
-                    Marshal.FreeHGlobal(myIntPtr) ' deallocate the unmanaged memory .. 
+                    Try
+                        Marshal.StructureToPtr(Me, myIntPtr, True) ' move data from managed to unmanaged memory ...
+                        Marshal.Copy(myIntPtr, bytestruct, 0, stractualsize) ' move data from unmanaged back to managed memory ...
+                        ' The bytes are already copied into bytestruct, so the unmanaged block is
+                        ' released before conversion; an exception between allocation and this line
+                        ' skips the release.
+                    Finally
+                        Marshal.FreeHGlobal(myIntPtr) ' deallocate the unmanaged memory .. 
+                    End Try
 
 
                     ' One character per byte keeps the string length equal to the record size,
@@ -392,9 +395,12 @@ Partial Public Class BENMGT
                     Dim stractualsize As Integer = Marshal.SizeOf(Me)
                     Dim bytestruct(Marshal.SizeOf(Me) - 1) As Byte
                     Dim myIntPtr As IntPtr = Marshal.AllocHGlobal(stractualsize) ' allocate some unmanaged memory ... 
-                    Marshal.StructureToPtr(Me, myIntPtr, True) ' move data from managed to unmanaged memory ...
-                    Marshal.Copy(myIntPtr, bytestruct, 0, stractualsize) ' move data from unmanaged back to managed memory ...
-                    Marshal.FreeHGlobal(myIntPtr) ' deallocate the unmanaged memory .. 
+                    Try
+                        Marshal.StructureToPtr(Me, myIntPtr, True) ' move data from managed to unmanaged memory ...
+                        Marshal.Copy(myIntPtr, bytestruct, 0, stractualsize) ' move data from unmanaged back to managed memory ...
+                    Finally
+                        Marshal.FreeHGlobal(myIntPtr) ' deallocate the unmanaged memory .. 
+                    End Try
 
 
                     rtrn = ByteArrayToString(bytestruct)

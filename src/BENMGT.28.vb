@@ -99,9 +99,12 @@ Partial Public Class BENMGT
                     Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
                     ' The marshaled bytes have to be copied into ByteArray before the unmanaged
                     ' block is freed.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myIntPtr, ByteArray, 0, iSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myIntPtr, ByteArray, 0, iSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    End Try
                     AsString = ByteArrayToString(ByteArray)
                     Exit Function
                 Catch excep As Exception

@@ -349,9 +349,12 @@ Partial Public Class BENMGT
                     iLen = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArray(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(iLen)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, iLen)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, iLen)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return (ByteArrayToString(byteArray))
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>BENMGT and structure>M_PKG_ASSIGN.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -218,11 +218,14 @@ Partial Public Class BENMGT
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(size)
                     ' The fixed-width record is copied into unmanaged memory so that it can be
                     ' read back as a flat byte array.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, a, 0, size)
-                    ' The unmanaged block is released before the bytes are turned into a string.
-                    ' From here on, only the managed array a is used.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, a, 0, size)
+                        ' The unmanaged block is released before the bytes are turned into a string.
+                        ' From here on, only the managed array a is used.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return BENMGT.M_PLAN_CODE.HPStruct.ByteArrayToString(a)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & "BENMGT" & " and structure>" & "M_PLAN_CODE" & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -352,9 +355,12 @@ Partial Public Class BENMGT
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim a(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, a, 0, size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, a, 0, size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return BENMGT.M_PLAN_CODE.QDBIStruct.ByteArrayToString(a)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & "BENMGT" & " and structure>" & "M_PLAN_CODE" & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -71,9 +71,12 @@ Partial Public Class BENMGT
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(strLen)
                     ' StructureToPtr writes each Char array into its fixed slot, and Copy then
                     ' takes that buffer back as raw bytes.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, strLen)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, strLen)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>BENMGT and structure>D_DED_CLASS_LIST.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString, MsgBoxStyle.OkOnly)

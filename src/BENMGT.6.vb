@@ -136,9 +136,12 @@ Partial Public Structure D_DEPENDENTS : Implements IMasterfileRetriever
 				' 172 characters.
 				Dim arr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 				Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(strLen)
-				System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-				System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, strLen)
-				System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+				Try
+					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+					System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, strLen)
+				Finally
+					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+				End Try
 
 				AsString = ByteArrayToString(arr)
 			Catch ex As Exception
@@ -240,9 +243,12 @@ Partial Public Structure D_DEPENDENTS : Implements IMasterfileRetriever
 				' 145 characters.
 				Dim arr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 				Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(strLen)
-				System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-				System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, strLen)
-				System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+				Try
+					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+					System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, strLen)
+				Finally
+					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+				End Try
 
 				AsString = ByteArrayToString(arr)
 			Catch ex As Exception

@@ -201,11 +201,14 @@ Partial Public Class BENMGT
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
 
-                    Marshal.StructureToPtr(Me, ptr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
 
-                    Marshal.Copy(ptr, arr, 0, iSize)
+                        Marshal.Copy(ptr, arr, 0, iSize)
 
-                    Marshal.FreeHGlobal(ptr)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' Each byte becomes one character through Chr, which uses the current code
                     ' page for values above 127. This mirrors the ANSI conversion in FromString.
@@ -373,11 +376,14 @@ Partial Public Class BENMGT
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
 
-                    Marshal.StructureToPtr(Me, ptr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
 
-                    Marshal.Copy(ptr, arr, 0, iSize)
+                        Marshal.Copy(ptr, arr, 0, iSize)
 
-                    Marshal.FreeHGlobal(ptr)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(arr)
 

@@ -335,11 +335,14 @@ Partial Public Class BENMGT
                     Dim pBuffer As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(RecSize)
                     ' The unmanaged buffer receives exactly the marshalled size of the record,
                     ' which is also the number of bytes copied back.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pBuffer, True)
-                    System.Runtime.InteropServices.Marshal.Copy(pBuffer, byteArray, 0, RecSize)
-                    ' The bytes have already been copied into byteArray, so freeing the buffer
-                    ' here does not affect the result.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pBuffer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pBuffer, True)
+                        System.Runtime.InteropServices.Marshal.Copy(pBuffer, byteArray, 0, RecSize)
+                        ' The bytes have already been copied into byteArray, so freeing the buffer
+                        ' here does not affect the result.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pBuffer)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>" & "BENMGT" & " and structure>" & "D_BEN_INVOICE" & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

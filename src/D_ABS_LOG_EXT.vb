@@ -32,11 +32,14 @@ Partial Public Class PERPAY
                     'It is allocated on a 32 bit boundary.
                     ptr = Marshal.AllocHGlobal(size)
                     'copy THIS into an IntPtr region (ptr) 
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    'copy IntPtr data into managed byte array
-                    Marshal.Copy(ptr, Arr, 0, size)
-                    'free the allocation we alloc above
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        'copy IntPtr data into managed byte array
+                        Marshal.Copy(ptr, Arr, 0, size)
+                        'free the allocation we alloc above
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     'no we can convert the byte array to a string.
                     AsString = ByteArrayToString(Arr)
 

@@ -75,11 +75,14 @@ Partial Public Class GLDSYS
                     ' fills it exactly.
                     Dim item(Marshal.SizeOf(Me) - 1) As Byte
                     Dim managedItemPtr As IntPtr = Marshal.AllocHGlobal(itemSize)
-                    Marshal.StructureToPtr(Me, managedItemPtr, True)
-                    Marshal.Copy(managedItemPtr, item, 0, itemSize)
-                    ' The unmanaged buffer is released only after its bytes are in the managed
-                    ' array.
-                    Marshal.FreeHGlobal(managedItemPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, managedItemPtr, True)
+                        Marshal.Copy(managedItemPtr, item, 0, itemSize)
+                        ' The unmanaged buffer is released only after its bytes are in the managed
+                        ' array.
+                    Finally
+                        Marshal.FreeHGlobal(managedItemPtr)
+                    End Try
                     oResult = ByteArrayToString(item)
                 Catch ex As Exception
                     ' The dialog waits for the user before the exception is raised. Callers then
@@ -157,9 +160,12 @@ Partial Public Class GLDSYS
                     Dim itemSize As Int32 = Marshal.SizeOf(Me)
                     Dim item(Marshal.SizeOf(Me) - 1) As Byte
                     Dim managedItemPtr As IntPtr = Marshal.AllocHGlobal(itemSize)
-                    Marshal.StructureToPtr(Me, managedItemPtr, True)
-                    Marshal.Copy(managedItemPtr, item, 0, itemSize)
-                    Marshal.FreeHGlobal(managedItemPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, managedItemPtr, True)
+                        Marshal.Copy(managedItemPtr, item, 0, itemSize)
+                    Finally
+                        Marshal.FreeHGlobal(managedItemPtr)
+                    End Try
                     oResult = ByteArrayToString(item)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_CONVERSION_HDR.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -307,13 +307,16 @@ Partial Public Class BENMGT
 					Dim iPtr As IntPtr = Marshal.AllocHGlobal(lSize)
 
 					'Get a pointer to this structure
-					Marshal.StructureToPtr(Me, iPtr, True)
+					Try
+						Marshal.StructureToPtr(Me, iPtr, True)
 
-					'Copy the data in the memory section pointed to into the actual buffer
-					Marshal.Copy(iPtr, actual, 0, lSize)
+						'Copy the data in the memory section pointed to into the actual buffer
+						Marshal.Copy(iPtr, actual, 0, lSize)
 
-					'Free allocated memory
-					Marshal.FreeHGlobal(iPtr)
+						'Free allocated memory
+					Finally
+						Marshal.FreeHGlobal(iPtr)
+					End Try
 
 					'We now have the string representation of this structure as a byte array.  To convert to 
 					'a string call ByteArrayToString, and then return that string

@@ -545,19 +545,22 @@ Partial Public Class PERPAY
                     pArea = System.Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
                     ' StructureToPtr writes each Char array into the buffer as ANSI bytes at the
                     ' offsets listed on the fields.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pArea, True)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pArea, True)
 
-                    '  Copy pArea (the pointer) data to the
-                    '  array of bytes.
+                        '  Copy pArea (the pointer) data to the
+                        '  array of bytes.
 
-                    System.Runtime.InteropServices.Marshal.Copy(pArea, byteArray, 0, iSize)
+                        System.Runtime.InteropServices.Marshal.Copy(pArea, byteArray, 0, iSize)
 
-                    '  Free the allocated memeory previously assigned
-                    '  to pArea.  If you exit the method without
-                    '  releasing the memory you will have a memory
-                    '  leak.  memeory leaks = bad.
+                        '  Free the allocated memeory previously assigned
+                        '  to pArea.  If you exit the method without
+                        '  releasing the memory you will have a memory
+                        '  leak.  memeory leaks = bad.
 
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pArea)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pArea)
+                    End Try
 
                     '  Return the byteArray as a string.
 

@@ -141,9 +141,12 @@ Partial Public Structure D_PERS_ID_XREF
 				Dim iSize As Integer = Marshal.SizeOf(Me)
 				Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
 				Dim pnt As IntPtr = Marshal.AllocHGlobal(iSize)
-				Marshal.StructureToPtr(Me, pnt, True)
-				Marshal.Copy(pnt, byteArray, 0, iSize)
-				Marshal.FreeHGlobal(pnt)
+				Try
+					Marshal.StructureToPtr(Me, pnt, True)
+					Marshal.Copy(pnt, byteArray, 0, iSize)
+				Finally
+					Marshal.FreeHGlobal(pnt)
+				End Try
 				' Chr turns each byte into one character, so the string length equals the record
 				' size.
 				Return ByteArrayToString(byteArray)
@@ -231,9 +234,12 @@ Partial Public Structure D_PERS_ID_XREF
 				Dim iSize As Integer = Marshal.SizeOf(Me)
 				Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
 				Dim pnt As IntPtr = Marshal.AllocHGlobal(iSize)
-				Marshal.StructureToPtr(Me, pnt, True)
-				Marshal.Copy(pnt, byteArray, 0, iSize)
-				Marshal.FreeHGlobal(pnt)
+				Try
+					Marshal.StructureToPtr(Me, pnt, True)
+					Marshal.Copy(pnt, byteArray, 0, iSize)
+				Finally
+					Marshal.FreeHGlobal(pnt)
+				End Try
 				Return ByteArrayToString(byteArray)
 			Catch ex As Exception
 				MsgBox("Error in Internal AsString.  Class>RETSYS and structure>D_PERS_ID_XREF.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

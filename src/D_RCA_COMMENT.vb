@@ -46,11 +46,14 @@ Partial Public Class RETSYS
                     'both managed and unmanaged buffers required
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(StructureSize)
                     ' copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' copy from the unmanaged memory to the managed byte array
-                    Marshal.Copy(ptr, byteArray, 0, StructureSize)
-                    ' free the unmanaged memory.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' copy from the unmanaged memory to the managed byte array
+                        Marshal.Copy(ptr, byteArray, 0, StructureSize)
+                        ' free the unmanaged memory.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     ' The original exception is not kept as InnerException. Only its message and
@@ -148,11 +151,14 @@ Partial Public Class RETSYS
                     'both managed and unmanaged buffers required
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(StructureSize)
                     ' copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' copy from the unmanaged memory to the managed byte array
-                    Marshal.Copy(ptr, byteArray, 0, StructureSize)
-                    ' free the unmanaged memory.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' copy from the unmanaged memory to the managed byte array
+                        Marshal.Copy(ptr, byteArray, 0, StructureSize)
+                        ' free the unmanaged memory.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>RETSYS and structure>D_RCA_COMMENT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

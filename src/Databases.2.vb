@@ -176,13 +176,16 @@ Partial Public Structure M_EMP_PP_EX
                     Dim handle As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(sl)
 
                     ' Copy the struct to unmanaged memory.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, handle, True)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, handle, True)
 
-                    ' Copy the unmanaged struct to a managed byte array.
-                    Runtime.InteropServices.Marshal.Copy(handle, bArr, 0, sl)
+                        ' Copy the unmanaged struct to a managed byte array.
+                        Runtime.InteropServices.Marshal.Copy(handle, bArr, 0, sl)
 
-                    ' Free the unmanaged memory.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(handle)
+                        ' Free the unmanaged memory.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(handle)
+                    End Try
 
                     AsString = ByteArrayToString(bArr)
                 Catch ex As Exception
@@ -309,13 +312,16 @@ Partial Public Structure M_EMP_PP_EX
                     Dim handle As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(sl)
 
                     ' Copy the struct to unmanaged memory.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, handle, True)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, handle, True)
 
-                    ' Copy the unmanaged struct to a managed byte array.
-                    Runtime.InteropServices.Marshal.Copy(handle, bArr, 0, sl)
+                        ' Copy the unmanaged struct to a managed byte array.
+                        Runtime.InteropServices.Marshal.Copy(handle, bArr, 0, sl)
 
-                    ' Free the unmanaged memory.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(handle)
+                        ' Free the unmanaged memory.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(handle)
+                    End Try
 
                     AsString = ByteArrayToString(bArr)
                 Catch ex As Exception

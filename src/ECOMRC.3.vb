@@ -56,11 +56,14 @@ Partial Public Class ECOMRC
                     Dim MySize As Integer = Marshal.SizeOf(Me)
                     Dim byteArrayString As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptrString As IntPtr = Marshal.AllocHGlobal(MySize)
-                    Marshal.StructureToPtr(Me, ptrString, True)
-                    ' The copy must happen before FreeHGlobal, which releases the only buffer that
-                    ' holds the marshaled bytes.
-                    Marshal.Copy(ptrString, byteArrayString, 0, MySize)
-                    Marshal.FreeHGlobal(ptrString)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrString, True)
+                        ' The copy must happen before FreeHGlobal, which releases the only buffer that
+                        ' holds the marshaled bytes.
+                        Marshal.Copy(ptrString, byteArrayString, 0, MySize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrString)
+                    End Try
                     Return ByteArrayToString(byteArrayString)
                 Catch ex As Exception
                     ' The error is shown in a dialog and then rethrown as an ApplicationException.

@@ -219,11 +219,14 @@ Partial Public Class ECOMRC
                     arrSize = Marshal.SizeOf(Me)
                     ReDim byteArray(Marshal.SizeOf(Me) - 1)
                     pointer = Marshal.AllocHGlobal(arrSize)
-                    Marshal.StructureToPtr(Me, pointer, True)
-                    Marshal.Copy(pointer, byteArray, 0, arrSize)
-                    ' Marshal.Copy has already moved the bytes into the managed array, so the
-                    ' unmanaged buffer can be released before the string is built.
-                    Marshal.FreeHGlobal(pointer)
+                    Try
+                        Marshal.StructureToPtr(Me, pointer, True)
+                        Marshal.Copy(pointer, byteArray, 0, arrSize)
+                        ' Marshal.Copy has already moved the bytes into the managed array, so the
+                        ' unmanaged buffer can be released before the string is built.
+                    Finally
+                        Marshal.FreeHGlobal(pointer)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>ECOMRC and structure>D_ECOM_USER_XREF.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
@@ -379,9 +382,12 @@ Partial Public Class ECOMRC
                     arrSize = Marshal.SizeOf(Me)
                     ReDim byteArray(Marshal.SizeOf(Me) - 1)
                     pointer = Marshal.AllocHGlobal(arrSize)
-                    Marshal.StructureToPtr(Me, pointer, True)
-                    Marshal.Copy(pointer, byteArray, 0, arrSize)
-                    Marshal.FreeHGlobal(pointer)
+                    Try
+                        Marshal.StructureToPtr(Me, pointer, True)
+                        Marshal.Copy(pointer, byteArray, 0, arrSize)
+                    Finally
+                        Marshal.FreeHGlobal(pointer)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>ECOMRC and structure>D_ECOM_USER_XREF.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

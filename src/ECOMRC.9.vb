@@ -44,9 +44,12 @@ Partial Public Class ECOMRC
                     ' The structure has no layout attribute, so it is marshalled sequentially with
                     ' the default ANSI character set. Each Char becomes one byte, so the buffer is
                     ' exactly the 110-byte record.
-                    Marshal.StructureToPtr(Me, myBuffer, True)
-                    Marshal.Copy(myBuffer, theBytes, 0, myMarshalSize)
-                    Marshal.FreeHGlobal(myBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, myBuffer, True)
+                        Marshal.Copy(myBuffer, theBytes, 0, myMarshalSize)
+                    Finally
+                        Marshal.FreeHGlobal(myBuffer)
+                    End Try
                     mystr = ECOMRC.M_ECOM_ID_MASTER.HPStruct.ByteArrayToString(theBytes)
                 Catch ex As Exception
                     ' A failure is shown in a message box first, so the call waits until the
@@ -161,9 +164,12 @@ Partial Public Class ECOMRC
                     Dim myBuffer As IntPtr = Marshal.AllocHGlobal(myMarshalSize)
                     ' Each Char becomes one byte here too, so the buffer is exactly the 122-byte
                     ' QDBI record.
-                    Marshal.StructureToPtr(Me, myBuffer, True)
-                    Marshal.Copy(myBuffer, theBytes, 0, myMarshalSize)
-                    Marshal.FreeHGlobal(myBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, myBuffer, True)
+                        Marshal.Copy(myBuffer, theBytes, 0, myMarshalSize)
+                    Finally
+                        Marshal.FreeHGlobal(myBuffer)
+                    End Try
                     mystr = ECOMRC.M_ECOM_ID_MASTER.QDBIStruct.ByteArrayToString(theBytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>ECOMRC and structure>M_ECOM_ID_MASTER.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

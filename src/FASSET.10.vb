@@ -310,9 +310,12 @@ Partial Public Class FASSET
           Dim arry(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
           Dim ptr As IntPtr
           ptr = Runtime.InteropServices.Marshal.AllocHGlobal(objSize)
-          Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-          Runtime.InteropServices.Marshal.Copy(ptr, arry, 0, objSize)
-          Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          Try
+            Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+            Runtime.InteropServices.Marshal.Copy(ptr, arry, 0, objSize)
+          Finally
+            Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          End Try
           Return ByteArrayToString(arry)
         Catch e As Exception
           MsgBox("Error in Internal AsString.  " &
@@ -423,9 +426,12 @@ Partial Public Class FASSET
           Dim arry(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
           Dim ptr As IntPtr
           ptr = Runtime.InteropServices.Marshal.AllocHGlobal(objSize)
-          Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-          Runtime.InteropServices.Marshal.Copy(ptr, arry, 0, objSize)
-          Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          Try
+            Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+            Runtime.InteropServices.Marshal.Copy(ptr, arry, 0, objSize)
+          Finally
+            Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          End Try
           Return ByteArrayToString(arry)
         Catch e As Exception
           MsgBox("Error in Internal AsString.  " &

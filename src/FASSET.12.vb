@@ -242,10 +242,13 @@ Partial Public Class FASSET
                     Buffptr = Marshal.AllocHGlobal(BufferSize)
                     ' StructureToPtr writes every field at its fixed offset. A field array shorter
                     ' or longer than its SizeConst does not move the fields after it.
-                    Marshal.StructureToPtr(Me, Buffptr, True)
-                    ' The bytes must be copied out before FreeHGlobal releases the buffer.
-                    Marshal.Copy(Buffptr, tempArray, 0, BufferSize)
-                    Marshal.FreeHGlobal(Buffptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Buffptr, True)
+                        ' The bytes must be copied out before FreeHGlobal releases the buffer.
+                        Marshal.Copy(Buffptr, tempArray, 0, BufferSize)
+                    Finally
+                        Marshal.FreeHGlobal(Buffptr)
+                    End Try
 
                     AsString = ByteArrayToString(tempArray)
 

@@ -35,9 +35,12 @@ Partial Public Class FASSET
                     Dim newBuffer As IntPtr = Marshal.AllocHGlobal(arraySize)
                     ' The unmanaged buffer is exactly Marshal.SizeOf(Me) bytes, the same count
                     ' copied out on the next line.
-                    Marshal.StructureToPtr(Me, newBuffer, True)
-                    Marshal.Copy(newBuffer, byteArray, 0, arraySize)
-                    Marshal.FreeHGlobal(newBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, newBuffer, True)
+                        Marshal.Copy(newBuffer, byteArray, 0, arraySize)
+                    Finally
+                        Marshal.FreeHGlobal(newBuffer)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch e As Exception
                     ' Every failure here and below shows a message box and then throws an
@@ -132,9 +135,12 @@ Partial Public Class FASSET
                     Dim arraySize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim newBuffer As IntPtr = Marshal.AllocHGlobal(arraySize)
-                    Marshal.StructureToPtr(Me, newBuffer, True)
-                    Marshal.Copy(newBuffer, byteArray, 0, arraySize)
-                    Marshal.FreeHGlobal(newBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, newBuffer, True)
+                        Marshal.Copy(newBuffer, byteArray, 0, arraySize)
+                    Finally
+                        Marshal.FreeHGlobal(newBuffer)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch e As Exception
                     Dim stemp As String = "Error in Internal AsString.  Class>FASSET and structure>D_BC_LOCATION.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString

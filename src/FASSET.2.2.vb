@@ -262,9 +262,12 @@ Partial Public Class FASSET
 
                     ' Field declaration order fixes these offsets, so any change to it changes the
                     ' record read back from existing data.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrForMarshal, True)
-                    Runtime.InteropServices.Marshal.Copy(ptrForMarshal, byteArray, 0, nSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptrForMarshal)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrForMarshal, True)
+                        Runtime.InteropServices.Marshal.Copy(ptrForMarshal, byteArray, 0, nSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptrForMarshal)
+                    End Try
 
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception

@@ -155,9 +155,12 @@ Partial Public Class FASSET
                     ' Copying through unmanaged memory lays the fields out back to back at their
                     ' SizeConst widths. This yields the record bytes in column order.
                     Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, str, 0, iSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, str, 0, iSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(str)
                 Catch ex As Exception
@@ -249,9 +252,12 @@ Partial Public Class FASSET
                     str = New Byte(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
 
                     Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, str, 0, iSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, str, 0, iSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(str)
                 Catch ex As Exception

@@ -240,11 +240,14 @@ Partial Public Class FASSET
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim arr As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes are copied out before FreeHGlobal, because the unmanaged block
-                    ' is unusable once freed.
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes are copied out before FreeHGlobal, because the unmanaged block
+                        ' is unusable once freed.
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch Ex As Exception
                     MsgBox("Error in Internal AsString.  Class>FASSET and structure>D_INVENTORY.  message>" + Ex.Message.ToString + "<stacktrace>" + Ex.StackTrace.ToString)
@@ -417,9 +420,12 @@ Fini:
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim arr As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch Ex As Exception
                     MsgBox("Error in Internal AsString.  Class>FASSET and structure>D_INVENTORY.  message>" + Ex.Message.ToString + "<stacktrace>" + Ex.StackTrace.ToString)

@@ -395,9 +395,12 @@ Partial Public Class FASSET
 					ReDim larr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
 
 					Dim lptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(lix)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, lptr, True)
-					System.Runtime.InteropServices.Marshal.Copy(lptr, larr, 0, lix)
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(lptr)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, lptr, True)
+						System.Runtime.InteropServices.Marshal.Copy(lptr, larr, 0, lix)
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(lptr)
+					End Try
 
 					' Each byte becomes one character, so the result has exactly one character
 					' per record byte.

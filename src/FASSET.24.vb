@@ -37,9 +37,12 @@ Partial Public Class FASSET
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     Dim arr(0 To Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, Size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     ' The user sees the error first, then it is raised again as

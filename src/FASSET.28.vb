@@ -24,9 +24,12 @@ Partial Public Class FASSET
                     Dim length As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(length)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, length)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, length)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(arr)
                 Catch e As Exception
                     ' The dialog blocks until it is dismissed, and only then is the wrapped

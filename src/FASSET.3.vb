@@ -33,9 +33,12 @@ Partial Public Class FASSET
           Dim mySize As Integer = Marshal.SizeOf(Me)
           Dim myByte(Marshal.SizeOf(Me) - 1) As Byte
           Dim myPtr As IntPtr = Marshal.AllocHGlobal(mySize)
-          Marshal.StructureToPtr(Me, myPtr, True)
-          Marshal.Copy(myPtr, myByte, 0, mySize)
-          Marshal.FreeHGlobal(myPtr)
+          Try
+            Marshal.StructureToPtr(Me, myPtr, True)
+            Marshal.Copy(myPtr, myByte, 0, mySize)
+          Finally
+            Marshal.FreeHGlobal(myPtr)
+          End Try
 
           AsString = ByteArrayToString(myByte)
 
@@ -137,9 +140,12 @@ Partial Public Class FASSET
           Dim mySize As Integer = Marshal.SizeOf(Me)
           Dim myByte(Marshal.SizeOf(Me) - 1) As Byte
           Dim myPtr As IntPtr = Marshal.AllocHGlobal(mySize)
-          Marshal.StructureToPtr(Me, myPtr, True)
-          Marshal.Copy(myPtr, myByte, 0, mySize)
-          Marshal.FreeHGlobal(myPtr)
+          Try
+            Marshal.StructureToPtr(Me, myPtr, True)
+            Marshal.Copy(myPtr, myByte, 0, mySize)
+          Finally
+            Marshal.FreeHGlobal(myPtr)
+          End Try
 
           AsString = ByteArrayToString(myByte)
 

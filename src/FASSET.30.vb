@@ -42,11 +42,14 @@ Partial Public Class FASSET
 
                     ' Each char array is written as one ANSI byte per character, so totalSize
                     ' equals the record width (39 here) and buffer holds exactly one record.
-                    Marshal.StructureToPtr(Me, buffer_Renamed, True)
+                    Try
+                        Marshal.StructureToPtr(Me, buffer_Renamed, True)
 
-                    Marshal.Copy(buffer_Renamed, buffer, 0, totalSize)
+                        Marshal.Copy(buffer_Renamed, buffer, 0, totalSize)
 
-                    Marshal.FreeHGlobal(buffer_Renamed)
+                    Finally
+                        Marshal.FreeHGlobal(buffer_Renamed)
+                    End Try
 
                     ' Each byte becomes one character, so the returned string is always
                     ' totalSize characters long.
@@ -401,11 +404,14 @@ Partial Public Class FASSET
                     Dim buffer = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim buffer_Renamed As IntPtr = Marshal.AllocHGlobal(totalSize)
 
-                    Marshal.StructureToPtr(Me, buffer_Renamed, True)
+                    Try
+                        Marshal.StructureToPtr(Me, buffer_Renamed, True)
 
-                    Marshal.Copy(buffer_Renamed, buffer, 0, totalSize)
+                        Marshal.Copy(buffer_Renamed, buffer, 0, totalSize)
 
-                    Marshal.FreeHGlobal(buffer_Renamed)
+                    Finally
+                        Marshal.FreeHGlobal(buffer_Renamed)
+                    End Try
 
                     AsString = ByteArrayToString(buffer)
 
@@ -532,11 +538,14 @@ Partial Public Class FASSET
                     Dim buffer = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim buffer_Renamed As IntPtr = Marshal.AllocHGlobal(totalSize)
 
-                    Marshal.StructureToPtr(Me, buffer_Renamed, True)
+                    Try
+                        Marshal.StructureToPtr(Me, buffer_Renamed, True)
 
-                    Marshal.Copy(buffer_Renamed, buffer, 0, totalSize)
+                        Marshal.Copy(buffer_Renamed, buffer, 0, totalSize)
 
-                    Marshal.FreeHGlobal(buffer_Renamed)
+                    Finally
+                        Marshal.FreeHGlobal(buffer_Renamed)
+                    End Try
 
                     AsString = ByteArrayToString(buffer)
 

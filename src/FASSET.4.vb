@@ -29,9 +29,12 @@ Partial Public Class FASSET
                         Dim nohp As IntPtr = Marshal.AllocHGlobal(NumBytes)
                         ' The unmanaged block exists only to copy the marshalled layout into
                         ' bytehp. It is freed right after the copy.
-                        Marshal.StructureToPtr(Me, nohp, True)
-                        Marshal.Copy(nohp, bytehp, 0, NumBytes)
-                        Marshal.FreeHGlobal(nohp)
+                        Try
+                            Marshal.StructureToPtr(Me, nohp, True)
+                            Marshal.Copy(nohp, bytehp, 0, NumBytes)
+                        Finally
+                            Marshal.FreeHGlobal(nohp)
+                        End Try
 
                         Return ByteArrayToString(bytehp)
                     Catch ex As Exception
@@ -140,9 +143,12 @@ Partial Public Class FASSET
                         Dim bytehp(Marshal.SizeOf(Me) - 1) As Byte
 
                         Dim nohp As IntPtr = Marshal.AllocHGlobal(NumBytes)
-                        Marshal.StructureToPtr(Me, nohp, True)
-                        Marshal.Copy(nohp, bytehp, 0, NumBytes)
-                        Marshal.FreeHGlobal(nohp)
+                        Try
+                            Marshal.StructureToPtr(Me, nohp, True)
+                            Marshal.Copy(nohp, bytehp, 0, NumBytes)
+                        Finally
+                            Marshal.FreeHGlobal(nohp)
+                        End Try
 
                         Return ByteArrayToString(bytehp)
                     Catch ex As Exception

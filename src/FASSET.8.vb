@@ -25,11 +25,14 @@ Partial Public Class FASSET
 
                     ' StructureToPtr writes the fields in declaration order, so the field order of
                     ' the structure is the byte order of the record.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrForMarshal, True)
-                    Runtime.InteropServices.Marshal.Copy(ptrForMarshal, byteArray, 0, nSize)
-                    ' The unmanaged block can be released here because byteArray already holds a
-                    ' managed copy of every byte.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptrForMarshal)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrForMarshal, True)
+                        Runtime.InteropServices.Marshal.Copy(ptrForMarshal, byteArray, 0, nSize)
+                        ' The unmanaged block can be released here because byteArray already holds a
+                        ' managed copy of every byte.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptrForMarshal)
+                    End Try
 
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception

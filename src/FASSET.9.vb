@@ -33,11 +33,14 @@ Partial Public Class FASSET
                     'allocate memory for struct
                     Dim myheapptr As IntPtr = Marshal.AllocHGlobal(mystringsize)
                     'get a pointer to the struct
-                    Marshal.StructureToPtr(Me, myheapptr, True)
-                    'transfer the data from the pointer into the byte array
-                    Marshal.Copy(myheapptr, mybytearray, 0, mystringsize)
-                    'free memory
-                    Marshal.FreeHGlobal(myheapptr)
+                    Try
+                        Marshal.StructureToPtr(Me, myheapptr, True)
+                        'transfer the data from the pointer into the byte array
+                        Marshal.Copy(myheapptr, mybytearray, 0, mystringsize)
+                        'free memory
+                    Finally
+                        Marshal.FreeHGlobal(myheapptr)
+                    End Try
                     'convert byte array to string and return
                     Return ByteArrayToString(mybytearray)
                 Catch ex As Exception
@@ -149,11 +152,14 @@ Partial Public Class FASSET
                     'allocate memory for struct
                     Dim myheapptr As IntPtr = Marshal.AllocHGlobal(mystringsize)
                     'get a pointer to the struct
-                    Marshal.StructureToPtr(Me, myheapptr, True)
-                    'transfer the data from the pointer into the byte array
-                    Marshal.Copy(myheapptr, mybytearray, 0, mystringsize)
-                    'free memory
-                    Marshal.FreeHGlobal(myheapptr)
+                    Try
+                        Marshal.StructureToPtr(Me, myheapptr, True)
+                        'transfer the data from the pointer into the byte array
+                        Marshal.Copy(myheapptr, mybytearray, 0, mystringsize)
+                        'free memory
+                    Finally
+                        Marshal.FreeHGlobal(myheapptr)
+                    End Try
                     'convert byte array to string and return
                     Return ByteArrayToString(mybytearray)
                 Catch ex As Exception
@@ -236,11 +242,14 @@ Partial Public Class FASSET
                     'allocate memory for struct
                     Dim myheapptr As IntPtr = Marshal.AllocHGlobal(mystringsize)
                     'get a pointer to the struct
-                    Marshal.StructureToPtr(Me, myheapptr, True)
-                    'transfer the data from the pointer into the byte array
-                    Marshal.Copy(myheapptr, mybytearray, 0, mystringsize)
-                    'free memory
-                    Marshal.FreeHGlobal(myheapptr)
+                    Try
+                        Marshal.StructureToPtr(Me, myheapptr, True)
+                        'transfer the data from the pointer into the byte array
+                        Marshal.Copy(myheapptr, mybytearray, 0, mystringsize)
+                        'free memory
+                    Finally
+                        Marshal.FreeHGlobal(myheapptr)
+                    End Try
                     'convert byte array to string and return
                     Return ByteArrayToString(mybytearray)
                 Catch ex As Exception

@@ -268,11 +268,14 @@ Partial Public Class FASSET
                     ' StructureToPtr throws when an embedded array's length differs from its
                     ' SizeConst. Every field set by the outer AsString must therefore come back
                     ' from its helper at exactly the field width.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myBuf, True)
-                    ' Exactly size bytes are copied, and the unmanaged buffer is freed before the
-                    ' bytes become text.
-                    System.Runtime.InteropServices.Marshal.Copy(myBuf, byteArray, 0, size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myBuf)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myBuf, True)
+                        ' Exactly size bytes are copied, and the unmanaged buffer is freed before the
+                        ' bytes become text.
+                        System.Runtime.InteropServices.Marshal.Copy(myBuf, byteArray, 0, size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myBuf)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
@@ -405,9 +408,12 @@ Partial Public Class FASSET
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim myBuf As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myBuf, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myBuf, byteArray, 0, size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myBuf)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myBuf, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myBuf, byteArray, 0, size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myBuf)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception

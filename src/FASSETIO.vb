@@ -174,9 +174,12 @@ Partial Public Class FASSET
 
                     Dim pBuff As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(numOfChars)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, pBuff, True)
-                    Runtime.InteropServices.Marshal.Copy(pBuff, byteAry, 0, numOfChars)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(pBuff)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, pBuff, True)
+                        Runtime.InteropServices.Marshal.Copy(pBuff, byteAry, 0, numOfChars)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(pBuff)
+                    End Try
 
                     Return ByteArrayToString(byteAry)
                 Catch ex As Exception
@@ -261,9 +264,12 @@ Partial Public Class FASSET
 
                     Dim pBuff As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(numOfChars)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, pBuff, True)
-                    Runtime.InteropServices.Marshal.Copy(pBuff, byteAry, 0, numOfChars)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(pBuff)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, pBuff, True)
+                        Runtime.InteropServices.Marshal.Copy(pBuff, byteAry, 0, numOfChars)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(pBuff)
+                    End Try
 
                     Return ByteArrayToString(byteAry)
                 Catch ex As Exception

@@ -55,9 +55,12 @@ Partial Public Structure D_REQ_QUEUE_USER
                 size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                 Dim arr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                 Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-                System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                Try
+                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
+                Finally
+                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                End Try
                 Return ByteArrayToString(arr)
             Catch ex As Exception
                 ' The message box is shown before the error goes on. The new ApplicationException
@@ -170,9 +173,12 @@ Partial Public Structure D_REQ_QUEUE_USER
                 size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                 Dim arr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                 Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-                System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                Try
+                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
+                Finally
+                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                End Try
                 Return ByteArrayToString(arr)
             Catch ex As Exception
                 MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_REQ_QUEUE_USER.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -247,9 +247,12 @@ Partial Public Class GLDSYS
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, byteArr, 0, size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, byteArr, 0, size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(byteArr)
                 Catch ex As Exception
                     MsgBox("Error in " + "Internal" + " AsString.  Class>" + "GLDSYS" + " and structure>" + "D_REQ_ROUTE_PATH" + ".  " + "message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
@@ -342,9 +345,12 @@ Partial Public Class GLDSYS
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, byteArr, 0, size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, byteArr, 0, size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(byteArr)
                 Catch ex As Exception
                     MsgBox("Error in " + "Internal" + " AsString.  Class>" + "GLDSYS" + " and structure>" + "D_REQ_ROUTE_PATH" + ".  " + "message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

@@ -334,9 +334,12 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arr(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As System.Exception
                     Global.Microsoft.VisualBasic.MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_REQ_RULE_ACCT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

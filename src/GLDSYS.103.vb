@@ -360,12 +360,15 @@ Partial Public Class GLDSYS
                     Dim pointer As IntPtr = Marshal.AllocHGlobal(returnSize)
 
                     ' AsString fills every field array before this call.
-                    Marshal.StructureToPtr(Me, pointer, True)
-                    Marshal.Copy(pointer, barray, 0, returnSize)
+                    Try
+                        Marshal.StructureToPtr(Me, pointer, True)
+                        Marshal.Copy(pointer, barray, 0, returnSize)
 
-                    ' The unmanaged block is freed only after its bytes are in the managed
-                    ' array.
-                    Marshal.FreeHGlobal(pointer)
+                        ' The unmanaged block is freed only after its bytes are in the managed
+                        ' array.
+                    Finally
+                        Marshal.FreeHGlobal(pointer)
+                    End Try
 
                     ' Each byte becomes one character through Chr, so the string is exactly as
                     ' long as the record. FromString reverses this with an ANSI copy.

@@ -49,9 +49,12 @@ Partial Public Class GLDSYS
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim ar As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim pnt As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, pnt, True)
-                    Marshal.Copy(pnt, ar, 0, iSize)
-                    Marshal.FreeHGlobal(pnt)
+                    Try
+                        Marshal.StructureToPtr(Me, pnt, True)
+                        Marshal.Copy(pnt, ar, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(pnt)
+                    End Try
                     AsString = ByteArrayToString(ar)
                 Catch ex As Exception
                     ' The message box blocks until dismissed, so this path needs an
@@ -156,9 +159,12 @@ Partial Public Class GLDSYS
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim ar As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim pnt As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, pnt, True)
-                    Marshal.Copy(pnt, ar, 0, iSize)
-                    Marshal.FreeHGlobal(pnt)
+                    Try
+                        Marshal.StructureToPtr(Me, pnt, True)
+                        Marshal.Copy(pnt, ar, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(pnt)
+                    End Try
                     AsString = ByteArrayToString(ar)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_REQ_USER_GROUP.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

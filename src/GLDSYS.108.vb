@@ -57,10 +57,13 @@ Partial Public Class GLDSYS
                     Dim length As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ByteString(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(length)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, IntPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(IntPtr, ByteString, 0, length)
-                    ' Freed only after Copy has moved the bytes into the managed array.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(IntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, IntPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(IntPtr, ByteString, 0, length)
+                        ' Freed only after Copy has moved the bytes into the managed array.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(IntPtr)
+                    End Try
                     ' The returned string is 178 characters, one per record byte.
                     AsString = ByteArrayToString(ByteString)
                 Catch ex As Exception
@@ -162,9 +165,12 @@ Partial Public Class GLDSYS
                     Dim length As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ByteString(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(length)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, IntPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(IntPtr, ByteString, 0, length)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(IntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, IntPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(IntPtr, ByteString, 0, length)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(IntPtr)
+                    End Try
                     AsString = ByteArrayToString(ByteString)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_STORES.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

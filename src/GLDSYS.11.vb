@@ -346,11 +346,14 @@ Partial Public Class GLDSYS
 					Dim buffer((System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)) As Byte
 					Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(thisLen)
 
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-					System.Runtime.InteropServices.Marshal.Copy(ptr, buffer, 0, thisLen)
-					' The unmanaged block is freed only on this path. If StructureToPtr or Copy
-					' throws, this line is skipped.
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+						System.Runtime.InteropServices.Marshal.Copy(ptr, buffer, 0, thisLen)
+						' The unmanaged block is freed only on this path. If StructureToPtr or Copy
+						' throws, this line is skipped.
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+					End Try
 
 					' The string comes from the marshaled bytes, so its length and field positions
 					' follow the layout above and not the managed arrays as they stand.

@@ -82,9 +82,12 @@ Partial Public Class GLDSYS
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr
                     ptr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Chr maps each byte through the current code page. The text therefore
                     ' depends on that code page as well as on the bytes.
                     returnStr = ByteArrayToString(byteArray)
@@ -233,9 +236,12 @@ Partial Public Class GLDSYS
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr
                     ptr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     returnStr = ByteArrayToString(byteArray)
                     Return returnStr
                 Catch ex As System.Exception

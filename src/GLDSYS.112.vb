@@ -17,9 +17,12 @@ Partial Public Class GLDSYS
 	                 ' The structure is copied out to the managed array before the unmanaged block
 	                 ' is freed. The array must be read after FreeHGlobal, never the pointer.
 	                 Dim ptS As IntPtr = Marshal.AllocHGlobal(QSSsizehp)
-	                 Marshal.StructureToPtr(Me,ptS, True)
-	                 Marshal.Copy(ptS, arrS, 0, QSSsizehp)
-	                 Marshal.FreeHGlobal(ptS)
+	                 Try
+		                 Marshal.StructureToPtr(Me,ptS, True)
+		                 Marshal.Copy(ptS, arrS, 0, QSSsizehp)
+	                 Finally
+		                 Marshal.FreeHGlobal(ptS)
+	                 End Try
 		            '* MOVE BYTE ARRAY TO VB STRING
 	                 AsString = ByteArrayToString(arrS)
 
@@ -119,9 +122,12 @@ Partial Public Class GLDSYS
 		            '* MAKE HP BYTE ARRAY
 	                 Dim arrS(Marshal.SizeOf(Me) - 1) As Byte
 	                 Dim ptS As IntPtr = Marshal.AllocHGlobal(QSSsizehp)
-	                 Marshal.StructureToPtr(Me,ptS, True)
-	                 Marshal.Copy(ptS, arrS, 0, QSSsizehp)
-	                 Marshal.FreeHGlobal(ptS)
+	                 Try
+		                 Marshal.StructureToPtr(Me,ptS, True)
+		                 Marshal.Copy(ptS, arrS, 0, QSSsizehp)
+	                 Finally
+		                 Marshal.FreeHGlobal(ptS)
+	                 End Try
 		            '* MOVE BYTE ARRAY TO VB STRING
 	                 AsString = ByteArrayToString(arrS)
 

@@ -23,9 +23,12 @@ Partial Public Class GLDSYS
                     Dim mySize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim myBytes As Byte() = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(mySize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myIntPtr, myBytes, 0, mySize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myIntPtr, myBytes, 0, mySize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    End Try
                     Return ByteArrayToString(myBytes)
                 Catch ex As Exception
                     ' MsgBox is modal, so the exception is raised only after the user closes the
@@ -107,9 +110,12 @@ Partial Public Class GLDSYS
                     Dim mySize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim myBytes As Byte() = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(mySize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myIntPtr, myBytes, 0, mySize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myIntPtr, myBytes, 0, mySize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    End Try
                     Return ByteArrayToString(myBytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_VENDOR_COMM.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

@@ -87,10 +87,13 @@ Partial Public Class GLDSYS
                     Dim length as integer = Marshal.SizeOf(Me)
                     Dim byteVal(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr as IntPtr = Marshal.AllocHGlobal(length)
-                    Marshal.StructureToPtr(me, ptr, true)
-                    ' The bytes are copied out before the buffer is freed on the next line.
-                    Marshal.Copy(ptr, byteVal, 0, length)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(me, ptr, true)
+                        ' The bytes are copied out before the buffer is freed on the next line.
+                        Marshal.Copy(ptr, byteVal, 0, length)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(byteVal)
                 Catch ex As Exception
                     msgbox("Error in Internal AsString.  Class>GLDSYS and structure>D_VENDOR_COMMENT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

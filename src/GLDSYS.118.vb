@@ -95,10 +95,13 @@ Partial Public Class GLDSYS
                     Dim myBufferSize As Integer = Marshal.SizeOf(Me)
                     Dim myBuffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrBuf As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(myBufferSize)
-                    Marshal.StructureToPtr(Me, ptrBuf, True)
-                    Marshal.Copy(ptrBuf, myBuffer, 0, myBufferSize)
-                    ' The buffer is released only after Marshal.Copy has taken the bytes out.
-                    Marshal.FreeHGlobal(ptrBuf)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrBuf, True)
+                        Marshal.Copy(ptrBuf, myBuffer, 0, myBufferSize)
+                        ' The buffer is released only after Marshal.Copy has taken the bytes out.
+                    Finally
+                        Marshal.FreeHGlobal(ptrBuf)
+                    End Try
                     Return ByteArrayToString(myBuffer)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_WARRANT_ADDR.  message>" + ex.Message.ToString() + "<stacktrace>" + ex.StackTrace.ToString())
@@ -218,9 +221,12 @@ Partial Public Class GLDSYS
                     Dim myBufferSize As Integer = Marshal.SizeOf(Me)
                     Dim myBuffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrBuf As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(myBufferSize)
-                    Marshal.StructureToPtr(Me, ptrBuf, True)
-                    Marshal.Copy(ptrBuf, myBuffer, 0, myBufferSize)
-                    Marshal.FreeHGlobal(ptrBuf)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrBuf, True)
+                        Marshal.Copy(ptrBuf, myBuffer, 0, myBufferSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrBuf)
+                    End Try
                     Return ByteArrayToString(myBuffer)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_WARRANT_ADDR.  message>" + ex.Message.ToString() + "<stacktrace>" + ex.StackTrace.ToString())

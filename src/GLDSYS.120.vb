@@ -263,10 +263,13 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim arr(CInt(Marshal.SizeOf(Me)) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    ' The memory is freed only after Marshal.Copy, which still reads from ptr.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                        ' The memory is freed only after Marshal.Copy, which still reads from ptr.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(arr)
                 Catch exception As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>EP_PAYMENT.  message>" & exception.Message.ToString() & "<stacktrace>" & exception.StackTrace.ToString(), MsgBoxStyle.OkOnly)

@@ -100,9 +100,12 @@ Partial Public Class GLDSYS
                     ' VB array bounds are inclusive, so Size - 1 gives exactly iISize bytes.
                     Dim ByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrData As IntPtr = Marshal.AllocHGlobal(iISize)
-                    Marshal.StructureToPtr(Me, ptrData, True)
-                    Marshal.Copy(ptrData, ByteArray, 0, iISize)
-                    Marshal.FreeHGlobal(ptrData)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrData, True)
+                        Marshal.Copy(ptrData, ByteArray, 0, iISize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrData)
+                    End Try
                     'convert byte array to character string
                     rtn = ByteArrayToString(ByteArray)
 

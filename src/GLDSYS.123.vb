@@ -362,9 +362,12 @@ Partial Public Class GLDSYS
                         Dim myBuff(Marshal.SizeOf(Me) - 1) As Byte
                         Dim myPtr As IntPtr = Marshal.AllocHGlobal(myLen)
 
-                        Marshal.StructureToPtr(Me, myPtr, True)
-                        Marshal.Copy(myPtr, myBuff, 0, myLen)
-                        Marshal.FreeHGlobal(myPtr)
+                        Try
+                            Marshal.StructureToPtr(Me, myPtr, True)
+                            Marshal.Copy(myPtr, myBuff, 0, myLen)
+                        Finally
+                            Marshal.FreeHGlobal(myPtr)
+                        End Try
                         Return ByteArrayToString(myBuff)
                     Catch ex As Exception
                         MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>EST_PAYABLES.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

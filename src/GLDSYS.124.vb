@@ -225,9 +225,12 @@ Partial Public Class GLDSYS
 
                     ' The structure is marshalled into unmanaged memory so the fixed-width char
                     ' arrays come out as one contiguous run of bytes.
-                    Marshal.StructureToPtr(Me, lIntPtr, True)
-                    Marshal.Copy(lIntPtr, lByteArray, 0, lSize)
-                    Marshal.FreeHGlobal(lIntPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, lIntPtr, True)
+                        Marshal.Copy(lIntPtr, lByteArray, 0, lSize)
+                    Finally
+                        Marshal.FreeHGlobal(lIntPtr)
+                    End Try
 
                     ' Each byte becomes one char through Chr, so the string length equals the
                     ' record size.
@@ -322,9 +325,12 @@ Partial Public Class GLDSYS
                     Dim lByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim lIntPtr As IntPtr = Marshal.AllocHGlobal(lSize)
 
-                    Marshal.StructureToPtr(Me, lIntPtr, True)
-                    Marshal.Copy(lIntPtr, lByteArray, 0, lSize)
-                    Marshal.FreeHGlobal(lIntPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, lIntPtr, True)
+                        Marshal.Copy(lIntPtr, lByteArray, 0, lSize)
+                    Finally
+                        Marshal.FreeHGlobal(lIntPtr)
+                    End Try
 
                     AsString = ByteArrayToString(lByteArray)
 

@@ -64,10 +64,13 @@ Partial Public Class GLDSYS
           Dim Arr(Marshal.SizeOf(Me) - 1) As Byte
 
           Dim Ptr As IntPtr = Marshal.AllocHGlobal(Size)
-          Marshal.StructureToPtr(Me, Ptr, True)
-          ' Bytes are copied out before the unmanaged block is freed on the next line.
-          Marshal.Copy(Ptr, Arr, 0, Size)
-          Marshal.FreeHGlobal(Ptr)
+          Try
+            Marshal.StructureToPtr(Me, Ptr, True)
+            ' Bytes are copied out before the unmanaged block is freed on the next line.
+            Marshal.Copy(Ptr, Arr, 0, Size)
+          Finally
+            Marshal.FreeHGlobal(Ptr)
+          End Try
           Return ByteArrayToString(Arr)
         Catch ex As Exception
           ' The error is shown to the user first. The thrown ApplicationException then carries the

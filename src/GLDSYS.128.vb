@@ -16,11 +16,14 @@ Partial Public Class GLDSYS
                     Dim b(Marshal.SizeOf(Me) - 1) As Byte
                     Dim p As IntPtr = Marshal.AllocHGlobal(size)
                     ' Copy to allocated memory
-                    Marshal.StructureToPtr(Me, p, True)
-                    ' The bytes are copied out before the unmanaged block is freed, so b stays
-                    ' valid after FreeHGlobal.
-                    Marshal.Copy(p, b, 0, size)
-                    Marshal.FreeHGlobal(p)
+                    Try
+                        Marshal.StructureToPtr(Me, p, True)
+                        ' The bytes are copied out before the unmanaged block is freed, so b stays
+                        ' valid after FreeHGlobal.
+                        Marshal.Copy(p, b, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(p)
+                    End Try
                     AsString = ByteArrayToString(b)
                     '
                 Catch ex As Exception
@@ -346,11 +349,14 @@ Partial Public Class GLDSYS
                     Dim b(Marshal.SizeOf(Me) - 1) As Byte
                     Dim p As IntPtr = Marshal.AllocHGlobal(size)
                     ' Copy to allocated memory
-                    Marshal.StructureToPtr(Me, p, True)
-                    ' The bytes are copied out before FreeHGlobal, so b outlives the unmanaged
-                    ' block.
-                    Marshal.Copy(p, b, 0, size)
-                    Marshal.FreeHGlobal(p)
+                    Try
+                        Marshal.StructureToPtr(Me, p, True)
+                        ' The bytes are copied out before FreeHGlobal, so b outlives the unmanaged
+                        ' block.
+                        Marshal.Copy(p, b, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(p)
+                    End Try
                     AsString = ByteArrayToString(b)
                     '
                 Catch ex As Exception
@@ -449,11 +455,14 @@ Partial Public Class GLDSYS
                     Dim b(Marshal.SizeOf(Me) - 1) As Byte
                     Dim p As IntPtr = Marshal.AllocHGlobal(size)
                     ' Copy to allocated memory
-                    Marshal.StructureToPtr(Me, p, True)
-                    ' The bytes are copied out before FreeHGlobal, so b outlives the unmanaged
-                    ' block.
-                    Marshal.Copy(p, b, 0, size)
-                    Marshal.FreeHGlobal(p)
+                    Try
+                        Marshal.StructureToPtr(Me, p, True)
+                        ' The bytes are copied out before FreeHGlobal, so b outlives the unmanaged
+                        ' block.
+                        Marshal.Copy(p, b, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(p)
+                    End Try
                     AsString = ByteArrayToString(b)
                     '
                 Catch ex As Exception

@@ -130,9 +130,12 @@ Partial Public Class GLDSYS
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(SL)
                     ' StructureToPtr writes each Char() field at its marshalled width. Copy then
                     ' moves exactly SL bytes, so the string always has the fixed record length.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, SL)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, SL)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>M_COMMODITY.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -233,9 +236,12 @@ Partial Public Class GLDSYS
                     Dim SL As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArray(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(SL)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, SL)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, SL)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>M_COMMODITY.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

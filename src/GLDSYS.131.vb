@@ -265,9 +265,12 @@ Partial Public Class GLDSYS
                     ' The unmanaged block is freed right after the copy into byteOut, so the
                     ' returned string does not depend on it.
                     ptrOut = Marshal.AllocHGlobal(iSize) 'Allocate Unmanaged Memory
-                    Marshal.StructureToPtr(Me, ptrOut, True) 'Put structure into newly allocated memory
-                    Marshal.Copy(ptrOut, byteOut, 0, iSize)
-                    Marshal.FreeHGlobal(ptrOut)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrOut, True) 'Put structure into newly allocated memory
+                        Marshal.Copy(ptrOut, byteOut, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrOut)
+                    End Try
 
                     Return ByteArrayToString(byteOut)
                 Catch ex As Exception
@@ -382,9 +385,12 @@ Partial Public Class GLDSYS
                     Dim ptrOut As IntPtr 'Create Pointer to Structure in managed memory
 
                     ptrOut = Marshal.AllocHGlobal(iSize) 'Allocate Unmanaged Memory
-                    Marshal.StructureToPtr(Me, ptrOut, True) 'Put structure into newly allocated memory
-                    Marshal.Copy(ptrOut, byteOut, 0, iSize)
-                    Marshal.FreeHGlobal(ptrOut)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrOut, True) 'Put structure into newly allocated memory
+                        Marshal.Copy(ptrOut, byteOut, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrOut)
+                    End Try
 
                     Return ByteArrayToString(byteOut)
                 Catch ex As Exception

@@ -133,9 +133,12 @@ Partial Public Class GLDSYS
                     Dim TmpByte(Marshal.SizeOf(Me) - 1) As Byte
                     Dim hptr As IntPtr = Marshal.AllocHGlobal(iSize)
 
-                    Marshal.StructureToPtr(Me, hptr, True)
-                    Marshal.Copy(hptr, TmpByte, 0, iSize)
-                    Marshal.FreeHGlobal(hptr)
+                    Try
+                        Marshal.StructureToPtr(Me, hptr, True)
+                        Marshal.Copy(hptr, TmpByte, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(hptr)
+                    End Try
 
                     Return ByteArrayToString(TmpByte)
 
@@ -216,9 +219,12 @@ Partial Public Class GLDSYS
                     Dim TmpByte(Marshal.SizeOf(Me) - 1) As Byte
                     Dim hptr As IntPtr = Marshal.AllocHGlobal(iSize)
 
-                    Marshal.StructureToPtr(Me, hptr, True)
-                    Marshal.Copy(hptr, TmpByte, 0, iSize)
-                    Marshal.FreeHGlobal(hptr)
+                    Try
+                        Marshal.StructureToPtr(Me, hptr, True)
+                        Marshal.Copy(hptr, TmpByte, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(hptr)
+                    End Try
 
                     Return ByteArrayToString(TmpByte)
 

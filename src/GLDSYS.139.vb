@@ -234,9 +234,12 @@ Partial Public Class GLDSYS
                     Dim intval As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(intval)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, intval)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, intval)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & "GLDSYS" & " and structure>" & "M_IC_RULE" & ".  message>" & ex.Message.ToString & "<" & "stacktrace" & ">" & ex.StackTrace.ToString)
@@ -321,9 +324,12 @@ Partial Public Class GLDSYS
                     Dim intval As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(intval)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, intval)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, intval)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & "GLDSYS" & " and structure>" & "M_IC_RULE" & ".  message>" & ex.Message.ToString & "<" & "stacktrace" & ">" & ex.StackTrace.ToString)

@@ -215,9 +215,12 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim Buffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim TmpIntPtr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, TmpIntPtr, True)
-                    Marshal.Copy(TmpIntPtr, Buffer, 0, size)
-                    Marshal.FreeHGlobal(TmpIntPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, TmpIntPtr, True)
+                        Marshal.Copy(TmpIntPtr, Buffer, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(TmpIntPtr)
+                    End Try
                     ' Each byte becomes one character through Chr, which maps bytes above 127 by
                     ' the current ANSI code page. FromString reverses this with
                     ' StringToHGlobalAnsi, so packed bytes survive a round trip only while both
@@ -322,9 +325,12 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim Buffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim TmpIntPtr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, TmpIntPtr, True)
-                    Marshal.Copy(TmpIntPtr, Buffer, 0, size)
-                    Marshal.FreeHGlobal(TmpIntPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, TmpIntPtr, True)
+                        Marshal.Copy(TmpIntPtr, Buffer, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(TmpIntPtr)
+                    End Try
                     AsString = ByteArrayToString(Buffer)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>ACCOUNT.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

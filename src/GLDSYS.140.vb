@@ -76,9 +76,12 @@ Partial Public Class GLDSYS
                Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                Dim mmstPtr As IntPtr = Marshal.AllocHGlobal(Size)
 
-               Marshal.StructureToPtr(Me, mmstPtr, True)
-               Marshal.Copy(mmstPtr, arr, 0, Size)
-               Marshal.FreeHGlobal(mmstPtr)
+               Try
+                  Marshal.StructureToPtr(Me, mmstPtr, True)
+                  Marshal.Copy(mmstPtr, arr, 0, Size)
+               Finally
+                  Marshal.FreeHGlobal(mmstPtr)
+               End Try
                Return ByteArrayToString(arr)
             Catch e As Exception
                ' The dialog blocks the caller until it is dismissed. The wrapped exception then
@@ -228,9 +231,12 @@ Partial Public Class GLDSYS
                Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                Dim mmstPtr As IntPtr = Marshal.AllocHGlobal(Size)
 
-               Marshal.StructureToPtr(Me, mmstPtr, True)
-               Marshal.Copy(mmstPtr, arr, 0, Size)
-               Marshal.FreeHGlobal(mmstPtr)
+               Try
+                  Marshal.StructureToPtr(Me, mmstPtr, True)
+                  Marshal.Copy(mmstPtr, arr, 0, Size)
+               Finally
+                  Marshal.FreeHGlobal(mmstPtr)
+               End Try
                Return ByteArrayToString(arr)
             Catch e As Exception
                MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>M_ODOMETER.  message>" + e.Message.ToString() + "<stacktrace>" + e.StackTrace.ToString())

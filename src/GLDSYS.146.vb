@@ -46,11 +46,14 @@ Partial Public Class GLDSYS
                     iSize = Marshal.SizeOf(Me)
                     Dim bytArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim intPtr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, intPtr, True)
-                    Marshal.Copy(intPtr, bytArray, 0, iSize)
-                    ' The bytes are already in bytArray, so the unmanaged block can be freed
-                    ' before the conversion.
-                    Marshal.FreeHGlobal(intPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, intPtr, True)
+                        Marshal.Copy(intPtr, bytArray, 0, iSize)
+                        ' The bytes are already in bytArray, so the unmanaged block can be freed
+                        ' before the conversion.
+                    Finally
+                        Marshal.FreeHGlobal(intPtr)
+                    End Try
                     AsString = ByteArrayToString(bytArray)
                 Catch ex As Exception
                     ' The user sees the error first. The caller then gets an ApplicationException
@@ -151,9 +154,12 @@ Partial Public Class GLDSYS
                     iSize = Marshal.SizeOf(Me)
                     Dim bytArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim intPtr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, intPtr, True)
-                    Marshal.Copy(intPtr, bytArray, 0, iSize)
-                    Marshal.FreeHGlobal(intPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, intPtr, True)
+                        Marshal.Copy(intPtr, bytArray, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(intPtr)
+                    End Try
                     AsString = ByteArrayToString(bytArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>M_REQ_QUEUE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

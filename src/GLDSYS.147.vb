@@ -63,9 +63,12 @@ Partial Public Class GLDSYS
                     intStructSize = Marshal.SizeOf(Me)
                     ReDim bytSerialStr(Marshal.SizeOf(Me) - 1)
                     ptrMemBlock = Marshal.AllocHGlobal(intStructSize)
-                    Marshal.StructureToPtr(Me, ptrMemBlock, True)
-                    Marshal.Copy(ptrMemBlock, bytSerialStr, 0, intStructSize)
-                    Marshal.FreeHGlobal(ptrMemBlock)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrMemBlock, True)
+                        Marshal.Copy(ptrMemBlock, bytSerialStr, 0, intStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrMemBlock)
+                    End Try
                     strTemp = ByteArrayToString(bytSerialStr)
                     Return (strTemp)
                 Catch err As Exception
@@ -181,9 +184,12 @@ Partial Public Class GLDSYS
                     intStructSize = Marshal.SizeOf(Me)
                     ReDim bytSerialStr(Marshal.SizeOf(Me) - 1)
                     ptrMemBlock = Marshal.AllocHGlobal(intStructSize)
-                    Marshal.StructureToPtr(Me, ptrMemBlock, True)
-                    Marshal.Copy(ptrMemBlock, bytSerialStr, 0, intStructSize)
-                    Marshal.FreeHGlobal(ptrMemBlock)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrMemBlock, True)
+                        Marshal.Copy(ptrMemBlock, bytSerialStr, 0, intStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrMemBlock)
+                    End Try
                     strTemp = ByteArrayToString(bytSerialStr)
                     Return (strTemp)
                 Catch err As Exception

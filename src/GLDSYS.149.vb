@@ -22,9 +22,12 @@ Partial Public Class GLDSYS
                     Dim pointer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
                     ' The unmanaged layout, not the managed field order, decides the byte order of
                     ' the packed string.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, pointer, True)
-                    Runtime.InteropServices.Marshal.Copy(pointer, ByteArray, 0, iSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(pointer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, pointer, True)
+                        Runtime.InteropServices.Marshal.Copy(pointer, ByteArray, 0, iSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(pointer)
+                    End Try
                     Return ByteArrayToString(ByteArray)
                 Catch Ex As Exception
                     ' The user is shown the error, and the throw still reports the failure to the

@@ -38,11 +38,14 @@ Partial Public Class GLDSYS
                     Dim HPStructLen As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(HPStructLen)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes are copied into arr before the unmanaged block is freed, so
-                    ' the string below is built from arr alone.
-                    Marshal.Copy(ptr, arr, 0, HPStructLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes are copied into arr before the unmanaged block is freed, so
+                        ' the string below is built from arr alone.
+                        Marshal.Copy(ptr, arr, 0, HPStructLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in " & "Internal AsString.  " & _
@@ -160,9 +163,12 @@ Partial Public Class GLDSYS
                     Dim QDBIStructLen As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(QDBIStructLen)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, QDBIStructLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, QDBIStructLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in " & "Internal AsString.  " & _

@@ -291,9 +291,12 @@ Partial Public Class GLDSYS
                     ' The unmanaged block exists only for this copy and is freed before the bytes
                     ' are turned into text.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes one character through Chr, which uses the system ANSI code
                     ' page. FromString goes back through StringToHGlobalAnsi, so a round trip
                     ' depends on both using the same code page.
@@ -373,9 +376,12 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim bytes(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(bytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>ODOMETER.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

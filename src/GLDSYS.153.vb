@@ -37,9 +37,12 @@ Partial Public Class GLDSYS
                     Dim StructSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim TemporaryArray(StructSize - 1) As Byte
                     Dim TemporaryPointer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(StructSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, TemporaryPointer, True)
-                    System.Runtime.InteropServices.Marshal.Copy(TemporaryPointer, TemporaryArray, 0, StructSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(TemporaryPointer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, TemporaryPointer, True)
+                        System.Runtime.InteropServices.Marshal.Copy(TemporaryPointer, TemporaryArray, 0, StructSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(TemporaryPointer)
+                    End Try
                     _functionReturnValue = ByteArrayToString(TemporaryArray)
                 Catch excpt As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>PAYROLL.  message>" & excpt.Message.ToString & "<stacktrace>" & excpt.StackTrace.ToString)

@@ -16,11 +16,14 @@ Partial Public Class GLDSYS
 					Dim numbytes As Integer = Marshal.SizeOf(Me)
 					Dim bytearray(Marshal.SizeOf(Me) - 1) As Byte
 					Dim ptr As IntPtr = Marshal.AllocHGlobal(numbytes)
-					Marshal.StructureToPtr(Me, ptr, True)
-					Marshal.Copy(ptr, bytearray, 0, numbytes)
-					' The unmanaged block is freed only after its bytes have been copied into the
-					' array.
-					Marshal.FreeHGlobal(ptr)
+					Try
+						Marshal.StructureToPtr(Me, ptr, True)
+						Marshal.Copy(ptr, bytearray, 0, numbytes)
+						' The unmanaged block is freed only after its bytes have been copied into the
+						' array.
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 					AsString = ByteArrayToString(bytearray)
 				Catch ex As Exception
 					MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>PAYROLL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -140,9 +140,12 @@ Partial Public Class GLDSYS
                     Dim arr(Marshal.SizeOf(Me) - 1) As [Byte]
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' One character per byte, so the returned string is exactly size characters
                     ' long.

@@ -47,11 +47,14 @@ Partial Public Class GLDSYS
                     Dim intsize As Integer = Marshal.SizeOf(Of HPStruct)(Me)
                     Dim arr(Marshal.SizeOf(Of HPStruct)(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(intsize)
-                    Marshal.StructureToPtr(Of HPStruct)(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, intsize)
-                    ' arr holds its own copy, so the unmanaged block can be released before the
-                    ' string is built.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Of HPStruct)(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, intsize)
+                        ' arr holds its own copy, so the unmanaged block can be released before the
+                        ' string is built.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
@@ -150,9 +153,12 @@ Partial Public Class GLDSYS
                     Dim intsize As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
                     Dim arr(Marshal.SizeOf(Of QDBIStruct)(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(intsize)
-                    Marshal.StructureToPtr(Of QDBIStruct)(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, intsize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Of QDBIStruct)(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, intsize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(arr)
                 Catch ex As Exception

@@ -39,9 +39,12 @@ Partial Public Class GLDSYS
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(len)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, len)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, len)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' The result always has one character per byte, so its length equals the
                     ' record width.
                     Return ByteArrayToString(arr)
@@ -146,9 +149,12 @@ Partial Public Class GLDSYS
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(len)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, len)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, len)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     Dim errMessage As String = "Error in Internal AsString.  Class>GLDSYS and structure>PO_DETAIL."

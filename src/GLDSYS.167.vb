@@ -24,9 +24,12 @@ Partial Public Class GLDSYS
 
                     Dim buf As IntPtr = Marshal.AllocHGlobal(structSize)
 
-                    Marshal.StructureToPtr(Me, buf, True)
-                    Marshal.Copy(buf, byteArray, 0, structSize)
-                    Marshal.FreeHGlobal(buf)
+                    Try
+                        Marshal.StructureToPtr(Me, buf, True)
+                        Marshal.Copy(buf, byteArray, 0, structSize)
+                    Finally
+                        Marshal.FreeHGlobal(buf)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
@@ -439,11 +442,14 @@ Partial Public Class GLDSYS
 
                     Dim buf As IntPtr = Marshal.AllocHGlobal(structSize)
 
-                    Marshal.StructureToPtr(Me, buf, True)
-                    ' The bytes are copied out before FreeHGlobal because the buffer is invalid
-                    ' after it is freed.
-                    Marshal.Copy(buf, byteArray, 0, structSize)
-                    Marshal.FreeHGlobal(buf)
+                    Try
+                        Marshal.StructureToPtr(Me, buf, True)
+                        ' The bytes are copied out before FreeHGlobal because the buffer is invalid
+                        ' after it is freed.
+                        Marshal.Copy(buf, byteArray, 0, structSize)
+                    Finally
+                        Marshal.FreeHGlobal(buf)
+                    End Try
 
                     ' Each byte becomes one character through Chr, which uses the system ANSI code
                     ' page. FromString uses the same code page through StringToHGlobalAnsi, so a

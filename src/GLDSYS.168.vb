@@ -58,11 +58,14 @@ Partial Public Class GLDSYS
                     Dim nSize As Integer = Marshal.SizeOf(Me)
                     Dim bytes As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(nSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, nSize)
-                    ' Marshal.Copy has already taken the bytes, so the block can be released
-                    ' before the string is built.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, nSize)
+                        ' Marshal.Copy has already taken the bytes, so the block can be released
+                        ' before the string is built.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>PO_REQ_ACCT.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())

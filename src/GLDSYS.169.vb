@@ -124,9 +124,12 @@ Partial Public Class GLDSYS
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pStr As IntPtr
                     pStr = Marshal.AllocHGlobal(structSize)
-                    Marshal.StructureToPtr(Me, pStr, True)
-                    Marshal.Copy(pStr, byteArray, 0, structSize)
-                    Marshal.FreeHGlobal(pStr)
+                    Try
+                        Marshal.StructureToPtr(Me, pStr, True)
+                        Marshal.Copy(pStr, byteArray, 0, structSize)
+                    Finally
+                        Marshal.FreeHGlobal(pStr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch err As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>PO_REQ_ADDTL.  message>" & (err.Message.ToString & ("<stacktrace>" & err.StackTrace.ToString)))
@@ -219,9 +222,12 @@ Partial Public Class GLDSYS
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pStr As IntPtr
                     pStr = Marshal.AllocHGlobal(structSize)
-                    Marshal.StructureToPtr(Me, pStr, True)
-                    Marshal.Copy(pStr, byteArray, 0, structSize)
-                    Marshal.FreeHGlobal(pStr)
+                    Try
+                        Marshal.StructureToPtr(Me, pStr, True)
+                        Marshal.Copy(pStr, byteArray, 0, structSize)
+                    Finally
+                        Marshal.FreeHGlobal(pStr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch err As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>PO_REQ_ADDTL.  message>" & (err.Message.ToString & ("<stacktrace>" & err.StackTrace.ToString)))

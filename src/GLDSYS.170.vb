@@ -225,11 +225,14 @@ Partial Public Class GLDSYS
                     Dim tMySize As Integer = Marshal.SizeOf(Me)
                     Dim tIntBuf(Marshal.SizeOf(Me) - 1) As Byte
                     Dim tMyPtr As IntPtr = Marshal.AllocHGlobal(tMySize)
-                    Marshal.StructureToPtr(Me, tMyPtr, True)
-                    Marshal.Copy(tMyPtr, tIntBuf, 0, tMySize)
-                    ' The unmanaged block is freed only after Marshal.Copy has copied its bytes
-                    ' into tIntBuf. The conversion below works only on that managed copy.
-                    Marshal.FreeHGlobal(tMyPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, tMyPtr, True)
+                        Marshal.Copy(tMyPtr, tIntBuf, 0, tMySize)
+                        ' The unmanaged block is freed only after Marshal.Copy has copied its bytes
+                        ' into tIntBuf. The conversion below works only on that managed copy.
+                    Finally
+                        Marshal.FreeHGlobal(tMyPtr)
+                    End Try
                     Return ByteArrayToString(tIntBuf)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>PO_REQ_CONTROL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

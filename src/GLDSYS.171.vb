@@ -67,9 +67,12 @@ Partial Public Class GLDSYS
                     ' the Copy. FreeHGlobal has to come after the Copy, because the bytes are read
                     ' out of this block.
                     Dim pointer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(structsize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pointer, True)
-                    System.Runtime.InteropServices.Marshal.Copy(pointer, byteArray, 0, structsize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pointer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pointer, True)
+                        System.Runtime.InteropServices.Marshal.Copy(pointer, byteArray, 0, structsize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pointer)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     ' The dialog blocks until it is dismissed. The failure still reaches the
@@ -193,9 +196,12 @@ Partial Public Class GLDSYS
                     Dim structsize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim pointer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(structsize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pointer, True)
-                    System.Runtime.InteropServices.Marshal.Copy(pointer, byteArray, 0, structsize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pointer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pointer, True)
+                        System.Runtime.InteropServices.Marshal.Copy(pointer, byteArray, 0, structsize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pointer)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>PO_REQ_DEF_SPLIT.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString, MsgBoxStyle.OkOnly)

@@ -37,9 +37,12 @@ Partial Public Class GLDSYS
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(Size)
                     ' Each Char array is written as single-byte ANSI characters, so the byte
                     ' count matches the SizeConst totals above.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, ByteArray, 0, Size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, ByteArray, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return (ByteArrayToString(ByteArray))
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>PO_REQ_DESC.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
@@ -135,9 +138,12 @@ Partial Public Class GLDSYS
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     Dim ByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, ByteArray, 0, Size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, ByteArray, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return (ByteArrayToString(ByteArray))
                 Catch e As Exception

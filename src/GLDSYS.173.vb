@@ -252,9 +252,12 @@ Partial Public Class GLDSYS
                     Dim MarshalSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ReDim myByteArray(Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     myPointer = Runtime.InteropServices.Marshal.AllocHGlobal(MarshalSize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, myPointer, True)
-                    Runtime.InteropServices.Marshal.Copy(myPointer, myByteArray, 0, MarshalSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(myPointer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, myPointer, True)
+                        Runtime.InteropServices.Marshal.Copy(myPointer, myByteArray, 0, MarshalSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(myPointer)
+                    End Try
 
                     'Return as string
                     AsString = ByteArrayToString(myByteArray)
@@ -363,9 +366,12 @@ Partial Public Class GLDSYS
                     Dim MarshalSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ReDim myByteArray(Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     myPointer = Runtime.InteropServices.Marshal.AllocHGlobal(MarshalSize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, myPointer, True)
-                    Runtime.InteropServices.Marshal.Copy(myPointer, myByteArray, 0, MarshalSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(myPointer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, myPointer, True)
+                        Runtime.InteropServices.Marshal.Copy(myPointer, myByteArray, 0, MarshalSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(myPointer)
+                    End Try
 
                     'Return as string
                     AsString = ByteArrayToString(myByteArray)

@@ -179,11 +179,14 @@ Partial Public Class GLDSYS
         Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 
         Dim byteArrayPTR As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(bytearraysize)
-        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, byteArrayPTR, True)
-        ' Copy out to managed memory first, so the unmanaged buffer can be freed before the
-        ' bytes are turned into text.
-        System.Runtime.InteropServices.Marshal.Copy(byteArrayPTR, byteArray, 0, bytearraysize)
-        System.Runtime.InteropServices.Marshal.FreeHGlobal(byteArrayPTR)
+        Try
+          System.Runtime.InteropServices.Marshal.StructureToPtr(Me, byteArrayPTR, True)
+          ' Copy out to managed memory first, so the unmanaged buffer can be freed before the
+          ' bytes are turned into text.
+          System.Runtime.InteropServices.Marshal.Copy(byteArrayPTR, byteArray, 0, bytearraysize)
+        Finally
+          System.Runtime.InteropServices.Marshal.FreeHGlobal(byteArrayPTR)
+        End Try
 
         Return ByteArrayToString(byteArray)
       Catch ex As Exception

@@ -82,9 +82,12 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
 
                     myPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, myPtr, True)
-                    Marshal.Copy(myPtr, myStrBytes, 0, size)
-                    Marshal.FreeHGlobal(myPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, myPtr, True)
+                        Marshal.Copy(myPtr, myStrBytes, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(myPtr)
+                    End Try
 
                     ' Chr maps each byte to one character, so the text length equals the byte
                     ' count. Bytes above 127 go through the current ANSI code page.
@@ -216,9 +219,12 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
 
                     myPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, myPtr, True)
-                    Marshal.Copy(myPtr, myStrBytes, 0, size)
-                    Marshal.FreeHGlobal(myPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, myPtr, True)
+                        Marshal.Copy(myPtr, myStrBytes, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(myPtr)
+                    End Try
 
                     Return ByteArrayToString(myStrBytes)
 

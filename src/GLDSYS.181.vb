@@ -217,11 +217,14 @@ Partial Public Class GLDSYS
           Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(DataSize)
           ' The unmanaged copy gives a flat byte image of the ByValArray fields in declaration
           ' order. The order of the fields below is the on-disk field order.
-          System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-          ' Copying the whole DataSize means every field contributes exactly its SizeConst bytes,
-          ' with no separators.
-          System.Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, DataSize)
-          System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          Try
+            System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+            ' Copying the whole DataSize means every field contributes exactly its SizeConst bytes,
+            ' with no separators.
+            System.Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, DataSize)
+          Finally
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          End Try
           AsString = ByteArrayToString(bytes)
         Catch ex As System.Exception
           MsgBox("Error in Internal AsString." & _
@@ -316,9 +319,12 @@ Partial Public Class GLDSYS
           Dim DataSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
           Dim bytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte    'allocate byte array to hold struct data
           Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(DataSize)
-          System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-          System.Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, DataSize)
-          System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          Try
+            System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+            System.Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, DataSize)
+          Finally
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          End Try
           AsString = ByteArrayToString(bytes)
         Catch ex As System.Exception
           MsgBox("Error in Internal AsString." & _

@@ -78,12 +78,15 @@ Partial Public Class GLDSYS
 					' Get a pointer to a new data structure of type HPStruct
 					Dim Ptr As IntPtr = Marshal.AllocHGlobal(Size)
 					' Copy this ojbect's structure into the new structure of type HPStruct at Ptr
-					Marshal.StructureToPtr(Me, Ptr, True)
-					'Copy this new structure into the byte array
-					Marshal.Copy(Ptr, bMsg, 0, Size)
-					' The unmanaged block is released only after the bytes have been copied out of
-					' it.
-					Marshal.FreeHGlobal(Ptr)
+					Try
+						Marshal.StructureToPtr(Me, Ptr, True)
+						'Copy this new structure into the byte array
+						Marshal.Copy(Ptr, bMsg, 0, Size)
+						' The unmanaged block is released only after the bytes have been copied out of
+						' it.
+					Finally
+						Marshal.FreeHGlobal(Ptr)
+					End Try
 					' Convert byte array to a string
 					Return ByteArrayToString(bMsg)
 				Catch e As Exception

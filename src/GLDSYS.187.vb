@@ -128,12 +128,15 @@ Partial Public Class GLDSYS
                     ' are written.
                     ptrBuff = Marshal.AllocHGlobal(strSize)
                     'copy the structure to the pointer
-                    Marshal.StructureToPtr(Me, ptrBuff, True)
-                    ' Copy out before the buffer is freed below, because the pointer is
-                    ' invalid once freed.
-                    Marshal.Copy(ptrBuff, bytBuff, 0, strSize)
-                    'free the ptr
-                    Marshal.FreeHGlobal(ptrBuff)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrBuff, True)
+                        ' Copy out before the buffer is freed below, because the pointer is
+                        ' invalid once freed.
+                        Marshal.Copy(ptrBuff, bytBuff, 0, strSize)
+                        'free the ptr
+                    Finally
+                        Marshal.FreeHGlobal(ptrBuff)
+                    End Try
                     Return ByteArrayToString(bytBuff)
                 Catch ex As Exception
                     ' MsgBox is modal, so the exception below is raised only after the user
@@ -312,10 +315,13 @@ Partial Public Class GLDSYS
                     ' Pack:=1 leaves no gaps.
                     ptrBuff = Marshal.AllocHGlobal(strSize)
                     'copy the structure to the pointer
-                    Marshal.StructureToPtr(Me, ptrBuff, True)
-                    Marshal.Copy(ptrBuff, bytBuff, 0, strSize)
-                    'free the ptr
-                    Marshal.FreeHGlobal(ptrBuff)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrBuff, True)
+                        Marshal.Copy(ptrBuff, bytBuff, 0, strSize)
+                        'free the ptr
+                    Finally
+                        Marshal.FreeHGlobal(ptrBuff)
+                    End Try
                     ' ByteArrayToString never receives Nothing here, because the buffer is
                     ' always allocated above.
                     Return ByteArrayToString(bytBuff)

@@ -89,11 +89,14 @@ Implements TELTANORNetBase.IMasterfileRetriever
 
 					Dim ptr As IntPtr = Marshal.AllocHGlobal(Length)
 
-					Marshal.StructureToPtr(Me, ptr, True)
+					Try
+						Marshal.StructureToPtr(Me, ptr, True)
 
-					Marshal.Copy(ptr, B, 0, Length)
+						Marshal.Copy(ptr, B, 0, Length)
 
-					Marshal.FreeHGlobal(ptr)
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 
 					AsString = ByteArrayToString(B)
 

@@ -51,9 +51,12 @@ Partial Public Class GLDSYS
 			        ' The structure has to be copied into unmanaged memory before its bytes
 			        ' can be copied out. The block is freed only after Marshal.Copy has read
 			        ' it.
-			        Marshal.StructureToPtr(Me, Ptr, True)
-			        Marshal.Copy(Ptr, byteArray, 0, iObjSize)
-			        Marshal.FreeHGlobal(Ptr)
+			        Try
+				        Marshal.StructureToPtr(Me, Ptr, True)
+				        Marshal.Copy(Ptr, byteArray, 0, iObjSize)
+			        Finally
+				        Marshal.FreeHGlobal(Ptr)
+			        End Try
 			        return ByteArrayToString(byteArray)
 				catch ex as Exception
 					' MsgBox is modal, so the exception is thrown only after the user closes
@@ -166,9 +169,12 @@ Partial Public Class GLDSYS
 			        Dim byteArray(Marshal.SizeOf(me) - 1) As Byte
 			        Dim Ptr As IntPtr = Marshal.AllocHGlobal(iObjSize)
 
-			        Marshal.StructureToPtr(Me, Ptr, True)
-			        Marshal.Copy(Ptr, byteArray, 0, iObjSize)
-			        Marshal.FreeHGlobal(Ptr)
+			        Try
+				        Marshal.StructureToPtr(Me, Ptr, True)
+				        Marshal.Copy(Ptr, byteArray, 0, iObjSize)
+			        Finally
+				        Marshal.FreeHGlobal(Ptr)
+			        End Try
 			        return ByteArrayToString(byteArray)
 				catch ex as Exception
 					MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>VOL_DED_PAYMENT.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

@@ -33,9 +33,12 @@ Partial Public Class GLDSYS
 					Dim arr(Marshal.SizeOf(Me) - 1) As Byte
 					Dim ptr As IntPtr
 					ptr = Marshal.AllocHGlobal(size)
-					Marshal.StructureToPtr(Me, ptr, True)
-					Marshal.Copy(ptr, arr, 0, size)
-					Marshal.FreeHGlobal(ptr)
+					Try
+						Marshal.StructureToPtr(Me, ptr, True)
+						Marshal.Copy(ptr, arr, 0, size)
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 					Return ByteArrayToString(arr)
 				Catch Excp As Exception
 					' The error is shown to the user and then rethrown as ApplicationException
@@ -116,9 +119,12 @@ Partial Public Class GLDSYS
 					Dim arr(Marshal.SizeOf(Me) - 1) As Byte
 					Dim ptr As IntPtr
 					ptr = Marshal.AllocHGlobal(size)
-					Marshal.StructureToPtr(Me, ptr, True)
-					Marshal.Copy(ptr, arr, 0, size)
-					Marshal.FreeHGlobal(ptr)
+					Try
+						Marshal.StructureToPtr(Me, ptr, True)
+						Marshal.Copy(ptr, arr, 0, size)
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 					Return ByteArrayToString(arr)
 				Catch Excp As Exception
 					Microsoft.VisualBasic.MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>VENDOR_RELATIONSHIP.  message>" & Excp.Message.ToString & "<stacktrace>" & Excp.StackTrace.ToString)

@@ -29,9 +29,12 @@ Partial Public Class GLDSYS
                     Dim Length As Integer = Marshal.SizeOf(Me)
                     ReDim Buffer(Marshal.SizeOf(Me) - 1)
                     Dim Temp As IntPtr = Marshal.AllocHGlobal(Length)
-                    Marshal.StructureToPtr(Me, Temp, True)
-                    Marshal.Copy(Temp, Buffer, 0, Length)
-                    Marshal.FreeHGlobal(Temp)
+                    Try
+                        Marshal.StructureToPtr(Me, Temp, True)
+                        Marshal.Copy(Temp, Buffer, 0, Length)
+                    Finally
+                        Marshal.FreeHGlobal(Temp)
+                    End Try
                     AsString = ByteArrayToString(Buffer)
                 Catch xcpt As Exception
                     ' A modal box blocks until it is dismissed, and then the throw follows. The
@@ -110,9 +113,12 @@ Partial Public Class GLDSYS
                     Dim Length As Integer = Marshal.SizeOf(Me)
                     ReDim Buffer(Marshal.SizeOf(Me) - 1)
                     Dim Temp As IntPtr = Marshal.AllocHGlobal(Length)
-                    Marshal.StructureToPtr(Me, Temp, True)
-                    Marshal.Copy(Temp, Buffer, 0, Length)
-                    Marshal.FreeHGlobal(Temp)
+                    Try
+                        Marshal.StructureToPtr(Me, Temp, True)
+                        Marshal.Copy(Temp, Buffer, 0, Length)
+                    Finally
+                        Marshal.FreeHGlobal(Temp)
+                    End Try
                     AsString = ByteArrayToString(Buffer)
                 Catch xcpt As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>BALANCE_POST.  message>" + xcpt.Message.ToString() + "<stacktrace>" + xcpt.StackTrace.ToString)

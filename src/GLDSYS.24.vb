@@ -76,9 +76,12 @@ Partial Public Class GLDSYS
                size = Marshal.SizeOf(Me)
                Array.Resize(arr, size)
                ptr = Marshal.AllocHGlobal(size)
-               Marshal.StructureToPtr(Me, ptr, True)
-               Marshal.Copy(ptr, arr, 0, size)
-               Marshal.FreeHGlobal(ptr)
+               Try
+                  Marshal.StructureToPtr(Me, ptr, True)
+                  Marshal.Copy(ptr, arr, 0, size)
+               Finally
+                  Marshal.FreeHGlobal(ptr)
+               End Try
                ' Each byte becomes one character through Chr, so the result has exactly one
                ' character per marshalled byte.
                AsString = ByteArrayToString(arr)

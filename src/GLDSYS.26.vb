@@ -14,9 +14,12 @@ Partial Public Class GLDSYS
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pointer As IntPtr = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, pointer, True)
-                    Marshal.Copy(pointer, byteArray, 0, Size)
-                    Marshal.FreeHGlobal(pointer)
+                    Try
+                        Marshal.StructureToPtr(Me, pointer, True)
+                        Marshal.Copy(pointer, byteArray, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(pointer)
+                    End Try
                     Ret = ByteArrayToString(byteArray)
                 Catch e As Exception
                     ' The user sees the message first; the exception raised afterwards carries the
@@ -105,9 +108,12 @@ Partial Public Class GLDSYS
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pointer As IntPtr = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, pointer, True)
-                    Marshal.Copy(pointer, byteArray, 0, Size)
-                    Marshal.FreeHGlobal(pointer)
+                    Try
+                        Marshal.StructureToPtr(Me, pointer, True)
+                        Marshal.Copy(pointer, byteArray, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(pointer)
+                    End Try
                     Ret = ByteArrayToString(byteArray)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>BUDGET_CONTROL.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

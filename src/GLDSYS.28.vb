@@ -157,9 +157,12 @@ Partial Public Class GLDSYS
                     size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim Bytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim Ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(Ptr, Bytes, 0, size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(Ptr, Bytes, 0, size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    End Try
 
                     ' Chr turns each byte into one character through the system ANSI code page, so
                     ' the string length equals the record width.
@@ -275,9 +278,12 @@ Partial Public Class GLDSYS
                     size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim Bytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim Ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(Ptr, Bytes, 0, size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(Ptr, Bytes, 0, size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    End Try
 
                     Return ByteArrayToString(Bytes)
                 Catch ex As Exception

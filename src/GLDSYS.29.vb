@@ -332,11 +332,14 @@ Partial Public Class GLDSYS
           Dim byteArr(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
           Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(length)
 
-          Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-          Runtime.InteropServices.Marshal.Copy(ptr, byteArr, 0, length)
-          ' The unmanaged block is freed before the string is built, so the byte array is the only
-          ' copy left.
-          Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          Try
+            Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+            Runtime.InteropServices.Marshal.Copy(ptr, byteArr, 0, length)
+            ' The unmanaged block is freed before the string is built, so the byte array is the only
+            ' copy left.
+          Finally
+            Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          End Try
 
           Return ByteArrayToString(byteArr)
         Catch ex As Exception

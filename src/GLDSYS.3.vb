@@ -172,9 +172,12 @@ Partial Public Class GLDSYS
                     Dim lBuflen As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim lBuf(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(lBuflen)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, lBuf, 0, lBuflen)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, lBuf, 0, lBuflen)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return LorroZo.Databases.GLDSYS.BIG_ODOMETER.HPStruct.ByteArrayToString(lBuf)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>BIG_ODOMETER.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -241,9 +244,12 @@ Partial Public Class GLDSYS
                     Dim lBuflen As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim lBuf(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(lBuflen)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, lBuf, 0, lBuflen)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, lBuf, 0, lBuflen)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return LorroZo.Databases.GLDSYS.BIG_ODOMETER.QDBIStruct.ByteArrayToString(lBuf)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>BIG_ODOMETER.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -39,9 +39,12 @@ Partial Public Class GLDSYS
                     Dim thePtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(theSize)
                     ' Each Char array is written as one ANSI byte per character, so characters
                     ' outside the current code page do not come back unchanged.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, thePtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(thePtr, theBytes, 0, theSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(thePtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, thePtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(thePtr, theBytes, 0, theSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(thePtr)
+                    End Try
                     AsString = ByteArrayToString(theBytes)
                 Catch ex As Exception
                     ' Every conversion method here first shows the error to the user, then raises
@@ -140,9 +143,12 @@ Partial Public Class GLDSYS
                     Dim theSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim theBytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim thePtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(theSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, thePtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(thePtr, theBytes, 0, theSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(thePtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, thePtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(thePtr, theBytes, 0, theSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(thePtr)
+                    End Try
                     AsString = ByteArrayToString(theBytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>COUNTY_FUND.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -218,9 +224,12 @@ Partial Public Class GLDSYS
                     Dim theSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim theBytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim thePtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(theSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, thePtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(thePtr, theBytes, 0, theSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(thePtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, thePtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(thePtr, theBytes, 0, theSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(thePtr)
+                    End Try
                     AsString = ByteArrayToString(theBytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>COUNTY_FUND.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

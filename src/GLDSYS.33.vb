@@ -187,11 +187,14 @@ Partial Public Class GLDSYS
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim nPtr As IntPtr = Marshal.AllocHGlobal(sz)
                     '
-                    Marshal.StructureToPtr(Me, nPtr, True)
-                    ' The copy must come after StructureToPtr has written the fields into the
-                    ' block, and before the block is freed.
-                    Marshal.Copy(nPtr, byteArray, 0, sz)
-                    Marshal.FreeHGlobal(nPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, nPtr, True)
+                        ' The copy must come after StructureToPtr has written the fields into the
+                        ' block, and before the block is freed.
+                        Marshal.Copy(nPtr, byteArray, 0, sz)
+                    Finally
+                        Marshal.FreeHGlobal(nPtr)
+                    End Try
                     '
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
@@ -306,9 +309,12 @@ Partial Public Class GLDSYS
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim nPtr As IntPtr = Marshal.AllocHGlobal(sz)
                     '
-                    Marshal.StructureToPtr(Me, nPtr, True)
-                    Marshal.Copy(nPtr, byteArray, 0, sz)
-                    Marshal.FreeHGlobal(nPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, nPtr, True)
+                        Marshal.Copy(nPtr, byteArray, 0, sz)
+                    Finally
+                        Marshal.FreeHGlobal(nPtr)
+                    End Try
                     '
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception

@@ -113,9 +113,12 @@ Partial Public Class GLDSYS
                     Dim pByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     'Memory allocation as per structure size.
                     Dim pMemoryAllocation As IntPtr = Marshal.AllocHGlobal(passedSize)
-                    Marshal.StructureToPtr(Me, pMemoryAllocation, True)
-                    Marshal.Copy(pMemoryAllocation, pByteArray, 0, passedSize)
-                    Marshal.FreeHGlobal(pMemoryAllocation)
+                    Try
+                        Marshal.StructureToPtr(Me, pMemoryAllocation, True)
+                        Marshal.Copy(pMemoryAllocation, pByteArray, 0, passedSize)
+                    Finally
+                        Marshal.FreeHGlobal(pMemoryAllocation)
+                    End Try
                     ' Each byte becomes one character, so the line is exactly as long as the
                     ' record, e.g. 588 characters.
                     Return ByteArrayToString(pByteArray)

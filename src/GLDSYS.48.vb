@@ -13,9 +13,12 @@ Partial Public Class GLDSYS
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pointer As IntPtr = Marshal.AllocHGlobal(size)
 
-                    Marshal.StructureToPtr(Me, pointer, True)
-                    Marshal.Copy(pointer, byteArray, 0, size)
-                    Marshal.FreeHGlobal(pointer)
+                    Try
+                        Marshal.StructureToPtr(Me, pointer, True)
+                        Marshal.Copy(pointer, byteArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(pointer)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     ' The message box blocks until dismissed; only then is the error raised.

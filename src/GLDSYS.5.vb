@@ -66,11 +66,14 @@ Partial Public Class GLDSYS
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iStructLength)
 
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, buf, 0, iStructLength)
-                    ' The unmanaged block is freed before the conversion so the text is built only
-                    ' from the managed copy.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, buf, 0, iStructLength)
+                        ' The unmanaged block is freed before the conversion so the text is built only
+                        ' from the managed copy.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(buf)
 
@@ -199,9 +202,12 @@ Partial Public Class GLDSYS
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iStructLength)
 
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, buf, 0, iStructLength)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, buf, 0, iStructLength)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(buf)
 

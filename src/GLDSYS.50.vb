@@ -27,13 +27,16 @@ Partial Public Class GLDSYS
 
                     ' From the managed to the unmanaged memory.'
                     ptrBuffer = Marshal.AllocHGlobal(bufferSize)
-                    Marshal.StructureToPtr(Me, ptrBuffer, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrBuffer, True)
 
-                    ' From the unmanaged memory to the managed array.'
-                    Marshal.Copy(ptrBuffer, byteArray, 0, bufferSize)
+                        ' From the unmanaged memory to the managed array.'
+                        Marshal.Copy(ptrBuffer, byteArray, 0, bufferSize)
 
-                    ' Release allocated unmanaged and managed memory.'
-                    Marshal.FreeHGlobal(ptrBuffer)
+                        ' Release allocated unmanaged and managed memory.'
+                    Finally
+                        Marshal.FreeHGlobal(ptrBuffer)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception

@@ -406,9 +406,12 @@ Partial Public Class GLDSYS
                     sng = Marshal.SizeOf(Me)
                     ReDim bteBuf(Marshal.SizeOf(Me) - 1)
                     ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(sng)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, bteBuf, 0, sng)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, bteBuf, 0, sng)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     AsString = ByteArrayToString(bteBuf)
                 Catch exc As Exception

@@ -71,9 +71,12 @@ Partial Public Class GLDSYS
                     length = Marshal.SizeOf(Me)
                     ReDim aByteArray(Marshal.SizeOf(Me) - 1)
                     pTemp = Marshal.AllocHGlobal(length)
-                    Marshal.StructureToPtr(Me, pTemp, True)
-                    Call Marshal.Copy(pTemp, aByteArray, 0, length)
-                    Call Marshal.FreeHGlobal(pTemp)
+                    Try
+                        Marshal.StructureToPtr(Me, pTemp, True)
+                        Call Marshal.Copy(pTemp, aByteArray, 0, length)
+                    Finally
+                        Call Marshal.FreeHGlobal(pTemp)
+                    End Try
                     ' Unmanaged memory is freed before the bytes are turned into text, so the
                     ' string no longer depends on the pointer.
                     AsString = ByteArrayToString(aByteArray)

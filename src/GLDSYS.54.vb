@@ -30,9 +30,12 @@ Partial Public Class GLDSYS
                     ' the byte count copied below.
                     ReDim MyByteArray(Marshal.SizeOf(Me) - 1)
                     Dim BufferPtr As IntPtr = Marshal.AllocHGlobal(arrSize)
-                    Marshal.StructureToPtr(Me, BufferPtr, True)
-                    Marshal.Copy(BufferPtr, MyByteArray, 0, arrSize)
-                    Marshal.FreeHGlobal(BufferPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, BufferPtr, True)
+                        Marshal.Copy(BufferPtr, MyByteArray, 0, arrSize)
+                    Finally
+                        Marshal.FreeHGlobal(BufferPtr)
+                    End Try
                     AsString = ByteArrayToString(MyByteArray)
 
                 Catch ex As Exception
@@ -121,10 +124,13 @@ Partial Public Class GLDSYS
                     '@ the above call allocates an unmanaged block of memory
                     '@ and stores the address in BufferPtr.  This address can only
                     '@ be used by other "unsafe" code.
-                    Marshal.StructureToPtr(Me, BufferPtr, True)
-                    '@ here, the structure is loaded into the unmanaged block
-                    Marshal.Copy(BufferPtr, MyByteArray, 0, arrSize)
-                    Marshal.FreeHGlobal(BufferPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, BufferPtr, True)
+                        '@ here, the structure is loaded into the unmanaged block
+                        Marshal.Copy(BufferPtr, MyByteArray, 0, arrSize)
+                    Finally
+                        Marshal.FreeHGlobal(BufferPtr)
+                    End Try
                     '@ free the unmanaged memory, don't leak it!
                     AsString = ByteArrayToString(MyByteArray)
                 Catch ex As Exception

@@ -365,13 +365,16 @@ Partial Public Class GLDSYS
                     ' The steps must stay in this order: the structure is marshalled into the
                     ' buffer, the bytes are copied out, and only then is the buffer freed. Copying
                     ' after FreeHGlobal would read released memory.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuf, _
-                                                                          True)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuf, _
+                                                                              True)
 
-                    System.Runtime.InteropServices.Marshal.Copy(ptrBuf, byteArray, _
-                                                                0, iStrSize)
+                        System.Runtime.InteropServices.Marshal.Copy(ptrBuf, byteArray, _
+                                                                    0, iStrSize)
 
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuf)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuf)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
 
@@ -590,13 +593,16 @@ Partial Public Class GLDSYS
 
                     ' The steps must run in the same order as in the host AsString: marshal, copy,
                     ' then free.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuf, _
-                                                           True)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuf, _
+                                                               True)
 
-                    system.runtime.InteropServices.Marshal.Copy(ptrBuf, byteArray, _
-                                                                0, iStrSize)
+                        system.runtime.InteropServices.Marshal.Copy(ptrBuf, byteArray, _
+                                                                    0, iStrSize)
 
-                    system.runtime.InteropServices.Marshal.FreeHGlobal(ptrBuf)
+                    Finally
+                        system.runtime.InteropServices.Marshal.FreeHGlobal(ptrBuf)
+                    End Try
 
                     ' Whichever ByteArrayToString resolves here, the bytes are expected to come
                     ' back as a 275-character record, not the host length.

@@ -191,9 +191,12 @@ Partial Public Class GLDSYS
                     Dim pdGlobal As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(StructureSize)
                     ' Lays the fields out in the unmanaged buffer in declaration order, so the
                     ' whole record can be copied out in one block.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pdGlobal, True)
-                    System.Runtime.InteropServices.Marshal.Copy(pdGlobal, byteArray, 0, StructureSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pdGlobal)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pdGlobal, True)
+                        System.Runtime.InteropServices.Marshal.Copy(pdGlobal, byteArray, 0, StructureSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pdGlobal)
+                    End Try
                     ' Each byte becomes one character, so the returned string is exactly as long
                     ' as the structure size.
                     Return ByteArrayToString(byteArray)
@@ -324,9 +327,12 @@ Partial Public Class GLDSYS
                     Dim StructureSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArray As Byte() = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim pdGlobal As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(StructureSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pdGlobal, True)
-                    System.Runtime.InteropServices.Marshal.Copy(pdGlobal, byteArray, 0, StructureSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pdGlobal)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pdGlobal, True)
+                        System.Runtime.InteropServices.Marshal.Copy(pdGlobal, byteArray, 0, StructureSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pdGlobal)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_AP_HEADER.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString())

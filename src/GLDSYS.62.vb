@@ -119,9 +119,12 @@ Private Structure HPStruct
                         Dim len As Integer = Marshal.SizeOf(Me)
                         Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                         Dim ptr As IntPtr = Marshal.AllocHGlobal(len)
-                        Marshal.StructureToPtr(Me, ptr, True)
-                        Marshal.Copy(ptr, arr, 0, len)
-                        Marshal.FreeHGlobal(ptr)
+                        Try
+                            Marshal.StructureToPtr(Me, ptr, True)
+                            Marshal.Copy(ptr, arr, 0, len)
+                        Finally
+                            Marshal.FreeHGlobal(ptr)
+                        End Try
                         Return ByteArrayToString(arr)
                     Catch ex As Exception
                         ' The dialog is modal and shows before the throw, so the caller stalls
@@ -314,9 +317,12 @@ Private Structure QDBIStruct
                         Dim len As Integer = Marshal.SizeOf(Me)
                         Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                         Dim ptr As IntPtr = Marshal.AllocHGlobal(len)
-                        Marshal.StructureToPtr(Me, ptr, True)
-                        Marshal.Copy(ptr, arr, 0, len)
-                        Marshal.FreeHGlobal(ptr)
+                        Try
+                            Marshal.StructureToPtr(Me, ptr, True)
+                            Marshal.Copy(ptr, arr, 0, len)
+                        Finally
+                            Marshal.FreeHGlobal(ptr)
+                        End Try
                         Return ByteArrayToString(arr)
                     Catch ex As Exception
                         MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_AR_RECEIVED.  " &

@@ -181,11 +181,14 @@ Partial Public Class GLDSYS
                     Dim byteArr(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim buffer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(ArraySize)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
-                    Runtime.InteropServices.Marshal.Copy(buffer, byteArr, 0, ArraySize)
-                    ' The buffer is released only after Copy, since byteArr is the managed copy
-                    ' that survives.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
+                        Runtime.InteropServices.Marshal.Copy(buffer, byteArr, 0, ArraySize)
+                        ' The buffer is released only after Copy, since byteArr is the managed copy
+                        ' that survives.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    End Try
 
                     Return ByteArrayToString(byteArr)
                 Catch ex As Exception

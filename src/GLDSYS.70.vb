@@ -82,9 +82,12 @@ Partial Public Class GLDSYS
                     Dim pStr As IntPtr = Marshal.AllocHGlobal(myLen)
                     ' StructureToPtr copies the fields into the unmanaged buffer, and Marshal.Copy
                     ' pulls them back as bytes. The buffer is freed only after that copy finishes.
-                    Marshal.StructureToPtr(Me, pStr, True)
-                    Marshal.Copy(pStr, someBytes, 0, myLen)
-                    Marshal.FreeHGlobal(pStr)
+                    Try
+                        Marshal.StructureToPtr(Me, pStr, True)
+                        Marshal.Copy(pStr, someBytes, 0, myLen)
+                    Finally
+                        Marshal.FreeHGlobal(pStr)
+                    End Try
 
                     AsString = ByteArrayToString(someBytes)
 
@@ -219,9 +222,12 @@ Partial Public Class GLDSYS
                     Dim pStr As IntPtr = Marshal.AllocHGlobal(myLen)
                     ' StructureToPtr copies the fields into the unmanaged buffer, and Marshal.Copy
                     ' pulls them back as bytes. The buffer is freed only after that copy finishes.
-                    Marshal.StructureToPtr(Me, pStr, True)
-                    Marshal.Copy(pStr, someBytes, 0, myLen)
-                    Marshal.FreeHGlobal(pStr)
+                    Try
+                        Marshal.StructureToPtr(Me, pStr, True)
+                        Marshal.Copy(pStr, someBytes, 0, myLen)
+                    Finally
+                        Marshal.FreeHGlobal(pStr)
+                    End Try
 
                     AsString = ByteArrayToString(someBytes)
 

@@ -75,9 +75,12 @@ Partial Public Class GLDSYS
                     ReDim ByteArray(Marshal.SizeOf(Me) - 1)
 
                     Dim ptrBuf As IntPtr = Marshal.AllocHGlobal(Length)
-                    Marshal.StructureToPtr(Me, ptrBuf, True)
-                    Marshal.Copy(ptrBuf, ByteArray, 0, Length)
-                    Marshal.FreeHGlobal(ptrBuf)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrBuf, True)
+                        Marshal.Copy(ptrBuf, ByteArray, 0, Length)
+                    Finally
+                        Marshal.FreeHGlobal(ptrBuf)
+                    End Try
 
                     ' The bytes are copied to the unmanaged buffer before it is freed, so
                     ' nothing read from ptrBuf is used after FreeHGlobal.

@@ -45,9 +45,12 @@ Partial Public Class GLDSYS
                     pstr = Marshal.AllocHGlobal(mySize)
                     ' Marshal.SizeOf is the same for every instance because every field is a
                     ' fixed-size ByValArray. That lets the buffer be sized before the copy.
-                    Marshal.StructureToPtr(Me, pstr, True)
-                    Marshal.Copy(pstr, str, 0, mySize)
-                    Marshal.FreeHGlobal(pstr)
+                    Try
+                        Marshal.StructureToPtr(Me, pstr, True)
+                        Marshal.Copy(pstr, str, 0, mySize)
+                    Finally
+                        Marshal.FreeHGlobal(pstr)
+                    End Try
                     Return ByteArrayToString(str)
                 Catch ex As Exception
                     ' The message box blocks before the rethrow, so the caller regains control

@@ -121,11 +121,14 @@ Partial Public Class GLDSYS
           Dim tempBuffer(0 To Marshal.SizeOf(Me) - 1) As Byte
           Dim ptrTemp As IntPtr = Marshal.AllocHGlobal(tempSize)
 
-          Marshal.StructureToPtr(Me, ptrTemp, True)
-          Marshal.Copy(ptrTemp, tempBuffer, 0, tempSize)
-          ' The unmanaged block is freed only after Copy has moved all bytes into the managed
-          ' buffer.
-          Marshal.FreeHGlobal(ptrTemp)
+          Try
+            Marshal.StructureToPtr(Me, ptrTemp, True)
+            Marshal.Copy(ptrTemp, tempBuffer, 0, tempSize)
+            ' The unmanaged block is freed only after Copy has moved all bytes into the managed
+            ' buffer.
+          Finally
+            Marshal.FreeHGlobal(ptrTemp)
+          End Try
           Return ByteArrayToString(tempBuffer)
         Catch ex As Exception
           MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_GL_DETAIL.  message>" _
@@ -233,9 +236,12 @@ Partial Public Class GLDSYS
           Dim tempBuffer(0 To Marshal.SizeOf(Me) - 1) As Byte
           Dim ptrTemp As IntPtr = Marshal.AllocHGlobal(tempSize)
 
-          Marshal.StructureToPtr(Me, ptrTemp, True)
-          Marshal.Copy(ptrTemp, tempBuffer, 0, tempSize)
-          Marshal.FreeHGlobal(ptrTemp)
+          Try
+            Marshal.StructureToPtr(Me, ptrTemp, True)
+            Marshal.Copy(ptrTemp, tempBuffer, 0, tempSize)
+          Finally
+            Marshal.FreeHGlobal(ptrTemp)
+          End Try
           Return ByteArrayToString(tempBuffer)
         Catch ex As Exception
           MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_GL_DETAIL.  message>" _

@@ -383,9 +383,12 @@ Partial Public Class GLDSYS
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' The unmanaged buffer exists only between AllocHGlobal and FreeHGlobal. The
                     ' bytes are copied out before it is freed.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Result, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Result, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' Each byte becomes one character, so the returned string is exactly as long
                     ' as the record.
@@ -506,9 +509,12 @@ Partial Public Class GLDSYS
                     Dim Result As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Result, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Result, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     AsString = ByteArrayToString(Result)
 

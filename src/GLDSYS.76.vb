@@ -104,11 +104,14 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim array As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The unmanaged buffer is copied out before it is freed, and the byte array is
-                    ' then the exact record image.
-                    Marshal.Copy(ptr, array, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The unmanaged buffer is copied out before it is freed, and the byte array is
+                        ' then the exact record image.
+                        Marshal.Copy(ptr, array, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(array)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_IC_RULE_GRP.  message>" _

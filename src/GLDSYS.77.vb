@@ -36,9 +36,12 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim output As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, output, True)
-                    Marshal.Copy(output, byteArray, 0, size)
-                    Marshal.FreeHGlobal(output)
+                    Try
+                        Marshal.StructureToPtr(Me, output, True)
+                        Marshal.Copy(output, byteArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(output)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch excep As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_IC_RULE_SEL.  message>" + excep.Message.ToString + "<stacktrace>" + excep.StackTrace.ToString)
@@ -123,9 +126,12 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim output As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, output, True)
-                    Marshal.Copy(output, byteArray, 0, size)
-                    Marshal.FreeHGlobal(output)
+                    Try
+                        Marshal.StructureToPtr(Me, output, True)
+                        Marshal.Copy(output, byteArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(output)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch excep As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_IC_RULE_SEL.  message>" + excep.Message.ToString + "<stacktrace>" + excep.StackTrace.ToString)

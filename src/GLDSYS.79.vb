@@ -191,9 +191,12 @@ Partial Public Class GLDSYS
                     Dim TheSize As Integer = Marshal.SizeOf(Me)
                     Dim TheBytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(TheSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, TheBytes, 0, TheSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, TheBytes, 0, TheSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     sTmp = ByteArrayToString(TheBytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & NameOf(GLDSYS) & " and structure>" & NameOf(D_MSG_LIBRARY) & "." & "  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -174,9 +174,12 @@ Partial Public Class GLDSYS
                     DriverSize = Marshal.SizeOf(Me)
                     Dim TmpArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pTmp As IntPtr = Marshal.AllocHGlobal(DriverSize)
-                    Marshal.StructureToPtr(Me, pTmp, True)
-                    Marshal.Copy(pTmp, TmpArray, 0, DriverSize)
-                    Marshal.FreeHGlobal(pTmp)
+                    Try
+                        Marshal.StructureToPtr(Me, pTmp, True)
+                        Marshal.Copy(pTmp, TmpArray, 0, DriverSize)
+                    Finally
+                        Marshal.FreeHGlobal(pTmp)
+                    End Try
                     ' Each byte becomes one character through Chr. Bytes above 127 are mapped
                     ' through the current ANSI code page, and the result has one character per
                     ' marshalled byte.
@@ -305,9 +308,12 @@ Partial Public Class GLDSYS
                     DriverSize = Marshal.SizeOf(Me)
                     Dim TmpArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pTmp As IntPtr = Marshal.AllocHGlobal(DriverSize)
-                    Marshal.StructureToPtr(Me, pTmp, True)
-                    Marshal.Copy(pTmp, TmpArray, 0, DriverSize)
-                    Marshal.FreeHGlobal(pTmp)
+                    Try
+                        Marshal.StructureToPtr(Me, pTmp, True)
+                        Marshal.Copy(pTmp, TmpArray, 0, DriverSize)
+                    Finally
+                        Marshal.FreeHGlobal(pTmp)
+                    End Try
                     AsString = ByteArrayToString(TmpArray)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>LOG_CHANGE.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

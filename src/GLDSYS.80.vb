@@ -89,9 +89,12 @@ Partial Public Class GLDSYS
                     Dim nStructSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(nStructSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, nStructSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, nStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = GLDSYS.D_NOTEPAD.HPStruct.ByteArrayToString(byteArray)
 
                 Catch e As System.Exception
@@ -179,9 +182,12 @@ Partial Public Class GLDSYS
                     Dim nStructSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(nStructSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, nStructSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, nStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = GLDSYS.D_NOTEPAD.QDBIStruct.ByteArrayToString(byteArray)
 
                 Catch e As System.Exception

@@ -277,9 +277,12 @@ Partial Public Class GLDSYS
           ' the whole record. The copy must finish before FreeHGlobal releases the block.
           Dim PfdbyteArray(Marshal.SizeOf(Me) - 1) As Byte
           Dim PfdintPtr As IntPtr = Marshal.AllocHGlobal(PfdcntHP)
-          Marshal.StructureToPtr(Me, PfdintPtr, True)
-          Marshal.Copy(PfdintPtr, PfdbyteArray, 0, PfdcntHP)
-          Marshal.FreeHGlobal(PfdintPtr)
+          Try
+            Marshal.StructureToPtr(Me, PfdintPtr, True)
+            Marshal.Copy(PfdintPtr, PfdbyteArray, 0, PfdcntHP)
+          Finally
+            Marshal.FreeHGlobal(PfdintPtr)
+          End Try
 
           'Return the ByteArray interpretted as a string
           returnVal = ByteArrayToString(PfdbyteArray)
@@ -369,9 +372,12 @@ Partial Public Class GLDSYS
           Dim PfdbyteArray(Marshal.SizeOf(Me) - 1) As Byte
 
           Dim PfdintPtr As IntPtr = Marshal.AllocHGlobal(PfdcntQDBI)
-          Marshal.StructureToPtr(Me, PfdintPtr, True)
-          Marshal.Copy(PfdintPtr, PfdbyteArray, 0, PfdcntQDBI)
-          Marshal.FreeHGlobal(PfdintPtr)
+          Try
+            Marshal.StructureToPtr(Me, PfdintPtr, True)
+            Marshal.Copy(PfdintPtr, PfdbyteArray, 0, PfdcntQDBI)
+          Finally
+            Marshal.FreeHGlobal(PfdintPtr)
+          End Try
 
           'Return the ByteArray interpretted as a string
           returnVal = ByteArrayToString(PfdbyteArray)

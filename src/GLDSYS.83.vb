@@ -20,9 +20,12 @@ Partial Public Class GLDSYS
                     Dim len As Integer = Marshal.SizeOf(Me)
                     Dim buffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pMem As IntPtr = Marshal.AllocHGlobal(len)
-                    Marshal.StructureToPtr(Me, pMem, True)
-                    Marshal.Copy(pMem, buffer, 0, len)
-                    Marshal.FreeHGlobal(pMem)
+                    Try
+                        Marshal.StructureToPtr(Me, pMem, True)
+                        Marshal.Copy(pMem, buffer, 0, len)
+                    Finally
+                        Marshal.FreeHGlobal(pMem)
+                    End Try
                     Return ByteArrayToString(buffer)
                 Catch e As Exception
                     ' The message box blocks until it is dismissed. Only the message and stack

@@ -170,9 +170,12 @@ Partial Public Class GLDSYS
                     ' length of the string AsString returns.
                     ReDim aBuf(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iLen)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, aBuf, 0, iLen)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, aBuf, 0, iLen)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = GLDSYS.D_PO_RECEIPT.HPStruct.ByteArrayToString(aBuf)
                 Catch excpt As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_PO_RECEIPT.  message>" & excpt.Message.ToString & "<stacktrace>" & excpt.StackTrace.ToString)
@@ -294,9 +297,12 @@ Partial Public Class GLDSYS
                     ' length of the string AsString returns.
                     ReDim aBuf(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iLen)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, aBuf, 0, iLen)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, aBuf, 0, iLen)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = GLDSYS.D_PO_RECEIPT.QDBIStruct.ByteArrayToString(aBuf)
                 Catch excpt As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_PO_RECEIPT.  message>" & excpt.Message.ToString & "<stacktrace>" & excpt.StackTrace.ToString)

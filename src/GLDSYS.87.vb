@@ -305,9 +305,12 @@ Partial Public Class GLDSYS
                     pStruct = Marshal.AllocHGlobal(iLen)
                     ' The unmanaged copy is only a staging buffer. Its bytes are copied out before
                     ' it is freed.
-                    Marshal.StructureToPtr(Me, pStruct, True)
-                    Marshal.Copy(pStruct, byteArray, 0, iLen)
-                    Marshal.FreeHGlobal(pStruct)
+                    Try
+                        Marshal.StructureToPtr(Me, pStruct, True)
+                        Marshal.Copy(pStruct, byteArray, 0, iLen)
+                    Finally
+                        Marshal.FreeHGlobal(pStruct)
+                    End Try
 
                     ' Each byte becomes one character, so the string length equals the record
                     ' length.

@@ -52,9 +52,12 @@ Private Structure QDBIStruct
 			Dim ArrayPointer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(NumBytesToRead)
 			' The record is copied into an unmanaged buffer so its bytes come out in layout order.
 			' FreeHGlobal must follow the Copy, because the buffer is not used after that.
-			System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ArrayPointer, True)
-			System.Runtime.InteropServices.Marshal.Copy(ArrayPointer, ByteArray, 0, NumBytesToRead)
-			System.Runtime.InteropServices.Marshal.FreeHGlobal(ArrayPointer)
+			Try
+				System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ArrayPointer, True)
+				System.Runtime.InteropServices.Marshal.Copy(ArrayPointer, ByteArray, 0, NumBytesToRead)
+			Finally
+				System.Runtime.InteropServices.Marshal.FreeHGlobal(ArrayPointer)
+			End Try
 			' Each byte becomes one character, so the string length equals the layout size.
 			AsString = ByteArrayToString(ByteArray)
 		Catch ex As Exception

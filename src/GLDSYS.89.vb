@@ -48,9 +48,12 @@ Partial Public Class GLDSYS
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(arraysize)
                     ' Each Char is narrowed to one byte here, which is why the buffer holds
                     ' exactly SizeOf bytes.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, arraysize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, arraysize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' Each byte becomes one character, so a 48-byte HP record yields a
                     ' 48-character string.
@@ -223,9 +226,12 @@ Partial Public Class GLDSYS
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(arraysize)
                     ' Each Char is narrowed to one byte, so the 55-byte buffer is filled exactly.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, arraysize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, arraysize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(arr)
 

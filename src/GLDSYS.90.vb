@@ -333,11 +333,14 @@ Partial Public Class GLDSYS
                     ' ALLOCATE SOME HGLOBAL MEMORY, AND POINT TO IT.
                     Ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(StringSize)
                     ' COPY THE STRUCTURE INTO MEMORY.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
-                    ' COPY THE BYTES FROM MEMORY INTO THE BYTE ARRAY CALLED ByteArray.
-                    System.Runtime.InteropServices.Marshal.Copy(Ptr, ByteArray, 0, StringSize)
-                    ' FREE THE HGLOBAL MEMORY.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
+                        ' COPY THE BYTES FROM MEMORY INTO THE BYTE ARRAY CALLED ByteArray.
+                        System.Runtime.InteropServices.Marshal.Copy(Ptr, ByteArray, 0, StringSize)
+                        ' FREE THE HGLOBAL MEMORY.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    End Try
                     ' byte array to string.
                     Result = ByteArrayToString(ByteArray)
 
@@ -474,11 +477,14 @@ Partial Public Class GLDSYS
                     ' ALLOCATE SOME HGLOBAL MEMORY, AND POINT TO IT.
                     Ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(StringSize)
                     ' COPY THE STRUCTURE INTO MEMORY.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
-                    ' COPY THE BYTES FROM MEMORY INTO THE BYTE ARRAY CALLED ByteArray.
-                    System.Runtime.InteropServices.Marshal.Copy(Ptr, ByteArray, 0, StringSize)
-                    ' FREE THE HGLOBAL MEMORY.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
+                        ' COPY THE BYTES FROM MEMORY INTO THE BYTE ARRAY CALLED ByteArray.
+                        System.Runtime.InteropServices.Marshal.Copy(Ptr, ByteArray, 0, StringSize)
+                        ' FREE THE HGLOBAL MEMORY.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    End Try
                     ' byte array to string.
                     Result = ByteArrayToString(ByteArray)
 

@@ -192,11 +192,14 @@ Partial Public Class GLDSYS
                     ' the record, 146 characters here.
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pointer As System.IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, pointer, True)
-                    Marshal.Copy(pointer, byteArray, 0, size)
-                    ' The bytes are already copied out, so the unmanaged block can be freed before
-                    ' the string is built.
-                    Marshal.FreeHGlobal(pointer)
+                    Try
+                        Marshal.StructureToPtr(Me, pointer, True)
+                        Marshal.Copy(pointer, byteArray, 0, size)
+                        ' The bytes are already copied out, so the unmanaged block can be freed before
+                        ' the string is built.
+                    Finally
+                        Marshal.FreeHGlobal(pointer)
+                    End Try
 
                     'Return the temp string.
                     Return ByteArrayToString(byteArray)
@@ -313,9 +316,12 @@ Partial Public Class GLDSYS
                     Dim size As Int32 = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pointer As System.IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, pointer, True)
-                    Marshal.Copy(pointer, byteArray, 0, size)
-                    Marshal.FreeHGlobal(pointer)
+                    Try
+                        Marshal.StructureToPtr(Me, pointer, True)
+                        Marshal.Copy(pointer, byteArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(pointer)
+                    End Try
 
                     'Return the temp string.
                     Return ByteArrayToString(byteArray)

@@ -15,9 +15,12 @@ Partial Public Class GLDSYS
                     Dim iLen As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pStruct As IntPtr = Marshal.AllocHGlobal(iLen)
-                    Marshal.StructureToPtr(Me, pStruct, True)
-                    Marshal.Copy(pStruct, byteArray, 0, iLen)
-                    Marshal.FreeHGlobal(pStruct)
+                    Try
+                        Marshal.StructureToPtr(Me, pStruct, True)
+                        Marshal.Copy(pStruct, byteArray, 0, iLen)
+                    Finally
+                        Marshal.FreeHGlobal(pStruct)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_REQ_COPY.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -97,9 +100,12 @@ Partial Public Class GLDSYS
                     Dim iLen As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pStruct As IntPtr = Marshal.AllocHGlobal(iLen)
-                    Marshal.StructureToPtr(Me, pStruct, True)
-                    Marshal.Copy(pStruct, byteArray, 0, iLen)
-                    Marshal.FreeHGlobal(pStruct)
+                    Try
+                        Marshal.StructureToPtr(Me, pStruct, True)
+                        Marshal.Copy(pStruct, byteArray, 0, iLen)
+                    Finally
+                        Marshal.FreeHGlobal(pStruct)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_REQ_COPY.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -291,9 +291,12 @@ Partial Public Class GLDSYS
 
 
                     Dim tmpAddr As IntPtr = Marshal.AllocHGlobal(tSize)
-                    Marshal.StructureToPtr(Me, tmpAddr, True)
-                    Marshal.Copy(tmpAddr, tByteArray, 0, tSize)
-                    Marshal.FreeHGlobal(tmpAddr)
+                    Try
+                        Marshal.StructureToPtr(Me, tmpAddr, True)
+                        Marshal.Copy(tmpAddr, tByteArray, 0, tSize)
+                    Finally
+                        Marshal.FreeHGlobal(tmpAddr)
+                    End Try
 
                     Return (ByteArrayToString(tByteArray))
 

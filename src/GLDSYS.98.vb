@@ -18,11 +18,14 @@ Partial Public Class GLDSYS
                     Dim arr(0 To Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
 
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    ' The unmanaged block is released once its bytes are in arr. Everything after
-                    ' this works on the copy.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                        ' The unmanaged block is released once its bytes are in arr. Everything after
+                        ' this works on the copy.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' Each byte becomes exactly one character, so the string is as long as the
                     ' marshaled layout.
@@ -307,9 +310,12 @@ Partial Public Class GLDSYS
                     Dim arr(0 To Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
 
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(arr)
                 Catch ex As Exception

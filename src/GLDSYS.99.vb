@@ -59,11 +59,14 @@ Partial Public Class GLDSYS
 					' the bytes that StructureToPtr wrote.
 					Dim stringdata(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(i)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-					System.Runtime.InteropServices.Marshal.Copy(ptr, stringdata, 0, i)
-					' The unmanaged block is freed before the string is built. The bytes have
-					' already been copied into the managed array.
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+						System.Runtime.InteropServices.Marshal.Copy(ptr, stringdata, 0, i)
+						' The unmanaged block is freed before the string is built. The bytes have
+						' already been copied into the managed array.
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+					End Try
 					Return ByteArrayToString(stringdata)
 				Catch ex As Exception
 					MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_REQ_GRP_ROUTE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

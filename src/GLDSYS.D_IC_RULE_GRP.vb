@@ -323,10 +323,13 @@ Partial Public Class GLDSYS
                     Dim returnbytes(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(TotalLength)
-                    Marshal.StructureToPtr(Me, ptr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
 
-                    Marshal.Copy(ptr, returnbytes, 0, TotalLength)
-                    Marshal.FreeHGlobal(ptr)
+                        Marshal.Copy(ptr, returnbytes, 0, TotalLength)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(returnbytes)
 

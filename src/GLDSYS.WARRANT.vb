@@ -81,11 +81,14 @@ Partial Public Class GLDSYS
                     Ptr = Marshal.AllocHGlobal(Size)
 
                     'copy to the allocated unmanaged memory, the contents of this instantiation of the UDT stored as a Byte array
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, Buffer, 0, Size)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, Buffer, 0, Size)
 
-                    'free the allocated memory
-                    Marshal.FreeHGlobal(Ptr)
+                        'free the allocated memory
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
 
                     'will copy a byte array to a string
                     Return (ByteArrayToString(Buffer))
@@ -251,11 +254,14 @@ Partial Public Class GLDSYS
                     Ptr = Marshal.AllocHGlobal(Size)
 
                     'copy to the allocated unmanaged memory, the contents of this instantiation of the UDT stored as a Byte array
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, Buffer, 0, Size)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, Buffer, 0, Size)
 
-                    'free the allocated memory
-                    Marshal.FreeHGlobal(Ptr)
+                        'free the allocated memory
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
 
                     'will copy a byte array to a string
                     Return (ByteArrayToString(Buffer))

@@ -67,11 +67,14 @@ Partial Public Class GLDSYS
                     ' Allocate struct on hglobal
                     Dim pstruct As IntPtr = Marshal.AllocHGlobal(hostStructSize)
                     ' Create structure to prepare raw memory
-                    Marshal.StructureToPtr(Me, pstruct, True)
-                    ' Copy from Hglobal to byte array
-                    Marshal.Copy(pstruct, bytearray, 0, hostStructSize)
-                    ' Free  Hglobal
-                    Marshal.FreeHGlobal(pstruct)
+                    Try
+                        Marshal.StructureToPtr(Me, pstruct, True)
+                        ' Copy from Hglobal to byte array
+                        Marshal.Copy(pstruct, bytearray, 0, hostStructSize)
+                        ' Free  Hglobal
+                    Finally
+                        Marshal.FreeHGlobal(pstruct)
+                    End Try
                     'Pass to interal function
                     Return (ByteArrayToString(bytearray))
                 Catch ex As Exception
@@ -185,11 +188,14 @@ Partial Public Class GLDSYS
                     ' Allocate struct on hglobal
                     Dim pstruct As IntPtr = Marshal.AllocHGlobal(hostStructSize)
                     ' Create structure to prepare raw memory
-                    Marshal.StructureToPtr(Me, pstruct, True)
-                    ' Copy from Hglobal to byte array
-                    Marshal.Copy(pstruct, bytearray, 0, hostStructSize)
-                    ' Free  Hglobal
-                    Marshal.FreeHGlobal(pstruct)
+                    Try
+                        Marshal.StructureToPtr(Me, pstruct, True)
+                        ' Copy from Hglobal to byte array
+                        Marshal.Copy(pstruct, bytearray, 0, hostStructSize)
+                        ' Free  Hglobal
+                    Finally
+                        Marshal.FreeHGlobal(pstruct)
+                    End Try
                     'Pass to interal function
                     Return (ByteArrayToString(bytearray))
                 Catch ex As Exception

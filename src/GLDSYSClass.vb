@@ -93,9 +93,12 @@ Partial Public Class GLDSYS
                     Dim outstr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr
                     ptr = Marshal.AllocHGlobal(okay)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, outstr, 0, okay)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, outstr, 0, okay)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     [AsString] = ByteArrayToString(outstr)
                 Catch t As Exception
                     ' A message box is shown first, then an ApplicationException is thrown that
@@ -228,9 +231,12 @@ Friend AuditTime() As Char      ''''252(8)
                     Dim outstr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr
                     ptr = Marshal.AllocHGlobal(okay)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, outstr, 0, okay)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, outstr, 0, okay)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     [AsString] = ByteArrayToString(outstr)
                 Catch t As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>APY_ACCOUNTS.  message>" & t.Message.ToString() & "<stacktrace>" & t.StackTrace.ToString())

@@ -137,9 +137,12 @@ Partial Public Structure PO_REQ_CONTROL
                 Size = Marshal.SizeOf(Me)
                 Dim holder(Marshal.SizeOf(Me) - 1) As Byte
                 Dim ptr As IntPtr = Marshal.AllocHGlobal(Size)
-                Marshal.StructureToPtr(Me, ptr, True)
-                Marshal.Copy(ptr, holder, 0, Size)
-                Marshal.FreeHGlobal(ptr)
+                Try
+                    Marshal.StructureToPtr(Me, ptr, True)
+                    Marshal.Copy(ptr, holder, 0, Size)
+                Finally
+                    Marshal.FreeHGlobal(ptr)
+                End Try
                 ' Copying exactly Size bytes keeps the string at the fixed record width.
                 AsString = ByteArrayToString(holder)
             Catch e As Exception

@@ -456,11 +456,14 @@ Partial Public Class GLDSYS
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim byteSend As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim bufferSend As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, bufferSend, True)
-                    ' The copy must finish before FreeHGlobal releases the buffer on the next
-                    ' line.
-                    Marshal.Copy(bufferSend, byteSend, 0, iSize)
-                    Marshal.FreeHGlobal(bufferSend)
+                    Try
+                        Marshal.StructureToPtr(Me, bufferSend, True)
+                        ' The copy must finish before FreeHGlobal releases the buffer on the next
+                        ' line.
+                        Marshal.Copy(bufferSend, byteSend, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(bufferSend)
+                    End Try
                     sRec = ByteArrayToString(byteSend)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & _

@@ -152,11 +152,14 @@ Partial Public Class GLDSYS
                     Dim ptrMemory As IntPtr = Marshal.AllocHGlobal(iStructSize)
                     ' StructureToPtr throws if a field array is shorter than its SizeConst, so
                     ' every field must be filled to full width before conversion.
-                    Marshal.StructureToPtr(Me, ptrMemory, True)
-                    Marshal.Copy(ptrMemory, byteArray, 0, iStructSize)
-                    ' The bytes are already copied into byteArray, so the buffer can be freed
-                    ' before the string is built.
-                    Marshal.FreeHGlobal(ptrMemory)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrMemory, True)
+                        Marshal.Copy(ptrMemory, byteArray, 0, iStructSize)
+                        ' The bytes are already copied into byteArray, so the buffer can be freed
+                        ' before the string is built.
+                    Finally
+                        Marshal.FreeHGlobal(ptrMemory)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch exThrown As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_AR_EXPECTED.  message>" & exThrown.Message.ToString & "<stacktrace>" & exThrown.StackTrace.ToString)
@@ -245,9 +248,12 @@ Partial Public Class GLDSYS
                     ' For the QDBI layout this is 185 bytes, indices 0 to 184.
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrMemory As IntPtr = Marshal.AllocHGlobal(iStructSize)
-                    Marshal.StructureToPtr(Me, ptrMemory, True)
-                    Marshal.Copy(ptrMemory, byteArray, 0, iStructSize)
-                    Marshal.FreeHGlobal(ptrMemory)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrMemory, True)
+                        Marshal.Copy(ptrMemory, byteArray, 0, iStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrMemory)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch exThrown As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_AR_EXPECTED.  message>" & exThrown.Message.ToString & "<stacktrace>" & exThrown.StackTrace.ToString)

@@ -53,9 +53,12 @@ Partial Public Class GLDSYS
                     Dim oPtr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(myStructLength)
                     ' The structure is copied into unmanaged memory to get its exact byte image.
                     ' The memory is freed before the bytes are converted to text.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, oPtr, True)
-                    Runtime.InteropServices.Marshal.Copy(oPtr, dataBuffer, 0, myStructLength)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(oPtr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, oPtr, True)
+                        Runtime.InteropServices.Marshal.Copy(oPtr, dataBuffer, 0, myStructLength)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(oPtr)
+                    End Try
                     ' One character per byte, so the returned string is as long as the record.
                     AsString = ByteArrayToString(dataBuffer)
                 Catch ex As Exception
@@ -170,9 +173,12 @@ Partial Public Class GLDSYS
                     Dim myStructLength As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim dataBuffer(0 To Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim oPtr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(myStructLength)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, oPtr, True)
-                    Runtime.InteropServices.Marshal.Copy(oPtr, dataBuffer, 0, myStructLength)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(oPtr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, oPtr, True)
+                        Runtime.InteropServices.Marshal.Copy(oPtr, dataBuffer, 0, myStructLength)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(oPtr)
+                    End Try
                     AsString = ByteArrayToString(dataBuffer)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>D_SHIP_ADDRESS.  " &

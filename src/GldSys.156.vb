@@ -420,9 +420,12 @@ Partial Public Class GLDSYS
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(objsize)
                     ' The unmanaged block is freed right after the copy. The returned string is
                     ' built only from the managed byte array.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, myByteArray, 0, objsize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, myByteArray, 0, objsize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(myByteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS" & _

@@ -45,9 +45,12 @@ Partial Public Class GLDSYS
 					Dim size As Integer = Marshal.SizeOf(Me)
 					Dim arr(Marshal.SizeOf(Me) - 1) As Byte
 					Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-					Marshal.StructureToPtr(Me, ptr, True)
-					Marshal.Copy(ptr, arr, 0, size)
-					Marshal.FreeHGlobal(ptr)
+					Try
+						Marshal.StructureToPtr(Me, ptr, True)
+						Marshal.Copy(ptr, arr, 0, size)
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 					' Chr turns each byte into one character, so the result has exactly one
 					' character per record byte.
 					Return ByteArrayToString(arr)
@@ -138,9 +141,12 @@ Partial Public Class GLDSYS
 					Dim size As Integer = Marshal.SizeOf(Me)
 					Dim arr(Marshal.SizeOf(Me) - 1) As Byte
 					Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-					Marshal.StructureToPtr(Me, ptr, True)
-					Marshal.Copy(ptr, arr, 0, size)
-					Marshal.FreeHGlobal(ptr)
+					Try
+						Marshal.StructureToPtr(Me, ptr, True)
+						Marshal.Copy(ptr, arr, 0, size)
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 					Return ByteArrayToString(arr)
 				Catch e As Exception
 					MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>VP_DETAIL.  " & "message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

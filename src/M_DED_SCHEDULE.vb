@@ -144,10 +144,13 @@ Partial Public Class PERPAY
 
                     Dim l_intptr_ToByteArray As IntPtr
                     l_intptr_ToByteArray = System.Runtime.InteropServices.Marshal.AllocHGlobal(l_int_StructureSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, l_intptr_ToByteArray, True)
-                    ' The bytes have to be copied out before FreeHGlobal releases the buffer.
-                    System.Runtime.InteropServices.Marshal.Copy(l_intptr_ToByteArray, l_byteArray, 0, l_int_StructureSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(l_intptr_ToByteArray)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, l_intptr_ToByteArray, True)
+                        ' The bytes have to be copied out before FreeHGlobal releases the buffer.
+                        System.Runtime.InteropServices.Marshal.Copy(l_intptr_ToByteArray, l_byteArray, 0, l_int_StructureSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(l_intptr_ToByteArray)
+                    End Try
 
                     AsString = ByteArrayToString(l_byteArray)
 

@@ -51,9 +51,12 @@ Partial Class PERPAY
 
                     Dim myIntPtr As System.IntPtr = Marshal.AllocHGlobal(numBytes)
 
-                    Marshal.StructureToPtr(Me, myIntPtr, True)
-                    Marshal.Copy(myIntPtr, byteArray, 0, numBytes)
-                    Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, myIntPtr, True)
+                        Marshal.Copy(myIntPtr, byteArray, 0, numBytes)
+                    Finally
+                        Marshal.FreeHGlobal(myIntPtr)
+                    End Try
 
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception
@@ -148,9 +151,12 @@ Partial Class PERPAY
 
                     Dim myIntPtr As System.IntPtr = Marshal.AllocHGlobal(numBytes)
 
-                    Marshal.StructureToPtr(Me, myIntPtr, True)
-                    Marshal.Copy(myIntPtr, byteArray, 0, numBytes)
-                    Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, myIntPtr, True)
+                        Marshal.Copy(myIntPtr, byteArray, 0, numBytes)
+                    Finally
+                        Marshal.FreeHGlobal(myIntPtr)
+                    End Try
 
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception

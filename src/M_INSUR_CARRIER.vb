@@ -128,9 +128,12 @@ Partial Public Class PERPAY
                     Dim sz As Integer = Marshal.SizeOf(GetType(HPStruct))
                     Dim arr(0 To Marshal.SizeOf(GetType(HPStruct)) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(sz)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, sz)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, sz)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_INSUR_CARRIER.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())
@@ -222,9 +225,12 @@ Partial Public Class PERPAY
                     Dim sz As Integer = Marshal.SizeOf(GetType(QDBIStruct))
                     Dim arr(0 To Marshal.SizeOf(GetType(QDBIStruct)) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(sz)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, sz)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, sz)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_INSUR_CARRIER.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())

@@ -213,10 +213,13 @@ Partial Public Class RETSYS
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' Marshal flattens the ByValArray fields into one block in declaration order.
                     ' Copying it out gives the fixed-width text.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    ' Freed only after Marshal.Copy has moved the bytes into the managed array.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
+                        ' Freed only after Marshal.Copy has moved the bytes into the managed array.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>RETSYS and structure>M_RCA_PSEUDOCODE.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

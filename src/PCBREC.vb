@@ -518,10 +518,13 @@ Partial Public Class PERPAY
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' Copies exactly iSize bytes back, matching the length of bytes.
-                    Marshal.Copy(ptr, bytes, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' Copies exactly iSize bytes back, matching the length of bytes.
+                        Marshal.Copy(ptr, bytes, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' The byte-to-character mapping here is undone by the ANSI conversion in
                     ' FromString. A string made here round-trips on the same code page.
                     result = ByteArrayToString(bytes)

@@ -232,9 +232,12 @@ Partial Public Structure XPI_D_BELRERA_RET_HDR : Implements LorroZo.TELTANORNetB
                 Dim ar(Marshal.SizeOf(Me) - 1) As Byte
 
                 Dim pnt As IntPtr = Marshal.AllocHGlobal(d)
-                Marshal.StructureToPtr(Me, pnt, True)
-                Marshal.Copy(pnt, ar, 0, d)
-                Marshal.FreeHGlobal(pnt)
+                Try
+                    Marshal.StructureToPtr(Me, pnt, True)
+                    Marshal.Copy(pnt, ar, 0, d)
+                Finally
+                    Marshal.FreeHGlobal(pnt)
+                End Try
 
                 Return ByteArrayToString(ar)
             Catch ex As Exception
@@ -311,9 +314,12 @@ Partial Public Structure XPI_D_BELRERA_RET_HDR : Implements LorroZo.TELTANORNetB
                 Dim ar(Marshal.SizeOf(Me) - 1) As Byte
 
                 Dim pnt As IntPtr = Marshal.AllocHGlobal(d)
-                Marshal.StructureToPtr(Me, pnt, True)
-                Marshal.Copy(pnt, ar, 0, d)
-                Marshal.FreeHGlobal(pnt)
+                Try
+                    Marshal.StructureToPtr(Me, pnt, True)
+                    Marshal.Copy(pnt, ar, 0, d)
+                Finally
+                    Marshal.FreeHGlobal(pnt)
+                End Try
 
                 Return ByteArrayToString(ar)
             Catch ex As Exception

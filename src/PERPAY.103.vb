@@ -59,11 +59,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(numSize)
                     ' The block is freshly allocated, so the structure is written into memory that
                     ' holds nothing yet.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The copy has to come before FreeHGlobal, because the block cannot be read
-                    ' once it is freed.
-                    Marshal.Copy(ptr, arr, 0, numSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The copy has to come before FreeHGlobal, because the block cannot be read
+                        ' once it is freed.
+                        Marshal.Copy(ptr, arr, 0, numSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_EMP_ABT_LV_CAT.  " _
@@ -185,9 +188,12 @@ Partial Public Class PERPAY
                     Dim numSize As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(numSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, numSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, numSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     AsString = ByteArrayToString(arr)
                 Catch ex As Exception

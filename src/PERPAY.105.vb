@@ -133,11 +133,14 @@ Partial Public Class PERPAY
 
                     ' The buffer comes straight from AllocHGlobal, so it holds no earlier
                     ' structure.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    ' The unmanaged buffer is released before the return. An exception thrown by
-                    ' StructureToPtr or Copy skips this line.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                        ' The unmanaged buffer is released before the return. An exception thrown by
+                        ' StructureToPtr or Copy skips this line.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" + "PERPAY" + " and structure>" + "D_EMP_ASSIGN" + ".  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
@@ -232,9 +235,12 @@ Partial Public Class PERPAY
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
 
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" + "PERPAY" + " and structure>" + "D_EMP_ASSIGN" + ".  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

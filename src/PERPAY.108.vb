@@ -69,13 +69,16 @@ Partial Public Class PERPAY
                     Dim pBuffer As IntPtr = Marshal.AllocHGlobal(lBufferSize)
 
                     ' Copy contents of structure to the allocated unmanaged memory.
-                    Marshal.StructureToPtr(Me, pBuffer, True)
+                    Try
+                        Marshal.StructureToPtr(Me, pBuffer, True)
 
-                    ' Copy from allocated unmanaged memory to the byte array.
-                    Marshal.Copy(pBuffer, myBuff, 0, lBufferSize)
+                        ' Copy from allocated unmanaged memory to the byte array.
+                        Marshal.Copy(pBuffer, myBuff, 0, lBufferSize)
 
-                    ' Free previously allocated unmanaged memory.
-                    Marshal.FreeHGlobal(pBuffer)
+                        ' Free previously allocated unmanaged memory.
+                    Finally
+                        Marshal.FreeHGlobal(pBuffer)
+                    End Try
 
                     ' Works on the managed copy, so the unmanaged buffer can be freed before this
                     ' step.
@@ -187,13 +190,16 @@ Partial Public Class PERPAY
                     Dim pBuffer As IntPtr = Marshal.AllocHGlobal(lBufferSize)
 
                     ' Copy contents of structure to the allocated unmanaged memory.
-                    Marshal.StructureToPtr(Me, pBuffer, True)
+                    Try
+                        Marshal.StructureToPtr(Me, pBuffer, True)
 
-                    ' Copy from allocated unmanaged memory to the byte array.
-                    Marshal.Copy(pBuffer, myBuff, 0, lBufferSize)
+                        ' Copy from allocated unmanaged memory to the byte array.
+                        Marshal.Copy(pBuffer, myBuff, 0, lBufferSize)
 
-                    ' Free previously allocated unmanaged memory.
-                    Marshal.FreeHGlobal(pBuffer)
+                        ' Free previously allocated unmanaged memory.
+                    Finally
+                        Marshal.FreeHGlobal(pBuffer)
+                    End Try
 
                     FunctionReturnValue = Me.ByteArrayToString(myBuff)
 

@@ -166,11 +166,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
                     ' StructureToPtr writes each Char array as ANSI bytes into the unmanaged
                     ' buffer, using the fixed width from its SizeConst.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, bytearray, 0, size)
-                    ' The buffer is released before conversion, which is safe because
-                    ' bytearray already holds its own copy of the bytes.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, bytearray, 0, size)
+                        ' The buffer is released before conversion, which is safe because
+                        ' bytearray already holds its own copy of the bytes.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytearray)
                 Catch ex As Exception
                     ' The dialog is shown before the exception is raised, so a caller that

@@ -152,12 +152,15 @@ Partial Public Class PERPAY
                     Dim ptrStr As IntPtr = Marshal.AllocHGlobal(structSize)
 
                     ' Copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptrStr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrStr, True)
 
-                    ' Offset zero in the unamanged memory equals the start of the struct, copy it starting at offset 0. 
-                    ' You can use this to copy parts of the memory which belongs to the struct instance.
-                    Marshal.Copy(ptrStr, byteArray, 0, structSize)
-                    Marshal.FreeHGlobal(ptrStr)
+                        ' Offset zero in the unamanged memory equals the start of the struct, copy it starting at offset 0. 
+                        ' You can use this to copy parts of the memory which belongs to the struct instance.
+                        Marshal.Copy(ptrStr, byteArray, 0, structSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrStr)
+                    End Try
 
                     ' Each byte becomes one char, so the result is as long as the structure's
                     ' marshalled size.
@@ -264,12 +267,15 @@ Partial Public Class PERPAY
                     Dim ptrStr As IntPtr = Marshal.AllocHGlobal(structSize)
 
                     ' Copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptrStr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrStr, True)
 
-                    ' Offset zero in the unamanged memory equals the start of the struct, copy it starting at offset 0. 
-                    ' You can use this to copy parts of the memory which belongs to the struct instance.
-                    Marshal.Copy(ptrStr, byteArray, 0, structSize)
-                    Marshal.FreeHGlobal(ptrStr)
+                        ' Offset zero in the unamanged memory equals the start of the struct, copy it starting at offset 0. 
+                        ' You can use this to copy parts of the memory which belongs to the struct instance.
+                        Marshal.Copy(ptrStr, byteArray, 0, structSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrStr)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch x As Exception

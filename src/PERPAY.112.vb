@@ -87,9 +87,12 @@ Partial Public Class PERPAY
                     Dim myStructSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim byteArrayPtr As IntPtr = Marshal.AllocHGlobal(myStructSize)
-                    Marshal.StructureToPtr(Me, byteArrayPtr, True)
-                    Marshal.Copy(byteArrayPtr, byteArray, 0, myStructSize)
-                    Marshal.FreeHGlobal(byteArrayPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, byteArrayPtr, True)
+                        Marshal.Copy(byteArrayPtr, byteArray, 0, myStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(byteArrayPtr)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_EMP_CRED_SUBJ.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

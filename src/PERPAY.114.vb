@@ -129,13 +129,16 @@ Partial Public Class PERPAY
                     Dim pBuff As IntPtr = Marshal.AllocHGlobal(size)
                     ' Each Char becomes one ANSI byte here, so characters outside the system ANSI
                     ' code page may be altered by this conversion.
-                    Marshal.StructureToPtr(Me, pBuff, True)
+                    Try
+                        Marshal.StructureToPtr(Me, pBuff, True)
 
-                    Marshal.Copy(pBuff, dataBuffer, 0, size)
+                        Marshal.Copy(pBuff, dataBuffer, 0, size)
 
-                    ' The unmanaged block is released only after its bytes are in dataBuffer, and
-                    ' the string is built from that managed copy.
-                    Marshal.FreeHGlobal(pBuff)
+                        ' The unmanaged block is released only after its bytes are in dataBuffer, and
+                        ' the string is built from that managed copy.
+                    Finally
+                        Marshal.FreeHGlobal(pBuff)
+                    End Try
 
                     AsString = ByteArrayToString(dataBuffer)
 
@@ -305,11 +308,14 @@ Partial Public Class PERPAY
                     size = Marshal.SizeOf(Me)
                     Dim dataBuffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pBuff As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, pBuff, True)
+                    Try
+                        Marshal.StructureToPtr(Me, pBuff, True)
 
-                    Marshal.Copy(pBuff, dataBuffer, 0, size)
+                        Marshal.Copy(pBuff, dataBuffer, 0, size)
 
-                    Marshal.FreeHGlobal(pBuff)
+                    Finally
+                        Marshal.FreeHGlobal(pBuff)
+                    End Try
 
                     AsString = ByteArrayToString(dataBuffer)
 

@@ -219,11 +219,14 @@ Partial Public Class PERPAY
                     StructureSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ReDim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     buffer = System.Runtime.InteropServices.Marshal.AllocHGlobal(StructureSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
-                    System.Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, StructureSize)
-                    ' The unmanaged buffer is freed only after Copy has taken all the bytes.
-                    ' Moving this line earlier would read freed memory.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
+                        System.Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, StructureSize)
+                        ' The unmanaged buffer is freed only after Copy has taken all the bytes.
+                        ' Moving this line earlier would read freed memory.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    End Try
                     retstr = ByteArrayToString(byteArray)
                 Catch expException As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_EMP_DEGREE.  message>" + expException.Message.ToString + "<stacktrace>" + expException.StackTrace.ToString)
@@ -332,9 +335,12 @@ Partial Public Class PERPAY
                     StructureSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ReDim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     buffer = System.Runtime.InteropServices.Marshal.AllocHGlobal(StructureSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
-                    System.Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, StructureSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
+                        System.Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, StructureSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    End Try
                     retstr = ByteArrayToString(byteArray)
                 Catch expException As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_EMP_DEGREE.  message>" + expException.Message.ToString + "<stacktrace>" + expException.StackTrace.ToString)

@@ -22,9 +22,12 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim strArr As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim strPtr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, strPtr, True)
-                    Marshal.Copy(strPtr, strArr, 0, size)
-                    Marshal.FreeHGlobal(strPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, strPtr, True)
+                        Marshal.Copy(strPtr, strArr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(strPtr)
+                    End Try
                     Return ByteArrayToString(strArr)
                 Catch e As Exception
                     ' The error is shown to the user and then raised as an
@@ -152,9 +155,12 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim strArr As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim strPtr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, strPtr, True)
-                    Marshal.Copy(strPtr, strArr, 0, size)
-                    Marshal.FreeHGlobal(strPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, strPtr, True)
+                        Marshal.Copy(strPtr, strArr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(strPtr)
+                    End Try
                     Return ByteArrayToString(strArr)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_EMP_EDUCATION.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

@@ -49,9 +49,12 @@ Partial Public Class PERPAY
                     Dim myLen As Integer = Marshal.SizeOf(Me)
                     Dim myArr(Marshal.SizeOf(Me) - 1) As Byte 'byte array large enough to hold the structure
                     Dim myPointer As IntPtr = Marshal.AllocHGlobal(myLen) 'allocates memory
-                    Marshal.StructureToPtr(Me, myPointer, True) 'converts the structure to a pointer
-                    Marshal.Copy(myPointer, myArr, 0, myLen) 'copies the data at pointer into myArr
-                    Marshal.FreeHGlobal(myPointer) 'frees allocated memory
+                    Try
+                        Marshal.StructureToPtr(Me, myPointer, True) 'converts the structure to a pointer
+                        Marshal.Copy(myPointer, myArr, 0, myLen) 'copies the data at pointer into myArr
+                    Finally
+                        Marshal.FreeHGlobal(myPointer) 'frees allocated memory
+                    End Try
                     ' Chr turns each byte into exactly one character, so the string has 128
                     ' characters and each field's offset in the string equals its byte offset.
                     Return ByteArrayToString(myArr) 'converts to String and returns
@@ -165,9 +168,12 @@ Partial Public Class PERPAY
                     Dim myLen As Integer = Marshal.SizeOf(Me)
                     Dim myArr(Marshal.SizeOf(Me) - 1) As Byte 'byte array large enough to hold the structure
                     Dim myPointer As IntPtr = Marshal.AllocHGlobal(myLen) 'allocates memory
-                    Marshal.StructureToPtr(Me, myPointer, True) 'converts the structure to a pointer
-                    Marshal.Copy(myPointer, myArr, 0, myLen) 'copies the data at pointer into myArr
-                    Marshal.FreeHGlobal(myPointer) 'frees allocated memory
+                    Try
+                        Marshal.StructureToPtr(Me, myPointer, True) 'converts the structure to a pointer
+                        Marshal.Copy(myPointer, myArr, 0, myLen) 'copies the data at pointer into myArr
+                    Finally
+                        Marshal.FreeHGlobal(myPointer) 'frees allocated memory
+                    End Try
                     ' The result has 149 characters, one for each byte of the database layout.
                     Return ByteArrayToString(myArr) 'converts to String and returns
                 Catch e As System.Exception

@@ -232,11 +232,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' StructureToPtr writes the char arrays as ANSI bytes at their declared
                     ' widths.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    ' The unmanaged buffer is released once its bytes are copied to the
-                    ' managed array.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                        ' The unmanaged buffer is released once its bytes are copied to the
+                        ' managed array.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Chr maps each byte through the ANSI code page. One byte yields one
                     ' character, so the string is exactly SizeOf characters long and
                     ' FromString can reverse it.
@@ -375,9 +378,12 @@ Partial Public Class PERPAY
                     Dim size As Int32 = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' This uses the same byte-to-character mapping as the HP layout, so QDBI
                     ' text also holds one character per byte.
                     Return ByteArrayToString(arr)

@@ -314,11 +314,14 @@ Partial Public Class PERPAY
                     Dim ByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim MemPointer As System.IntPtr 'tool to manupilate memory pointer
                     MemPointer = Marshal.AllocHGlobal(RecSize) 'Allocate the record size of memory
-                    Marshal.StructureToPtr(Me, MemPointer, True)
-                    ' Exactly RecSize bytes are copied, so the returned string always has the full
-                    ' record length.
-                    Marshal.Copy(MemPointer, ByteArray, 0, RecSize)
-                    Marshal.FreeHGlobal(MemPointer)
+                    Try
+                        Marshal.StructureToPtr(Me, MemPointer, True)
+                        ' Exactly RecSize bytes are copied, so the returned string always has the full
+                        ' record length.
+                        Marshal.Copy(MemPointer, ByteArray, 0, RecSize)
+                    Finally
+                        Marshal.FreeHGlobal(MemPointer)
+                    End Try
                     Return ByteArrayToString(ByteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_EMP_INSERVICE.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

@@ -44,9 +44,12 @@ Partial Public Class PERPAY
                     Dim srcPtr As IntPtr = Marshal.AllocHGlobal(srcLen)
                     ' Copies the managed field values into the unmanaged block in layout order.
                     ' Each Char array becomes SizeConst single bytes.
-                    Marshal.StructureToPtr(Me, srcPtr, True)
-                    Marshal.Copy(srcPtr, srcarray, 0, srcLen)
-                    Marshal.FreeHGlobal(srcPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, srcPtr, True)
+                        Marshal.Copy(srcPtr, srcarray, 0, srcLen)
+                    Finally
+                        Marshal.FreeHGlobal(srcPtr)
+                    End Try
                     ' The native block is already freed here, so only the managed byte copy is
                     ' read from this point on.
                     AsString = ByteArrayToString(srcarray)

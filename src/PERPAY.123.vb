@@ -67,9 +67,12 @@ Partial Public Class PERPAY
                     Dim theSize As Integer = Marshal.SizeOf(Me)
                     Dim ByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim theArrayPointer As IntPtr = Marshal.AllocHGlobal(theSize)
-                    Marshal.StructureToPtr(Me, theArrayPointer, True)
-                    Marshal.Copy(theArrayPointer, ByteArray, 0, theSize)
-                    Marshal.FreeHGlobal(theArrayPointer)
+                    Try
+                        Marshal.StructureToPtr(Me, theArrayPointer, True)
+                        Marshal.Copy(theArrayPointer, ByteArray, 0, theSize)
+                    Finally
+                        Marshal.FreeHGlobal(theArrayPointer)
+                    End Try
                     AsString = ByteArrayToString(ByteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_EMP_JOB_HIST.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -173,9 +176,12 @@ Partial Public Class PERPAY
                     Dim theSize As Integer = Marshal.SizeOf(Me)
                     Dim ByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim theArrayPointer As IntPtr = Marshal.AllocHGlobal(theSize)
-                    Marshal.StructureToPtr(Me, theArrayPointer, True)
-                    Marshal.Copy(theArrayPointer, ByteArray, 0, theSize)
-                    Marshal.FreeHGlobal(theArrayPointer)
+                    Try
+                        Marshal.StructureToPtr(Me, theArrayPointer, True)
+                        Marshal.Copy(theArrayPointer, ByteArray, 0, theSize)
+                    Finally
+                        Marshal.FreeHGlobal(theArrayPointer)
+                    End Try
                     AsString = ByteArrayToString(ByteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_EMP_JOB_HIST.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -188,9 +188,12 @@ Partial Public Class PERPAY
                     Dim lintSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(0 To CInt(Marshal.SizeOf(Me) - 1)) As Byte
                     Dim pstr As IntPtr = Marshal.AllocHGlobal(lintSize)
-                    Marshal.StructureToPtr(Me, pstr, True)
-                    Marshal.Copy(pstr, byteArray, 0, lintSize)
-                    Marshal.FreeHGlobal(pstr)
+                    Try
+                        Marshal.StructureToPtr(Me, pstr, True)
+                        Marshal.Copy(pstr, byteArray, 0, lintSize)
+                    Finally
+                        Marshal.FreeHGlobal(pstr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_EMP_MEMBERSHIP.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -309,9 +312,12 @@ Partial Public Class PERPAY
                     Dim lintSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(0 To CInt(Marshal.SizeOf(Me) - 1)) As Byte
                     Dim pstr As IntPtr = Marshal.AllocHGlobal(lintSize)
-                    Marshal.StructureToPtr(Me, pstr, True)
-                    Marshal.Copy(pstr, byteArray, 0, lintSize)
-                    Marshal.FreeHGlobal(pstr)
+                    Try
+                        Marshal.StructureToPtr(Me, pstr, True)
+                        Marshal.Copy(pstr, byteArray, 0, lintSize)
+                    Finally
+                        Marshal.FreeHGlobal(pstr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_EMP_MEMBERSHIP.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

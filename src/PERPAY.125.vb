@@ -60,9 +60,12 @@ Partial Public Class PERPAY
           ' The unmanaged block holds the record only until it is copied into arr. The returned
           ' string is built from that managed copy.
           Dim ptr As System.IntPtr = Marshal.AllocHGlobal(size)
-          Marshal.StructureToPtr(Me, ptr, True)
-          Marshal.Copy(ptr, arr, 0, size)
-          Marshal.FreeHGlobal(ptr)
+          Try
+            Marshal.StructureToPtr(Me, ptr, True)
+            Marshal.Copy(ptr, arr, 0, size)
+          Finally
+            Marshal.FreeHGlobal(ptr)
+          End Try
 
           AsString = ByteArrayToString(arr)
         Catch ex As Exception

@@ -49,9 +49,12 @@ Partial Public Class PERPAY
                         Dim ptr As IntPtr = IntPtr.Zero
 
                         ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                        System.Runtime.InteropServices.Marshal.Copy(ptr, data, 0, size)
-                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                        Try
+                                System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                                System.Runtime.InteropServices.Marshal.Copy(ptr, data, 0, size)
+                        Finally
+                                System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                        End Try
 
                         ' Each byte maps to one character, so the string has one character per
                         ' layout byte with no terminator.

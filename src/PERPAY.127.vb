@@ -40,9 +40,12 @@ Partial Public Structure D_EMP_PAT_XTRA
                 Dim siSize As Integer = Marshal.SizeOf(Me)
                 Dim bytArray(Marshal.SizeOf(Me) - 1) As Byte
                 Dim intptrBuf As IntPtr = Marshal.AllocHGlobal(siSize)
-                Marshal.StructureToPtr(Me, intptrBuf, True)
-                Marshal.Copy(intptrBuf, bytArray, 0, siSize)
-                Marshal.FreeHGlobal(intptrBuf)
+                Try
+                    Marshal.StructureToPtr(Me, intptrBuf, True)
+                    Marshal.Copy(intptrBuf, bytArray, 0, siSize)
+                Finally
+                    Marshal.FreeHGlobal(intptrBuf)
+                End Try
                 ' Each byte becomes exactly one character, so the returned string is as long as
                 ' the record and positions line up with the field offsets.
                 Return ByteArrayToString(bytArray)
@@ -138,9 +141,12 @@ Partial Public Structure D_EMP_PAT_XTRA
                 Dim siSize As Integer = Marshal.SizeOf(Me)
                 Dim bytArray(Marshal.SizeOf(Me) - 1) As Byte
                 Dim intptrBuf As IntPtr = Marshal.AllocHGlobal(siSize)
-                Marshal.StructureToPtr(Me, intptrBuf, True)
-                Marshal.Copy(intptrBuf, bytArray, 0, siSize)
-                Marshal.FreeHGlobal(intptrBuf)
+                Try
+                    Marshal.StructureToPtr(Me, intptrBuf, True)
+                    Marshal.Copy(intptrBuf, bytArray, 0, siSize)
+                Finally
+                    Marshal.FreeHGlobal(intptrBuf)
+                End Try
                 Return ByteArrayToString(bytArray)
             Catch ex As Exception
                 MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_EMP_PAT_XTRA.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())

@@ -412,11 +412,14 @@ Partial Public Class PERPAY
                     ' completely.
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    ' The unmanaged block is freed only after its contents have been copied
-                    ' into the managed array.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
+                        ' The unmanaged block is freed only after its contents have been copied
+                        ' into the managed array.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     ' The message is shown to the user before rethrowing, and the caller still

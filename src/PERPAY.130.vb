@@ -461,9 +461,12 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' The unmanaged block and the byte array are both Marshal.SizeOf(Me) long, so
                     ' Copy transfers exactly one record, 38 bytes for this structure.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     result = ByteArrayToString(bytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & "PERPAY" & " and structure>" & "D_EMP_SITE_PREF" & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString, MsgBoxStyle.OkOnly)
@@ -547,9 +550,12 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     result = ByteArrayToString(bytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & "PERPAY" & " and structure>" & "D_EMP_SITE_PREF" & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString, MsgBoxStyle.OkOnly)

@@ -105,11 +105,14 @@ Partial Public Class PERPAY
                     ' StructureToPtr rejects an array field whose length differs from its
                     ' sizeconst. This is why every string in the public AsString is padded to the
                     ' field width first.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuffer, True)
-                    Runtime.InteropServices.Marshal.Copy(ptrBuffer, byteArray, 0, strSize)
-                    ' The unmanaged buffer is freed before any text is built, so the returned
-                    ' string depends only on the managed copy.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuffer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuffer, True)
+                        Runtime.InteropServices.Marshal.Copy(ptrBuffer, byteArray, 0, strSize)
+                        ' The unmanaged buffer is freed before any text is built, so the returned
+                        ' string depends only on the managed copy.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuffer)
+                    End Try
                     ' Each byte becomes one Char, so the returned string is as long as the record.
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception

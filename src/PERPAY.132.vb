@@ -56,11 +56,14 @@ Public Partial Structure D_EMP_SKILLS
                 Dim QDBIStr() As Byte = New Byte(Marshal.SizeOf(Me) - 1) {}
 
                 Dim strPtr As IntPtr = Marshal.AllocHGlobal(QDBISize)
-                Marshal.StructureToPtr(Me, strPtr, True)
-                Marshal.Copy(strPtr, QDBIStr, 0, QDBISize)
-                ' The byte array already holds a copy, so the unmanaged block can be freed before
-                ' the string is built.
-                Marshal.FreeHGlobal(strPtr)
+                Try
+                    Marshal.StructureToPtr(Me, strPtr, True)
+                    Marshal.Copy(strPtr, QDBIStr, 0, QDBISize)
+                    ' The byte array already holds a copy, so the unmanaged block can be freed before
+                    ' the string is built.
+                Finally
+                    Marshal.FreeHGlobal(strPtr)
+                End Try
 
                 Return ByteArrayToString(QDBIStr)
 
@@ -219,9 +222,12 @@ Public Partial Structure D_EMP_SUBJECT
                 Dim HPStr() As Byte = New Byte(Marshal.SizeOf(Me) - 1) {}
 
                 Dim strPtr As IntPtr = Marshal.AllocHGlobal(HPSize)
-                Marshal.StructureToPtr(Me, strPtr, True)
-                Marshal.Copy(strPtr, HPStr, 0, HPSize)
-                Marshal.FreeHGlobal(strPtr)
+                Try
+                    Marshal.StructureToPtr(Me, strPtr, True)
+                    Marshal.Copy(strPtr, HPStr, 0, HPSize)
+                Finally
+                    Marshal.FreeHGlobal(strPtr)
+                End Try
 
                 Return ByteArrayToString(HPStr)
 

@@ -127,9 +127,12 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(lStructSize)
                     ' The bytes are copied to a managed array before the buffer is freed, so
                     ' the returned string does not depend on unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, lStructSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, lStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     tempStr = ByteArrayToString(byteArray)
                     Return tempStr

@@ -42,13 +42,16 @@ Partial Public Class PERPAY
                     Dim exByte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim exPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(strSize)
 
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, exPtr, True)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, exPtr, True)
 
-                    System.Runtime.InteropServices.Marshal.Copy(exPtr, exByte, 0, strSize)
+                        System.Runtime.InteropServices.Marshal.Copy(exPtr, exByte, 0, strSize)
 
-                    ' The bytes are already copied into the managed array, so the unmanaged block
-                    ' can be released before the conversion.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(exPtr)
+                        ' The bytes are already copied into the managed array, so the unmanaged block
+                        ' can be released before the conversion.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(exPtr)
+                    End Try
 
                     AsString = ByteArrayToString(exByte)
 
@@ -179,11 +182,14 @@ Partial Public Class PERPAY
 
                     Dim exPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(strSize)
 
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, exPtr, True)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, exPtr, True)
 
-                    System.Runtime.InteropServices.Marshal.Copy(exPtr, exByte, 0, strSize)
+                        System.Runtime.InteropServices.Marshal.Copy(exPtr, exByte, 0, strSize)
 
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(exPtr)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(exPtr)
+                    End Try
 
                     AsString = ByteArrayToString(exByte)
 

@@ -288,9 +288,12 @@ Partial Public Class PERPAY
                     ' The struct is copied into unmanaged memory, and its bytes are then copied
                     ' back into a managed array. This turns the fixed layout into one flat byte
                     ' run.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, sLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, sLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
@@ -378,9 +381,12 @@ Partial Public Class PERPAY
                     Dim arr As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(sLen)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, sLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, sLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(arr)
                 Catch ex As Exception

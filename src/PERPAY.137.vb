@@ -56,9 +56,12 @@ Partial Public Class PERPAY
                     Dim buf As IntPtr = Marshal.AllocHGlobal(len)
                     ' Me is marshaled into unmanaged memory and copied back as bytes, which gives
                     ' the record in the structure's field order.
-                    Marshal.StructureToPtr(Me, buf, True)
-                    Marshal.Copy(buf, byteArray, 0, len)
-                    Marshal.FreeHGlobal(buf)
+                    Try
+                        Marshal.StructureToPtr(Me, buf, True)
+                        Marshal.Copy(buf, byteArray, 0, len)
+                    Finally
+                        Marshal.FreeHGlobal(buf)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
 
@@ -176,9 +179,12 @@ Partial Public Class PERPAY
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim buf As IntPtr = Marshal.AllocHGlobal(len)
-                    Marshal.StructureToPtr(Me, buf, True)
-                    Marshal.Copy(buf, byteArray, 0, len)
-                    Marshal.FreeHGlobal(buf)
+                    Try
+                        Marshal.StructureToPtr(Me, buf, True)
+                        Marshal.Copy(buf, byteArray, 0, len)
+                    Finally
+                        Marshal.FreeHGlobal(buf)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
 

@@ -236,9 +236,12 @@ Partial Public Class PERPAY
 					' Sized from the same SizeOf as the buffer, so Copy moves exactly one record.
 					Dim myArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim myBuffer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myBuffer, True)
-					System.Runtime.InteropServices.Marshal.Copy(myBuffer, myArray, 0, size)
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(myBuffer)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myBuffer, True)
+						System.Runtime.InteropServices.Marshal.Copy(myBuffer, myArray, 0, size)
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(myBuffer)
+					End Try
 
 					' Each byte becomes one character, so the string length equals the record
 					' size.
@@ -328,9 +331,12 @@ Partial Public Class PERPAY
 					Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim myArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim myBuffer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myBuffer, True)
-					System.Runtime.InteropServices.Marshal.Copy(myBuffer, myArray, 0, size)
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(myBuffer)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myBuffer, True)
+						System.Runtime.InteropServices.Marshal.Copy(myBuffer, myArray, 0, size)
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(myBuffer)
+					End Try
 
 					mystring = ByteArrayToString(myArray)
 				Catch ex As Exception

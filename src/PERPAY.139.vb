@@ -318,9 +318,12 @@ Partial Public Class PERPAY
                     Dim unmanagedMemory As IntPtr
                     unmanagedMemory = Marshal.AllocHGlobal(structSize)
                     ' StructureToPtr writes each Char array as ANSI bytes, one per character.
-                    Marshal.StructureToPtr(Me, unmanagedMemory, True)
-                    Marshal.Copy(unmanagedMemory, byteArray, 0, structSize)
-                    Marshal.FreeHGlobal(unmanagedMemory)
+                    Try
+                        Marshal.StructureToPtr(Me, unmanagedMemory, True)
+                        Marshal.Copy(unmanagedMemory, byteArray, 0, structSize)
+                    Finally
+                        Marshal.FreeHGlobal(unmanagedMemory)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_LABOR_HIST.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

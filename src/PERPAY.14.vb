@@ -293,11 +293,14 @@ Partial Public Class PERPAY
                     Dim srcbuff As IntPtr = Marshal.AllocHGlobal(lWorkSize)
                     ' Writes each Char array into the block as one ANSI byte per character, in
                     ' declaration order.
-                    Marshal.StructureToPtr(Me, srcbuff, True) ' Transfer to buffer
-                    Marshal.Copy(srcbuff, destbuff, 0, lWorkSize)
-                    ' Freed only after Marshal.Copy has copied the bytes into destbuff, because
-                    ' the copy reads from this block.
-                    Marshal.FreeHGlobal(srcbuff)
+                    Try
+                        Marshal.StructureToPtr(Me, srcbuff, True) ' Transfer to buffer
+                        Marshal.Copy(srcbuff, destbuff, 0, lWorkSize)
+                        ' Freed only after Marshal.Copy has copied the bytes into destbuff, because
+                        ' the copy reads from this block.
+                    Finally
+                        Marshal.FreeHGlobal(srcbuff)
+                    End Try
                     'Ok.  Convert to a String.
                     lAns = ByteArrayToString(destbuff)
 

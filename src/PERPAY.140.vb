@@ -48,9 +48,12 @@ Partial Public Class PERPAY
                     Dim tSize As Integer = Marshal.SizeOf(Me)
                     Dim bytArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pBuffer As IntPtr = Marshal.AllocHGlobal(tSize)
-                    Marshal.StructureToPtr(Me, pBuffer, True)
-                    Marshal.Copy(pBuffer, bytArray, 0, tSize)
-                    Marshal.FreeHGlobal(pBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, pBuffer, True)
+                        Marshal.Copy(pBuffer, bytArray, 0, tSize)
+                    Finally
+                        Marshal.FreeHGlobal(pBuffer)
+                    End Try
 
                     ' The string length equals the marshaled size of this structure, not the
                     ' combined length of the trimmed field values.

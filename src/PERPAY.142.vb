@@ -123,9 +123,12 @@ Partial Public Class PERPAY
                     Dim myBuff As IntPtr = Marshal.AllocHGlobal(structSize)
                     ' Goes through unmanaged memory because StructureToPtr applies the SizeConst
                     ' layout; the managed struct itself holds only array references.
-                    Marshal.StructureToPtr(Me, myBuff, True)        'copy struct data to allocated memory (from HP class to unmanaged memory)
-                    Marshal.Copy(myBuff, byteArray, 0, structSize)    'Copy data from unmanaged memory to managed memory (byte array)
-                    Marshal.FreeHGlobal(myBuff)     'release unmanaged data
+                    Try
+                        Marshal.StructureToPtr(Me, myBuff, True)        'copy struct data to allocated memory (from HP class to unmanaged memory)
+                        Marshal.Copy(myBuff, byteArray, 0, structSize)    'Copy data from unmanaged memory to managed memory (byte array)
+                    Finally
+                        Marshal.FreeHGlobal(myBuff)     'release unmanaged data
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_PAF_LOG.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
@@ -219,9 +222,12 @@ Partial Public Class PERPAY
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim myBuff As IntPtr = Marshal.AllocHGlobal(structSize)
-                    Marshal.StructureToPtr(Me, myBuff, True)        'copy struct data to allocated memory (unmanaged memory)
-                    Marshal.Copy(myBuff, byteArray, 0, structSize)    'Copy data from unmanaged memory to managed memory (byte array)
-                    Marshal.FreeHGlobal(myBuff)     'release unmanaged data
+                    Try
+                        Marshal.StructureToPtr(Me, myBuff, True)        'copy struct data to allocated memory (unmanaged memory)
+                        Marshal.Copy(myBuff, byteArray, 0, structSize)    'Copy data from unmanaged memory to managed memory (byte array)
+                    Finally
+                        Marshal.FreeHGlobal(myBuff)     'release unmanaged data
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_PAF_LOG.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

@@ -156,9 +156,12 @@ Partial Public Class PERPAY
                     ' layout.
                     ReDim byteArray(Marshal.SizeOf(Me) - 1)
                     Buffer = Marshal.AllocHGlobal(objSize)
-                    Marshal.StructureToPtr(Me, Buffer, True)
-                    Marshal.Copy(Buffer, byteArray, 0, objSize)
-                    Marshal.FreeHGlobal(Buffer)
+                    Try
+                        Marshal.StructureToPtr(Me, Buffer, True)
+                        Marshal.Copy(Buffer, byteArray, 0, objSize)
+                    Finally
+                        Marshal.FreeHGlobal(Buffer)
+                    End Try
 
                     AsString = ByteArrayToString(byteArray)
 
@@ -305,9 +308,12 @@ Partial Public Class PERPAY
                     ' layout.
                     ReDim byteArray(Marshal.SizeOf(Me) - 1)
                     Buffer = Marshal.AllocHGlobal(objSize)
-                    Marshal.StructureToPtr(Me, Buffer, True)
-                    Marshal.Copy(Buffer, byteArray, 0, objSize)
-                    Marshal.FreeHGlobal(Buffer)
+                    Try
+                        Marshal.StructureToPtr(Me, Buffer, True)
+                        Marshal.Copy(Buffer, byteArray, 0, objSize)
+                    Finally
+                        Marshal.FreeHGlobal(Buffer)
+                    End Try
 
                     AsString = ByteArrayToString(byteArray)
 

@@ -84,9 +84,12 @@ Partial Public Class PERPAY
                     Dim len As Integer = Marshal.SizeOf(Me)
                     Dim arr As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(len)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, len)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, len)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' Assigning to the function name and then using Exit Function is how this
                     ' routine returns its value.
@@ -241,9 +244,12 @@ Partial Public Class PERPAY
                     Dim len As Integer = Marshal.SizeOf(Me)
                     Dim arr As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(len)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, len)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, len)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     AsString = ByteArrayToString(arr)
                     Exit Function

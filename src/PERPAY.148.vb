@@ -83,11 +83,14 @@ Partial Public Class PERPAY
                     Dim PtrBuffer As IntPtr
                     Dim ByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     PtrBuffer = Marshal.AllocHGlobal(NumBytes)
-                    Marshal.StructureToPtr(Me, PtrBuffer, True)
-                    ' The bytes are copied out so the unmanaged buffer can be freed before the
-                    ' string is built.
-                    Marshal.Copy(PtrBuffer, ByteArray, 0, NumBytes)
-                    Marshal.FreeHGlobal(PtrBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, PtrBuffer, True)
+                        ' The bytes are copied out so the unmanaged buffer can be freed before the
+                        ' string is built.
+                        Marshal.Copy(PtrBuffer, ByteArray, 0, NumBytes)
+                    Finally
+                        Marshal.FreeHGlobal(PtrBuffer)
+                    End Try
                     Return ByteArrayToString(ByteArray)
                 Catch ex As Exception
                     ' The dialog waits for the user before the ApplicationException is thrown.
@@ -215,9 +218,12 @@ Partial Public Class PERPAY
                     Dim PtrBuffer As IntPtr
                     Dim ByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     PtrBuffer = Marshal.AllocHGlobal(NumBytes)
-                    Marshal.StructureToPtr(Me, PtrBuffer, True)
-                    Marshal.Copy(PtrBuffer, ByteArray, 0, NumBytes)
-                    Marshal.FreeHGlobal(PtrBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, PtrBuffer, True)
+                        Marshal.Copy(PtrBuffer, ByteArray, 0, NumBytes)
+                    Finally
+                        Marshal.FreeHGlobal(PtrBuffer)
+                    End Try
                     Return ByteArrayToString(ByteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_PAY_BATCH_SITE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -273,11 +273,14 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim data As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim dynamicStringHandle As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, dynamicStringHandle, True)
-                    ' The bytes are copied out before the unmanaged buffer is freed. The buffer
-                    ' must not be read after FreeHGlobal.
-                    Marshal.Copy(dynamicStringHandle, data, 0, size)
-                    Marshal.FreeHGlobal(dynamicStringHandle)
+                    Try
+                        Marshal.StructureToPtr(Me, dynamicStringHandle, True)
+                        ' The bytes are copied out before the unmanaged buffer is freed. The buffer
+                        ' must not be read after FreeHGlobal.
+                        Marshal.Copy(dynamicStringHandle, data, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(dynamicStringHandle)
+                    End Try
                     ' Each byte becomes exactly one character, so the string length equals the
                     ' marshalled size.
                     a = ByteArrayToString(data)

@@ -62,10 +62,13 @@ Partial Public Class PERPAY
                     IntPtr = Marshal.AllocHGlobal(BufferLength)
                     ' The whole structure must be marshalled into unmanaged memory before the
                     ' copy, because the record bytes only exist in that flat form.
-                    Marshal.StructureToPtr(Me, IntPtr, True)
-                    Marshal.Copy(IntPtr, B, 0, BufferLength)
-                    ' Freed only after Marshal.Copy has taken the bytes into B.
-                    Marshal.FreeHGlobal(IntPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, IntPtr, True)
+                        Marshal.Copy(IntPtr, B, 0, BufferLength)
+                        ' Freed only after Marshal.Copy has taken the bytes into B.
+                    Finally
+                        Marshal.FreeHGlobal(IntPtr)
+                    End Try
 
                     ' Each byte becomes one character, so the returned string is exactly as long
                     ' as the record.
@@ -184,9 +187,12 @@ Partial Public Class PERPAY
                     Dim B(Marshal.SizeOf(Me) - 1) As Byte
                     Dim IntPtr As IntPtr
                     IntPtr = Marshal.AllocHGlobal(BufferLength)
-                    Marshal.StructureToPtr(Me, IntPtr, True)
-                    Marshal.Copy(IntPtr, B, 0, BufferLength)
-                    Marshal.FreeHGlobal(IntPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, IntPtr, True)
+                        Marshal.Copy(IntPtr, B, 0, BufferLength)
+                    Finally
+                        Marshal.FreeHGlobal(IntPtr)
+                    End Try
 
                     Return ByteArrayToString(B)
 

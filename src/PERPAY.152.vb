@@ -180,9 +180,12 @@ Partial Public Class PERPAY
                     Dim cbArray As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     ' Marshal data from managed object to unmanaged block
                     Dim pnt As IntPtr = Marshal.AllocHGlobal(cbSize)
-                    Marshal.StructureToPtr(Me, pnt, True)
-                    Marshal.Copy(pnt, cbArray, 0, cbSize)
-                    Marshal.FreeHGlobal(pnt)
+                    Try
+                        Marshal.StructureToPtr(Me, pnt, True)
+                        Marshal.Copy(pnt, cbArray, 0, cbSize)
+                    Finally
+                        Marshal.FreeHGlobal(pnt)
+                    End Try
                     ' copy the struct to the byte array
                     AsString = ByteArrayToString(cbArray)
                 Catch ex As Exception
@@ -290,9 +293,12 @@ Partial Public Class PERPAY
                     Dim cbArray As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     ' Marshal data from managed object to unmanaged block
                     Dim pnt As IntPtr = Marshal.AllocHGlobal(cbSize)
-                    Marshal.StructureToPtr(Me, pnt, True)
-                    Marshal.Copy(pnt, cbArray, 0, cbSize)
-                    Marshal.FreeHGlobal(pnt)
+                    Try
+                        Marshal.StructureToPtr(Me, pnt, True)
+                        Marshal.Copy(pnt, cbArray, 0, cbSize)
+                    Finally
+                        Marshal.FreeHGlobal(pnt)
+                    End Try
                     ' copy the struct to the byte array
                     AsString = ByteArrayToString(cbArray)
                 Catch ex As Exception

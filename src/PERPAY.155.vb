@@ -343,11 +343,14 @@ Partial Public Class PERPAY
                ' VB array bounds are upper indices, so this array holds exactly iLen bytes.
                Dim barr(Marshal.SizeOf(Me) - 1) As Byte
                Dim pLocal As IntPtr = Marshal.AllocHGlobal(iLen)
-               Marshal.StructureToPtr(Me, pLocal, True)
-               ' The bytes must be copied out before FreeHGlobal releases the buffer. Swapping
-               ' these two steps would read freed memory.
-               Marshal.Copy(pLocal, barr, 0, iLen)
-               Marshal.FreeHGlobal(pLocal)
+               Try
+                  Marshal.StructureToPtr(Me, pLocal, True)
+                  ' The bytes must be copied out before FreeHGlobal releases the buffer. Swapping
+                  ' these two steps would read freed memory.
+                  Marshal.Copy(pLocal, barr, 0, iLen)
+               Finally
+                  Marshal.FreeHGlobal(pLocal)
+               End Try
                AsString = ByteArrayToString(barr)
             Catch ex As Exception
                ' The user sees a modal box first. The caller then gets an ApplicationException

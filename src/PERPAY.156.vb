@@ -226,11 +226,14 @@ Partial Public Class PERPAY
             ' below, so Copy fills it completely.
             Dim MyBuffer(Marshal.SizeOf(Me) - 1) As Byte
             Dim iptr As IntPtr = Marshal.AllocHGlobal(QDBISize)
-            Marshal.StructureToPtr(Me, iptr, True)
-            Marshal.Copy(iptr, MyBuffer, 0, QDBISize)
-            ' The block can be released here because the managed buffer already holds every byte
-            ' needed for the conversion.
-            Marshal.FreeHGlobal(iptr)
+            Try
+               Marshal.StructureToPtr(Me, iptr, True)
+               Marshal.Copy(iptr, MyBuffer, 0, QDBISize)
+               ' The block can be released here because the managed buffer already holds every byte
+               ' needed for the conversion.
+            Finally
+               Marshal.FreeHGlobal(iptr)
+            End Try
             AsString = ByteArrayToString(MyBuffer)
          Catch ex As Exception
             ' The message box blocks until dismissed, then the error is rethrown as an

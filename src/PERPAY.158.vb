@@ -88,11 +88,14 @@ Partial Public Class PERPAY
 					ReDim ByteArray((Marshal.SizeOf(Me) - 1))
 					tmp = Marshal.AllocHGlobal(BuffSize)
 
-					Marshal.StructureToPtr(Me, tmp, True)
-					Marshal.Copy(tmp, ByteArray, 0, BuffSize)
-					' The buffer is freed before the string is built, since ByteArrayToString
-					' works only on the managed copy.
-					Marshal.FreeHGlobal(tmp)
+					Try
+						Marshal.StructureToPtr(Me, tmp, True)
+						Marshal.Copy(tmp, ByteArray, 0, BuffSize)
+						' The buffer is freed before the string is built, since ByteArrayToString
+						' works only on the managed copy.
+					Finally
+						Marshal.FreeHGlobal(tmp)
+					End Try
 
 					Return (ByteArrayToString(ByteArray))
 				Catch Ex As Exception
@@ -227,9 +230,12 @@ Partial Public Class PERPAY
 					ReDim ByteArray((Marshal.SizeOf(Me) - 1))
 					tmp = Marshal.AllocHGlobal(BuffSize)
 
-					Marshal.StructureToPtr(Me, tmp, True)
-					Marshal.Copy(tmp, ByteArray, 0, BuffSize)
-					Marshal.FreeHGlobal(tmp)
+					Try
+						Marshal.StructureToPtr(Me, tmp, True)
+						Marshal.Copy(tmp, ByteArray, 0, BuffSize)
+					Finally
+						Marshal.FreeHGlobal(tmp)
+					End Try
 
 					Return (ByteArrayToString(ByteArray))
 				Catch Ex As Exception

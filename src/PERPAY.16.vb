@@ -27,9 +27,12 @@ Partial Public Class PERPAY
                     ' The buffer is Marshal.SizeOf(Me) bytes. With the default ANSI layout each
                     ' Char slot takes one byte, so the HP record is 2+6+30+8+8+8+8 = 70 bytes.
                     Dim anInt As Integer = Marshal.SizeOf(Me), aByteArray(Marshal.SizeOf(Me) - 1) As Byte, ptr As IntPtr = Marshal.AllocHGlobal(anInt)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, aByteArray, 0, anInt)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, aByteArray, 0, anInt)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(aByteArray)
 
                 Catch ex As Exception
@@ -112,9 +115,12 @@ Partial Public Class PERPAY
                     ' Same steps as the HP layout, except the district slot is 3 wide, so the
                     ' record is 71 bytes.
                     Dim anInt As Integer = Marshal.SizeOf(Me), aByteArray(Marshal.SizeOf(Me) - 1) As Byte, ptr As IntPtr = Marshal.AllocHGlobal(anInt)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, aByteArray, 0, anInt)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, aByteArray, 0, anInt)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(aByteArray)
 
                 Catch ex As Exception

@@ -48,11 +48,14 @@ Partial Public Class PERPAY
                     Dim A As Integer = Marshal.SizeOf(Me)
                     Dim Bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim Ptr As IntPtr = Marshal.AllocHGlobal(A)
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, Bytes, 0, A)
-                    ' Freed only after Copy has read it; from here on Bytes holds the only copy of
-                    ' the record.
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, Bytes, 0, A)
+                        ' Freed only after Copy has read it; from here on Bytes holds the only copy of
+                        ' the record.
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
                     Return ByteArrayToString(Bytes)
                 Catch EX As Exception
                     ' The dialog blocks until dismissed. The error then goes on as an
@@ -154,9 +157,12 @@ Partial Public Class PERPAY
                     Dim A As Integer = Marshal.SizeOf(Me)
                     Dim Bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim Ptr As IntPtr = Marshal.AllocHGlobal(A)
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, Bytes, 0, A)
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, Bytes, 0, A)
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
                     Return ByteArrayToString(Bytes)
                 Catch EX As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_PAY_DED_EFT." + " message>" + EX.Message.ToString + "<stacktrace>" + EX.StackTrace.ToString)

@@ -107,9 +107,12 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iLen)
                     ' The record must be copied out of unmanaged memory before FreeHGlobal.
                     ' After the free, the buffer must not be read.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, iLen)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, iLen)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' Each byte becomes one character, so the text has the same length and
                     ' field offsets as the record.

@@ -141,12 +141,15 @@ Partial Public Class PERPAY
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim bytes((Marshal.SizeOf(Me) - 1)) As Byte
                     Dim strPtr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, strPtr, True)
-                    ' Exactly iSize bytes are copied, matching the array length declared above.
-                    Marshal.Copy(strPtr, bytes, 0, iSize)
-                    ' The unmanaged buffer belongs to this method and is released before the text
-                    ' is built.
-                    Marshal.FreeHGlobal(strPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, strPtr, True)
+                        ' Exactly iSize bytes are copied, matching the array length declared above.
+                        Marshal.Copy(strPtr, bytes, 0, iSize)
+                        ' The unmanaged buffer belongs to this method and is released before the text
+                        ' is built.
+                    Finally
+                        Marshal.FreeHGlobal(strPtr)
+                    End Try
                     Return ByteArrayToString(bytes)
 
                 Catch ex As Exception

@@ -78,11 +78,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(intLen)
                     ' The unmanaged buffer has to hold the whole layout before it can be copied to
                     ' the byte array.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, intLen)
-                    ' Freed only after Marshal.Copy, because the byte array is filled from this
-                    ' buffer.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, intLen)
+                        ' Freed only after Marshal.Copy, because the byte array is filled from this
+                        ' buffer.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     strReturn = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_PAY_PAYMENT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

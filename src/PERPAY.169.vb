@@ -305,13 +305,16 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(len)
 
                     'copy the structure into the byte array
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes are copied out before FreeHGlobal, so the returned text never
-                    ' refers to the unmanaged block.
-                    Marshal.Copy(ptr, byteArray, 0, len)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes are copied out before FreeHGlobal, so the returned text never
+                        ' refers to the unmanaged block.
+                        Marshal.Copy(ptr, byteArray, 0, len)
 
-                    'de-allocate HGlobal memory
-                    Marshal.FreeHGlobal(ptr)
+                        'de-allocate HGlobal memory
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     'return the string
                     Return ByteArrayToString(byteArray)

@@ -139,11 +139,14 @@ Partial Public Class PERPAY
                     ReDim bytes(Marshal.SizeOf(Me) - 1)
                     stuff = Marshal.AllocHGlobal(size)
                     ' Each field is written in declaration order into exactly SizeConst bytes.
-                    Marshal.StructureToPtr(Me, stuff, True)
-                    Marshal.Copy(stuff, bytes, 0, size)
-                    ' From here the bytes array holds the only copy of the record, so the
-                    ' unmanaged block can be released.
-                    Marshal.FreeHGlobal(stuff)
+                    Try
+                        Marshal.StructureToPtr(Me, stuff, True)
+                        Marshal.Copy(stuff, bytes, 0, size)
+                        ' From here the bytes array holds the only copy of the record, so the
+                        ' unmanaged block can be released.
+                    Finally
+                        Marshal.FreeHGlobal(stuff)
+                    End Try
 
                     ' Each byte becomes one character, so the string length equals the record
                     ' width.

@@ -153,11 +153,14 @@ Partial Public Class PERPAY
                     Dim strBuf(0 To (Runtime.InteropServices.Marshal.SizeOf(Me) - 1)) As Byte
                     Dim iPtr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, iPtr, True)
-                    Runtime.InteropServices.Marshal.Copy(iPtr, strBuf, 0, iSize)
-                    ' Released only after Copy, because the byte array is filled from this
-                    ' unmanaged block.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(iPtr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, iPtr, True)
+                        Runtime.InteropServices.Marshal.Copy(iPtr, strBuf, 0, iSize)
+                        ' Released only after Copy, because the byte array is filled from this
+                        ' unmanaged block.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(iPtr)
+                    End Try
 
                     'Return string built from byte array 
                     Return (ByteArrayToString(strBuf))

@@ -50,10 +50,13 @@ Partial Public Class PERPAY
                     ' The array spans the whole marshalled record, so Copy fills it completely.
                     ReDim aByteArray(Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     ptrMem = Runtime.InteropServices.Marshal.AllocHGlobal(stSize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrMem, True)
-                    Runtime.InteropServices.Marshal.Copy(ptrMem, aByteArray, 0, stSize)
-                    ' The memory is freed only after Copy has moved the bytes into aByteArray.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptrMem)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrMem, True)
+                        Runtime.InteropServices.Marshal.Copy(ptrMem, aByteArray, 0, stSize)
+                        ' The memory is freed only after Copy has moved the bytes into aByteArray.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptrMem)
+                    End Try
                     rtn = ByteArrayToString(aByteArray)
                     Return rtn
                 Catch ex As System.Exception
@@ -158,9 +161,12 @@ Partial Public Class PERPAY
                     stSize = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ReDim aByteArray(Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     ptrMem = Runtime.InteropServices.Marshal.AllocHGlobal(stSize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrMem, True)
-                    Runtime.InteropServices.Marshal.Copy(ptrMem, aByteArray, 0, stSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptrMem)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrMem, True)
+                        Runtime.InteropServices.Marshal.Copy(ptrMem, aByteArray, 0, stSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptrMem)
+                    End Try
                     rtn = ByteArrayToString(aByteArray)
                     Return rtn
                 Catch ex As System.Exception

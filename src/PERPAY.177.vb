@@ -129,10 +129,13 @@ Partial Public Class PERPAY
                     ' same width that GetSize reports for QDBI.
                     Dim arr(Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(len)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Of QDBIStruct)(Me, ptr, True)
-                    ' Copy the bytes out before the unmanaged block is freed on the next line.
-                    Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, len)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Of QDBIStruct)(Me, ptr, True)
+                        ' Copy the bytes out before the unmanaged block is freed on the next line.
+                        Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, len)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     ' The message box blocks until the user dismisses it, so this path needs an

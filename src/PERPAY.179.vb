@@ -378,11 +378,14 @@ Partial Public Class PERPAY
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(byteSize)
                     ' Each Char array is written as its fixed SizeConst width in single bytes.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, byteSize)
-                    ' The unmanaged block is released before the string is built, so only the
-                    ' managed byte copy is used afterwards.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, byteSize)
+                        ' The unmanaged block is released before the string is built, so only the
+                        ' managed byte copy is used afterwards.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     ' The dialog is modal, so the throw below runs only after the user closes

@@ -69,9 +69,12 @@ Partial Public Class PERPAY
                     ' Copy moves the whole record and nothing more.
                     Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(intSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, intSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, intSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch err As System.Exception
                     ' MsgBox is modal, so the rethrow waits until the box is dismissed. The new
@@ -218,9 +221,12 @@ Partial Public Class PERPAY
                     Dim intSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(intSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, intSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, intSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch err As System.Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>CODE_MSTR_NAME_HIST.  message>" & err.Message.ToString & _

@@ -123,11 +123,14 @@ Partial Public Class PERPAY
                Dim lSize As Integer = Marshal.SizeOf(Me)
                Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                Dim ptr As IntPtr = Marshal.AllocHGlobal(lSize)
-               Marshal.StructureToPtr(Me, ptr, True)
-               ' The bytes must be copied out before FreeHGlobal runs; reading the pointer after
-               ' it is freed would read released memory.
-               Marshal.Copy(ptr, arr, 0, lSize)
-               Marshal.FreeHGlobal(ptr)
+               Try
+                  Marshal.StructureToPtr(Me, ptr, True)
+                  ' The bytes must be copied out before FreeHGlobal runs; reading the pointer after
+                  ' it is freed would read released memory.
+                  Marshal.Copy(ptr, arr, 0, lSize)
+               Finally
+                  Marshal.FreeHGlobal(ptr)
+               End Try
                ' Each byte becomes one character through Chr, so the string length equals the
                ' marshalled size.
                AsString = ByteArrayToString(arr)

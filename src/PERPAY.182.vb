@@ -157,9 +157,12 @@ Partial Public Class PERPAY
                     Dim ByteArray(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrWrite As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrWrite, True)
-                    Runtime.InteropServices.Marshal.Copy(ptrWrite, ByteArray, 0, iSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptrWrite)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrWrite, True)
+                        Runtime.InteropServices.Marshal.Copy(ptrWrite, ByteArray, 0, iSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptrWrite)
+                    End Try
                     AsString = ByteArrayToString(ByteArray)
                 Catch Ex As Exception
                     ' The dialog is shown before the throw, so the caller sees the exception only
@@ -239,9 +242,12 @@ Partial Public Class PERPAY
                     Dim ByteArray(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrWrite As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrWrite, True)
-                    Runtime.InteropServices.Marshal.Copy(ptrWrite, ByteArray, 0, iSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptrWrite)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrWrite, True)
+                        Runtime.InteropServices.Marshal.Copy(ptrWrite, ByteArray, 0, iSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptrWrite)
+                    End Try
                     AsString = ByteArrayToString(ByteArray)
                 Catch Ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_PC_CELL_VALUE.  message>" & Ex.Message.ToString & "<stacktrace>" & Ex.StackTrace.ToString)

@@ -192,11 +192,14 @@ Partial Public Class PERPAY
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' Writes each field array into the unmanaged block at its layout offset.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    ' The block is freed only after Marshal.Copy has moved the bytes into the
-                    ' managed array.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
+                        ' The block is freed only after Marshal.Copy has moved the bytes into the
+                        ' managed array.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     ' The message box is modal, so the exception is raised only after the user

@@ -182,11 +182,14 @@ Partial Public Class PERPAY
                     Length = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ReDim Temp(Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     pTemp = Runtime.InteropServices.Marshal.AllocHGlobal(Length)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, pTemp, True)
-                    Runtime.InteropServices.Marshal.Copy(pTemp, Temp, 0, Length)
-                    ' Temp already holds a managed copy of the bytes, so the unmanaged block can
-                    ' be released before the conversion to text.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(pTemp)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, pTemp, True)
+                        Runtime.InteropServices.Marshal.Copy(pTemp, Temp, 0, Length)
+                        ' Temp already holds a managed copy of the bytes, so the unmanaged block can
+                        ' be released before the conversion to text.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(pTemp)
+                    End Try
                     AsString = ByteArrayToString(Temp)
                 Catch ex As Exception
                     ' MsgBox is modal, so the calling thread waits until the dialog is dismissed

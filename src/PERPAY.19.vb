@@ -256,9 +256,12 @@ Partial Public Class PERPAY
 
                     ' Copies the managed fields into unmanaged memory in the declared layout, so
                     ' the bytes can then be copied out in record order.
-                    Marshal.StructureToPtr(Me, pint, True)
-                    Runtime.InteropServices.Marshal.Copy(pint, bytearray, 0, mysize)
-                    Marshal.FreeHGlobal(pint)
+                    Try
+                        Marshal.StructureToPtr(Me, pint, True)
+                        Runtime.InteropServices.Marshal.Copy(pint, bytearray, 0, mysize)
+                    Finally
+                        Marshal.FreeHGlobal(pint)
+                    End Try
 
                     S = ByteArrayToString(bytearray)
                 Catch ex As System.Exception

@@ -31,9 +31,12 @@ Partial Public Class PERPAY
 					Dim ReturnBytes(Marshal.SizeOf(Me) - 1) As Byte
 					Dim IntPtr As IntPtr
 					IntPtr = Marshal.AllocHGlobal(TotalBytes)
-					Marshal.StructureToPtr(Me, IntPtr, True)
-					Marshal.Copy(IntPtr, ReturnBytes, 0, TotalBytes)
-					Marshal.FreeHGlobal(IntPtr)
+					Try
+						Marshal.StructureToPtr(Me, IntPtr, True)
+						Marshal.Copy(IntPtr, ReturnBytes, 0, TotalBytes)
+					Finally
+						Marshal.FreeHGlobal(IntPtr)
+					End Try
 					ReturnVal = ByteArrayToString(ReturnBytes)
 
 				Catch ex As System.Exception

@@ -403,13 +403,16 @@ Partial Public Class PERPAY
 
                     ' Each ByValArray field is written into the buffer at its declared
                     ' SizeConst width.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes are copied into the managed array, so they remain readable
-                    ' after the unmanaged buffer is freed.
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    ' FreeHGlobal runs only on the success path, after the copy. An exception
-                    ' from StructureToPtr or Copy skips this line.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes are copied into the managed array, so they remain readable
+                        ' after the unmanaged buffer is freed.
+                        Marshal.Copy(ptr, bytes, 0, size)
+                        ' FreeHGlobal runs only on the success path, after the copy. An exception
+                        ' from StructureToPtr or Copy skips this line.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytes)
 
                 Catch ex As Exception

@@ -423,11 +423,14 @@ Partial Public Class PERPAY
                     ' Marshalling is where the Ansi setting applies. Each Char is written as one
                     ' byte, and a character with no single-byte form in the system ANSI code page
                     ' does not come through as the same character.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' copy memory into buffer
-                    Marshal.Copy(ptr, buffer, 0, bufferLength)
-                    'free global memory.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' copy memory into buffer
+                        Marshal.Copy(ptr, buffer, 0, bufferLength)
+                        'free global memory.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     'assign "unicode safe" buffer into physical buffer...
                     AsString = ByteArrayToString(buffer)
                 Catch ex As Exception

@@ -105,10 +105,13 @@ Partial Public Class PERPAY
 
                     ' The record is copied out byte for byte, so its length equals the layout size
                     ' and not str's length.
-                    Marshal.StructureToPtr(Me, hPointer, True)
-                    Marshal.Copy(hPointer, byteArray, 0, size)
+                    Try
+                        Marshal.StructureToPtr(Me, hPointer, True)
+                        Marshal.Copy(hPointer, byteArray, 0, size)
 
-                    Marshal.FreeHGlobal(hPointer)
+                    Finally
+                        Marshal.FreeHGlobal(hPointer)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_PI_CHANGE_LOG.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

@@ -212,10 +212,13 @@ Partial Public Class PERPAY
 					Dim locByteArray(Marshal.SizeOf(Of HPStruct)(Me) - 1) As Byte
 					Dim psLocalString As IntPtr = Marshal.AllocHGlobal(sNumBytes)
 
-					Marshal.StructureToPtr(Of HPStruct)(Me, psLocalString, True)  'make a byte array (pointer to a struct in the heap)
-					Marshal.Copy(psLocalString, locByteArray, 0, sNumBytes) 'copy the byte array to a new byte array
-					' The copy into locByteArray is complete before the unmanaged block is freed.
-					Marshal.FreeHGlobal(psLocalString)
+					Try
+						Marshal.StructureToPtr(Of HPStruct)(Me, psLocalString, True)  'make a byte array (pointer to a struct in the heap)
+						Marshal.Copy(psLocalString, locByteArray, 0, sNumBytes) 'copy the byte array to a new byte array
+						' The copy into locByteArray is complete before the unmanaged block is freed.
+					Finally
+						Marshal.FreeHGlobal(psLocalString)
+					End Try
 
 					Return ByteArrayToString(locByteArray)
 				Catch ex As Exception
@@ -312,9 +315,12 @@ Partial Public Class PERPAY
 					Dim locByteArray(Marshal.SizeOf(Of QDBIStruct)(Me) - 1) As Byte
 					Dim psLocalString As IntPtr = Marshal.AllocHGlobal(sNumBytes)
 
-					Marshal.StructureToPtr(Of QDBIStruct)(Me, psLocalString, True)  'make a byte array (pointer to a struct in the heap)
-					Marshal.Copy(psLocalString, locByteArray, 0, sNumBytes) 'copy the byte array to a new byte array
-					Marshal.FreeHGlobal(psLocalString)
+					Try
+						Marshal.StructureToPtr(Of QDBIStruct)(Me, psLocalString, True)  'make a byte array (pointer to a struct in the heap)
+						Marshal.Copy(psLocalString, locByteArray, 0, sNumBytes) 'copy the byte array to a new byte array
+					Finally
+						Marshal.FreeHGlobal(psLocalString)
+					End Try
 
 					Return ByteArrayToString(locByteArray)
 				Catch ex As Exception

@@ -257,9 +257,12 @@ Partial Public Class PERPAY
                     Dim RecordPtr As IntPtr = Marshal.AllocHGlobal(BufferSize)
                     ' The structure is copied to unmanaged memory so its char arrays lie in one
                     ' contiguous record. That memory is freed once the bytes are copied out.
-                    Marshal.StructureToPtr(Me, RecordPtr, True)
-                    Marshal.Copy(RecordPtr, Buffer, 0, BufferSize)
-                    Marshal.FreeHGlobal(RecordPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, RecordPtr, True)
+                        Marshal.Copy(RecordPtr, Buffer, 0, BufferSize)
+                    Finally
+                        Marshal.FreeHGlobal(RecordPtr)
+                    End Try
                     AsString = ByteArrayToString(Buffer)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_ORG_LEVEL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

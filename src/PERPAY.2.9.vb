@@ -246,10 +246,13 @@ Partial Public Class PERPAY
           Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(size)
           ' StructureToPtr flattens the fields in declaration order, so reordering any field
           ' shifts every later column in the output.
-          Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-          ' Copy must run before FreeHGlobal, because the buffer is unusable once released.
-          Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-          Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          Try
+            Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+            ' Copy must run before FreeHGlobal, because the buffer is unusable once released.
+            Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
+          Finally
+            Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          End Try
           ' Each byte becomes one character, so the result is a 252-character string whose
           ' positions match the offsets above.
           str = ByteArrayToString(arr)

@@ -45,11 +45,14 @@ Partial Public Class PERPAY
                     ' This buffer is owned here and released with FreeHGlobal once the bytes are
                     ' copied out.
                     Dim pBuff As IntPtr = Marshal.AllocHGlobal(StrSize)
-                    Marshal.StructureToPtr(Me, pBuff, True)
-                    ' Copies exactly StrSize bytes, filling the whole array, so no trailing
-                    ' element stays unset.
-                    Marshal.Copy(pBuff, ByteArray, 0, StrSize)
-                    Marshal.FreeHGlobal(pBuff)
+                    Try
+                        Marshal.StructureToPtr(Me, pBuff, True)
+                        ' Copies exactly StrSize bytes, filling the whole array, so no trailing
+                        ' element stays unset.
+                        Marshal.Copy(pBuff, ByteArray, 0, StrSize)
+                    Finally
+                        Marshal.FreeHGlobal(pBuff)
+                    End Try
 
                     ' Each byte becomes one character, keeping positions in the string equal to
                     ' byte offsets in the record.

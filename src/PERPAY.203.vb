@@ -99,9 +99,12 @@ Partial Public Structure D_PI_EMP_DETAIL : Implements IMasterfileRetriever
                 Dim objSize As Integer = Marshal.SizeOf(Me)
                 Dim strTemp As Byte() = New Byte((Marshal.SizeOf(Me) - 1)) {}
                 Dim ptrTemp As IntPtr = Marshal.AllocHGlobal(objSize)
-                Marshal.StructureToPtr(Me, ptrTemp, True)
-                Marshal.Copy(ptrTemp, strTemp, 0, objSize)
-                Marshal.FreeHGlobal(ptrTemp)
+                Try
+                    Marshal.StructureToPtr(Me, ptrTemp, True)
+                    Marshal.Copy(ptrTemp, strTemp, 0, objSize)
+                Finally
+                    Marshal.FreeHGlobal(ptrTemp)
+                End Try
                 Return ByteArrayToString(strTemp)
             Catch ex As Exception
                 ' Shows the error to the user, then rethrows so the caller still sees the failure.
@@ -249,9 +252,12 @@ Partial Public Structure D_PI_EMP_DETAIL : Implements IMasterfileRetriever
                 Dim objSize As Integer = Marshal.SizeOf(Me)
                 Dim strTemp As Byte() = New Byte((Marshal.SizeOf(Me) - 1)) {}
                 Dim ptrTemp As IntPtr = Marshal.AllocHGlobal(objSize)
-                Marshal.StructureToPtr(Me, ptrTemp, True)
-                Marshal.Copy(ptrTemp, strTemp, 0, objSize)
-                Marshal.FreeHGlobal(ptrTemp)
+                Try
+                    Marshal.StructureToPtr(Me, ptrTemp, True)
+                    Marshal.Copy(ptrTemp, strTemp, 0, objSize)
+                Finally
+                    Marshal.FreeHGlobal(ptrTemp)
+                End Try
                 Return ByteArrayToString(strTemp)
             Catch ex As Exception
                 MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_PI_EMP_DETAIL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

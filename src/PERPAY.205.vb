@@ -125,9 +125,12 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
                     ' Marshal applies the ByValArray sizes only when it copies the structure out,
                     ' so the bytes come from unmanaged memory rather than from the managed fields.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, array, 0, size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, array, 0, size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes one character, so the returned string is exactly
                     ' SizeOf(Me) characters long.
                     Return ByteArrayToString(array)
@@ -263,9 +266,12 @@ Partial Public Class PERPAY
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me) ' Gets struct size
                     Dim array((System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)) As Byte ' Allocs Byte array
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, array, 0, size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, array, 0, size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(array)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  " & _

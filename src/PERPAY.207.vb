@@ -170,11 +170,14 @@ Partial Public Class PERPAY
                     'get the pointer to some unmanaged memory
                     Dim ptrBuf As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(lRecordSize)
                     'copy the structure to the unmanaged memory, and this will also do something about the byte ordering.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuf, True)
-                    'copy the unmanaged memory to the managed memory byte aray
-                    Runtime.InteropServices.Marshal.Copy(ptrBuf, bAryOut, 0, lRecordSize)
-                    'release unmanaged memory
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuf)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuf, True)
+                        'copy the unmanaged memory to the managed memory byte aray
+                        Runtime.InteropServices.Marshal.Copy(ptrBuf, bAryOut, 0, lRecordSize)
+                        'release unmanaged memory
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuf)
+                    End Try
                     'get string from byte arrayate out array 
                     '
                     Return ByteArrayToString(bAryOut)
@@ -341,11 +344,14 @@ Partial Public Class PERPAY
                     'get the pointer to some unmanaged memory
                     Dim ptrBuf As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(lRecordSize)
                     'copy the structure to the unmanaged memory, and this will also do something about the byte ordering.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuf, True)
-                    'copy the unmanaged memory to the managed memory byte aray
-                    Runtime.InteropServices.Marshal.Copy(ptrBuf, bAryOut, 0, lRecordSize)
-                    'release unmanaged memory
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuf)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuf, True)
+                        'copy the unmanaged memory to the managed memory byte aray
+                        Runtime.InteropServices.Marshal.Copy(ptrBuf, bAryOut, 0, lRecordSize)
+                        'release unmanaged memory
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuf)
+                    End Try
                     'get string from byte arrayate out array 
                     '
                     Return ByteArrayToString(bAryOut)

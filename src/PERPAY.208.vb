@@ -40,9 +40,12 @@ Partial Public Class PERPAY
                     size = Marshal.SizeOf(Me)
                     ReDim b(Marshal.SizeOf(Me) - 1)
                     Dim i As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, i, True)
-                    Marshal.Copy(i, b, 0, size)
-                    Marshal.FreeHGlobal(i)
+                    Try
+                        Marshal.StructureToPtr(Me, i, True)
+                        Marshal.Copy(i, b, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(i)
+                    End Try
                     Return ByteArrayToString(b)
 
                 Catch ex As Exception

@@ -70,9 +70,12 @@ Partial Public Class PERPAY
                     Dim iSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ibuffer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ipbuffer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ipbuffer, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ipbuffer, ibuffer, 0, iSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ipbuffer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ipbuffer, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ipbuffer, ibuffer, 0, iSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ipbuffer)
+                    End Try
                     ' Each byte becomes one character through Chr, so the result has the same
                     ' length as the byte buffer.
                     Return ByteArrayToString(ibuffer)

@@ -42,9 +42,12 @@ Partial Public Class PERPAY
                     Dim nBufferSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arrByte(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrBuffer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(nBufferSize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuffer, True)
-                    Runtime.InteropServices.Marshal.Copy(ptrBuffer, arrByte, 0, nBufferSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuffer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuffer, True)
+                        Runtime.InteropServices.Marshal.Copy(ptrBuffer, arrByte, 0, nBufferSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuffer)
+                    End Try
                     Return ByteArrayToString(arrByte)
                 Catch ex As Exception
                     ' The error is shown to the user and then raised again as
@@ -137,9 +140,12 @@ Partial Public Class PERPAY
                     Dim nBufferSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arrByte(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrBuffer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(nBufferSize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuffer, True)
-                    Runtime.InteropServices.Marshal.Copy(ptrBuffer, arrByte, 0, nBufferSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuffer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuffer, True)
+                        Runtime.InteropServices.Marshal.Copy(ptrBuffer, arrByte, 0, nBufferSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuffer)
+                    End Try
                     Return ByteArrayToString(arrByte)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_BFTE_CTL_SCHED.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -50,9 +50,12 @@ Partial Public Class PERPAY
                     ' holds exactly mysize bytes.
                     Dim bytSt(Marshal.SizeOf(Me) - 1) As Byte
                     Dim p As IntPtr = Marshal.AllocHGlobal(mysize)
-                    Marshal.StructureToPtr(Me, p, True)
-                    Marshal.Copy(p, bytSt, 0, mysize)
-                    Marshal.FreeHGlobal(p)
+                    Try
+                        Marshal.StructureToPtr(Me, p, True)
+                        Marshal.Copy(p, bytSt, 0, mysize)
+                    Finally
+                        Marshal.FreeHGlobal(p)
+                    End Try
                     Return ByteArrayToString(bytSt)
                 Catch ex As Exception
                     ' Every failure is shown in a message box and then rethrown as
@@ -147,9 +150,12 @@ Partial Public Class PERPAY
                     Dim mysize As Integer = Marshal.SizeOf(Me)
                     Dim bytSt(Marshal.SizeOf(Me) - 1) As Byte
                     Dim p As IntPtr = Marshal.AllocHGlobal(mysize)
-                    Marshal.StructureToPtr(Me, p, True)
-                    Marshal.Copy(p, bytSt, 0, mysize)
-                    Marshal.FreeHGlobal(p)
+                    Try
+                        Marshal.StructureToPtr(Me, p, True)
+                        Marshal.Copy(p, bytSt, 0, mysize)
+                    Finally
+                        Marshal.FreeHGlobal(p)
+                    End Try
                     Return ByteArrayToString(bytSt)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_RULE_HEADER.  message>" + (ex.Message.ToString) + "<stacktrace>" + (ex.StackTrace.ToString), MsgBoxStyle.OkOnly)

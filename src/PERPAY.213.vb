@@ -260,11 +260,14 @@ Partial Public Class PERPAY
                     ReDim str(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     ' Alloc a pointer and copy the struct to unmanaged memory. 
                     buffer = System.Runtime.InteropServices.Marshal.AllocHGlobal(len)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
-                    ' Copy the bytes from unmanaged memory to the managed Byte array. 
-                    System.Runtime.InteropServices.Marshal.Copy(buffer, str, 0, len)
-                    ' Free the unmanaged memory allocated above. 
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
+                        ' Copy the bytes from unmanaged memory to the managed Byte array. 
+                        System.Runtime.InteropServices.Marshal.Copy(buffer, str, 0, len)
+                        ' Free the unmanaged memory allocated above. 
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    End Try
                     ' Each byte becomes exactly one character, so the returned string is as long
                     ' as the marshaled record, 222 characters, and field offsets in the string
                     ' match byte offsets in the struct.

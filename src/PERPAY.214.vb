@@ -106,9 +106,12 @@ Partial Public Class PERPAY
                     ' not the managed size of the char arrays.
                     Dim byt_Array(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim q_ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(Q_size)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, q_ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(q_ptr, byt_Array, 0, Q_size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(q_ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, q_ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(q_ptr, byt_Array, 0, Q_size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(q_ptr)
+                    End Try
                     retval = ByteArrayToString(byt_Array)
                 Catch ex As Exception
                     ' The message box blocks until dismissed. The exception thrown next carries

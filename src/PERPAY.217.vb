@@ -165,13 +165,16 @@ Partial Public Class PERPAY
                     Dim unmanagedMemoryBlock As System.IntPtr = Marshal.AllocHGlobal(TypeSize)
 
                     ' copy structure to the unmanaged memory 
-                    Marshal.StructureToPtr(Me, unmanagedMemoryBlock, True)
+                    Try
+                        Marshal.StructureToPtr(Me, unmanagedMemoryBlock, True)
 
-                    ' transfer the contents from unmanaged memory to ByteArray 
-                    Marshal.Copy(unmanagedMemoryBlock, ByteArray, 0, TypeSize)
-                    ' The bytes are copied out before the block is freed. ByteArray is managed
-                    ' memory and stays valid afterwards.
-                    Marshal.FreeHGlobal(unmanagedMemoryBlock)
+                        ' transfer the contents from unmanaged memory to ByteArray 
+                        Marshal.Copy(unmanagedMemoryBlock, ByteArray, 0, TypeSize)
+                        ' The bytes are copied out before the block is freed. ByteArray is managed
+                        ' memory and stays valid afterwards.
+                    Finally
+                        Marshal.FreeHGlobal(unmanagedMemoryBlock)
+                    End Try
 
                     ' Convert the array of bytes to a string representation.
                     strReturnValue = (ByteArrayToString(ByteArray))

@@ -167,12 +167,15 @@ Partial Public Class PERPAY
                     ' before the copy.
                     _buffer = Marshal.AllocHGlobal(nStructSize)
                     ' Copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, _buffer, True)
-                    ' Copies the marshaled bytes into managed memory so the unmanaged block can be
-                    ' released before the text is built.
-                    Marshal.Copy(_buffer, byteArray, 0, nStructSize)
-                    ' free the allocated memory
-                    Marshal.FreeHGlobal(_buffer)
+                    Try
+                        Marshal.StructureToPtr(Me, _buffer, True)
+                        ' Copies the marshaled bytes into managed memory so the unmanaged block can be
+                        ' released before the text is built.
+                        Marshal.Copy(_buffer, byteArray, 0, nStructSize)
+                        ' free the allocated memory
+                    Finally
+                        Marshal.FreeHGlobal(_buffer)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     ' Every failure is shown in a message box and then rethrown as

@@ -122,10 +122,13 @@ Partial Public Class PERPAY
                     ' Marshalling a ByValArray field needs an array with exactly SizeConst
                     ' elements, so every Char() field must be filled at its declared width before
                     ' this call.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buff, True)  'build unmanaged thing
-                    '                       'now recursively copy the information into ary in managed land
-                    System.Runtime.InteropServices.Marshal.Copy(buff, ary, 0, len)  'finally gets here . . serialized!!!
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(buff)     ' discard this junk
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buff, True)  'build unmanaged thing
+                        '                       'now recursively copy the information into ary in managed land
+                        System.Runtime.InteropServices.Marshal.Copy(buff, ary, 0, len)  'finally gets here . . serialized!!!
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(buff)     ' discard this junk
+                    End Try
                     impStr = ByteArrayToString(ary)   ' stuffs serialized info for HP into a String
                 Catch ex As System.Exception
                     ' MsgBox blocks until the user closes it, so the throw only happens after

@@ -105,11 +105,14 @@ Partial Public Class PERPAY
                 Dim byteArray(Marshal.SizeOf(Of QDBIStruct)(Me) - 1) As Byte
                 Dim pStructure As IntPtr = Marshal.AllocHGlobal(nSize)
 
-                Marshal.StructureToPtr(Of QDBIStruct)(Me, pStructure, True)
-                ' The copy must happen before FreeHGlobal, because the byte array is the only copy
-                ' kept.
-                Marshal.Copy(pStructure, byteArray, 0, nSize)
-                Marshal.FreeHGlobal(pStructure)
+                Try
+                    Marshal.StructureToPtr(Of QDBIStruct)(Me, pStructure, True)
+                    ' The copy must happen before FreeHGlobal, because the byte array is the only copy
+                    ' kept.
+                    Marshal.Copy(pStructure, byteArray, 0, nSize)
+                Finally
+                    Marshal.FreeHGlobal(pStructure)
+                End Try
 
                 Return ByteArrayToString(byteArray)
             Catch ex As Exception

@@ -82,11 +82,14 @@ Partial Public Class PERPAY
 
                     Dim buffer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(sType)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
-                    Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, sType)
-                    ' The buffer is released before the string is built, so the returned
-                    ' string never refers to unmanaged memory.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
+                        Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, sType)
+                        ' The buffer is released before the string is built, so the returned
+                        ' string never refers to unmanaged memory.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
 
@@ -236,9 +239,12 @@ Partial Public Class PERPAY
 
                     Dim buffer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(sType)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
-                    Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, sType)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
+                        Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, sType)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
 

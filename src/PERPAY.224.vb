@@ -65,11 +65,14 @@ Partial Public Class PERPAY
                     ' Every char array must already be exactly its SizeConst length, or the
                     ' marshaller rejects it. The public AsString pads each field to its width for
                     ' this reason.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, RecordLen)
-                    ' The bytes must be copied into arr before the memory is freed. After
-                    ' FreeHGlobal, ptr no longer points to usable memory.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, RecordLen)
+                        ' The bytes must be copied into arr before the memory is freed. After
+                        ' FreeHGlobal, ptr no longer points to usable memory.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(arr)
                 Catch e As Exception
                     ' Every failure in this file shows a message box and then raises

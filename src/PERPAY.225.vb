@@ -109,9 +109,12 @@ Partial Public Class PERPAY
 
                     Dim buffer As IntPtr = Marshal.AllocHGlobal(i)
 
-                    Marshal.StructureToPtr(Me, buffer, True)
-                    Marshal.Copy(buffer, arr, 0, i)
-                    Marshal.FreeHGlobal(buffer)
+                    Try
+                        Marshal.StructureToPtr(Me, buffer, True)
+                        Marshal.Copy(buffer, arr, 0, i)
+                    Finally
+                        Marshal.FreeHGlobal(buffer)
+                    End Try
 
                     Return ByteArrayToString(arr)
                 Catch excp As Exception

@@ -40,9 +40,12 @@ Partial Public Class PERPAY
                     bytearray_size = Marshal.SizeOf(Me)
                     ReDim Struct_bytes(Marshal.SizeOf(Me) - 1)
                     ptr = Marshal.AllocHGlobal(bytearray_size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Struct_bytes, 0, bytearray_size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Struct_bytes, 0, bytearray_size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(Struct_bytes)
                 Catch Ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_ABS_BATCH_HDR.  message>" + Ex.Message.ToString + "<stacktrace>" + Ex.StackTrace.ToString)

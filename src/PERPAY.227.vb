@@ -86,10 +86,13 @@ Partial Public Class PERPAY
                     Dim byteArray((System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)) As Byte
 
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iStructSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes are copied out before the block is released on the next line.
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, iStructSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes are copied out before the block is released on the next line.
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, iStructSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return (ByteArrayToString(byteArray))
                 Catch ex As Exception
@@ -376,11 +379,14 @@ Partial Public Class PERPAY
                     Dim byteArray((System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)) As Byte
 
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iStructSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    ' The copy has to come before FreeHGlobal, because the bytes live in the block
-                    ' being freed.
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, iStructSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        ' The copy has to come before FreeHGlobal, because the bytes live in the block
+                        ' being freed.
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, iStructSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return (ByteArrayToString(byteArray))
                 Catch ex As Exception

@@ -80,11 +80,14 @@ Partial Public Class PERPAY
                     Dim length As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(length)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, length)
-                    ' The unmanaged copy is released once its bytes are in the managed array; the
-                    ' string is built from that array.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, length)
+                        ' The unmanaged copy is released once its bytes are in the managed array; the
+                        ' string is built from that array.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_ABS_REASON.  message>" & e.Message.ToString() & "<stacktrace>" & e.StackTrace.ToString())

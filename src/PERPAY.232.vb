@@ -19,11 +19,14 @@ Partial Public Class PERPAY
                     cbSize = Marshal.SizeOf(Me)
                     Dim bytarr(Marshal.SizeOf(Me) - 1) As Byte     '-1 since default is 0 so this is cb-1, 0 based
                     Dim nIntPtr As IntPtr = Marshal.AllocHGlobal(cbSize)
-                    Marshal.StructureToPtr(Me, nIntPtr, True)
-                    '* bring to internal .net byte array
-                    Marshal.Copy(nIntPtr, bytarr, 0, cbSize)
-                    '* free internal resource
-                    Marshal.FreeHGlobal(nIntPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, nIntPtr, True)
+                        '* bring to internal .net byte array
+                        Marshal.Copy(nIntPtr, bytarr, 0, cbSize)
+                        '* free internal resource
+                    Finally
+                        Marshal.FreeHGlobal(nIntPtr)
+                    End Try
                     s = ByteArrayToString(bytarr)
                 Catch ex As Exception
                     ' The message box blocks until dismissed, then the message and stack trace are

@@ -233,10 +233,13 @@ Partial Public Class [PERPAY]
 
                     ' The native block is allocated just before this call and freed right after
                     ' the copy. Nothing outside this function holds the pointer.
-                    Marshal.StructureToPtr(Me, structureHandle, True)            'copy managed structure to native memory
-                    Marshal.Copy(structureHandle, byteArray, 0, intSize)
+                    Try
+                        Marshal.StructureToPtr(Me, structureHandle, True)            'copy managed structure to native memory
+                        Marshal.Copy(structureHandle, byteArray, 0, intSize)
 
-                    Marshal.FreeHGlobal(structureHandle)
+                    Finally
+                        Marshal.FreeHGlobal(structureHandle)
+                    End Try
                     ' Each byte becomes one character, so the returned string is 108 characters
                     ' long, the same width that FromString expects.
                     Return ByteArrayToString(byteArray)

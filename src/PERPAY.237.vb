@@ -114,9 +114,12 @@ Partial Public Class PERPAY
                   Dim size As Integer = Marshal.SizeOf(Me)
                   Dim RV(Marshal.SizeOf(Me) - 1) As Byte
                   Dim PV As IntPtr = Marshal.AllocHGlobal(size)
-                  Marshal.StructureToPtr(Me, PV, True)
-                  Marshal.Copy(PV, RV, 0, size)
-                  Marshal.FreeHGlobal(PV)
+                  Try
+                     Marshal.StructureToPtr(Me, PV, True)
+                     Marshal.Copy(PV, RV, 0, size)
+                  Finally
+                     Marshal.FreeHGlobal(PV)
+                  End Try
                   Return ByteArrayToString(RV)
                Catch e As Exception
                   ' The user sees the message before the exception is raised. The new exception

@@ -168,11 +168,14 @@ Partial Public Class PERPAY
                     strLen = Marshal.SizeOf(Me)
                     ReDim byteData(Marshal.SizeOf(Me) - 1)
                     ptrData = Marshal.AllocHGlobal(strLen)
-                    Marshal.StructureToPtr(Me, ptrData, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrData, True)
 
-                    Marshal.Copy(ptrData, byteData, 0, strLen)
+                        Marshal.Copy(ptrData, byteData, 0, strLen)
 
-                    Marshal.FreeHGlobal(ptrData)
+                    Finally
+                        Marshal.FreeHGlobal(ptrData)
+                    End Try
                     ' One character per byte, so the text is exactly as wide as the record.
                     result = ByteArrayToString(byteData)
                 Catch ex As System.Exception

@@ -219,11 +219,14 @@ Partial Public Class PERPAY
                     Dim MyPtr As IntPtr = Marshal.AllocHGlobal(MyStrLength)
                     ' The structure has to be copied into unmanaged memory because Marshal.Copy
                     ' reads its bytes from that memory.
-                    Marshal.StructureToPtr(Me, MyPtr, True)
-                    Marshal.Copy(MyPtr, MyByteArray, 0, MyStrLength)
-                    ' The buffer is freed only on the success path. If an earlier step throws, the
-                    ' exception is rethrown before this line runs.
-                    Marshal.FreeHGlobal(MyPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, MyPtr, True)
+                        Marshal.Copy(MyPtr, MyByteArray, 0, MyStrLength)
+                        ' The buffer is freed only on the success path. If an earlier step throws, the
+                        ' exception is rethrown before this line runs.
+                    Finally
+                        Marshal.FreeHGlobal(MyPtr)
+                    End Try
                     Return ByteArrayToString(MyByteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & GetType(PERPAY).Name & " and structure>" & GetType(D_CHANGE_LOG).Name & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -384,9 +387,12 @@ Partial Public Class PERPAY
                     MyStrLength = Marshal.SizeOf(Me)
                     Dim MyByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim MyPtr As IntPtr = Marshal.AllocHGlobal(MyStrLength)
-                    Marshal.StructureToPtr(Me, MyPtr, True)
-                    Marshal.Copy(MyPtr, MyByteArray, 0, MyStrLength)
-                    Marshal.FreeHGlobal(MyPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, MyPtr, True)
+                        Marshal.Copy(MyPtr, MyByteArray, 0, MyStrLength)
+                    Finally
+                        Marshal.FreeHGlobal(MyPtr)
+                    End Try
                     Return ByteArrayToString(MyByteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & GetType(PERPAY).Name & " and structure>" & GetType(D_CHANGE_LOG).Name & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

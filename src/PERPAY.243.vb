@@ -192,11 +192,14 @@ Partial Public Class PERPAY
                     ' Each Char array is written into its fixed slot in the unmanaged buffer
                     ' in declaration order. That gives the text form the same field positions
                     ' as the layout above.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes are copied out before the buffer is freed, so b is the only
-                    ' remaining copy once FreeHGlobal runs.
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, b, 0, Size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes are copied out before the buffer is freed, so b is the only
+                        ' remaining copy once FreeHGlobal runs.
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, b, 0, Size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(b)
 

@@ -235,9 +235,12 @@ Partial Public Class PERPAY
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrBuffer As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, ptrBuffer, True)
-                    Marshal.Copy(ptrBuffer, byteArray, 0, iSize)
-                    Marshal.FreeHGlobal(ptrBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrBuffer, True)
+                        Marshal.Copy(ptrBuffer, byteArray, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrBuffer)
+                    End Try
                     Return ByteArrayToString(byteArray)
 
                 Catch ex As Exception

@@ -226,9 +226,12 @@ Partial Public Class PERPAY
                ReDim lobjBuf(Marshal.SizeOf(Me) - 1)
                Dim myptr As IntPtr = Marshal.AllocHGlobal(lintSize)
 
-               Marshal.StructureToPtr(Me, myptr, True)
-               Marshal.Copy(myptr, lobjBuf, 0, lintSize)
-               Marshal.FreeHGlobal(myptr)
+               Try
+                  Marshal.StructureToPtr(Me, myptr, True)
+                  Marshal.Copy(myptr, lobjBuf, 0, lintSize)
+               Finally
+                  Marshal.FreeHGlobal(myptr)
+               End Try
 
                Return ByteArrayToString(lobjBuf)
 
@@ -329,9 +332,12 @@ Partial Public Class PERPAY
                ReDim lobjBuf(Marshal.SizeOf(Me) - 1)
                Dim myptr As IntPtr = Marshal.AllocHGlobal(lintSize)
 
-               Marshal.StructureToPtr(Me, myptr, True)
-               Marshal.Copy(myptr, lobjBuf, 0, lintSize)
-               Marshal.FreeHGlobal(myptr)
+               Try
+                  Marshal.StructureToPtr(Me, myptr, True)
+                  Marshal.Copy(myptr, lobjBuf, 0, lintSize)
+               Finally
+                  Marshal.FreeHGlobal(myptr)
+               End Try
 
                Return ByteArrayToString(lobjBuf)
 

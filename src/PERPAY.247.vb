@@ -32,9 +32,12 @@ Partial Public Class PERPAY
 					Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim structHandle As IntPtr
 					structHandle = Marshal.AllocHGlobal(HPStructSize)
-					Marshal.StructureToPtr(Me, structHandle, True)
-					Marshal.Copy(structHandle, byteArray, 0, HPStructSize)
-					Marshal.FreeHGlobal(structHandle)
+					Try
+						Marshal.StructureToPtr(Me, structHandle, True)
+						Marshal.Copy(structHandle, byteArray, 0, HPStructSize)
+					Finally
+						Marshal.FreeHGlobal(structHandle)
+					End Try
 					' Each byte becomes one character through Chr, so the string is exactly as
 					' long as the record, e.g. 54 characters for HP.
 					AsString = ByteArrayToString(byteArray)
@@ -115,9 +118,12 @@ Partial Public Class PERPAY
 					Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim structHandle As IntPtr
 					structHandle = Marshal.AllocHGlobal(QDBIStructSize)
-					Marshal.StructureToPtr(Me, structHandle, True)
-					Marshal.Copy(structHandle, byteArray, 0, QDBIStructSize)
-					Marshal.FreeHGlobal(structHandle)
+					Try
+						Marshal.StructureToPtr(Me, structHandle, True)
+						Marshal.Copy(structHandle, byteArray, 0, QDBIStructSize)
+					Finally
+						Marshal.FreeHGlobal(structHandle)
+					End Try
 					AsString = ByteArrayToString(byteArray)
 				Catch exc As Exception
 					MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_BARG_UNIT.  message>" & exc.Message.ToString & "<stacktrace>" & exc.StackTrace.ToString)

@@ -226,9 +226,12 @@ Partial Public Class PERPAY
                     Dim StrBytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim Ptr As IntPtr = Marshal.AllocHGlobal(intSize)
                     ' This writes the fields in declared order at the offsets fixed by Pack 1.
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, StrBytes, 0, intSize)
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, StrBytes, 0, intSize)
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
                     Return ByteArrayToString(StrBytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_BOARD_DATES." _
@@ -326,9 +329,12 @@ Partial Public Class PERPAY
                     Dim intSize As Integer = Marshal.SizeOf(Me)
                     Dim StrBytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim Ptr As IntPtr = Marshal.AllocHGlobal(intSize)
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, StrBytes, 0, intSize)
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, StrBytes, 0, intSize)
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
                     Return ByteArrayToString(StrBytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_BOARD_DATES." _

@@ -45,9 +45,12 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' The unmanaged copy holds the Char arrays as ANSI bytes at their
                     ' SizeConst widths. This is the layout written to the legacy record.
-                    Marshal.StructureToPtr(Of HPStruct)(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Of HPStruct)(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' The length of byteArray equals Marshal.SizeOf, so no field boundary
                     ' shifts in the returned string.
                     Return ByteArrayToString(byteArray)
@@ -149,9 +152,12 @@ Partial Public Class PERPAY
                     Dim byteArray As Byte() = New Byte(Marshal.SizeOf(Of QDBIStruct)(Me) - 1) {}
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Of QDBIStruct)(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Of QDBIStruct)(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     ' Error handling: Log the exception or throw an error message

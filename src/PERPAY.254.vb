@@ -70,9 +70,12 @@ Partial Public Class PERPAY
                     'convert the structure to a character array
                     Dim byQDBI(System.Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(Me) - 1) As Byte
                     Dim ptrQDBI As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(lQDBILen)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrQDBI, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptrQDBI, byQDBI, 0, lQDBILen)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrQDBI)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrQDBI, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptrQDBI, byQDBI, 0, lQDBILen)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrQDBI)
+                    End Try
 
                     AsString = ByteArrayToString(byQDBI)
 
@@ -389,9 +392,12 @@ Partial Public Structure M_COUNTRY_STATE
                     'convert the structure to a character array
                     Dim byHP(System.Runtime.InteropServices.Marshal.SizeOf(Of HPStruct)(Me) - 1) As Byte
                     Dim ptrHP As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(lHPLen)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrHP, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptrHP, byHP, 0, lHPLen)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrHP)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrHP, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptrHP, byHP, 0, lHPLen)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrHP)
+                    End Try
 
                     ' The copy covers exactly SizeOf bytes, so the result always has the fixed
                     ' record length.

@@ -19,9 +19,12 @@ Partial Public Class PERPAY
                     Dim Arr(Marshal.SizeOf(Me) - 1) As [Byte]
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Arr, 0, Size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Arr, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
                 Catch ex As Exception
                     ' The message box is shown before the throw, so a caller only receives the
@@ -294,9 +297,12 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(Size)
                     ' The record is copied through unmanaged memory because the fixed-size char
                     ' arrays only take their declared widths when marshaled.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Arr, 0, Size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Arr, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  " & _
@@ -394,9 +400,12 @@ Partial Public Class PERPAY
                     Dim Arr(Marshal.SizeOf(Me) - 1) As [Byte]
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Arr, 0, Size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Arr, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  " & _

@@ -242,11 +242,14 @@ Partial Public Class PERPAY
                     Dim l_StructLen As Integer = Marshal.SizeOf(Me)
                     Dim l_buf(Marshal.SizeOf(Me) - 1) As Byte
                     Dim p_buf As IntPtr = Marshal.AllocHGlobal(l_StructLen)
-                    Marshal.StructureToPtr(Me, p_buf, True)
-                    Marshal.Copy(p_buf, l_buf, 0, l_StructLen)
-                    ' The string is built from the managed copy, so the unmanaged block can be
-                    ' freed before conversion.
-                    Marshal.FreeHGlobal(p_buf)
+                    Try
+                        Marshal.StructureToPtr(Me, p_buf, True)
+                        Marshal.Copy(p_buf, l_buf, 0, l_StructLen)
+                        ' The string is built from the managed copy, so the unmanaged block can be
+                        ' freed before conversion.
+                    Finally
+                        Marshal.FreeHGlobal(p_buf)
+                    End Try
                     l_Return = ByteArrayToString(l_buf)
                 Catch objException As Exception
                     ' Every handler in this structure shows the error to the user and then throws
@@ -384,9 +387,12 @@ Partial Public Class PERPAY
                     Dim l_StructLen As Integer = Marshal.SizeOf(Me)
                     Dim l_buf(Marshal.SizeOf(Me) - 1) As Byte
                     Dim p_buf As IntPtr = Marshal.AllocHGlobal(l_StructLen)
-                    Marshal.StructureToPtr(Me, p_buf, True)
-                    Marshal.Copy(p_buf, l_buf, 0, l_StructLen)
-                    Marshal.FreeHGlobal(p_buf)
+                    Try
+                        Marshal.StructureToPtr(Me, p_buf, True)
+                        Marshal.Copy(p_buf, l_buf, 0, l_StructLen)
+                    Finally
+                        Marshal.FreeHGlobal(p_buf)
+                    End Try
                     l_Return = ByteArrayToString(l_buf)
                 Catch objException As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_CREDENTIAL.  message>" & objException.Message.ToString() & "<stacktrace>" & objException.StackTrace.ToString())

@@ -387,13 +387,16 @@ Partial Public Class PERPAY
                     Dim pStruct As IntPtr = Marshal.AllocHGlobal(iStructsize)
 
                     ' Copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, pStruct, True)
+                    Try
+                        Marshal.StructureToPtr(Me, pStruct, True)
 
-                    ' The bytes are copied out before the unmanaged block is freed. pStruct must
-                    ' not be used after FreeHGlobal.
-                    Marshal.Copy(pStruct, byteArray, 0, iStructsize)
+                        ' The bytes are copied out before the unmanaged block is freed. pStruct must
+                        ' not be used after FreeHGlobal.
+                        Marshal.Copy(pStruct, byteArray, 0, iStructsize)
 
-                    Marshal.FreeHGlobal(pStruct)
+                    Finally
+                        Marshal.FreeHGlobal(pStruct)
+                    End Try
 
                     ' Each byte becomes one char, so the string is as long as the record.
                     AsString = ByteArrayToString(byteArray)

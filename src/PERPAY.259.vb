@@ -75,9 +75,12 @@ Partial Public Class PERPAY
                     ' ReDim takes an upper bound, so this gives exactly nLength elements.
                     ReDim byteArray(ByteArraySizeMin1)
                     pStr = Runtime.InteropServices.Marshal.AllocHGlobal(nLength)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, pStr, True)
-                    Runtime.InteropServices.Marshal.Copy(pStr, byteArray, 0, nLength)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(pStr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, pStr, True)
+                        Runtime.InteropServices.Marshal.Copy(pStr, byteArray, 0, nLength)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(pStr)
+                    End Try
                     ' With one character per byte, the returned string is as long as the
                     ' marshaled record.
                     AsString = ByteArrayToString(byteArray)

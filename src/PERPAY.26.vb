@@ -47,11 +47,14 @@ Partial Public Class PERPAY
                     'Allocate HGlobal memory
                     ptrStruct = Marshal.AllocHGlobal(intStructSize)
                     'Call Marshal.StructureToPtr, which will copy the Structure into System memory (via the pointer)
-                    Marshal.StructureToPtr(Me, ptrStruct, True)
-                    'Call Marshal.Copy, which will copy the Structure into the Byte array
-                    Marshal.Copy(ptrStruct, bytStr, 0, intStructSize)
-                    'Free HGlobal memory
-                    Marshal.FreeHGlobal(ptrStruct)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrStruct, True)
+                        'Call Marshal.Copy, which will copy the Structure into the Byte array
+                        Marshal.Copy(ptrStruct, bytStr, 0, intStructSize)
+                        'Free HGlobal memory
+                    Finally
+                        Marshal.FreeHGlobal(ptrStruct)
+                    End Try
 
                     str = ByteArrayToString(bytStr)
 

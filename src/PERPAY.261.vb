@@ -171,11 +171,14 @@ Partial Public Class PERPAY
                     Dim length As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim Buff As Byte() = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(length)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-                    ' The full SizeOf width is copied, so Buff and the unmanaged block must stay
-                    ' the same length.
-                    System.Runtime.InteropServices.Marshal.Copy(myIntPtr, Buff, 0, length)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+                        ' The full SizeOf width is copied, so Buff and the unmanaged block must stay
+                        ' the same length.
+                        System.Runtime.InteropServices.Marshal.Copy(myIntPtr, Buff, 0, length)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    End Try
                     Return ByteArrayToString(Buff)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_DED_RATE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -294,9 +297,12 @@ Partial Public Class PERPAY
                     Dim length As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim Buff As Byte() = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(length)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myIntPtr, Buff, 0, length)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myIntPtr, Buff, 0, length)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    End Try
                     Return ByteArrayToString(Buff)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_DED_RATE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -262,9 +262,12 @@ Partial Public Class PERPAY
                     Dim intLen As Integer = Marshal.SizeOf(Me)   'SizeOf(Me)
                     Dim arrBytes(0 To Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(intLen)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arrBytes, 0, intLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arrBytes, 0, intLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(arrBytes)
                 Catch ex As Exception
                     ' The message box blocks until the user dismisses it, and only then is the

@@ -250,11 +250,14 @@ Partial Public Class PERPAY
 
                     Dim intoBuffer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(numBytes)
 
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, intoBuffer, True)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, intoBuffer, True)
 
-                    System.Runtime.InteropServices.Marshal.Copy(intoBuffer, returnArray, 0, numBytes)
+                        System.Runtime.InteropServices.Marshal.Copy(intoBuffer, returnArray, 0, numBytes)
 
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(intoBuffer)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(intoBuffer)
+                    End Try
 
                     ' Chr maps each byte through the current ANSI code page, and
                     ' StringToHGlobalAnsi in FromString maps the characters back through the same
@@ -365,11 +368,14 @@ Partial Public Class PERPAY
 
                     Dim intoBuffer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(numBytes)
 
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, intoBuffer, True)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, intoBuffer, True)
 
-                    System.Runtime.InteropServices.Marshal.Copy(intoBuffer, returnArray, 0, numBytes)
+                        System.Runtime.InteropServices.Marshal.Copy(intoBuffer, returnArray, 0, numBytes)
 
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(intoBuffer)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(intoBuffer)
+                    End Try
 
                     Return ByteArrayToString(returnArray)
                 Catch e As Exception

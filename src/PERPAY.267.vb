@@ -58,9 +58,12 @@ Partial Public Class PERPAY
                Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(sz)
                ' The fixed-size char arrays are marshaled into unmanaged memory so the bytes come
                ' out in field order at their declared widths.
-               Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-               Runtime.InteropServices.Marshal.Copy(ptr, byteArr, 0, sz)
-               Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+               Try
+                  Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                  Runtime.InteropServices.Marshal.Copy(ptr, byteArr, 0, sz)
+               Finally
+                  Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+               End Try
                AsString = ByteArrayToString(byteArr)
             Catch ex As Exception
                ' Every level shows a message box and then rethrows. An error here also reaches the

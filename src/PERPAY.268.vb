@@ -43,9 +43,12 @@ Partial Public Class PERPAY
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' One character per byte, so the string is as long as the marshalled record.
                     AsString = ByteArrayToString(arr)

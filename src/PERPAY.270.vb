@@ -113,11 +113,14 @@ Partial Public Class PERPAY
                     szBuf = Marshal.SizeOf(Me)
                     byteArray = New Byte(Marshal.SizeOf(Me) - 1) {}
                     pointer = Marshal.AllocHGlobal(szBuf)
-                    Marshal.StructureToPtr(Me, pointer, True)
-                    Marshal.Copy(pointer, byteArray, 0, szBuf)
-                    ' Freed after Marshal.Copy has taken the bytes, since the unmanaged block
-                    ' is not read again.
-                    Marshal.FreeHGlobal(pointer)
+                    Try
+                        Marshal.StructureToPtr(Me, pointer, True)
+                        Marshal.Copy(pointer, byteArray, 0, szBuf)
+                        ' Freed after Marshal.Copy has taken the bytes, since the unmanaged block
+                        ' is not read again.
+                    Finally
+                        Marshal.FreeHGlobal(pointer)
+                    End Try
                     Return (ByteArrayToString(byteArray))
                 Catch ex As Exception
                     ' The message box appears before the throw, so the caller sees the

@@ -65,9 +65,12 @@ Partial Public Class PERPAY
                     Dim pnt As IntPtr = Marshal.AllocHGlobal(iSize)
                     ' The unmanaged block holds the packed record only until FreeHGlobal, so it is
                     ' copied into the byte array first.
-                    Marshal.StructureToPtr(Me, pnt, True)
-                    Marshal.Copy(pnt, ByteArray, 0, iSize)
-                    Marshal.FreeHGlobal(pnt)
+                    Try
+                        Marshal.StructureToPtr(Me, pnt, True)
+                        Marshal.Copy(pnt, ByteArray, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(pnt)
+                    End Try
                     ReturnString = PERPAY.M_EMP_ADDTL_DATA.QDBIStruct.ByteArrayToString(ByteArray)
                 Catch ex As Exception
                     ' Shows the error, then rethrows as ApplicationException whose text carries

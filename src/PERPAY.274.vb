@@ -180,11 +180,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iLen)  'Alloc unmanaged memory to hold the array
                     ' Each field is written as SizeConst bytes at its fixed offset, with its
                     ' characters converted to single ANSI bytes.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)  'Copy data from structure to array and convert to byte array
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, iLen)
-                    ' arr already holds its own copy of the bytes, so the unmanaged buffer can be
-                    ' released before the string is built.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)  'Copy data from structure to array and convert to byte array
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, iLen)
+                        ' arr already holds its own copy of the bytes, so the unmanaged buffer can be
+                        ' released before the string is built.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(arr)
                 Catch ex As Exception
                     ' The message box is modal and blocks until the user dismisses it; only then

@@ -32,11 +32,14 @@ Partial Public Class PERPAY
                     Dim tmpIntPtr As IntPtr
 
                     tmpIntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iRecLen)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, tmpIntPtr, True)
-                    ' The bytes must be copied out before FreeHGlobal releases the buffer on the
-                    ' next line.
-                    System.Runtime.InteropServices.Marshal.Copy(tmpIntPtr, tmpArray, 0, iRecLen)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(tmpIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, tmpIntPtr, True)
+                        ' The bytes must be copied out before FreeHGlobal releases the buffer on the
+                        ' next line.
+                        System.Runtime.InteropServices.Marshal.Copy(tmpIntPtr, tmpArray, 0, iRecLen)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(tmpIntPtr)
+                    End Try
                     AsString = ByteArrayToString(tmpArray)
 
                 Catch ex As Exception

@@ -83,9 +83,12 @@ Partial Public Class PERPAY
                     ' StructureToPtr throws unless every char array holds exactly its SizeConst
                     ' elements, so each field set in the public AsString must already be its exact
                     ' width.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myIntPtr, Buffer, 0, MemSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myIntPtr, Buffer, 0, MemSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    End Try
                     ' Chr turns each byte into one character, so the returned string is as long as
                     ' the record, 54 characters.
                     AsString = ByteArrayToString(Buffer)
@@ -199,9 +202,12 @@ Partial Public Class PERPAY
                     ' With one byte per character, the QDBI record is 3+2+30+8+8+8+8 = 67 bytes.
                     Dim Buffer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim myIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(MemSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myIntPtr, Buffer, 0, MemSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myIntPtr, Buffer, 0, MemSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    End Try
                     ' The returned string has one character per byte, 67 characters.
                     AsString = ByteArrayToString(Buffer)
                 Catch ex As Exception

@@ -178,11 +178,14 @@ Partial Public Class PERPAY
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim i As IntPtr = Marshal.AllocHGlobal(structsize)
 
-                    Marshal.StructureToPtr(Me, i, True)
-                    ' The bytes are copied out before the unmanaged block is freed. The
-                    ' returned string never refers to that block.
-                    Marshal.Copy(i, bytes, 0, structsize)
-                    Marshal.FreeHGlobal(i)
+                    Try
+                        Marshal.StructureToPtr(Me, i, True)
+                        ' The bytes are copied out before the unmanaged block is freed. The
+                        ' returned string never refers to that block.
+                        Marshal.Copy(i, bytes, 0, structsize)
+                    Finally
+                        Marshal.FreeHGlobal(i)
+                    End Try
 
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception

@@ -351,11 +351,14 @@ Partial Public Class PERPAY
                     Dim buffer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(NumBytes)
                     ' Copies each field into the unmanaged block at its SizeConst width. This
                     ' one-byte-per-character image is the format FromString reads back.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
-                    Runtime.InteropServices.Marshal.Copy(buffer, returnedBytes, 0, NumBytes)
-                    ' The block is freed only after its bytes are copied into returnedBytes, which
-                    ' is managed memory and stays valid.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
+                        Runtime.InteropServices.Marshal.Copy(buffer, returnedBytes, 0, NumBytes)
+                        ' The block is freed only after its bytes are copied into returnedBytes, which
+                        ' is managed memory and stays valid.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    End Try
 
                     ' Each byte becomes one character, so the string is exactly the marshaled
                     ' size, 194 characters. Zero bytes come through as Chr(0) characters, not

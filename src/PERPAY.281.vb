@@ -100,9 +100,12 @@ Partial Public Class PERPAY
                     Dim ptrStruct As IntPtr = Marshal.AllocHGlobal(Count)
                     ' The structure is copied into unmanaged memory and then into the managed byte
                     ' array. That memory is released only on this success path.
-                    Marshal.StructureToPtr(Of QDBIStruct)(Me, ptrStruct, True)
-                    Marshal.Copy(ptrStruct, byteArray, 0, Count)
-                    Marshal.FreeHGlobal(ptrStruct)
+                    Try
+                        Marshal.StructureToPtr(Of QDBIStruct)(Me, ptrStruct, True)
+                        Marshal.Copy(ptrStruct, byteArray, 0, Count)
+                    Finally
+                        Marshal.FreeHGlobal(ptrStruct)
+                    End Try
                     ' Chr maps each byte through the current ANSI code page, one character per
                     ' byte. That keeps the string length equal to the record size and lets
                     ' FromString convert it back under the same code page.

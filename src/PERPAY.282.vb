@@ -154,11 +154,14 @@ Partial Public Class PERPAY
                     Dim bytes As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' Each Char array is written as exactly SizeConst bytes at its fixed offset.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    ' The bytes are already copied out, so the buffer can be released before
-                    ' conversion.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
+                        ' The bytes are already copied out, so the buffer can be released before
+                        ' conversion.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' One character per byte, so the string length equals the layout size, e.g.
                     ' 54.
@@ -283,9 +286,12 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim bytes As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     result = ByteArrayToString(bytes)
                 Catch ex As Exception

@@ -102,11 +102,14 @@ Partial Public Class PERPAY
                     Dim myPtr As IntPtr = Marshal.AllocHGlobal(myLen)
 
                     'Marshal structure to unmanaged memory. 
-                    Marshal.StructureToPtr(Me, myPtr, True)
-                    ' The whole block is copied, so every fixed-width field, including any unused
-                    ' characters inside each array, lands in the buffer.
-                    Marshal.Copy(myPtr, myBuff, 0, myLen)
-                    Marshal.FreeHGlobal(myPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, myPtr, True)
+                        ' The whole block is copied, so every fixed-width field, including any unused
+                        ' characters inside each array, lands in the buffer.
+                        Marshal.Copy(myPtr, myBuff, 0, myLen)
+                    Finally
+                        Marshal.FreeHGlobal(myPtr)
+                    End Try
 
                     ' One character per byte, so the string length equals myLen.
                     AsString = ByteArrayToString(myBuff)
@@ -276,9 +279,12 @@ Partial Public Class PERPAY
                     Dim myPtr As IntPtr = Marshal.AllocHGlobal(myLen)
                     'Marshal structure to unmanaged memory. 
 
-                    Marshal.StructureToPtr(Me, myPtr, True)
-                    Marshal.Copy(myPtr, myBuff, 0, myLen)
-                    Marshal.FreeHGlobal(myPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, myPtr, True)
+                        Marshal.Copy(myPtr, myBuff, 0, myLen)
+                    Finally
+                        Marshal.FreeHGlobal(myPtr)
+                    End Try
 
                     AsString = ByteArrayToString(myBuff)
                 Catch ex As Exception

@@ -336,12 +336,15 @@ Partial Public Class PERPAY
 
 					' Each array is expected to hold exactly its SizeConst characters, which is
 					' why AsString always passes the field width to the converters.
-					Marshal.StructureToPtr(Me, thisStructPointer, True)
+					Try
+						Marshal.StructureToPtr(Me, thisStructPointer, True)
 
-					' The copy is made before the buffer is freed on the next line.
-					Marshal.Copy(thisStructPointer, byteArray, 0, structSize)
+						' The copy is made before the buffer is freed on the next line.
+						Marshal.Copy(thisStructPointer, byteArray, 0, structSize)
 
-					Marshal.FreeHGlobal(thisStructPointer)
+					Finally
+						Marshal.FreeHGlobal(thisStructPointer)
+					End Try
 
 					' Each byte becomes one character, so the returned string is structSize
 					' characters long: 56 here, 69 for the DIMI layout.

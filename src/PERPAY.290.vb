@@ -114,11 +114,14 @@ Partial Public Class PERPAY
                     iStructSize = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim Ptr As IntPtr = Marshal.AllocHGlobal(iStructSize)
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    ' The bytes must be copied out before FreeHGlobal releases the unmanaged
-                    ' block.
-                    Marshal.Copy(Ptr, byteArray, 0, iStructSize)
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        ' The bytes must be copied out before FreeHGlobal releases the unmanaged
+                        ' block.
+                        Marshal.Copy(Ptr, byteArray, 0, iStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
@@ -285,9 +288,12 @@ Partial Public Class PERPAY
                     iStructSize = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim Ptr As IntPtr = Marshal.AllocHGlobal(iStructSize)
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, byteArray, 0, iStructSize)
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, byteArray, 0, iStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
 
                     ' One character per byte gives a 509-character string for this layout.
                     Return ByteArrayToString(byteArray)

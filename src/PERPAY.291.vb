@@ -340,10 +340,13 @@ Partial Public Class PERPAY
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    ' After this point, only the managed copy in bytes is used.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
+                        ' After this point, only the managed copy in bytes is used.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Ret = ByteArrayToString(bytes)
 
@@ -448,9 +451,12 @@ Partial Public Class PERPAY
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Ret = ByteArrayToString(bytes)
 

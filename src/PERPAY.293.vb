@@ -43,9 +43,12 @@ Partial Public Class PERPAY
           ' below.
           Dim myByteStruct(System.Runtime.InteropServices.Marshal.SizeOf(Of HPStruct)(Me) - 1) As Byte
           Dim ip As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(j)
-          System.Runtime.InteropServices.Marshal.StructureToPtr(Of HPStruct)(Me, ip, True)
-          System.Runtime.InteropServices.Marshal.Copy(ip, myByteStruct, 0, j)
-          System.Runtime.InteropServices.Marshal.FreeHGlobal(ip)
+          Try
+            System.Runtime.InteropServices.Marshal.StructureToPtr(Of HPStruct)(Me, ip, True)
+            System.Runtime.InteropServices.Marshal.Copy(ip, myByteStruct, 0, j)
+          Finally
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(ip)
+          End Try
           Return ByteArrayToString(myByteStruct)
         Catch e As System.Exception
           MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_HOSPITAL.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
@@ -138,9 +141,12 @@ Partial Public Class PERPAY
           Dim j As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(Me)
           Dim myByteStruct(System.Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(Me) - 1) As Byte
           Dim ip As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(j)
-          System.Runtime.InteropServices.Marshal.StructureToPtr(Of QDBIStruct)(Me, ip, True)
-          System.Runtime.InteropServices.Marshal.Copy(ip, myByteStruct, 0, j)
-          System.Runtime.InteropServices.Marshal.FreeHGlobal(ip)
+          Try
+            System.Runtime.InteropServices.Marshal.StructureToPtr(Of QDBIStruct)(Me, ip, True)
+            System.Runtime.InteropServices.Marshal.Copy(ip, myByteStruct, 0, j)
+          Finally
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(ip)
+          End Try
           Return ByteArrayToString(myByteStruct)
         Catch e As System.Exception
           MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_HOSPITAL.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

@@ -109,10 +109,13 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(mySize) 'allocate a pointer location the size of information
 
                     'copy structure information into pointer
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    'copy native memory to managed memory
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, myBytes, 0, mySize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr) 'free memory
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        'copy native memory to managed memory
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, myBytes, 0, mySize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr) 'free memory
+                    End Try
                     Return (ByteArrayToString(myBytes)) 'call private function in this structure to return string from byte arrays
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_INS_ED_COMP.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -199,9 +202,12 @@ Partial Public Class PERPAY
                     Dim myBytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte 'create byte array to hold information
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(mySize) 'allocate a pointer location the size of information
                     'copy structure information into pointer
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, myBytes, 0, mySize) 'copy native memory to managed memory
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr) 'free memory
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, myBytes, 0, mySize) 'copy native memory to managed memory
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr) 'free memory
+                    End Try
                     Return (ByteArrayToString(myBytes)) 'call private function in this structure to return string from byte arrays
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_INS_ED_COMP.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -244,9 +244,12 @@ Partial Public Class PERPAY
                     Dim byteArray As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim hGlobal As IntPtr = Marshal.AllocHGlobal(iLen)
                     ' Writes each Char as one Ansi byte at its layout offset.
-                    Marshal.StructureToPtr(Me, hGlobal, True)
-                    System.Runtime.InteropServices.Marshal.Copy(hGlobal, byteArray, 0, iLen)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(hGlobal)
+                    Try
+                        Marshal.StructureToPtr(Me, hGlobal, True)
+                        System.Runtime.InteropServices.Marshal.Copy(hGlobal, byteArray, 0, iLen)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(hGlobal)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>EMP_ACH_DISTRIBUTION.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -373,9 +376,12 @@ Partial Public Class PERPAY
                     Dim iLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArray As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim hGlobal As IntPtr = Marshal.AllocHGlobal(iLen)
-                    Marshal.StructureToPtr(Me, hGlobal, True)
-                    System.Runtime.InteropServices.Marshal.Copy(hGlobal, byteArray, 0, iLen)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(hGlobal)
+                    Try
+                        Marshal.StructureToPtr(Me, hGlobal, True)
+                        System.Runtime.InteropServices.Marshal.Copy(hGlobal, byteArray, 0, iLen)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(hGlobal)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>EMP_ACH_DISTRIBUTION.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -119,13 +119,16 @@ Implements IMasterfileRetriever
 
                     ' Each Char is written as one ANSI byte, so characters outside the ANSI code
                     ' page do not come back unchanged.
-                    Marshal.StructureToPtr(Me, ptr, True)    				                'Set the pointer from the Structure to the physical area in memory just created above
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)    				                'Set the pointer from the Structure to the physical area in memory just created above
 
-                    ' Copies exactly structSize bytes, so the array holds the whole record and
-                    ' nothing more.
-                    Marshal.Copy(ptr, byteArr, 0, structSize)					            'Copy from the pointer of the structure to the byte array for the size of the fixed length structure
+                        ' Copies exactly structSize bytes, so the array holds the whole record and
+                        ' nothing more.
+                        Marshal.Copy(ptr, byteArr, 0, structSize)					            'Copy from the pointer of the structure to the byte array for the size of the fixed length structure
 
-                    Marshal.FreeHGlobal(ptr)									            'Free the allocated physical storage area
+                    Finally
+                        Marshal.FreeHGlobal(ptr)									            'Free the allocated physical storage area
+                    End Try
 
                     ' Chr maps each byte back through the ANSI code page, mirroring the one-byte
                     ' marshaling above.

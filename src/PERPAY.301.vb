@@ -106,9 +106,12 @@ Partial Public Class PERPAY
                     ' The unmanaged buffer is exactly SizeOf bytes. It is released only after
                     ' Marshal.Copy has taken the bytes.
                     ptr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Retvalue, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Retvalue, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
 
                     Return ByteArrayToString(Retvalue)
@@ -226,9 +229,12 @@ Partial Public Class PERPAY
 
 
                     ptr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Retvalue, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Retvalue, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
 
                     Return ByteArrayToString(Retvalue)

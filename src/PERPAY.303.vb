@@ -18,9 +18,12 @@ Partial Public Structure M_LIST_MASTER : Implements IMasterfileRetriever
         Dim Size As Integer = Marshal.SizeOf(Me)
         Dim dummy As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
         Dim i As IntPtr = Marshal.AllocHGlobal(Size)
-        Marshal.StructureToPtr(Me, i, True)
-        Marshal.Copy(i, dummy, 0, Size)
-        Marshal.FreeHGlobal(i)
+        Try
+          Marshal.StructureToPtr(Me, i, True)
+          Marshal.Copy(i, dummy, 0, Size)
+        Finally
+          Marshal.FreeHGlobal(i)
+        End Try
         AsString = ByteArrayToString(dummy)
       Catch ex As Exception
         ' MsgBox is modal, so the ApplicationException is raised only after the dialog is closed.
@@ -285,9 +288,12 @@ Partial Public Structure M_LIST_MASTER : Implements IMasterfileRetriever
         Dim Size As Integer = Marshal.SizeOf(Me)
         Dim dummy As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
         Dim i As IntPtr = Marshal.AllocHGlobal(Size)
-        Marshal.StructureToPtr(Me, i, True)
-        Marshal.Copy(i, dummy, 0, Size)
-        Marshal.FreeHGlobal(i)
+        Try
+          Marshal.StructureToPtr(Me, i, True)
+          Marshal.Copy(i, dummy, 0, Size)
+        Finally
+          Marshal.FreeHGlobal(i)
+        End Try
         AsString = ByteArrayToString(dummy)
       Catch ex As Exception
         MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_LIST_MASTER.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

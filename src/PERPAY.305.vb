@@ -62,14 +62,17 @@ Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
                 ' Convert your structure to a byteArray and place into Global memory - specified by pByteArrayOfStructMemory.
                 ' Pointer can be passed by value
-                Marshal.StructureToPtr(Of HPStruct)(Me, pByteArrayOfStructMemory, True)
+                Try
+                    Marshal.StructureToPtr(Of HPStruct)(Me, pByteArrayOfStructMemory, True)
 
-                'Copy memory from structure to newly created byte Array.
-                'pByteArrayOfStructMemory should not be Null at this point
-                Marshal.Copy(pByteArrayOfStructMemory, byteArray, 0, structSize)
+                    'Copy memory from structure to newly created byte Array.
+                    'pByteArrayOfStructMemory should not be Null at this point
+                    Marshal.Copy(pByteArrayOfStructMemory, byteArray, 0, structSize)
 
-                'This step is very important. It releases the unmanaged memory space we allocated to the pointer
-                Marshal.FreeHGlobal(pByteArrayOfStructMemory)
+                    'This step is very important. It releases the unmanaged memory space we allocated to the pointer
+                Finally
+                    Marshal.FreeHGlobal(pByteArrayOfStructMemory)
+                End Try
 
                 ' ByteArrayToString gives one character per byte, so the returned string is
                 ' exactly as long as the marshalled structure.
@@ -173,14 +176,17 @@ Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
                 ' Convert your structure to a byteArray and place into Global memory - specified by pByteArrayOfStructMemory.
                 ' Pointer can be passed by value
-                Marshal.StructureToPtr(Of QDBIStruct)(Me, pByteArrayOfStructMemory, True)
+                Try
+                    Marshal.StructureToPtr(Of QDBIStruct)(Me, pByteArrayOfStructMemory, True)
 
-                'Copy memory from structure to newly created byte Array.
-                'pByteArrayOfStructMemory should not be Null at this point
-                Marshal.Copy(pByteArrayOfStructMemory, byteArray, 0, structSize)
+                    'Copy memory from structure to newly created byte Array.
+                    'pByteArrayOfStructMemory should not be Null at this point
+                    Marshal.Copy(pByteArrayOfStructMemory, byteArray, 0, structSize)
 
-                'This step is very important. It releases the unmanaged memory space we allocated to the pointer
-                Marshal.FreeHGlobal(pByteArrayOfStructMemory)
+                    'This step is very important. It releases the unmanaged memory space we allocated to the pointer
+                Finally
+                    Marshal.FreeHGlobal(pByteArrayOfStructMemory)
+                End Try
 
                 AsString = ByteArrayToString(byteArray)
             Catch ex As Exception
@@ -374,14 +380,17 @@ Partial Public Structure M_MEDICAL
 
                 ' Convert your structure to a byteArray and place into Global memory - specified by pByteArrayOfStructMemory.
                 'Pointer can be passed by value
-                Marshal.StructureToPtr(Of HPStruct)(Me, pByteArrayOfStructMemory, True)
+                Try
+                    Marshal.StructureToPtr(Of HPStruct)(Me, pByteArrayOfStructMemory, True)
 
-                'Copy memory from structure to newly created byte Array.
-                'pByteArrayOfStructMemory should not be Null at this point
-                Marshal.Copy(pByteArrayOfStructMemory, byteArray, 0, structSize)
+                    'Copy memory from structure to newly created byte Array.
+                    'pByteArrayOfStructMemory should not be Null at this point
+                    Marshal.Copy(pByteArrayOfStructMemory, byteArray, 0, structSize)
 
-                'This step is very important. It releases the unmanaged memory space we allocated to the pointer
-                Marshal.FreeHGlobal(pByteArrayOfStructMemory)
+                    'This step is very important. It releases the unmanaged memory space we allocated to the pointer
+                Finally
+                    Marshal.FreeHGlobal(pByteArrayOfStructMemory)
+                End Try
 
                 AsString = ByteArrayToString(byteArray)
             Catch ex As Exception

@@ -99,9 +99,12 @@ Partial Public Class PERPAY
                     ' The structure is copied into unmanaged memory so that its fixed-width byte
                     ' image can be read back with Marshal.Copy. The buffer is only freed after
                     ' that copy.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, aryData, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, aryData, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(aryData)
                 Catch x As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_MEDICAL.  " & "message>" & x.Message.ToString & "<stacktrace>" & x.StackTrace.ToString)
@@ -218,9 +221,12 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
                     ' This builds the same byte image as the other AsString, here 24 bytes, each
                     ' later mapped to one character.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, aryData, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, aryData, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(aryData)
                 Catch x As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_ODOMETER.  " & "message>" & x.Message.ToString & "<stacktrace>" & x.StackTrace.ToString)

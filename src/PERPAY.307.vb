@@ -54,11 +54,14 @@ Partial Public Class PERPAY
                     Dim RecordPtr As IntPtr = Marshal.AllocHGlobal(BufferSize)
                     ' The structure is copied to unmanaged memory so its fixed-width char arrays
                     ' form one contiguous record.
-                    Marshal.StructureToPtr(Me, RecordPtr, True)
-                    Marshal.Copy(RecordPtr, Buffer, 0, BufferSize)
-                    ' The memory is freed only after the bytes are copied out, so Buffer holds its
-                    ' own copy.
-                    Marshal.FreeHGlobal(RecordPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, RecordPtr, True)
+                        Marshal.Copy(RecordPtr, Buffer, 0, BufferSize)
+                        ' The memory is freed only after the bytes are copied out, so Buffer holds its
+                        ' own copy.
+                    Finally
+                        Marshal.FreeHGlobal(RecordPtr)
+                    End Try
                     AsString = ByteArrayToString(Buffer)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_ODOMETER.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -36,9 +36,12 @@ Partial Public Class PERPAY
                     Dim myStructureSize As Integer = Marshal.SizeOf(Me)
                     Dim myByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim myIntPtr As IntPtr = Marshal.AllocHGlobal(myStructureSize)
-                    Marshal.StructureToPtr(Me, myIntPtr, True)
-                    Marshal.Copy(myIntPtr, myByteArray, 0, myStructureSize)
-                    Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, myIntPtr, True)
+                        Marshal.Copy(myIntPtr, myByteArray, 0, myStructureSize)
+                    Finally
+                        Marshal.FreeHGlobal(myIntPtr)
+                    End Try
 
                     Return ByteArrayToString(myByteArray)
 

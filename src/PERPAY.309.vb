@@ -35,11 +35,14 @@ Partial Public Class PERPAY
           Dim StructSize As Integer = Marshal.SizeOf(Of HPStruct)(Me)
           Dim byteArray(0 To Marshal.SizeOf(Of HPStruct)(Me) - 1) As Byte
           Dim unmanagedPointer As IntPtr = Marshal.AllocHGlobal(StructSize)
-          Marshal.StructureToPtr(Of HPStruct)(Me, unmanagedPointer, True)
-          ' The bytes are copied out before FreeHGlobal because the pointer is no longer valid
-          ' after it.
-          Marshal.Copy(unmanagedPointer, byteArray, 0, StructSize)
-          Marshal.FreeHGlobal(unmanagedPointer)
+          Try
+            Marshal.StructureToPtr(Of HPStruct)(Me, unmanagedPointer, True)
+            ' The bytes are copied out before FreeHGlobal because the pointer is no longer valid
+            ' after it.
+            Marshal.Copy(unmanagedPointer, byteArray, 0, StructSize)
+          Finally
+            Marshal.FreeHGlobal(unmanagedPointer)
+          End Try
           Return ByteArrayToString(byteArray)
         Catch ex As Exception
           MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_PAF_CATEGORIES.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -118,9 +121,12 @@ Partial Public Class PERPAY
           Dim StructSize As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
           Dim byteArray(0 To Marshal.SizeOf(Of QDBIStruct)(Me) - 1) As Byte
           Dim unmanagedPointer As IntPtr = Marshal.AllocHGlobal(StructSize)
-          Marshal.StructureToPtr(Of QDBIStruct)(Me, unmanagedPointer, True)
-          Marshal.Copy(unmanagedPointer, byteArray, 0, StructSize)
-          Marshal.FreeHGlobal(unmanagedPointer)
+          Try
+            Marshal.StructureToPtr(Of QDBIStruct)(Me, unmanagedPointer, True)
+            Marshal.Copy(unmanagedPointer, byteArray, 0, StructSize)
+          Finally
+            Marshal.FreeHGlobal(unmanagedPointer)
+          End Try
           Return ByteArrayToString(byteArray)
         Catch ex As Exception
           MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_PAF_CATEGORIES.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

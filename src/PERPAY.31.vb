@@ -290,9 +290,12 @@ Partial Public Class PERPAY
                     ' moves the whole record.
                     Dim arr As Byte() = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(sz)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, sz)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, sz)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes one character, so the result is as long as the layout: 68
                     ' for HP and 60 for QDBI.
                     Return ByteArrayToString(arr)
@@ -375,9 +378,12 @@ Partial Public Class PERPAY
                     Dim sz As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arr As Byte() = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(sz)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, sz)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, sz)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>EMP_XREF.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -195,9 +195,12 @@ Partial Public Class PERPAY
                     ' bytes.
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pnt As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, pnt, True)
-                    Marshal.Copy(pnt, byteArray, 0, iSize)
-                    Marshal.FreeHGlobal(pnt)
+                    Try
+                        Marshal.StructureToPtr(Me, pnt, True)
+                        Marshal.Copy(pnt, byteArray, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(pnt)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_PAF_CODES.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString)
@@ -331,9 +334,12 @@ Partial Public Class PERPAY
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pnt As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, pnt, True)
-                    Marshal.Copy(pnt, byteArray, 0, iSize)
-                    Marshal.FreeHGlobal(pnt)
+                    Try
+                        Marshal.StructureToPtr(Me, pnt, True)
+                        Marshal.Copy(pnt, byteArray, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(pnt)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_PAF_CODES.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString)

@@ -24,9 +24,12 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(sz)
                     ' The structure is copied into unmanaged memory so its fixed layout can be
                     ' read as raw bytes.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, sBArray, 0, sz)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, sBArray, 0, sz)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     sreturn = ByteArrayToString(sBArray)
                 Catch ex As Exception
                     ' The user sees the error first, and then it is raised again for the caller.

@@ -13,9 +13,12 @@ Partial Public Class PERPAY
                     Dim arr As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes one character, so a 200-byte record gives a 200-character
                     ' string.
                     Return ByteArrayToString(arr)

@@ -48,9 +48,12 @@ Partial Public Class PERPAY
                     ' Every char array must hold exactly its SizeConst count, or StructureToPtr
                     ' raises an error. The public AsString sets all seven fields before calling
                     ' this.
-                    Marshal.StructureToPtr(Me, pObj, True)
-                    Marshal.Copy(pObj, arrBytes, 0, intSize)
-                    Marshal.FreeHGlobal(pObj)
+                    Try
+                        Marshal.StructureToPtr(Me, pObj, True)
+                        Marshal.Copy(pObj, arrBytes, 0, intSize)
+                    Finally
+                        Marshal.FreeHGlobal(pObj)
+                    End Try
                     retVal = ByteArrayToString(arrBytes)
                 Catch ex As Exception
                     ' The original exception is not passed on as InnerException. Only its message
@@ -167,9 +170,12 @@ Partial Public Class PERPAY
                     ReDim arrBytes(Marshal.SizeOf(Me) - 1)
                     Dim pObj As IntPtr
                     pObj = Marshal.AllocHGlobal(intSize)
-                    Marshal.StructureToPtr(Me, pObj, True)
-                    Marshal.Copy(pObj, arrBytes, 0, intSize)
-                    Marshal.FreeHGlobal(pObj)
+                    Try
+                        Marshal.StructureToPtr(Me, pObj, True)
+                        Marshal.Copy(pObj, arrBytes, 0, intSize)
+                    Finally
+                        Marshal.FreeHGlobal(pObj)
+                    End Try
                     ' Same rule as the HP record: every array must be its declared width before
                     ' StructureToPtr runs.
                     retVal = ByteArrayToString(arrBytes)

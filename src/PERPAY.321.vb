@@ -196,13 +196,16 @@ Partial Public Class PERPAY
                     Dim ptrthis As IntPtr = Marshal.AllocHGlobal(DIASsize)
 
                     '---------copy this structure to unmanaged memory
-                    Marshal.StructureToPtr(Me, ptrthis, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrthis, True)
 
-                    '---------copy from unmanaged memory to byte arr 
-                    Marshal.Copy(ptrthis, arr, 0, DIASsize)
+                        '---------copy from unmanaged memory to byte arr 
+                        Marshal.Copy(ptrthis, arr, 0, DIASsize)
 
-                    '---------free the unmanaged memory
-                    Marshal.FreeHGlobal(ptrthis)
+                        '---------free the unmanaged memory
+                    Finally
+                        Marshal.FreeHGlobal(ptrthis)
+                    End Try
 
                     Return ByteArrayToString(arr)
                 Catch ex As System.Exception

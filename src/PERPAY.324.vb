@@ -60,9 +60,12 @@ Partial Public Class PERPAY
 					RecordSzie = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(RecordSzie)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-					System.Runtime.InteropServices.Marshal.Copy(myIntPtr, byteArray, 0, RecordSzie)
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+						System.Runtime.InteropServices.Marshal.Copy(myIntPtr, byteArray, 0, RecordSzie)
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+					End Try
 					Return ByteArrayToString(byteArray)
 				Catch e As Exception
 					MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_PAY_BATCH.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
@@ -172,9 +175,12 @@ Partial Public Class PERPAY
 					RecordSzie = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(RecordSzie)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-					System.Runtime.InteropServices.Marshal.Copy(myIntPtr, byteArray, 0, RecordSzie)
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+						System.Runtime.InteropServices.Marshal.Copy(myIntPtr, byteArray, 0, RecordSzie)
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+					End Try
 					Return ByteArrayToString(byteArray)
 				Catch e As Exception
 					MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_PAY_BATCH.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

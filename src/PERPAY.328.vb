@@ -83,11 +83,14 @@ Partial Public Class PERPAY
 					Dim size As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim arr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-					System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-					' The unmanaged buffer may be freed only after Copy has read it. The returned
-					' string is built from the managed copy.
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+						System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
+						' The unmanaged buffer may be freed only after Copy has read it. The returned
+						' string is built from the managed copy.
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+					End Try
 					Return ByteArrayToString(arr)
 				Catch e As Exception
 					Dim estr As String = "Error in Internal AsString.  Class>" + "PERPAY" + " and structure>" + "M_PAY_BATCH_DEF" + ".  message>" + e.Message.ToString + "<stacktrace>" + e.StackTrace.ToString
@@ -243,9 +246,12 @@ Partial Public Class PERPAY
 					Dim size As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim arr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-					System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+						System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+					End Try
 					Return ByteArrayToString(arr)
 				Catch e As Exception
 					' The error text names M_PAY_BATCH_DEF for both inner layouts, so the message

@@ -294,11 +294,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
 
                     ' Each ByValArray field is written as its fixed number of ANSI bytes.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    ' The bytes are already copied out, so the block can be freed before the
-                    ' string is built.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                        ' The bytes are already copied out, so the block can be freed before the
+                        ' string is built.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_PAY_CODE.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString())
@@ -414,9 +417,12 @@ Partial Public Class PERPAY
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
 
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_PAY_CODE.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString())

@@ -182,9 +182,12 @@ Partial Public Class PERPAY
                     ps = System.Runtime.InteropServices.Marshal.AllocHGlobal(nBytes)
                     ' Each Char is written as one byte, so the buffer holds exactly nBytes bytes
                     ' with no separators between fields.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ps, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ps, byteArray, 0, nBytes)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ps)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ps, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ps, byteArray, 0, nBytes)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ps)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_PAY_DED_RULE.  " & "message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -295,9 +298,12 @@ Partial Public Class PERPAY
                     nBytes = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ReDim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     ps = System.Runtime.InteropServices.Marshal.AllocHGlobal(nBytes)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ps, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ps, byteArray, 0, nBytes)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ps)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ps, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ps, byteArray, 0, nBytes)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ps)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_PAY_DED_RULE.  " & "message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

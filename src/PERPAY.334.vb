@@ -44,13 +44,16 @@ Partial Public Class PERPAY
                     ' This writes the managed fields into the unmanaged block in declaration
                     ' order, one byte per character. That block is the only place the fixed layout
                     ' exists as bytes.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, iptr, True)
-                    ' Exactly iLength bytes are copied, so arr always matches the record size
-                    ' whatever the field contents.
-                    Runtime.InteropServices.Marshal.Copy(iptr, arr, 0, iLength)
-                    ' arr holds its own copy, so the unmanaged block can be freed before the
-                    ' string is built.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(iptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, iptr, True)
+                        ' Exactly iLength bytes are copied, so arr always matches the record size
+                        ' whatever the field contents.
+                        Runtime.InteropServices.Marshal.Copy(iptr, arr, 0, iLength)
+                        ' arr holds its own copy, so the unmanaged block can be freed before the
+                        ' string is built.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(iptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch e As Exception
                     ' The dialog blocks the calling thread until the user dismisses it. The error

@@ -423,13 +423,16 @@ Partial Public Class PERPAY
 					Dim IPtr As IntPtr = Marshal.AllocHGlobal(ISize)
 
 					' COPY THE STRUCTURE TO INTPTR
-					Marshal.StructureToPtr(Me, IPtr, True)
+					Try
+						Marshal.StructureToPtr(Me, IPtr, True)
 
-					' COPY THE INTPTR TO BYTE ARRAY
-					Marshal.Copy(IPtr, ByteArray, 0, ISize)
+						' COPY THE INTPTR TO BYTE ARRAY
+						Marshal.Copy(IPtr, ByteArray, 0, ISize)
 
-					' FREE THE ALLOCATED MEMORY
-					Marshal.FreeHGlobal(IPtr)
+						' FREE THE ALLOCATED MEMORY
+					Finally
+						Marshal.FreeHGlobal(IPtr)
+					End Try
 
 					' RETURN THE BYTE ARRAY AS A STRING
 					Return ByteArrayToString(ByteArray)

@@ -359,11 +359,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(len)
                     ' The marshaller lays the Char arrays out back to back in declaration order,
                     ' each taking its SizeConst width. The result is the fixed-width record.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    ' The copy into the managed array has to happen before FreeHGlobal on the next
-                    ' line. Only arr survives past this point.
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, len)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        ' The copy into the managed array has to happen before FreeHGlobal on the next
+                        ' line. Only arr survives past this point.
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, len)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     ' The message box blocks until it is dismissed, and then the failure is

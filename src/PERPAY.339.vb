@@ -194,9 +194,12 @@ Partial Public Class PERPAY
                     ReDim byteArr(Marshal.SizeOf(Me) - 1)
                     Ptr = Marshal.AllocHGlobal(Size)
 
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, byteArr, 0, Size)
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, byteArr, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
 
                     ' Chr maps each byte to one character using the ANSI code page for values
                     ' above 127. The returned string therefore has one character per record byte

@@ -35,9 +35,12 @@ Partial Public Class PERPAY
                     ' exactly with no trailing zeros.
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim buffer As IntPtr = Marshal.AllocHGlobal(iStructSize)
-                    Marshal.StructureToPtr(Me, buffer, True)
-                    Marshal.Copy(buffer, arr, 0, iStructSize)
-                    Marshal.FreeHGlobal(buffer)
+                    Try
+                        Marshal.StructureToPtr(Me, buffer, True)
+                        Marshal.Copy(buffer, arr, 0, iStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(buffer)
+                    End Try
                     AsString = HPStruct.ByteArrayToString(arr)
                 Catch ex As Exception
                     ' The dialog blocks until it is dismissed. The ApplicationException thrown
@@ -129,9 +132,12 @@ Partial Public Class PERPAY
 
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim buffer As IntPtr = Marshal.AllocHGlobal(iStructSize)
-                    Marshal.StructureToPtr(Me, buffer, True)
-                    Marshal.Copy(buffer, arr, 0, iStructSize)
-                    Marshal.FreeHGlobal(buffer)
+                    Try
+                        Marshal.StructureToPtr(Me, buffer, True)
+                        Marshal.Copy(buffer, arr, 0, iStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(buffer)
+                    End Try
                     AsString = QDBIStruct.ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_PAY_TYPE.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString,, )

@@ -124,9 +124,12 @@ Partial Public Class PERPAY
           ' The Char arrays only take their fixed one-byte layout when marshaled, so the record
           ' goes through unmanaged memory to get the file image.
           Dim ptr As IntPtr = Marshal.AllocHGlobal(TmpSize)
-          Marshal.StructureToPtr(Me, ptr, True)
-          Marshal.Copy(ptr, arr, 0, TmpSize)
-          Marshal.FreeHGlobal(ptr)
+          Try
+            Marshal.StructureToPtr(Me, ptr, True)
+            Marshal.Copy(ptr, arr, 0, TmpSize)
+          Finally
+            Marshal.FreeHGlobal(ptr)
+          End Try
           AsString = ByteArrayToString(arr)
         Catch ex As Exception
           ' The modal dialog must be closed before the exception propagates. The new

@@ -201,9 +201,12 @@ Partial Public Class PERPAY
                     ' A VB array bound is the upper index, so this holds exactly tmpSize bytes.
                     Dim tmpArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim tmppointer As IntPtr = Marshal.AllocHGlobal(tmpSize)
-                    Marshal.StructureToPtr(Me, tmppointer, True)
-                    Marshal.Copy(tmppointer, tmpArray, 0, tmpSize)
-                    Marshal.FreeHGlobal(tmppointer)
+                    Try
+                        Marshal.StructureToPtr(Me, tmppointer, True)
+                        Marshal.Copy(tmppointer, tmpArray, 0, tmpSize)
+                    Finally
+                        Marshal.FreeHGlobal(tmppointer)
+                    End Try
                     ' Each byte becomes one character, so the returned string is as long as the
                     ' record.
                     Return ByteArrayToString(tmpArray)

@@ -62,9 +62,12 @@ Partial Public Class PERPAY
 
                     ReDim tByteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(tSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, tByteArray, 0, tSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, tByteArray, 0, tSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return (ByteArrayToString(tByteArray))
                 Catch ex As Exception
                     ' The message box is modal, so the rethrow waits until the user closes it.
@@ -193,9 +196,12 @@ Partial Public Class PERPAY
 
                     ReDim tByteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(tSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, tByteArray, 0, tSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, tByteArray, 0, tSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return (ByteArrayToString(tByteArray))
                 Catch ex As Exception
                     ' The messages in both nested layouts name M_PI_RULES, so the text alone

@@ -45,9 +45,12 @@ Partial Public Class PERPAY
                     Dim pnt As IntPtr
 
                     pnt = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, pnt, True)
-                    Marshal.Copy(pnt, byteArray, 0, iSize)
-                    Marshal.FreeHGlobal(pnt)
+                    Try
+                        Marshal.StructureToPtr(Me, pnt, True)
+                        Marshal.Copy(pnt, byteArray, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(pnt)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     ' Every failure here shows a modal message box before rethrowing, so the
@@ -144,9 +147,12 @@ Partial Public Class PERPAY
                     Dim pnt As IntPtr
 
                     pnt = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, pnt, True)
-                    Marshal.Copy(pnt, byteArray, 0, iSize)
-                    Marshal.FreeHGlobal(pnt)
+                    Try
+                        Marshal.StructureToPtr(Me, pnt, True)
+                        Marshal.Copy(pnt, byteArray, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(pnt)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_PI_TABLE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

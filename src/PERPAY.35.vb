@@ -154,9 +154,12 @@ Partial Public Class PERPAY
                     intptr = Marshal.AllocHGlobal(arrSize)
                     ' Each Char array must have exactly the length in its SizeConst. A length
                     ' mismatch makes the marshaller throw, and the handler below reports that.
-                    Marshal.StructureToPtr(Me, intptr, True)
-                    Marshal.Copy(intptr, byteArr, 0, arrSize)
-                    Marshal.FreeHGlobal(intptr)
+                    Try
+                        Marshal.StructureToPtr(Me, intptr, True)
+                        Marshal.Copy(intptr, byteArr, 0, arrSize)
+                    Finally
+                        Marshal.FreeHGlobal(intptr)
+                    End Try
                     ' Each byte becomes one character, so the returned string has the same length
                     ' as the marshalled record.
                     AsString = ByteArrayToString(byteArr)

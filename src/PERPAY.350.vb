@@ -199,13 +199,16 @@ Partial Public Class PERPAY
                     Dim pBuff As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iLen)
                     ' Writes the fields into the buffer in layout order, converting each Char to
                     ' an ANSI byte.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pBuff, True)
-                    ' The bytes must be copied out before the buffer is freed on the next line;
-                    ' after FreeHGlobal the memory may not be read.
-                    System.Runtime.InteropServices.Marshal.Copy(pBuff, bArr, 0, iLen)
-                    ' Memory from AllocHGlobal has to be released with FreeHGlobal, not by the
-                    ' garbage collector.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pBuff)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pBuff, True)
+                        ' The bytes must be copied out before the buffer is freed on the next line;
+                        ' after FreeHGlobal the memory may not be read.
+                        System.Runtime.InteropServices.Marshal.Copy(pBuff, bArr, 0, iLen)
+                        ' Memory from AllocHGlobal has to be released with FreeHGlobal, not by the
+                        ' garbage collector.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pBuff)
+                    End Try
 
                     ' Convert to string (assume ANSI encoding).
                     retVal = ByteArrayToString(bArr)

@@ -202,11 +202,14 @@ Partial Public Class PERPAY
 
                     p = System.Runtime.InteropServices.Marshal.AllocHGlobal(intValue)
 
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
-                    ' Copy must run before FreeHGlobal, because the unmanaged block stops
-                    ' being valid once it is freed.
-                    System.Runtime.InteropServices.Marshal.Copy(p, bytArray, 0, intValue)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
+                        ' Copy must run before FreeHGlobal, because the unmanaged block stops
+                        ' being valid once it is freed.
+                        System.Runtime.InteropServices.Marshal.Copy(p, bytArray, 0, intValue)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                    End Try
 
                     ' Every byte becomes exactly one character, so the string length equals
                     ' the byte count and each field keeps its offset.

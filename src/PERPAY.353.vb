@@ -42,13 +42,16 @@ Partial Public Class PERPAY
                     ptr = Marshal.AllocHGlobal(i)
 
                     'copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
 
-                    'copy the struct from unmanaged memory to the byte array.
-                    Marshal.Copy(ptr, arr, 0, i)
+                        'copy the struct from unmanaged memory to the byte array.
+                        Marshal.Copy(ptr, arr, 0, i)
 
-                    'free the unmanaged memory.
-                    Marshal.FreeHGlobal(ptr)
+                        'free the unmanaged memory.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     'return string representation of byte array.
                     Return ByteArrayToString(arr)
@@ -167,13 +170,16 @@ Partial Public Class PERPAY
                     ptr = Marshal.AllocHGlobal(i)
 
                     'copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
 
-                    'copy the struct from unmanaged memory to the byte array.
-                    Marshal.Copy(ptr, arr, 0, i)
+                        'copy the struct from unmanaged memory to the byte array.
+                        Marshal.Copy(ptr, arr, 0, i)
 
-                    'free the unmanaged memory.
-                    Marshal.FreeHGlobal(ptr)
+                        'free the unmanaged memory.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     'return string representation of byte array.
                     Return ByteArrayToString(arr)

@@ -34,9 +34,12 @@ Partial Public Class PERPAY
                     ' managed char arrays.
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pStruct As IntPtr = Marshal.AllocHGlobal(myStructSize)
-                    Marshal.StructureToPtr(Me, pStruct, True)
-                    Marshal.Copy(pStruct, byteArray, 0, myStructSize)
-                    Marshal.FreeHGlobal(pStruct)
+                    Try
+                        Marshal.StructureToPtr(Me, pStruct, True)
+                        Marshal.Copy(pStruct, byteArray, 0, myStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(pStruct)
+                    End Try
                     ' Each byte becomes one character through Chr, so the returned string has
                     ' exactly one character per record byte.
                     strRtn = ByteArrayToString(byteArray)
@@ -129,9 +132,12 @@ Partial Public Class PERPAY
                     ' managed char arrays.
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pStruct As IntPtr = Marshal.AllocHGlobal(myStructSize)
-                    Marshal.StructureToPtr(Me, pStruct, True)
-                    Marshal.Copy(pStruct, byteArray, 0, myStructSize)
-                    Marshal.FreeHGlobal(pStruct)
+                    Try
+                        Marshal.StructureToPtr(Me, pStruct, True)
+                        Marshal.Copy(pStruct, byteArray, 0, myStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(pStruct)
+                    End Try
                     strRtn = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & "PERPAY" & " and structure>" & "M_REFUSAL_REASON" & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

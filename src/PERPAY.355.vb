@@ -49,9 +49,12 @@ Partial Public Class PERPAY
                     ' elements. If a converter returns a shorter or longer array, this throws,
                     ' and the failure surfaces through the MsgBox and ApplicationException
                     ' below.
-                    Marshal.StructureToPtr(Me, buf3, True)
-                    Marshal.Copy(buf3, buf1, 0, buf1_size)
-                    Marshal.FreeHGlobal(buf3)
+                    Try
+                        Marshal.StructureToPtr(Me, buf3, True)
+                        Marshal.Copy(buf3, buf1, 0, buf1_size)
+                    Finally
+                        Marshal.FreeHGlobal(buf3)
+                    End Try
 
                     Return PERPAY.M_REPORT_CODE.HPStruct.ByteArrayToString(buf1)
 
@@ -146,9 +149,12 @@ Partial Public Class PERPAY
 
                     Dim buf3 As IntPtr = Marshal.AllocHGlobal(buf1_size)
 
-                    Marshal.StructureToPtr(Me, buf3, True)
-                    Marshal.Copy(buf3, buf1, 0, buf1_size)
-                    Marshal.FreeHGlobal(buf3)
+                    Try
+                        Marshal.StructureToPtr(Me, buf3, True)
+                        Marshal.Copy(buf3, buf1, 0, buf1_size)
+                    Finally
+                        Marshal.FreeHGlobal(buf3)
+                    End Try
 
                     Return PERPAY.M_REPORT_CODE.QDBIStruct.ByteArrayToString(buf1)
 

@@ -158,9 +158,12 @@ Partial Public Class PERPAY
                     num = Marshal.SizeOf(Me)
                     Dim bytearr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(num)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytearr, 0, num)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytearr, 0, num)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(bytearr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_RET_SYSTEM.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -247,9 +250,12 @@ Partial Public Class PERPAY
                     num = Marshal.SizeOf(Me)
                     Dim bytearr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(num)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytearr, 0, num)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytearr, 0, num)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(bytearr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_RET_SYSTEM.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

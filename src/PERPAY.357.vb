@@ -72,11 +72,14 @@ Partial Public Class PERPAY
                     Dim mem As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(structSize)
 
                     ' Load structure in memory pointed to by mem.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Of HPStruct)(Me, mem, True)
-                    ' Copy data from memory into an HRP string
-                    System.Runtime.InteropServices.Marshal.Copy(mem, strByte, 0, structSize)
-                    ' Release memory previously allocated with AllocHGlobal.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(mem)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Of HPStruct)(Me, mem, True)
+                        ' Copy data from memory into an HRP string
+                        System.Runtime.InteropServices.Marshal.Copy(mem, strByte, 0, structSize)
+                        ' Release memory previously allocated with AllocHGlobal.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(mem)
+                    End Try
 
                     ' Convert HP Byte array to .NET string and return it.
                     Return ByteArrayToString(strByte)
@@ -252,11 +255,14 @@ Partial Public Class PERPAY
                     Dim mem As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(structSize)
 
                     ' Load structure in memory pointed to by mem.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Of QDBIStruct)(Me, mem, True)
-                    ' Copy data from memory into an HRP string
-                    System.Runtime.InteropServices.Marshal.Copy(mem, strByte, 0, structSize)
-                    ' Release memory previously allocated with AllocHGlobal.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(mem)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Of QDBIStruct)(Me, mem, True)
+                        ' Copy data from memory into an HRP string
+                        System.Runtime.InteropServices.Marshal.Copy(mem, strByte, 0, structSize)
+                        ' Release memory previously allocated with AllocHGlobal.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(mem)
+                    End Try
 
                     ' Convert HP Byte array to .NET string and return it.
                     Return ByteArrayToString(strByte)

@@ -217,9 +217,12 @@ Partial Public Class PERPAY
                     Dim bufferSize As Integer = Marshal.SizeOf(Me)
                     Dim buf(Marshal.SizeOf(Me) - 1) As Byte
                     Dim hMem As IntPtr = Marshal.AllocHGlobal(bufferSize)
-                    Marshal.StructureToPtr(Me, hMem, True)
-                    Marshal.Copy(hMem, buf, 0, bufferSize)
-                    Marshal.FreeHGlobal(hMem)
+                    Try
+                        Marshal.StructureToPtr(Me, hMem, True)
+                        Marshal.Copy(hMem, buf, 0, bufferSize)
+                    Finally
+                        Marshal.FreeHGlobal(hMem)
+                    End Try
                     ' Each byte becomes exactly one character, so the string length equals the
                     ' record size, for example 56 for MPE.
                     AsString = ByteArrayToString(buf)
@@ -305,9 +308,12 @@ Partial Public Class PERPAY
                     Dim bufferSize As Integer = Marshal.SizeOf(Me)
                     Dim buf(Marshal.SizeOf(Me) - 1) As Byte
                     Dim hMem As IntPtr = Marshal.AllocHGlobal(bufferSize)
-                    Marshal.StructureToPtr(Me, hMem, True)
-                    Marshal.Copy(hMem, buf, 0, bufferSize)
-                    Marshal.FreeHGlobal(hMem)
+                    Try
+                        Marshal.StructureToPtr(Me, hMem, True)
+                        Marshal.Copy(hMem, buf, 0, bufferSize)
+                    Finally
+                        Marshal.FreeHGlobal(hMem)
+                    End Try
                     AsString = ByteArrayToString(buf)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString." & "  Class>PERPAY and structure>M_SMF_CODE.  " & "message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

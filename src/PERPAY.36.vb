@@ -226,10 +226,13 @@ Partial Public Class PERPAY
                     Dim ptr = Marshal.AllocHGlobal(numBytes)
                     ' Writes the fields into the unmanaged buffer in layout order. The text
                     ' returned is those raw bytes, one character per byte.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, str, 0, numBytes)
-                    ' Freed only after Marshal.Copy has taken the bytes into the managed array.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, str, 0, numBytes)
+                        ' Freed only after Marshal.Copy has taken the bytes into the managed array.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(str)
                 Catch ex As Exception
                     ' The dialog blocks until dismissed, and the exception is still thrown

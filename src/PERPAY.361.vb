@@ -198,11 +198,14 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As [Byte]
                     Dim pMyByteArray As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, pMyByteArray, True)
-                    Marshal.Copy(pMyByteArray, byteArray, 0, size)
-                    ' The unmanaged buffer is released here. After this only the managed copy
-                    ' in byteArray is used.
-                    Marshal.FreeHGlobal(pMyByteArray)
+                    Try
+                        Marshal.StructureToPtr(Me, pMyByteArray, True)
+                        Marshal.Copy(pMyByteArray, byteArray, 0, size)
+                        ' The unmanaged buffer is released here. After this only the managed copy
+                        ' in byteArray is used.
+                    Finally
+                        Marshal.FreeHGlobal(pMyByteArray)
+                    End Try
                     AsString = ByteArrayToString(byteArray)     'function return  
 
                 Catch e As System.Exception

@@ -111,11 +111,14 @@ Partial Public Class PERPAY
                Dim size As Integer = Marshal.SizeOf(Me)
                Dim ByteArray(Marshal.SizeOf(Me) - 1) As Byte
                Dim nstr As IntPtr = Marshal.AllocHGlobal(size)
-               Marshal.StructureToPtr(Me, nstr, True)
-               ' The whole buffer is copied before it is freed; after FreeHGlobal the pointer must
-               ' not be used.
-               Marshal.Copy(nstr, ByteArray, 0, size)
-               Marshal.FreeHGlobal(nstr)
+               Try
+                  Marshal.StructureToPtr(Me, nstr, True)
+                  ' The whole buffer is copied before it is freed; after FreeHGlobal the pointer must
+                  ' not be used.
+                  Marshal.Copy(nstr, ByteArray, 0, size)
+               Finally
+                  Marshal.FreeHGlobal(nstr)
+               End Try
                Return ByteArrayToString(ByteArray)
             Catch e As Exception
                ' The message box waits for the user before the exception is raised. The new

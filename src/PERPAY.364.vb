@@ -230,9 +230,12 @@ Partial Public Class PERPAY
                     ' the copy into wBuffer, and an exception before that point leaves it
                     ' allocated.
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(psize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, wBuffer, 0, psize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, wBuffer, 0, psize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(wBuffer)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_STA_DED_PROFLE.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

@@ -144,11 +144,14 @@ Partial Public Class PERPAY
                     ' The upper bound is SizeOf - 1, which gives exactly SizeOf elements.
                     Dim arr(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(l)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, l)
-                    ' The unmanaged buffer can be freed here because arr already holds its own
-                    ' copy of the bytes.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, l)
+                        ' The unmanaged buffer can be freed here because arr already holds its own
+                        ' copy of the bytes.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_STA_DED_PROFLE.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())

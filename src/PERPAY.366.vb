@@ -20,11 +20,14 @@ Partial Public Class PERPAY
           Dim bytArr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
           Dim ptr As IntPtr
           ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(intStructSize)
-          System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-          ' The copy takes exactly intStructSize bytes, so the returned string length always
-          ' equals the record size.
-          System.Runtime.InteropServices.Marshal.Copy(ptr, bytArr, 0, intStructSize)
-          System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          Try
+            System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+            ' The copy takes exactly intStructSize bytes, so the returned string length always
+            ' equals the record size.
+            System.Runtime.InteropServices.Marshal.Copy(ptr, bytArr, 0, intStructSize)
+          Finally
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          End Try
           Return ByteArrayToString(bytArr)
         Catch ex As Exception
           ' Errors are shown in a message box first and then rethrown as ApplicationException.
@@ -136,9 +139,12 @@ Partial Public Class PERPAY
           Dim bytArr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
           Dim ptr As IntPtr
           ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(intStructSize)
-          System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-          System.Runtime.InteropServices.Marshal.Copy(ptr, bytArr, 0, intStructSize)
-          System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          Try
+            System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+            System.Runtime.InteropServices.Marshal.Copy(ptr, bytArr, 0, intStructSize)
+          Finally
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          End Try
           Return ByteArrayToString(bytArr)
         Catch ex As Exception
           MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_SUBJECT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -466,9 +472,12 @@ Partial Public Class PERPAY
           Dim bytArr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
           Dim ptr As IntPtr
           ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(intStructSize)
-          System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-          System.Runtime.InteropServices.Marshal.Copy(ptr, bytArr, 0, intStructSize)
-          System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          Try
+            System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+            System.Runtime.InteropServices.Marshal.Copy(ptr, bytArr, 0, intStructSize)
+          Finally
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          End Try
           Return ByteArrayToString(bytArr)
         Catch ex As Exception
           MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_TERM_CODE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

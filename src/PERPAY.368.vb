@@ -36,9 +36,12 @@ Partial Public Class PERPAY
                     Dim byteSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pStr As IntPtr = Marshal.AllocHGlobal(byteSize)
-                    Marshal.StructureToPtr(Me, pStr, True)
-                    Marshal.Copy(pStr, byteArray, 0, byteSize)
-                    Marshal.FreeHGlobal(pStr)
+                    Try
+                        Marshal.StructureToPtr(Me, pStr, True)
+                        Marshal.Copy(pStr, byteArray, 0, byteSize)
+                    Finally
+                        Marshal.FreeHGlobal(pStr)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_TEST_MASTER.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
@@ -146,11 +149,14 @@ Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
                 Dim byteSize As Integer = Marshal.SizeOf(Me)
                 Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                 Dim pStr As IntPtr = Marshal.AllocHGlobal(byteSize)
-                Marshal.StructureToPtr(Me, pStr, True)
-                ' This copies the marshalled record out before the unmanaged block is freed on the
-                ' next line.
-                Marshal.Copy(pStr, byteArray, 0, byteSize)
-                Marshal.FreeHGlobal(pStr)
+                Try
+                    Marshal.StructureToPtr(Me, pStr, True)
+                    ' This copies the marshalled record out before the unmanaged block is freed on the
+                    ' next line.
+                    Marshal.Copy(pStr, byteArray, 0, byteSize)
+                Finally
+                    Marshal.FreeHGlobal(pStr)
+                End Try
                 ' Each byte becomes one character, so the string length equals the record size,
                 ' e.g. 54 for HP.
                 AsString = ByteArrayToString(byteArray)
@@ -240,9 +246,12 @@ Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
                 Dim byteSize As Integer = Marshal.SizeOf(Me)
                 Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                 Dim pStr As IntPtr = Marshal.AllocHGlobal(byteSize)
-                Marshal.StructureToPtr(Me, pStr, True)
-                Marshal.Copy(pStr, byteArray, 0, byteSize)
-                Marshal.FreeHGlobal(pStr)
+                Try
+                    Marshal.StructureToPtr(Me, pStr, True)
+                    Marshal.Copy(pStr, byteArray, 0, byteSize)
+                Finally
+                    Marshal.FreeHGlobal(pStr)
+                End Try
                 AsString = ByteArrayToString(byteArray)
             Catch ex As Exception
                 MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_WORK_SHIFT.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

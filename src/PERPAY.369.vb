@@ -103,9 +103,12 @@ Partial Public Class PERPAY
                     Dim size As Int32 = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = PERPAY.PAY_DEDUCTIONS.HPStruct.ByteArrayToString(arr)
                 Catch ex As Exception
                     ' The error is shown in a message box first, then rethrown as an
@@ -234,9 +237,12 @@ Partial Public Class PERPAY
                     Dim size As Int32 = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = PERPAY.PAY_DEDUCTIONS.QDBIStruct.ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>PAY_DEDUCTIONS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -47,11 +47,14 @@ Partial Public Class PERPAY
                     aMem = System.Runtime.InteropServices.Marshal.AllocHGlobal(constSize)
                     ' This lays the fields out in their native form. For example, the two
                     ' Chars of PcaDiNo become two ANSI bytes.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, aMem, True)
-                    ' The bytes are copied into managed memory before the native buffer is
-                    ' freed on the next line.
-                    System.Runtime.InteropServices.Marshal.Copy(aMem, bArray, 0, constSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(aMem)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, aMem, True)
+                        ' The bytes are copied into managed memory before the native buffer is
+                        ' freed on the next line.
+                        System.Runtime.InteropServices.Marshal.Copy(aMem, bArray, 0, constSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(aMem)
+                    End Try
                     strRet = ByteArrayToString(bArray)
 
                 Catch e As Exception

@@ -17,9 +17,12 @@ Partial Public Class PERPAY
 					' The upper bound is Size - 1, so the array holds exactly Size bytes.
 					Dim Array(Marshal.SizeOf(Me) - 1) As Byte
 					Dim Ptr As IntPtr = Marshal.AllocHGlobal(Size)
-					Marshal.StructureToPtr(Me, Ptr, True)
-					Marshal.Copy(Ptr, Array, 0, Size)
-					Marshal.FreeHGlobal(Ptr)
+					Try
+						Marshal.StructureToPtr(Me, Ptr, True)
+						Marshal.Copy(Ptr, Array, 0, Size)
+					Finally
+						Marshal.FreeHGlobal(Ptr)
+					End Try
 					AsString = ByteArrayToString(Array)
 				Catch ex As Exception
 					' The error is shown to the user first, then rethrown wrapped with the stack

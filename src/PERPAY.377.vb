@@ -31,13 +31,16 @@ Partial Public Class PERPAY
                     pntTempMem = Marshal.AllocHGlobal(lStructSize)
 
                     'Copy it to that memory.
-                    Marshal.StructureToPtr(Me, pntTempMem, True)
+                    Try
+                        Marshal.StructureToPtr(Me, pntTempMem, True)
 
-                    'Copy the memory to the byte array
-                    Marshal.Copy(pntTempMem, ByteArray, 0, lStructSize)
+                        'Copy the memory to the byte array
+                        Marshal.Copy(pntTempMem, ByteArray, 0, lStructSize)
 
-                    'Release that memory.
-                    Marshal.FreeHGlobal(pntTempMem)
+                        'Release that memory.
+                    Finally
+                        Marshal.FreeHGlobal(pntTempMem)
+                    End Try
 
                     ' Each byte becomes one character through Chr, so bytes 0x41 0x42 give "AB";
                     ' bytes above 127 map through the current ANSI code page.

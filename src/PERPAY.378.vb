@@ -237,12 +237,15 @@ Partial Public Class PERPAY
                     Dim b(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim p As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(size)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
 
-                    ' The bytes are copied into b before the unmanaged block is released on the
-                    ' next line.
-                    Runtime.InteropServices.Marshal.Copy(p, b, 0, size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                        ' The bytes are copied into b before the unmanaged block is released on the
+                        ' next line.
+                        Runtime.InteropServices.Marshal.Copy(p, b, 0, size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                    End Try
 
                     Return ByteArrayToString(b)
                 Catch ex As Exception

@@ -16,13 +16,16 @@ Partial Public Class PERPAY
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arr As Byte() = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    ' The whole marshalled block is copied out so the string can still be built
-                    ' after the unmanaged memory is released.
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-                    ' This free must come after the copy, because the byte array is read from this
-                    ' block.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        ' The whole marshalled block is copied out so the string can still be built
+                        ' after the unmanaged memory is released.
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
+                        ' This free must come after the copy, because the byte array is read from this
+                        ' block.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes one character, so the string's length equals the
                     ' marshalled size of the record.
                     Return ByteArrayToString(arr)

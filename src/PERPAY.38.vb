@@ -66,9 +66,12 @@ Partial Public Class PERPAY
                     Dim NavPtr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(lngStructSize)
                     ' StructureToPtr writes each Char array as single bytes, so the buffer is the
                     ' fixed-width record image.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, NavPtr, True)
-                    Runtime.InteropServices.Marshal.Copy(NavPtr, buffer, 0, (lngStructSize))
-                    Runtime.InteropServices.Marshal.FreeHGlobal(NavPtr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, NavPtr, True)
+                        Runtime.InteropServices.Marshal.Copy(NavPtr, buffer, 0, (lngStructSize))
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(NavPtr)
+                    End Try
 
                     ' Each byte becomes one character, which keeps the string length equal to the
                     ' record size.

@@ -196,11 +196,14 @@ Partial Public Class PERPAY
                bPtr = Marshal.AllocHGlobal(strSize)
                ' StructureToPtr must run before the copy, since the unmanaged buffer holds nothing
                ' useful until the fields are marshalled into it.
-               Marshal.StructureToPtr(Of QDBIStruct)(Me, bPtr, True)
-               Marshal.Copy(bPtr, bArr, 0, strSize)
-               ' The buffer can be freed here because Marshal.Copy has already copied its bytes
-               ' into bArr.
-               Marshal.FreeHGlobal(bPtr)
+               Try
+                  Marshal.StructureToPtr(Of QDBIStruct)(Me, bPtr, True)
+                  Marshal.Copy(bPtr, bArr, 0, strSize)
+                  ' The buffer can be freed here because Marshal.Copy has already copied its bytes
+                  ' into bArr.
+               Finally
+                  Marshal.FreeHGlobal(bPtr)
+               End Try
                ' Each marshalled byte becomes one character, so the string length equals the
                ' record size.
                AsString = ByteArrayToString(bArr)

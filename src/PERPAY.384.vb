@@ -44,9 +44,12 @@ Partial Public Class PERPAY
                     Dim sz As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(sz)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, sz)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, sz)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     AsString = ByteArrayToString(arr)
                 Catch ex As Exception

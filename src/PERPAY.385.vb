@@ -178,9 +178,12 @@ Partial Public Class PERPAY
           Dim bufferSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
           Dim ByteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
           Dim i As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(bufferSize)
-          System.Runtime.InteropServices.Marshal.StructureToPtr(Me, i, True)
-          System.Runtime.InteropServices.Marshal.Copy(i, ByteArray, 0, bufferSize)
-          System.Runtime.InteropServices.Marshal.FreeHGlobal(i)
+          Try
+            System.Runtime.InteropServices.Marshal.StructureToPtr(Me, i, True)
+            System.Runtime.InteropServices.Marshal.Copy(i, ByteArray, 0, bufferSize)
+          Finally
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(i)
+          End Try
           ' The unmanaged buffer has already been freed at this point; only the managed copy is
           ' converted.
           AsString = ByteArrayToString(ByteArray)

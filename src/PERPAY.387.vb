@@ -65,9 +65,12 @@ Partial Public Class PERPAY
                     ' The unmanaged buffer is the same size as the marshalled structure, so the
                     ' copy below takes exactly one record.
                     Dim pStructure As IntPtr = Marshal.AllocHGlobal(iLen)
-                    Marshal.StructureToPtr(Me, pStructure, True)
-                    Marshal.Copy(pStructure, arr, 0, iLen)
-                    Marshal.FreeHGlobal(pStructure)
+                    Try
+                        Marshal.StructureToPtr(Me, pStructure, True)
+                        Marshal.Copy(pStructure, arr, 0, iLen)
+                    Finally
+                        Marshal.FreeHGlobal(pStructure)
+                    End Try
                     ' Chr maps each byte back through the ANSI code page. That mirrors
                     ' StringToHGlobalAnsi in FromString, so text in that code page comes back
                     ' unchanged.

@@ -61,11 +61,14 @@ Partial Public Class PERPAY
                     Dim iSize As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
                     Dim arr(Marshal.SizeOf(Of QDBIStruct)(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Of QDBIStruct)(Me, ptr, True)
-                    ' The bytes are copied out before the buffer is freed, because the pointer is
-                    ' not valid after FreeHGlobal.
-                    Marshal.Copy(ptr, arr, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Of QDBIStruct)(Me, ptr, True)
+                        ' The bytes are copied out before the buffer is freed, because the pointer is
+                        ' not valid after FreeHGlobal.
+                        Marshal.Copy(ptr, arr, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     mTemp = ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>PC_ASN_ALLOCATION.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString, MsgBoxStyle.OkOnly)

@@ -84,9 +84,12 @@ Partial Public Class PERPAY
                Dim arr(Marshal.SizeOf(Me) - 1) As Byte
 
                Dim ptr As IntPtr = Marshal.AllocHGlobal(p_iSize)
-               Marshal.StructureToPtr(Me, ptr, True)
-               Marshal.Copy(ptr, arr, 0, p_iSize)
-               Marshal.FreeHGlobal(ptr)
+               Try
+                  Marshal.StructureToPtr(Me, ptr, True)
+                  Marshal.Copy(ptr, arr, 0, p_iSize)
+               Finally
+                  Marshal.FreeHGlobal(ptr)
+               End Try
 
                ' Each byte becomes one character, so the string length equals the record width.
                rtnString = PERPAY.M_BFTE_SYS_PARMS.QDBIStruct.ByteArrayToString(arr)

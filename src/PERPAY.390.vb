@@ -71,9 +71,12 @@ Partial Public Class PERPAY
 
                     ' The structure is copied into unmanaged memory and then back out as raw
                     ' bytes. This produces the same byte image that FromString reads.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' Chr maps each byte to one character, which keeps the result the same width
                     ' as the record.

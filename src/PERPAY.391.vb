@@ -96,10 +96,13 @@ Partial Public Class PERPAY
                     ' bytes into it.
                     ReDim TmpArray((Runtime.InteropServices.Marshal.SizeOf(Me) - 1))
                     DataPointer = Runtime.InteropServices.Marshal.AllocHGlobal(BuffSize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, DataPointer, True)
-                    Runtime.InteropServices.Marshal.Copy(DataPointer, TmpArray, 0, BuffSize)
-                    ' The unmanaged buffer is freed here only on the success path.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(DataPointer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, DataPointer, True)
+                        Runtime.InteropServices.Marshal.Copy(DataPointer, TmpArray, 0, BuffSize)
+                        ' The unmanaged buffer is freed here only on the success path.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(DataPointer)
+                    End Try
                     X = ByteArrayToString(TmpArray)
                 Catch ex As Exception
                     ' Every failure is shown in a message box and then rethrown as

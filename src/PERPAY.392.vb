@@ -53,13 +53,16 @@ Partial Public Class PERPAY
 
 					'get marshalled value pointer
 					Dim ptrchar As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(HPLen)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrchar, True)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrchar, True)
 
-					'copy marshalled value to byte array
-					System.Runtime.InteropServices.Marshal.Copy(ptrchar, Buf, 0, HPLen)
+						'copy marshalled value to byte array
+						System.Runtime.InteropServices.Marshal.Copy(ptrchar, Buf, 0, HPLen)
 
-					'free pointer memory
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrchar)
+						'free pointer memory
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrchar)
+					End Try
 
 					'convert byte array back to string 
 					'and return it

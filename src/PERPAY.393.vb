@@ -105,9 +105,12 @@ Partial Public Class PERPAY
                     ' Marshal.Copy moves the whole record and nothing more.
                     Dim myBuiltByteArray(Marshal.SizeOf(Me) - 1) As Byte 'The byte array will be the length of our structure.
                     Dim iPtr As IntPtr = Marshal.AllocHGlobal(myStructSize) 'Allocate memory for the data.
-                    Marshal.StructureToPtr(Me, iPtr, True) 'Call this function to copy the data into the allocated memory in unmanaged code.
-                    Marshal.Copy(iPtr, myBuiltByteArray, 0, myStructSize) 'Copy the data into a byte array.
-                    Marshal.FreeHGlobal(iPtr) 'Free allocated memory.
+                    Try
+                        Marshal.StructureToPtr(Me, iPtr, True) 'Call this function to copy the data into the allocated memory in unmanaged code.
+                        Marshal.Copy(iPtr, myBuiltByteArray, 0, myStructSize) 'Copy the data into a byte array.
+                    Finally
+                        Marshal.FreeHGlobal(iPtr) 'Free allocated memory.
+                    End Try
                     ' The result has one character per structure byte, which is 104 for this
                     ' layout.
                     Return ByteArrayToString(myBuiltByteArray) 'Convert the byte array into a string and return.

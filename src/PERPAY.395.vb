@@ -143,11 +143,14 @@ Partial Public Class PERPAY
                     Dim Ptr As IntPtr = Marshal.AllocHGlobal(iSize)
                     ' This writes each Char array into its fixed slot in the unmanaged block, in
                     ' declaration order.
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, bytearray, 0, iSize)
-                    ' The bytes are already in the managed array, so the unmanaged block can be
-                    ' released before the string is built.
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, bytearray, 0, iSize)
+                        ' The bytes are already in the managed array, so the unmanaged block can be
+                        ' released before the string is built.
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
                     ' The result has one character per byte, so its length equals the record
                     ' width.
                     Return ByteArrayToString(bytearray)

@@ -152,11 +152,14 @@ Partial Public Class PERPAY
                     Dim bufferSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim localbuffer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim mybuffer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(bufferSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, mybuffer, True)
-                    ' The unmanaged block is copied into a managed array before it is freed, so
-                    ' the bytes outlive the unmanaged memory.
-                    Runtime.InteropServices.Marshal.Copy(mybuffer, localbuffer, 0, bufferSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(mybuffer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, mybuffer, True)
+                        ' The unmanaged block is copied into a managed array before it is freed, so
+                        ' the bytes outlive the unmanaged memory.
+                        Runtime.InteropServices.Marshal.Copy(mybuffer, localbuffer, 0, bufferSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(mybuffer)
+                    End Try
                     ' Each byte becomes exactly one character, so the string length equals the
                     ' marshalled size and field offsets match string positions.
                     Return ByteArrayToString(localbuffer)

@@ -66,9 +66,12 @@ Partial Public Class PERPAY
                     AllocSize = System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1
                     Dim buffer(AllocSize) As Byte
                     Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(j)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myIntPtr, buffer, 0, j)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myIntPtr, buffer, 0, j)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    End Try
 
                     AsString = ByteArrayToString(buffer)
 
@@ -185,9 +188,12 @@ Partial Public Class PERPAY
                     AllocSize = System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1
                     Dim buffer(AllocSize) As Byte
                     Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(j)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myIntPtr, buffer, 0, j)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myIntPtr, buffer, 0, j)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    End Try
 
                     AsString = ByteArrayToString(buffer)
 

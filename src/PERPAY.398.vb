@@ -250,9 +250,12 @@ Partial Public Class PERPAY
                     size = Marshal.SizeOf(Me)  'Get the array size
                     byteArray = New Byte(Marshal.SizeOf(Me) - 1) {}  'Resize the array
                     Dim ptr As System.IntPtr = Marshal.AllocHGlobal(size) 'Allocate the memory
-                    Marshal.StructureToPtr(Me, ptr, True)   'Copy from structure to pointer
-                    Marshal.Copy(ptr, byteArray, 0, size)   'Copy from pointer to byte array
-                    Marshal.FreeHGlobal(ptr)    'Release the memory
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)   'Copy from structure to pointer
+                        Marshal.Copy(ptr, byteArray, 0, size)   'Copy from pointer to byte array
+                    Finally
+                        Marshal.FreeHGlobal(ptr)    'Release the memory
+                    End Try
                     ' Each marshaled byte becomes one character, so the returned string length
                     ' equals the layout size.
                     Return ByteArrayToString(byteArray)
@@ -302,9 +305,12 @@ Partial Public Class PERPAY
                     size = Marshal.SizeOf(Me)  'Get the array size
                     byteArray = New Byte(Marshal.SizeOf(Me) - 1) {}  'Resize the array
                     Dim ptr As System.IntPtr = Marshal.AllocHGlobal(size) 'Allocate the memory
-                    Marshal.StructureToPtr(Me, ptr, True)   'Copy from structure to pointer
-                    Marshal.Copy(ptr, byteArray, 0, size)   'Copy from pointer to byte array
-                    Marshal.FreeHGlobal(ptr)    'Release the memory
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)   'Copy from structure to pointer
+                        Marshal.Copy(ptr, byteArray, 0, size)   'Copy from pointer to byte array
+                    Finally
+                        Marshal.FreeHGlobal(ptr)    'Release the memory
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch excpError As System.Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>PHST_D_FORMAT.  message>" & excpError.Message.ToString & "<stacktrace>" & excpError.StackTrace.ToString)

@@ -173,9 +173,12 @@ Partial Public Class PERPAY
                     ' StructureToPtr copies each Char array into its fixed slot in the unmanaged
                     ' buffer. The bytes are then copied back into arr so the buffer can be
                     ' released before the text is built.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     ' MsgBox blocks until the user closes it, and only then is the

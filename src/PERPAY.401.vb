@@ -293,9 +293,12 @@ Partial Public Class PERPAY
                Dim str As IntPtr = Marshal.AllocHGlobal(objectlength)
                ' The fields are written into unmanaged memory as ANSI bytes, so the buffer holds
                ' the record in its on-disk form.
-               Marshal.StructureToPtr(Me, str, True)
-               Marshal.Copy(str, bytearr, 0, objectlength)
-               Marshal.FreeHGlobal(str)
+               Try
+                  Marshal.StructureToPtr(Me, str, True)
+                  Marshal.Copy(str, bytearr, 0, objectlength)
+               Finally
+                  Marshal.FreeHGlobal(str)
+               End Try
                ' One character per byte, so the string length equals the record width.
                AsString = ByteArrayToString(bytearr)
             Catch ex As Exception

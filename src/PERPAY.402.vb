@@ -876,10 +876,13 @@ Partial Public Class PERPAY
                     ' This is where each Char is narrowed to an ANSI byte. A character the
                     ' code page cannot represent may come back as a different character after
                     ' a round trip.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myPtr, myBuffer, 0, mybufferSize)
-                    ' Freed before the conversion below, which works only on the managed copy.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myPtr, myBuffer, 0, mybufferSize)
+                        ' Freed before the conversion below, which works only on the managed copy.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myPtr)
+                    End Try
                     ' Each byte becomes one character, so the string length equals the record
                     ' length.
                     Dim myString As String = ByteArrayToString(myBuffer)

@@ -243,9 +243,12 @@ Partial Public Class PERPAY
                     ' The array is sized to match arraySize, so Copy fills it exactly.
                     Dim theArray(Marshal.SizeOf(Me) - 1) As [Byte]
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(arraySize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, theArray, 0, arraySize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, theArray, 0, arraySize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(theArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>PHST_M_DI_FORMAT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

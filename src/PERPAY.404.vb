@@ -19,9 +19,12 @@ Partial Public Class PERPAY
 
                 ' The unmanaged buffer is freed only after Copy has taken the bytes out, so the
                 ' free must stay after the copy.
-                System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                System.Runtime.InteropServices.Marshal.Copy(ptr, a, 0, size)
-                System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                Try
+                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                    System.Runtime.InteropServices.Marshal.Copy(ptr, a, 0, size)
+                Finally
+                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                End Try
 
                 AsString = ByteArrayToString(a)
             Catch ex As Exception

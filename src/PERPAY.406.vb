@@ -29,11 +29,14 @@ Partial Public Class PERPAY
                     Dim TempBytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim AllocArea As IntPtr = Marshal.AllocHGlobal(ByteCnt)
 
-                    Marshal.StructureToPtr(CType(Me, HPStruct), AllocArea, True)
-                    Marshal.Copy(AllocArea, TempBytes, 0, ByteCnt)
-                    ' The unmanaged buffer is released only after its bytes have been copied into
-                    ' TempBytes.
-                    Marshal.FreeHGlobal(AllocArea)
+                    Try
+                        Marshal.StructureToPtr(CType(Me, HPStruct), AllocArea, True)
+                        Marshal.Copy(AllocArea, TempBytes, 0, ByteCnt)
+                        ' The unmanaged buffer is released only after its bytes have been copied into
+                        ' TempBytes.
+                    Finally
+                        Marshal.FreeHGlobal(AllocArea)
+                    End Try
                     Return ByteArrayToString(TempBytes)
                 Catch e As Exception
                     ' The dialog blocks until dismissed. The error is then raised again as an
@@ -139,9 +142,12 @@ Partial Public Class PERPAY
                     Dim TempBytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim AllocArea As IntPtr = Marshal.AllocHGlobal(ByteCnt)
 
-                    Marshal.StructureToPtr(CType(Me, QDBIStruct), AllocArea, True)
-                    Marshal.Copy(AllocArea, TempBytes, 0, ByteCnt)
-                    Marshal.FreeHGlobal(AllocArea)
+                    Try
+                        Marshal.StructureToPtr(CType(Me, QDBIStruct), AllocArea, True)
+                        Marshal.Copy(AllocArea, TempBytes, 0, ByteCnt)
+                    Finally
+                        Marshal.FreeHGlobal(AllocArea)
+                    End Try
                     Return ByteArrayToString(TempBytes)
                 Catch e As Exception
                     MsgBox("Error in Internal " & "AsString.  " & _

@@ -333,11 +333,14 @@ Partial Public Class PERPAY
           ' StructureToPtr converts each Char to a byte in the system ANSI code page. A character
           ' with no mapping in that page does not survive the round trip. Each array must hold at
           ' least its SizeConst elements; a shorter array makes the marshaler throw.
-          Marshal.StructureToPtr(Me, ptr, True)
-          Marshal.Copy(ptr, arr, 0, iLen)
-          ' The buffer is released only after Marshal.Copy has taken its bytes into arr. Freeing
-          ' it earlier would copy from released memory.
-          Marshal.FreeHGlobal(ptr)
+          Try
+            Marshal.StructureToPtr(Me, ptr, True)
+            Marshal.Copy(ptr, arr, 0, iLen)
+            ' The buffer is released only after Marshal.Copy has taken its bytes into arr. Freeing
+            ' it earlier would copy from released memory.
+          Finally
+            Marshal.FreeHGlobal(ptr)
+          End Try
           ' Each byte becomes one character, so offsets in the returned string equal the byte
           ' offsets listed on the fields.
           Return ByteArrayToString(arr)
@@ -599,10 +602,13 @@ Partial Public Class PERPAY
           Dim ptr As IntPtr = Marshal.AllocHGlobal(iLen)
           ' Each array must hold at least its SizeConst elements for StructureToPtr to marshal it.
           ' Characters outside the system ANSI code page do not round-trip.
-          Marshal.StructureToPtr(Me, ptr, True)
-          Marshal.Copy(ptr, arr, 0, iLen)
-          ' The buffer is freed only after its bytes are copied into arr.
-          Marshal.FreeHGlobal(ptr)
+          Try
+            Marshal.StructureToPtr(Me, ptr, True)
+            Marshal.Copy(ptr, arr, 0, iLen)
+            ' The buffer is freed only after its bytes are copied into arr.
+          Finally
+            Marshal.FreeHGlobal(ptr)
+          End Try
           Return ByteArrayToString(arr)
         Catch ex As Exception
           ' The message box blocks until dismissed. The ApplicationException that follows carries

@@ -131,9 +131,12 @@ Partial Public Class PERPAY
                     Dim readLen As Integer = Marshal.SizeOf(Me)
                     Dim buffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(readLen)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, buffer, 0, readLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, buffer, 0, readLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(buffer)
                 Catch ex As Exception
                     ' MsgBox waits until the user closes it, so the exception below is raised only

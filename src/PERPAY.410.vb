@@ -207,9 +207,12 @@ Partial Public Class PERPAY
                     Dim array((Marshal.SizeOf(Me) - 1)) As Byte
                     Dim structureHandle As IntPtr = Marshal.AllocHGlobal(size)
 
-                    Marshal.StructureToPtr(Me, structureHandle, True)
-                    Marshal.Copy(structureHandle, array, 0, size)
-                    Marshal.FreeHGlobal(structureHandle)
+                    Try
+                        Marshal.StructureToPtr(Me, structureHandle, True)
+                        Marshal.Copy(structureHandle, array, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(structureHandle)
+                    End Try
                     AsString = ByteArrayToString(array)
                 Catch ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>PYH_D_CL_SENIORITY.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

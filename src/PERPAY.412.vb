@@ -112,9 +112,12 @@ Partial Public Class PERPAY
 
                     Dim nPtr As IntPtr = Marshal.AllocHGlobal(Size)
 
-                    Marshal.StructureToPtr(Me, nPtr, True)
-                    Marshal.Copy(nPtr, bytArray, 0, Size)
-                    Marshal.FreeHGlobal(nPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, nPtr, True)
+                        Marshal.Copy(nPtr, bytArray, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(nPtr)
+                    End Try
 
                     ' Each byte becomes one character, so the returned string is as long as the
                     ' marshalled record.

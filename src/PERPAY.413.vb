@@ -81,11 +81,14 @@ Partial Public Class PERPAY
                     Dim intSize As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(intSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, intSize)
-                    ' The unmanaged copy is freed before conversion, and only the managed byte
-                    ' array is used after this point.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, intSize)
+                        ' The unmanaged copy is freed before conversion, and only the managed byte
+                        ' array is used after this point.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                     'Handle Exception
                 Catch ex As Exception

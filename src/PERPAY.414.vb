@@ -49,9 +49,12 @@ Partial Public Class PERPAY
                     iSize = Marshal.SizeOf(Me)
                     ReDim formattedStream(Marshal.SizeOf(Me) - 1)
                     intPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, intPtr, True)
-                    Marshal.Copy(intPtr, formattedStream, 0, iSize)
-                    Marshal.FreeHGlobal(intPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, intPtr, True)
+                        Marshal.Copy(intPtr, formattedStream, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(intPtr)
+                    End Try
                     ' One byte becomes one character, so the record width in characters equals
                     ' the marshaled size in bytes.
                     sRtn = ByteArrayToString(formattedStream)
@@ -164,9 +167,12 @@ Partial Public Class PERPAY
                     iSize = Marshal.SizeOf(Me)
                     ReDim formattedStream(Marshal.SizeOf(Me) - 1)
                     intPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, intPtr, True)
-                    Marshal.Copy(intPtr, formattedStream, 0, iSize)
-                    Marshal.FreeHGlobal(intPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, intPtr, True)
+                        Marshal.Copy(intPtr, formattedStream, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(intPtr)
+                    End Try
                     sRtn = ByteArrayToString(formattedStream)
                     Return sRtn
                 Catch ex As Exception

@@ -60,11 +60,14 @@ Partial Public Class PERPAY
                     Dim p As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(StrLen)
                     ' StructureToPtr writes the fixed 98-byte layout into unmanaged memory so the
                     ' record bytes can be copied out in field order.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
-                    Runtime.InteropServices.Marshal.Copy(p, b, 0, StrLen)
-                    ' The unmanaged buffer is released before the bytes are turned into text,
-                    ' because the managed copy in b is all that is needed.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
+                        Runtime.InteropServices.Marshal.Copy(p, b, 0, StrLen)
+                        ' The unmanaged buffer is released before the bytes are turned into text,
+                        ' because the managed copy in b is all that is needed.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                    End Try
                     ' Each byte becomes one character, so the returned string is always 98
                     ' characters long.
                     AsString = ByteArrayToString(b)
@@ -187,9 +190,12 @@ Partial Public Class PERPAY
                     Dim StrLen As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim b(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim p As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(StrLen)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
-                    Runtime.InteropServices.Marshal.Copy(p, b, 0, StrLen)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
+                        Runtime.InteropServices.Marshal.Copy(p, b, 0, StrLen)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                    End Try
                     ' The result is always 115 characters, one per byte of the record.
                     AsString = ByteArrayToString(b)
                 Catch ex As Exception

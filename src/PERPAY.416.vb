@@ -61,9 +61,12 @@ Partial Public Class PERPAY
                     Dim mybyte(Marshal.SizeOf(Me) - 1) As Byte
                     Dim IntPointer As IntPtr
                     IntPointer = Marshal.AllocHGlobal(mysize)
-                    Marshal.StructureToPtr(Me, IntPointer, True)
-                    Marshal.Copy(IntPointer, mybyte, 0, mysize)
-                    Marshal.FreeHGlobal(IntPointer)
+                    Try
+                        Marshal.StructureToPtr(Me, IntPointer, True)
+                        Marshal.Copy(IntPointer, mybyte, 0, mysize)
+                    Finally
+                        Marshal.FreeHGlobal(IntPointer)
+                    End Try
                     AsString = ByteArrayToString(mybyte)
                 Catch ex As Exception
                     ' The error is shown to the user and then rethrown with the original message

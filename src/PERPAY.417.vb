@@ -42,9 +42,12 @@ Partial Public Class PERPAY
                     iSize = Marshal.SizeOf(Me)
                     Dim data(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, data, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, data, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(data)
                 Catch exp As Exception
                     ' The box is shown before the throw, so each failure waits for the user. The
@@ -327,9 +330,12 @@ Partial Public Class PERPAY
                     ' The record passes through unmanaged memory so the returned text matches the
                     ' 1478-byte layout byte for byte.
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, data, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, data, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(data)
                 Catch exp As Exception
                     ' The box is shown before the throw, so each failure waits for the user. The

@@ -27,11 +27,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iLen)
                     ' allocate unmanaged memory to hold the struct
                     ' copy the struct to unmanaged memory
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' copy the struct from unmanaged memory to the byte array
-                    Marshal.Copy(ptr, buffer, 0, iLen)
-                    ' free the unmanaged memory buffer
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' copy the struct from unmanaged memory to the byte array
+                        Marshal.Copy(ptr, buffer, 0, iLen)
+                        ' free the unmanaged memory buffer
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Convert byte array to string
                     oRetString = ByteArrayToString(buffer)
                 Catch ex As Exception
@@ -153,11 +156,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iLen)
                     ' allocate unmanaged memory to hold the struct
                     ' copy the struct to unmanaged memory
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' copy the struct from unmanaged memory to the byte array
-                    Marshal.Copy(ptr, buffer, 0, iLen)
-                    ' free the unmanaged memory buffer
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' copy the struct from unmanaged memory to the byte array
+                        Marshal.Copy(ptr, buffer, 0, iLen)
+                        ' free the unmanaged memory buffer
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Convert byte array to string
                     oRetString = ByteArrayToString(buffer)
                 Catch ex As Exception

@@ -182,11 +182,14 @@ Partial Public Class PERPAY
                     ptrItem = Marshal.AllocHGlobal(lSize)
                     ' Each array is written as its declared sizeconst count of one-byte ANSI
                     ' characters, in declaration order.
-                    Marshal.StructureToPtr(Me, ptrItem, True)
-                    ' The buffer is copied out before it is freed on the next line, so the
-                    ' returned text does not depend on the unmanaged memory.
-                    Marshal.Copy(ptrItem, byteArray, 0, lSize)
-                    Marshal.FreeHGlobal(ptrItem)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrItem, True)
+                        ' The buffer is copied out before it is freed on the next line, so the
+                        ' returned text does not depend on the unmanaged memory.
+                        Marshal.Copy(ptrItem, byteArray, 0, lSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrItem)
+                    End Try
                     ' Each byte becomes exactly one character, so the string length equals the
                     ' record width.
                     AsString = ByteArrayToString(byteArray)

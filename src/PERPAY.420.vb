@@ -68,9 +68,12 @@ Partial Public Class PERPAY
                     Dim hpArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim p As IntPtr = Marshal.AllocHGlobal(hpSize)
 
-                    Marshal.StructureToPtr(Me, p, True)
-                    Marshal.Copy(p, hpArray, 0, hpSize)
-                    Marshal.FreeHGlobal(p)
+                    Try
+                        Marshal.StructureToPtr(Me, p, True)
+                        Marshal.Copy(p, hpArray, 0, hpSize)
+                    Finally
+                        Marshal.FreeHGlobal(p)
+                    End Try
 
                     AsString = ByteArrayToString(hpArray)
                 Catch ex As Exception
@@ -343,11 +346,14 @@ Partial Public Class PERPAY
 
                     ' StructureToPtr writes the fixed-size Char arrays inline, so the unmanaged
                     ' block holds exactly hpSize bytes in field order.
-                    Marshal.StructureToPtr(Me, p, True)
-                    Marshal.Copy(p, hpArray, 0, hpSize)
-                    ' The block is freed only after its bytes have been copied into the managed
-                    ' array.
-                    Marshal.FreeHGlobal(p)
+                    Try
+                        Marshal.StructureToPtr(Me, p, True)
+                        Marshal.Copy(p, hpArray, 0, hpSize)
+                        ' The block is freed only after its bytes have been copied into the managed
+                        ' array.
+                    Finally
+                        Marshal.FreeHGlobal(p)
+                    End Try
 
                     AsString = ByteArrayToString(hpArray)
                 Catch ex As Exception
@@ -438,9 +444,12 @@ Partial Public Class PERPAY
                     Dim hpArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim p As IntPtr = Marshal.AllocHGlobal(hpSize)
 
-                    Marshal.StructureToPtr(Me, p, True)
-                    Marshal.Copy(p, hpArray, 0, hpSize)
-                    Marshal.FreeHGlobal(p)
+                    Try
+                        Marshal.StructureToPtr(Me, p, True)
+                        Marshal.Copy(p, hpArray, 0, hpSize)
+                    Finally
+                        Marshal.FreeHGlobal(p)
+                    End Try
 
                     ' The record comes back as one character per marshalled byte, 2592 characters
                     ' for this layout.

@@ -292,10 +292,13 @@ Partial Public Class PERPAY
                     Dim b(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(ss)
 
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes must be copied out before FreeHGlobal below releases the buffer.
-                    Marshal.Copy(ptr, b, 0, ss)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes must be copied out before FreeHGlobal below releases the buffer.
+                        Marshal.Copy(ptr, b, 0, ss)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(b)
                 Catch ex As Exception
@@ -373,9 +376,12 @@ Partial Public Class PERPAY
                     Dim b(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(ss)
 
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, b, 0, ss)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, b, 0, ss)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(b)
                 Catch ex As Exception

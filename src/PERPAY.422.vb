@@ -299,11 +299,14 @@ Partial Public Class PERPAY
                     ptrBuffer = System.Runtime.InteropServices.Marshal.AllocHGlobal(lngSize)
 
                     'Copy the structure from managed memory to unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptrBuffer, True)
-                    ' The managed copy is what becomes the string. The unmanaged block is freed
-                    ' right after.
-                    Marshal.Copy(ptrBuffer, byteArray, 0, lngSize)
-                    Marshal.FreeHGlobal(ptrBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrBuffer, True)
+                        ' The managed copy is what becomes the string. The unmanaged block is freed
+                        ' right after.
+                        Marshal.Copy(ptrBuffer, byteArray, 0, lngSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrBuffer)
+                    End Try
 
                     'convert byte array to string
                     Return ByteArrayToString(byteArray)
@@ -408,9 +411,12 @@ Partial Public Class PERPAY
                     ptrBuffer = System.Runtime.InteropServices.Marshal.AllocHGlobal(lngSize)
 
                     'Copy the structure from managed memory to unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptrBuffer, True)
-                    Marshal.Copy(ptrBuffer, byteArray, 0, lngSize)
-                    Marshal.FreeHGlobal(ptrBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrBuffer, True)
+                        Marshal.Copy(ptrBuffer, byteArray, 0, lngSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrBuffer)
+                    End Try
 
                     'convert byte array to string
                     Return ByteArrayToString(byteArray)

@@ -122,11 +122,14 @@ Partial Public Class PERPAY
 
                     tPtr = Marshal.AllocHGlobal(I1)
 
-                    Marshal.StructureToPtr(Me, tPtr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, tPtr, True)
 
-                    Marshal.Copy(tPtr, btArray, 0, I1)
+                        Marshal.Copy(tPtr, btArray, 0, I1)
 
-                    Marshal.FreeHGlobal(tPtr)
+                    Finally
+                        Marshal.FreeHGlobal(tPtr)
+                    End Try
 
                     ' ByteArrayToString keeps one byte per character, which is the form FromString
                     ' reads back.
@@ -303,11 +306,14 @@ Partial Public Class PERPAY
 
                     tPtr = Marshal.AllocHGlobal(I1)
 
-                    Marshal.StructureToPtr(Me, tPtr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, tPtr, True)
 
-                    Marshal.Copy(tPtr, btArray, 0, I1)
+                        Marshal.Copy(tPtr, btArray, 0, I1)
 
-                    Marshal.FreeHGlobal(tPtr)
+                    Finally
+                        Marshal.FreeHGlobal(tPtr)
+                    End Try
 
                     ' ByteArrayToString keeps one byte per character, which is the form FromString
                     ' reads back.

@@ -299,13 +299,16 @@ Partial Public Class PERPAY
                     ptr = Marshal.AllocHGlobal(size)
 
                     'Copy the whole structure to the global heap
-                    Marshal.StructureToPtr(Me, ptr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
 
-                    'Now copy into our byte array
-                    Marshal.Copy(ptr, byteArray, 0, size)
+                        'Now copy into our byte array
+                        Marshal.Copy(ptr, byteArray, 0, size)
 
-                    'Now free the memory allocated
-                    Marshal.FreeHGlobal(ptr)
+                        'Now free the memory allocated
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     'Return our converted structure
                     AsString = ByteArrayToString(byteArray)

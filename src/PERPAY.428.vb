@@ -75,9 +75,12 @@ Partial Public Class PERPAY
                     iSize = Marshal.SizeOf(Me)
                     ReDim Bytes(Marshal.SizeOf(Me) - 1)
                     data = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, data, True)
-                    Marshal.Copy(data, Bytes, 0, iSize)
-                    Marshal.FreeHGlobal(data)
+                    Try
+                        Marshal.StructureToPtr(Me, data, True)
+                        Marshal.Copy(data, Bytes, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(data)
+                    End Try
                     AsString = ByteArrayToString(Bytes)
                 Catch Exp As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>RET_EDITS.  message>" & Exp.Message.ToString & "<stacktrace>" & Exp.StackTrace.ToString)
@@ -221,9 +224,12 @@ Partial Public Class PERPAY
                     iSize = Marshal.SizeOf(Me)
                     ReDim Bytes(Marshal.SizeOf(Me) - 1)
                     data = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, data, True)
-                    Marshal.Copy(data, Bytes, 0, iSize)
-                    Marshal.FreeHGlobal(data)
+                    Try
+                        Marshal.StructureToPtr(Me, data, True)
+                        Marshal.Copy(data, Bytes, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(data)
+                    End Try
                     AsString = ByteArrayToString(Bytes)
                 Catch Exp As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>RET_MASTER.  message>" & Exp.Message.ToString & "<stacktrace>" & Exp.StackTrace.ToString)

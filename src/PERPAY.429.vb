@@ -32,9 +32,12 @@ Partial Public Class PERPAY
                     Dim mySize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim myBytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(mySize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-                    Runtime.InteropServices.Marshal.Copy(myIntPtr, myBytes, 0, mySize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
+                        Runtime.InteropServices.Marshal.Copy(myIntPtr, myBytes, 0, mySize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
+                    End Try
                     ' Each byte becomes exactly one character, so the string length equals the
                     ' marshalled size.
                     AsString = ByteArrayToString(myBytes)

@@ -117,9 +117,12 @@ Partial Public Class PERPAY
           Dim size As Integer = Marshal.SizeOf(Me)
           Dim byteArray(0 To Marshal.SizeOf(Me) - 1) As Byte
           Dim pointer As IntPtr = Marshal.AllocHGlobal(size)
-          Marshal.StructureToPtr(Me, pointer, True)
-          Marshal.Copy(pointer, byteArray, 0, size)
-          Marshal.FreeHGlobal(pointer)
+          Try
+            Marshal.StructureToPtr(Me, pointer, True)
+            Marshal.Copy(pointer, byteArray, 0, size)
+          Finally
+            Marshal.FreeHGlobal(pointer)
+          End Try
           Return (ByteArrayToString(byteArray))
         Catch exception As Exception
           MsgBox("Error in Internal AsString.  Class>PERPAY and structure>STRS.  message>" + exception.Message.ToString + "<stacktrace>" + exception.StackTrace.ToString)
@@ -205,9 +208,12 @@ Partial Public Class PERPAY
           Dim size As Integer = Marshal.SizeOf(Me)
           Dim byteArray(0 To Marshal.SizeOf(Me) - 1) As Byte
           Dim pointer As IntPtr = Marshal.AllocHGlobal(size)
-          Marshal.StructureToPtr(Me, pointer, True)
-          Marshal.Copy(pointer, byteArray, 0, size)
-          Marshal.FreeHGlobal(pointer)
+          Try
+            Marshal.StructureToPtr(Me, pointer, True)
+            Marshal.Copy(pointer, byteArray, 0, size)
+          Finally
+            Marshal.FreeHGlobal(pointer)
+          End Try
           Return (ByteArrayToString(byteArray))
         Catch exception As Exception
           MsgBox("Error in Internal AsString.  Class>PERPAY and structure>STRS.  message>" + exception.Message.ToString + "<stacktrace>" + exception.StackTrace.ToString)

@@ -41,9 +41,12 @@ Partial Public Class PERPAY
                Dim bytearr(Marshal.SizeOf(Me) - 1) As Byte
                Dim ptr As IntPtr
                ptr = Marshal.AllocHGlobal(ByteLen)
-               Marshal.StructureToPtr(Me, ptr, True)
-               Marshal.Copy(ptr, bytearr, 0, ByteLen)
-               Marshal.FreeHGlobal(ptr)
+               Try
+                  Marshal.StructureToPtr(Me, ptr, True)
+                  Marshal.Copy(ptr, bytearr, 0, ByteLen)
+               Finally
+                  Marshal.FreeHGlobal(ptr)
+               End Try
                ' Each byte becomes one char through Chr, so the string length equals the record
                ' length, 48 here. Bytes above 127 map through the ANSI code page, as packed
                ' numeric bytes can.
@@ -127,9 +130,12 @@ Partial Public Class PERPAY
                Dim bytearr(Marshal.SizeOf(Me) - 1) As Byte
                Dim ptr As IntPtr
                ptr = Marshal.AllocHGlobal(ByteLen)
-               Marshal.StructureToPtr(Me, ptr, True)
-               Marshal.Copy(ptr, bytearr, 0, ByteLen)
-               Marshal.FreeHGlobal(ptr)
+               Try
+                  Marshal.StructureToPtr(Me, ptr, True)
+                  Marshal.Copy(ptr, bytearr, 0, ByteLen)
+               Finally
+                  Marshal.FreeHGlobal(ptr)
+               End Try
                AsString = ByteArrayToString(bytearr)
             Catch ex As Exception
                MsgBox("Error in Internal AsString.  Class>PERPAY and structure>STT_D_ABSENCE_TYPE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

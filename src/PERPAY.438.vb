@@ -165,11 +165,14 @@ Partial Public Class PERPAY
                     Dim Arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr
                     ptr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Arr, 0, size)
-                    ' The unmanaged buffer belongs to this method. It is freed once its bytes have
-                    ' been copied into Arr.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Arr, 0, size)
+                        ' The unmanaged buffer belongs to this method. It is freed once its bytes have
+                        ' been copied into Arr.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXCAPERS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -278,9 +281,12 @@ Partial Public Class PERPAY
                     Dim Arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr
                     ptr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXCAPERS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -34,11 +34,14 @@ Partial Public Class PERPAY
                     Dim Ptr As IntPtr = Marshal.AllocHGlobal(Size)
                     ' The record is built in unmanaged memory and copied back, because the
                     ' marshaled byte layout exists only there.
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, Arr, 0, Size)
-                    ' The buffer is freed before the string is built, so nothing unmanaged is
-                    ' still held when ByteArrayToString runs.
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, Arr, 0, Size)
+                        ' The buffer is freed before the string is built, so nothing unmanaged is
+                        ' still held when ByteArrayToString runs.
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
                 Catch ex As Exception
                     ' The user sees a dialog before the caller receives the ApplicationException.
@@ -129,9 +132,12 @@ Partial Public Class PERPAY
                     ' Same steps as HPStruct.AsString, applied to the 86-byte QDBI record.
                     Dim Arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim Ptr As IntPtr = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, Arr, 0, Size)
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, Arr, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXCARS.  message>" + ex.Message.ToString() + "<stacktrace>" + ex.StackTrace.ToString())

@@ -21,11 +21,14 @@ Partial Public Class PERPAY
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim p As IntPtr = Marshal.AllocHGlobal(size)
 
-                    Marshal.StructureToPtr(Me, p, True)
-                    ' The bytes must be copied out before FreeHGlobal on the next line releases
-                    ' the buffer.
-                    Marshal.Copy(p, arr, 0, size)
-                    Marshal.FreeHGlobal(p)
+                    Try
+                        Marshal.StructureToPtr(Me, p, True)
+                        ' The bytes must be copied out before FreeHGlobal on the next line releases
+                        ' the buffer.
+                        Marshal.Copy(p, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(p)
+                    End Try
                     ' The string has exactly one character per byte, so its length equals the
                     ' marshalled record size.
                     result = ByteArrayToString(arr)

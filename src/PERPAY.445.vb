@@ -22,9 +22,12 @@ Partial Public Class PERPAY
 
                     ' StructureToPtr writes the fields in their marshaled layout, so the string
                     ' follows that layout and not managed field order.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & "PERPAY" & " and structure>" & "TXCASTRH" & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString())

@@ -29,11 +29,14 @@ Partial Public Class PERPAY
 					Dim bArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim iPointer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(objSize)
 
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, iPointer, True)
-					System.Runtime.InteropServices.Marshal.Copy(iPointer, bArray, 0, objSize)
-					' The unmanaged block is freed only after its bytes are in bArray. An
-					' exception before this line skips the free.
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(iPointer)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, iPointer, True)
+						System.Runtime.InteropServices.Marshal.Copy(iPointer, bArray, 0, objSize)
+						' The unmanaged block is freed only after its bytes are in bArray. An
+						' exception before this line skips the free.
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(iPointer)
+					End Try
 
 					AsString = ByteArrayToString(bArray)
 

@@ -260,11 +260,14 @@ Partial Public Class PERPAY
                     ptr = Marshal.AllocHGlobal(intLen)
                     ' Each array field fills its SizeConst-byte slot in declaration order, so the
                     ' copied bytes follow the offsets given on the fields.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, barr, 0, intLen)
-                    ' The unmanaged buffer can be freed here because barr already holds its own
-                    ' copy of the bytes.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, barr, 0, intLen)
+                        ' The unmanaged buffer can be freed here because barr already holds its own
+                        ' copy of the bytes.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(barr)
                 Catch e As System.Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>BENEFIT_DEF.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

@@ -187,11 +187,14 @@ Partial Public Class PERPAY
                     ' elements as the record has bytes.
                     Dim bytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim pStr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(qdbiSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pStr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(pStr, bytes, 0, qdbiSize)
-                    ' The buffer is freed only after Copy has taken the bytes. Freeing it earlier
-                    ' would leave Copy reading released memory.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pStr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pStr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(pStr, bytes, 0, qdbiSize)
+                        ' The buffer is freed only after Copy has taken the bytes. Freeing it earlier
+                        ' would leave Copy reading released memory.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pStr)
+                    End Try
                     ' Each byte becomes one character, so the returned string is as long as the
                     ' record, 366 characters.
                     Return QDBIStruct.ByteArrayToString(bytes)

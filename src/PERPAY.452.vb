@@ -54,11 +54,14 @@ Partial Public Class PERPAY
                     Dim pointer As IntPtr = Marshal.AllocHGlobal(structSize)
 
                     'copy structure to allocated memory
-                    Marshal.StructureToPtr(Of QDBIStruct)(Me, pointer, True)
-                    'copy allocated unmanaged memory to managed byte array
-                    Marshal.Copy(pointer, bytearray, 0, structSize)
-                    'free up the unmanaged memory which was allocated above
-                    Marshal.FreeHGlobal(pointer)
+                    Try
+                        Marshal.StructureToPtr(Of QDBIStruct)(Me, pointer, True)
+                        'copy allocated unmanaged memory to managed byte array
+                        Marshal.Copy(pointer, bytearray, 0, structSize)
+                        'free up the unmanaged memory which was allocated above
+                    Finally
+                        Marshal.FreeHGlobal(pointer)
+                    End Try
 
                     ' One byte maps to one character, so the string length equals structSize.
                     Return ByteArrayToString(bytearray)

@@ -21,11 +21,14 @@ Partial Public Class PERPAY
 
                     ' The buffer from AllocHGlobal holds exactly Marshal.SizeOf(Me) bytes, the
                     ' size StructureToPtr writes into it.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, dataAsBytes, 0, dataLength)
-                    ' The bytes have already been copied to the managed array, so the
-                    ' unmanaged buffer can be released before converting them.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, dataAsBytes, 0, dataLength)
+                        ' The bytes have already been copied to the managed array, so the
+                        ' unmanaged buffer can be released before converting them.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     retstr = ByteArrayToString(dataAsBytes)
                     Return retstr
                 Catch ex As Exception

@@ -60,11 +60,14 @@ Partial Public Class PERPAY
 
                     ' The structure is copied to unmanaged memory first, because that memory holds
                     ' the packed layout rather than the managed array references.
-                    Marshal.StructureToPtr(Me, ptrMyStructure, True)
-                    Marshal.Copy(ptrMyStructure, myByteArray, 0, qdbiSize)
-                    ' The bytes are already in myByteArray, so the unmanaged copy can be freed
-                    ' before the string is built.
-                    Marshal.FreeHGlobal(ptrMyStructure)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrMyStructure, True)
+                        Marshal.Copy(ptrMyStructure, myByteArray, 0, qdbiSize)
+                        ' The bytes are already in myByteArray, so the unmanaged copy can be freed
+                        ' before the string is built.
+                    Finally
+                        Marshal.FreeHGlobal(ptrMyStructure)
+                    End Try
 
                     ' Each byte becomes one character, so the string is as long as the packed
                     ' record.

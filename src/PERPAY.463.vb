@@ -52,9 +52,12 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' The marshaller pads or cuts each array to its SizeConst, so every field
                     ' lands at its fixed offset.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Bbuffer, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Bbuffer, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' The buffer is exactly Marshal.SizeOf bytes long, so the returned string
                     ' always has the full record length.
                     AsString = ByteArrayToString(Bbuffer)
@@ -154,9 +157,12 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim Bbuffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Bbuffer, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Bbuffer, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(Bbuffer)
 
                 Catch ex As Exception

@@ -55,9 +55,12 @@ Partial Public Structure TXI_D_W2_NOPRT_AUTH
 				Dim structSize As Integer = Marshal.SizeOf(Me)
 				Dim bytArray As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
 				Dim p As IntPtr = Marshal.AllocHGlobal(structSize)
-				Marshal.StructureToPtr(Me, p, True)
-				Marshal.Copy(p, bytArray, 0, structSize)
-				Marshal.FreeHGlobal(p)
+				Try
+					Marshal.StructureToPtr(Me, p, True)
+					Marshal.Copy(p, bytArray, 0, structSize)
+				Finally
+					Marshal.FreeHGlobal(p)
+				End Try
 				Return ByteArrayToString(bytArray)
 			Catch e As Exception
 				MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXI_D_W2_NOPRT_AUTH.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

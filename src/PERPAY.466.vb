@@ -65,9 +65,12 @@ Partial Public Class PERPAY
                     ' The unmanaged block is filled from the structure and copied back into the
                     ' managed array before it is freed, so the returned text does not depend on
                     ' that memory.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, a, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, a, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Byte to character goes through Chr, which maps each byte using the current
                     ' ANSI code page.
                     Return ByteArrayToString(a)
@@ -194,9 +197,12 @@ Partial Public Class PERPAY
                     Dim a(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = IntPtr.Zero
                     ptr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, a, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, a, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(a)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXI_D_W2_Record.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

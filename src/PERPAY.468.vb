@@ -31,9 +31,12 @@ Partial Public Class PERPAY
                     ' so the array holds exactly size bytes.
                     Dim bArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim hglobal As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, hglobal, True)
-                    Marshal.Copy(hglobal, bArray, 0, size)
-                    Marshal.FreeHGlobal(hglobal)
+                    Try
+                        Marshal.StructureToPtr(Me, hglobal, True)
+                        Marshal.Copy(hglobal, bArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(hglobal)
+                    End Try
                     Return ByteArrayToString(bArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXI_M_ACA_CLASS_CODE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString, , Nothing)
@@ -174,9 +177,12 @@ Partial Public Class PERPAY
                     ' for the 79-byte record this is bArray(0 To 78).
                     Dim bArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim hglobal As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, hglobal, True)
-                    Marshal.Copy(hglobal, bArray, 0, size)
-                    Marshal.FreeHGlobal(hglobal)
+                    Try
+                        Marshal.StructureToPtr(Me, hglobal, True)
+                        Marshal.Copy(hglobal, bArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(hglobal)
+                    End Try
                     Return ByteArrayToString(bArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXI_M_ACA_CLASS_CODE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString, , Nothing)

@@ -59,11 +59,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(objectSize)
                     ' The buffer was allocated with the structure's own size just above, so
                     ' StructureToPtr fills it exactly.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, objectSize)
-                    ' The bytes are copied out before the buffer is freed; reading the pointer
-                    ' after FreeHGlobal is not valid.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, objectSize)
+                        ' The bytes are copied out before the buffer is freed; reading the pointer
+                        ' after FreeHGlobal is not valid.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
@@ -186,9 +189,12 @@ Partial Public Class PERPAY
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(objectSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, objectSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, objectSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception

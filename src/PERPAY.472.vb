@@ -55,9 +55,12 @@ Partial Public Class PERPAY
                     ' StructureToPtr fails for a ByValArray field whose array length differs from
                     ' its SizeConst, so every field must hold exactly that many characters before
                     ' this call.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pStrData, True)
-                    System.Runtime.InteropServices.Marshal.Copy(pStrData, StrData, 0, buf)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pStrData)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pStrData, True)
+                        System.Runtime.InteropServices.Marshal.Copy(pStrData, StrData, 0, buf)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pStrData)
+                    End Try
                     Return ByteArrayToString(StrData)
                 Catch ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXI_M_ACA_SAF_HARBOR.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -121,9 +124,12 @@ Partial Public Class PERPAY
                     Dim pStrData As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(buf)
                     ' Every Char array has to be exactly its SizeConst long, for example AcaShName
                     ' at 60, or marshaling fails.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pStrData, True)
-                    System.Runtime.InteropServices.Marshal.Copy(pStrData, StrData, 0, buf)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pStrData)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pStrData, True)
+                        System.Runtime.InteropServices.Marshal.Copy(pStrData, StrData, 0, buf)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pStrData)
+                    End Try
                     Return ByteArrayToString(StrData)
                 Catch ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXI_M_ACA_SAF_HARBOR.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -372,9 +378,12 @@ Partial Public Class PERPAY
                     Dim buf As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim StrData(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim pStrData As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(buf)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pStrData, True)
-                    System.Runtime.InteropServices.Marshal.Copy(pStrData, StrData, 0, buf)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pStrData)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pStrData, True)
+                        System.Runtime.InteropServices.Marshal.Copy(pStrData, StrData, 0, buf)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pStrData)
+                    End Try
                     Return ByteArrayToString(StrData)
                 Catch ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXLAERS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

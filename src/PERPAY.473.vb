@@ -82,9 +82,12 @@ Partial Public Class PERPAY
 					Dim Obj As IntPtr = Marshal.AllocHGlobal(size)
 					' Marshalled Char fields take one byte each, so the buffer holds exactly
 					' SizeOf bytes and no more.
-					Marshal.StructureToPtr(Me, Obj, True)
-					Marshal.Copy(Obj, ByteData, 0, size)
-					Marshal.FreeHGlobal(Obj)
+					Try
+						Marshal.StructureToPtr(Me, Obj, True)
+						Marshal.Copy(Obj, ByteData, 0, size)
+					Finally
+						Marshal.FreeHGlobal(Obj)
+					End Try
 					AsString = ByteArrayToString(ByteData)
 				Catch ex As Exception
 					MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXLAERS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString())
@@ -329,11 +332,14 @@ Partial Public Class PERPAY
 					Dim size As Integer = Marshal.SizeOf(Me)
 					ReDim ByteData(Marshal.SizeOf(Me) - 1)
 					Dim Obj As IntPtr = Marshal.AllocHGlobal(size)
-					Marshal.StructureToPtr(Me, Obj, True)
-					Marshal.Copy(Obj, ByteData, 0, size)
-					' The bytes are copied into ByteData before the buffer is freed; swapping
-					' these steps would read released memory.
-					Marshal.FreeHGlobal(Obj)
+					Try
+						Marshal.StructureToPtr(Me, Obj, True)
+						Marshal.Copy(Obj, ByteData, 0, size)
+						' The bytes are copied into ByteData before the buffer is freed; swapping
+						' these steps would read released memory.
+					Finally
+						Marshal.FreeHGlobal(Obj)
+					End Try
 					AsString = ByteArrayToString(ByteData)
 				Catch ex As Exception
 					MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXLALNC.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString())

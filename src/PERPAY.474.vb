@@ -263,9 +263,12 @@ Partial Public Class PERPAY
                     ' layout width, 46 here.
                     Dim b(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrBuff As IntPtr = Marshal.AllocHGlobal(intSize)
-                    Marshal.StructureToPtr(Me, ptrBuff, True)
-                    Marshal.Copy(ptrBuff, b, 0, intSize)
-                    Marshal.FreeHGlobal(ptrBuff)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrBuff, True)
+                        Marshal.Copy(ptrBuff, b, 0, intSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrBuff)
+                    End Try
 
                     Return ByteArrayToString(b)
                 Catch ex As Exception
@@ -384,9 +387,12 @@ Partial Public Class PERPAY
                     Dim intSize As Int32 = Marshal.SizeOf(Me)
                     Dim b(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrBuff As IntPtr = Marshal.AllocHGlobal(intSize)
-                    Marshal.StructureToPtr(Me, ptrBuff, True)
-                    Marshal.Copy(ptrBuff, b, 0, intSize)
-                    Marshal.FreeHGlobal(ptrBuff)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrBuff, True)
+                        Marshal.Copy(ptrBuff, b, 0, intSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrBuff)
+                    End Try
 
                     Return ByteArrayToString(b)
                 Catch ex As Exception

@@ -170,9 +170,12 @@ Partial Public Class PERPAY
                     ReDim RecordAsBytes(Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     RecordPntr = Runtime.InteropServices.Marshal.AllocHGlobal(Size)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, RecordPntr, True)
-                    Runtime.InteropServices.Marshal.Copy(RecordPntr, RecordAsBytes, 0, Size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(RecordPntr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, RecordPntr, True)
+                        Runtime.InteropServices.Marshal.Copy(RecordPntr, RecordAsBytes, 0, Size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(RecordPntr)
+                    End Try
 
                     RtnStr = ByteArrayToString(RecordAsBytes)
 
@@ -257,9 +260,12 @@ Partial Public Class PERPAY
                     ReDim RecordAsBytes(Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     RecordPntr = Runtime.InteropServices.Marshal.AllocHGlobal(Size)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, RecordPntr, True)
-                    Runtime.InteropServices.Marshal.Copy(RecordPntr, RecordAsBytes, 0, Size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(RecordPntr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, RecordPntr, True)
+                        Runtime.InteropServices.Marshal.Copy(RecordPntr, RecordAsBytes, 0, Size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(RecordPntr)
+                    End Try
 
                     RtnStr = ByteArrayToString(RecordAsBytes)
 

@@ -163,9 +163,12 @@ Partial Public Class PERPAY
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(structSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, structSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, structSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXLATRSO.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString())
@@ -246,9 +249,12 @@ Partial Public Class PERPAY
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(structSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, structSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, structSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXLATRSO.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString())

@@ -245,11 +245,14 @@ Partial Public Class PERPAY
                     Dim bytearraysize As Integer = Marshal.SizeOf(Me)
                     Dim theByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim buffer As IntPtr = Marshal.AllocHGlobal(bytearraysize)
-                    Marshal.StructureToPtr(Me, buffer, True)
-                    Marshal.Copy(buffer, theByteArray, 0, bytearraysize)
-                    ' The buffer is released only after Marshal.Copy has finished with it.
-                    ' Moving this line earlier would make the copy read freed memory.
-                    Marshal.FreeHGlobal(buffer)
+                    Try
+                        Marshal.StructureToPtr(Me, buffer, True)
+                        Marshal.Copy(buffer, theByteArray, 0, bytearraysize)
+                        ' The buffer is released only after Marshal.Copy has finished with it.
+                        ' Moving this line earlier would make the copy read freed memory.
+                    Finally
+                        Marshal.FreeHGlobal(buffer)
+                    End Try
                     Return ByteArrayToString(theByteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXLOC36." + "  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

@@ -138,10 +138,13 @@ Partial Public Class PERPAY
                     Dim tIntPtr As System.IntPtr = Nothing
                     Dim tSer(CInt(System.Runtime.InteropServices.Marshal.SizeOf(Me)) - 1) As Byte
                     tIntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(tSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, tIntPtr, True)
-                    ' The bytes must be copied out before FreeHGlobal releases the block.
-                    System.Runtime.InteropServices.Marshal.Copy(tIntPtr, tSer, 0, tSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(tIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, tIntPtr, True)
+                        ' The bytes must be copied out before FreeHGlobal releases the block.
+                        System.Runtime.InteropServices.Marshal.Copy(tIntPtr, tSer, 0, tSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(tIntPtr)
+                    End Try
 
                     ' The resulting string has one character per byte, so for this layout it is
                     ' always 366 characters long.

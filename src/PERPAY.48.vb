@@ -69,11 +69,14 @@ Partial Public Class PERPAY
                     ' for this layout.
                     Dim byHPData(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrHPData As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(strlen)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrHPData, True)
-                    ' The bytes are copied into managed memory before the unmanaged block is freed
-                    ' on the next line, so the array stays valid afterwards.
-                    System.Runtime.InteropServices.Marshal.Copy(ptrHPData, byHPData, 0, strlen)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrHPData)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrHPData, True)
+                        ' The bytes are copied into managed memory before the unmanaged block is freed
+                        ' on the next line, so the array stays valid afterwards.
+                        System.Runtime.InteropServices.Marshal.Copy(ptrHPData, byHPData, 0, strlen)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrHPData)
+                    End Try
                     ' Chr turns each byte into one character, so the returned string has as many
                     ' characters as the record has bytes.
                     Return ByteArrayToString(byHPData)

@@ -48,11 +48,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(bytes)
                     ' Fields are written into the unmanaged block in declared order, each
                     ' padded or cut to its SizeConst width.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, bytes)
-                    ' The block is freed once its bytes are copied into arr. Only the managed
-                    ' copy is used after this.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, bytes)
+                        ' The block is freed once its bytes are copied into arr. Only the managed
+                        ' copy is used after this.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     strTemp = ByteArrayToString(arr)
                 Catch ex As Exception
                     ' The error is shown to the user and then rethrown. Only its message and
@@ -152,9 +155,12 @@ Partial Public Class PERPAY
                     Dim bytes As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(bytes)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, bytes)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, bytes)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     strTemp = ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXMDRET.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -179,11 +179,14 @@ Partial Public Class PERPAY
           Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(size)
           ' StructureToPtr writes every field into unmanaged memory in declaration order,
           ' producing the flat record.
-          Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-          ' Copy must run before FreeHGlobal, because reading ptr after the free would read
-          ' released memory.
-          Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-          Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          Try
+            Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+            ' Copy must run before FreeHGlobal, because reading ptr after the free would read
+            ' released memory.
+            Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
+          Finally
+            Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+          End Try
           ' Each byte becomes one character, so the string has exactly SizeOf(Me) characters and
           ' its column positions equal the byte offsets.
           str = ByteArrayToString(arr)

@@ -206,11 +206,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' The unmanaged copy holds each Char as a single byte, which is what makes the
                     ' byte count equal the record width.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, size)
-                    ' The buffer is freed only after Marshal.Copy has read all of it into the
-                    ' managed array.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, size)
+                        ' The buffer is freed only after Marshal.Copy has read all of it into the
+                        ' managed array.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception

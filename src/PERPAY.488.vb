@@ -94,9 +94,12 @@ Partial Public Class PERPAY
                     Dim QDBI((Marshal.SizeOf(Me) - 1)) As Byte
                     Dim QDBIIntPtr As IntPtr = Marshal.AllocHGlobal(SizeOfQDBIInt)
 
-                    Marshal.StructureToPtr(Me, QDBIIntPtr, True)
-                    Marshal.Copy(QDBIIntPtr, QDBI, 0, SizeOfQDBIInt)
-                    Marshal.FreeHGlobal(QDBIIntPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, QDBIIntPtr, True)
+                        Marshal.Copy(QDBIIntPtr, QDBI, 0, SizeOfQDBIInt)
+                    Finally
+                        Marshal.FreeHGlobal(QDBIIntPtr)
+                    End Try
 
                     Return ByteArrayToString(QDBI)
 

@@ -98,11 +98,14 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim byteArray As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes are copied out in declared field order, so reordering the fields
-                    ' changes the record layout.
-                    Marshal.Copy(ptr, byteArray, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes are copied out in declared field order, so reordering the fields
+                        ' changes the record layout.
+                        Marshal.Copy(ptr, byteArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXSDI05.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -68,11 +68,14 @@ Partial Public Class PERPAY
                     Dim factory As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(factory)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes are copied out before FreeHGlobal, because the unmanaged buffer is
-                    ' invalid once it is freed.
-                    Marshal.Copy(ptr, arr, 0, factory)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes are copied out before FreeHGlobal, because the unmanaged buffer is
+                        ' invalid once it is freed.
+                        Marshal.Copy(ptr, arr, 0, factory)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     ' The dialog is shown first, then an ApplicationException carrying the message
@@ -191,9 +194,12 @@ Partial Public Class PERPAY
                     Dim factory As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(factory)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, factory)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, factory)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXSIT03.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

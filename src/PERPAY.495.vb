@@ -30,10 +30,13 @@ Partial Public Class PERPAY
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(arrSize)
                     ' Every char array must be at its declared SizeConst length before this call.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, arrSize)
-                    ' Freed only after Marshal.Copy has taken the bytes.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, arrSize)
+                        ' Freed only after Marshal.Copy has taken the bytes.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ret = TXSIT05.QDBIStruct.ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXSIT05.  message>" + ex.Message.ToString() + "<stacktrace>" + ex.StackTrace.ToString())
@@ -331,11 +334,14 @@ Partial Public Class PERPAY
                         ' Each char array must hold its full SizeConst count; marshalling rejects
                         ' an embedded array shorter than declared. This is why the public AsString
                         ' pads every text field before calling here.
-                        Marshal.StructureToPtr(Me, ptr, True)
-                        ' The bytes are copied out before FreeHGlobal, because the unmanaged block
-                        ' is no longer valid once freed.
-                        Marshal.Copy(ptr, arr, 0, arrSize)
-                        Marshal.FreeHGlobal(ptr)
+                        Try
+                            Marshal.StructureToPtr(Me, ptr, True)
+                            ' The bytes are copied out before FreeHGlobal, because the unmanaged block
+                            ' is no longer valid once freed.
+                            Marshal.Copy(ptr, arr, 0, arrSize)
+                        Finally
+                            Marshal.FreeHGlobal(ptr)
+                        End Try
                         ' One Char per byte keeps the string length equal to the record size, 50
                         ' characters.
                         ret = TXSIT14.HPStruct.ByteArrayToString(arr)
@@ -454,9 +460,12 @@ Partial Public Class PERPAY
                         Dim arrSize As Integer = Marshal.SizeOf(Me)
                         Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                         Dim ptr As IntPtr = Marshal.AllocHGlobal(arrSize)
-                        Marshal.StructureToPtr(Me, ptr, True)
-                        Marshal.Copy(ptr, arr, 0, arrSize)
-                        Marshal.FreeHGlobal(ptr)
+                        Try
+                            Marshal.StructureToPtr(Me, ptr, True)
+                            Marshal.Copy(ptr, arr, 0, arrSize)
+                        Finally
+                            Marshal.FreeHGlobal(ptr)
+                        End Try
                         ' One Char per byte gives a 70-character string for this layout.
                         ret = TXSIT14.QDBIStruct.ByteArrayToString(arr)
                     Catch ex As Exception

@@ -160,11 +160,14 @@ Partial Public Class PERPAY
                     ptr = Marshal.AllocHGlobal(size)
                     ' The Ansi CharSet writes each Char as one byte, so the buffer holds the
                     ' record in its fixed-width text form.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, db, 0, size)
-                    ' The copy must finish before this free, because it reads from the unmanaged
-                    ' block.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, db, 0, size)
+                        ' The copy must finish before this free, because it reads from the unmanaged
+                        ' block.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(db)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>W2REC21.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

@@ -229,11 +229,14 @@ Partial Public Class PERPAY
                     Dim intsize As Integer = Marshal.SizeOf(Me)
                     Dim AAnsi(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(intsize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The copy must happen before FreeHGlobal, since AAnsi is the only managed
-                    ' view of the marshalled bytes.
-                    Marshal.Copy(ptr, AAnsi, 0, intsize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The copy must happen before FreeHGlobal, since AAnsi is the only managed
+                        ' view of the marshalled bytes.
+                        Marshal.Copy(ptr, AAnsi, 0, intsize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' This returns one character per byte, 146 characters for a full HP record.
                     Return ByteArrayToString(AAnsi)
                 Catch ex As Exception

@@ -127,9 +127,12 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(int)
                     ' The buffer must be freed only after Marshal.Copy has read it, since arr then
                     ' holds the only copy of the record bytes.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, int)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, int)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes one character, so the string has exactly one character per
                     ' byte of layout.
                     Return ByteArrayToString(arr)
@@ -319,9 +322,12 @@ Partial Public Class PERPAY
                     Dim int As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(int)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, int)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, int)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXSIT21.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

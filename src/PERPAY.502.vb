@@ -18,9 +18,12 @@ Partial Public Class PERPAY
                     Dim bPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(nSize)
                     ' The unmanaged block is released only after Copy has taken the bytes, so the
                     ' order StructureToPtr, Copy, FreeHGlobal must be kept.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, bPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(bPtr, byteArray, 0, nSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(bPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, bPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(bPtr, byteArray, 0, nSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(bPtr)
+                    End Try
                     ' Each byte becomes exactly one character, so the returned string's length
                     ' equals the marshaled size of the structure.
                     AsString = ByteArrayToString(byteArray)
@@ -258,9 +261,12 @@ Partial Public Class PERPAY
                     Dim nSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim bPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(nSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, bPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(bPtr, byteArray, 0, nSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(bPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, bPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(bPtr, byteArray, 0, nSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(bPtr)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & "PERPAY" & " and structure>" & "TXSIT36" & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -243,13 +243,16 @@ Partial Public Class PERPAY
 				' marshaled structure, and it writes the fields there using the widths declared by
 				' their attributes.
 				Dim ptr As IntPtr = Marshal.AllocHGlobal(TempSize)
-				Marshal.StructureToPtr(Me, ptr, True)
-				' Reading the bytes back gives the packed form, with each field at its declared
-				' offset.
-				Marshal.Copy(ptr, TempBA, 0, TempSize)
-				' The block from AllocHGlobal is not tracked by the garbage collector and must be
-				' released with FreeHGlobal.
-				Marshal.FreeHGlobal(ptr)
+				Try
+					Marshal.StructureToPtr(Me, ptr, True)
+					' Reading the bytes back gives the packed form, with each field at its declared
+					' offset.
+					Marshal.Copy(ptr, TempBA, 0, TempSize)
+					' The block from AllocHGlobal is not tracked by the garbage collector and must be
+					' released with FreeHGlobal.
+				Finally
+					Marshal.FreeHGlobal(ptr)
+				End Try
 
 				' The bytes are handed on in record order, with no separators between fields.
 				Return ByteArrayToString(TempBA)

@@ -533,11 +533,14 @@ Partial Public Class PERPAY
 
                 ' Each Char array is written into its fixed-width slot here. The byte width and
                 ' encoding of each character follow the structure's marshalling character set.
-                Marshal.StructureToPtr(Me, ptrBuff, True)
-                Marshal.Copy(ptrBuff, arrBuff, 0, lBuff)
-                ' The unmanaged block is no longer needed once its bytes are in arrBuff. It is
-                ' released before the conversion to a string.
-                Marshal.FreeHGlobal(ptrBuff)
+                Try
+                    Marshal.StructureToPtr(Me, ptrBuff, True)
+                    Marshal.Copy(ptrBuff, arrBuff, 0, lBuff)
+                    ' The unmanaged block is no longer needed once its bytes are in arrBuff. It is
+                    ' released before the conversion to a string.
+                Finally
+                    Marshal.FreeHGlobal(ptrBuff)
+                End Try
 
                 ' The byte-to-string conversion runs on the managed copy, so it never touches the
                 ' freed pointer.

@@ -127,11 +127,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' Fields are written in declaration order, and each Char is converted to one
                     ' ANSI byte.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Data, 0, size)
-                    ' HGlobal memory is outside the garbage collector, so it must be freed here
-                    ' once the bytes are copied out.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Data, 0, size)
+                        ' HGlobal memory is outside the garbage collector, so it must be freed here
+                        ' once the bytes are copied out.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     RetVar = ByteArrayToString(Data)
                 Catch ex As Exception
                     ' The box blocks until the user closes it. The exception thrown next carries

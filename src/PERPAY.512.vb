@@ -25,13 +25,16 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(s)
 
                     ' copy the structure to the ptr
-                    Marshal.StructureToPtr(Me, ptr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
 
-                    ' copy the ptr to the buffer
-                    Marshal.Copy(ptr, arr, 0, s)
+                        ' copy the ptr to the buffer
+                        Marshal.Copy(ptr, arr, 0, s)
 
-                    ' free the previously allocated memory
-                    Marshal.FreeHGlobal(ptr)
+                        ' free the previously allocated memory
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' Each byte becomes one character, so a layout of 40 bytes gives a
                     ' 40-character string.

@@ -18,9 +18,12 @@ Partial Public Class PERPAY
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     Dim tmpByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim tempPtr As IntPtr = Marshal.AllocHGlobal(structSize)
-                    Marshal.StructureToPtr(Me, tempPtr, True)
-                    Marshal.Copy(tempPtr, tmpByteArray, 0, structSize)
-                    Marshal.FreeHGlobal(tempPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, tempPtr, True)
+                        Marshal.Copy(tempPtr, tmpByteArray, 0, structSize)
+                    Finally
+                        Marshal.FreeHGlobal(tempPtr)
+                    End Try
                     tmpString = ByteArrayToString(tmpByteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXSIT45.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -417,9 +417,12 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
                     ' The unmanaged block is exactly SizeOf(Me) bytes, so the copy on the next
                     ' line reads the whole record and nothing beyond it.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytArr, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytArr, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' ByteArrayToString makes one character per byte, so offsets in the text match
                     ' the byte offsets of the fields.

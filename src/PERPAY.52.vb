@@ -60,9 +60,12 @@ Partial Public Class PERPAY
                     Dim struct_ptr As IntPtr = AllocHGlobal(struct_size)    'get pointer to structure
                     ' The structure is copied into unmanaged memory so its fields can be read back
                     ' as one contiguous run of bytes in layout order.
-                    StructureToPtr(Me, struct_ptr, True)                'copy structure to pointer
-                    Copy(struct_ptr, bytearray, 0, struct_size)         'copy pointer to byte array
-                    FreeHGlobal(struct_ptr)                             'free the pointer
+                    Try
+                        StructureToPtr(Me, struct_ptr, True)                'copy structure to pointer
+                        Copy(struct_ptr, bytearray, 0, struct_size)         'copy pointer to byte array
+                    Finally
+                        FreeHGlobal(struct_ptr)                             'free the pointer
+                    End Try
                     AsString = ByteArrayToString(bytearray)             'convert bytes to string 
                 Catch ex As Exception
                     ' The message box appears before the exception is raised. The caller still

@@ -157,11 +157,14 @@ Partial Public Class PERPAY
                     Dim vByte(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim pMem As IntPtr = Marshal.AllocHGlobal(intSize)
-                    Marshal.StructureToPtr(Me, pMem, True)
-                    ' The copy must happen before FreeHGlobal because vByte is the only managed
-                    ' copy of the marshalled bytes.
-                    Marshal.Copy(pMem, vByte, 0, intSize)
-                    Marshal.FreeHGlobal(pMem)
+                    Try
+                        Marshal.StructureToPtr(Me, pMem, True)
+                        ' The copy must happen before FreeHGlobal because vByte is the only managed
+                        ' copy of the marshalled bytes.
+                        Marshal.Copy(pMem, vByte, 0, intSize)
+                    Finally
+                        Marshal.FreeHGlobal(pMem)
+                    End Try
 
                     ' The bytes come from the Ansi marshalling, so the text keeps the record's
                     ' one-byte-per-character width.

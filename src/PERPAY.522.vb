@@ -90,9 +90,12 @@ Partial Public Class PERPAY
                     Dim intsize As Int32 = Marshal.SizeOf(Me)
                     Dim databuffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrdest As IntPtr = Marshal.AllocHGlobal(intsize)
-                    Marshal.StructureToPtr(Me, ptrdest, True)
-                    Marshal.Copy(ptrdest, databuffer, 0, intsize)
-                    Marshal.FreeHGlobal(ptrdest)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrdest, True)
+                        Marshal.Copy(ptrdest, databuffer, 0, intsize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrdest)
+                    End Try
                     ' Each byte becomes one char, so the string length equals the byte count
                     ' and every field keeps its fixed offset within the string.
                     Return ByteArrayToString(databuffer)
@@ -247,9 +250,12 @@ Partial Public Class PERPAY
                     Dim intsize As Int32 = Marshal.SizeOf(Me)
                     Dim databuffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrdest As IntPtr = Marshal.AllocHGlobal(intsize)
-                    Marshal.StructureToPtr(Me, ptrdest, True)
-                    Marshal.Copy(ptrdest, databuffer, 0, intsize)
-                    Marshal.FreeHGlobal(ptrdest)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrdest, True)
+                        Marshal.Copy(ptrdest, databuffer, 0, intsize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrdest)
+                    End Try
                     Return ByteArrayToString(databuffer)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXWCMP.  message>" & ex.Message.ToString &

@@ -168,12 +168,15 @@ Partial Public Class PERPAY
                     Dim Ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Size)
                     ' StructureToPtr copies each Char array into its fixed slot in the unmanaged
                     ' block.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
-                    ' Arr and Size both come from SizeOf, so the copy fills Arr exactly.
-                    Runtime.InteropServices.Marshal.Copy(Ptr, Arr, 0, Size)
-                    ' Arr is a managed copy, so the unmanaged block can be released before the
-                    ' conversion below.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
+                        ' Arr and Size both come from SizeOf, so the copy fills Arr exactly.
+                        Runtime.InteropServices.Marshal.Copy(Ptr, Arr, 0, Size)
+                        ' Arr is a managed copy, so the unmanaged block can be released before the
+                        ' conversion below.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
 
                 Catch ex As Exception
@@ -402,9 +405,12 @@ Partial Public Class PERPAY
                     Dim Size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim Arr(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim Ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Size)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(Ptr, Arr, 0, Size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, Ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(Ptr, Arr, 0, Size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(Ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
 
                 Catch ex As Exception

@@ -149,9 +149,12 @@ Partial Public Class PERPAY
                     Dim Ptr As IntPtr = MARSHAL.AllocHGlobal(size)
                     ' The structure must be fully copied out before FreeHGlobal releases the block
                     ' below.
-                    MARSHAL.StructureToPtr(Me, Ptr, True)
-                    MARSHAL.Copy(Ptr, Bytes, 0, size)
-                    MARSHAL.FreeHGlobal(Ptr)
+                    Try
+                        MARSHAL.StructureToPtr(Me, Ptr, True)
+                        MARSHAL.Copy(Ptr, Bytes, 0, size)
+                    Finally
+                        MARSHAL.FreeHGlobal(Ptr)
+                    End Try
                     ' The returned string has the same length as the record layout, so it can be
                     ' written back over a record of that layout.
                     AsString = ByteArrayToString(Bytes)
@@ -260,9 +263,12 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim Bytes As Byte() = New Byte(MARSHAL.SizeOf(Me) - 1) {}
                     Dim Ptr As IntPtr = MARSHAL.AllocHGlobal(size)
-                    MARSHAL.StructureToPtr(Me, Ptr, True)
-                    MARSHAL.Copy(Ptr, Bytes, 0, size)
-                    MARSHAL.FreeHGlobal(Ptr)
+                    Try
+                        MARSHAL.StructureToPtr(Me, Ptr, True)
+                        MARSHAL.Copy(Ptr, Bytes, 0, size)
+                    Finally
+                        MARSHAL.FreeHGlobal(Ptr)
+                    End Try
                     AsString = ByteArrayToString(Bytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class" & ">" & "PERPAY" & " and structure" & ">" & "VOL_DEDS" & ".  message" & ">" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

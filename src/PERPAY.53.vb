@@ -110,11 +110,14 @@ Partial Public Class PERPAY
                     ReDim QDBIData(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     QDBIIntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(QDBINum)
 
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, QDBIIntPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(QDBIIntPtr, QDBIData, 0, QDBINum)
-                    ' Copy has already taken the bytes, so the unmanaged block is released
-                    ' only after its last read.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(QDBIIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, QDBIIntPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(QDBIIntPtr, QDBIData, 0, QDBINum)
+                        ' Copy has already taken the bytes, so the unmanaged block is released
+                        ' only after its last read.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(QDBIIntPtr)
+                    End Try
 
                     Return ByteArrayToString(QDBIData)
                 Catch ex As System.Exception
@@ -587,9 +590,12 @@ Partial Public Class PERPAY
                     ReDim COMPData(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     COMPIntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(COMPNum)
 
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, COMPIntPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(COMPIntPtr, COMPData, 0, COMPNum)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(COMPIntPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, COMPIntPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(COMPIntPtr, COMPData, 0, COMPNum)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(COMPIntPtr)
+                    End Try
 
                     Return ByteArrayToString(COMPData)
                 Catch ex As System.Exception

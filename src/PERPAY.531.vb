@@ -146,11 +146,14 @@ Partial Public Class PERPAY
                     Dim BytesRequired As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr = Marshal.AllocHGlobal(BytesRequired)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, BytesRequired)
-                    ' byteArray already holds a managed copy, so the unmanaged block can be
-                    ' released before converting.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, BytesRequired)
+                        ' byteArray already holds a managed copy, so the unmanaged block can be
+                        ' released before converting.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(byteArray)
 
 

@@ -282,11 +282,14 @@ Partial Public Class PERPAY
                     ' field, in declaration order. Each Char array becomes SizeConst bytes in
                     ' the ANSI code page. The block therefore holds the fixed-width record
                     ' position for position.
-                    Marshal.StructureToPtr(Me, ptr, True)         'converts the data in our structure to something in unmanaged memory, then we copy to our byte array
-                    Marshal.Copy(ptr, arr, 0, size)
-                    ' The block can be released here because arr already holds a managed copy
-                    ' of every byte.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)         'converts the data in our structure to something in unmanaged memory, then we copy to our byte array
+                        Marshal.Copy(ptr, arr, 0, size)
+                        ' The block can be released here because arr already holds a managed copy
+                        ' of every byte.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes one character, so the string has one character per
                     ' layout position (1024 here). Record position n is string index n-1.
                     Return ByteArrayToString(arr)

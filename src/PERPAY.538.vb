@@ -161,13 +161,16 @@ Partial Public Class PERPAY
                     Dim i = Marshal.AllocHGlobal(len)
 
                     'copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, i, True)
+                    Try
+                        Marshal.StructureToPtr(Me, i, True)
 
-                    'copy the struct to byte array.
-                    Marshal.Copy(i, bytes, 0, len)
+                        'copy the struct to byte array.
+                        Marshal.Copy(i, bytes, 0, len)
 
-                    '	free unmanaged memory.
-                    Marshal.FreeHGlobal(i)
+                        '	free unmanaged memory.
+                    Finally
+                        Marshal.FreeHGlobal(i)
+                    End Try
 
                     ' Each byte becomes one character, so the line has as many characters as the
                     ' layout has bytes.

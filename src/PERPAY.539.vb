@@ -149,13 +149,16 @@ Partial Public Class PERPAY
 
                     ' Copy object byte-to-byte to unmanaged memory, 
                     ' making a shallow copy of any object references
-                    Marshal.StructureToPtr(Me, ptr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
 
-                    ' Copy data from unmanaged memory to managed buffer
-                    Marshal.Copy(ptr, arr, 0, size)
-                    ' This must stay after Marshal.Copy, because once it runs arr holds the only
-                    ' copy of the record bytes.
-                    Marshal.FreeHGlobal(ptr)
+                        ' Copy data from unmanaged memory to managed buffer
+                        Marshal.Copy(ptr, arr, 0, size)
+                        ' This must stay after Marshal.Copy, because once it runs arr holds the only
+                        ' copy of the record bytes.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
 
                     ' Each byte becomes one character, so the returned string has exactly one

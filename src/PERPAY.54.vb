@@ -27,9 +27,12 @@ Partial Public Class PERPAY
                     Dim sz As Integer = Marshal.SizeOf(Me)
                     Dim dtestr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(sz)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, dtestr, 0, sz)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, dtestr, 0, sz)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(dtestr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_ABT_CAT_MAP.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -296,9 +296,12 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iLen)
                     ' Writes each Char array into its fixed-width slot in the unmanaged
                     ' buffer.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, iLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, iLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Every byte becomes exactly one character, so offsets in the string match
                     ' offsets in the buffer.
                     Return ByteArrayToString(arr)

@@ -376,12 +376,15 @@ Partial Public Class PERPAY
 
                     ' Each Char array is copied into the buffer as ANSI bytes at its layout
                     ' offset.
-                    StructureToPtr(Me, memPtr, True)
-                    ' The bytes must be copied out before the buffer is freed. Memory from
-                    ' AllocHGlobal is not reclaimed by the garbage collector, so it has to be
-                    ' released here.
-                    Copy(memPtr, byteArray, 0, size)
-                    FreeHGlobal(memPtr)
+                    Try
+                        StructureToPtr(Me, memPtr, True)
+                        ' The bytes must be copied out before the buffer is freed. Memory from
+                        ' AllocHGlobal is not reclaimed by the garbage collector, so it has to be
+                        ' released here.
+                        Copy(memPtr, byteArray, 0, size)
+                    Finally
+                        FreeHGlobal(memPtr)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception

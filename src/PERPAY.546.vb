@@ -168,11 +168,14 @@ Partial Public Class PERPAY
                     ' First, copy the struct into unmanaged memory.
                     Dim ptrData As IntPtr = Marshal.AllocHGlobal(objSize)
                     ' copy to allocated unmanaged memory area
-                    Marshal.StructureToPtr(Me, ptrData, True)
-                    ' The marshaled bytes must be copied out before the block is freed on the
-                    ' next line.
-                    Marshal.Copy(ptrData, bytes, 0, objSize)
-                    Marshal.FreeHGlobal(ptrData)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrData, True)
+                        ' The marshaled bytes must be copied out before the block is freed on the
+                        ' next line.
+                        Marshal.Copy(ptrData, bytes, 0, objSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrData)
+                    End Try
                     ' The line length always equals Marshal.SizeOf of the structure, one
                     ' character per byte.
                     Return ByteArrayToString(bytes)

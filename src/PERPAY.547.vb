@@ -255,11 +255,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr
 
                     ptr = Marshal.AllocHGlobal(i)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, i)
-                    ' The unmanaged buffer can be released here because the bytes already sit in
-                    ' arr.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, i)
+                        ' The unmanaged buffer can be released here because the bytes already sit in
+                        ' arr.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     ' MsgBox is modal, so the caller sees the exception only after the user closes

@@ -173,11 +173,14 @@ Partial Public Class PERPAY
                     ' VB array bounds are inclusive, so SizeOf - 1 gives exactly HSize bytes.
                     Dim barr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim HPtr As IntPtr = Marshal.AllocHGlobal(HSize)
-                    Marshal.StructureToPtr(Me, HPtr, True)
-                    ' The bytes have to be copied out before FreeHGlobal releases the
-                    ' unmanaged block.
-                    Marshal.Copy(HPtr, barr, 0, HSize)
-                    Marshal.FreeHGlobal(HPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, HPtr, True)
+                        ' The bytes have to be copied out before FreeHGlobal releases the
+                        ' unmanaged block.
+                        Marshal.Copy(HPtr, barr, 0, HSize)
+                    Finally
+                        Marshal.FreeHGlobal(HPtr)
+                    End Try
 
                     AsString = ByteArrayToString(barr)
 

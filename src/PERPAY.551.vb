@@ -194,12 +194,15 @@ Partial Public Class PERPAY
                     Dim iSize As Int32 = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' Copying into a managed array first lets the unmanaged buffer be released
-                    ' before the string is built. Every AllocHGlobal needs its matching
-                    ' FreeHGlobal.
-                    Marshal.Copy(ptr, arr, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' Copying into a managed array first lets the unmanaged buffer be released
+                        ' before the string is built. Every AllocHGlobal needs its matching
+                        ' FreeHGlobal.
+                        Marshal.Copy(ptr, arr, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' The result has one character per byte, so its length equals the record size.
                     AsString = ByteArrayToString(arr)
                 Catch ex As System.Exception

@@ -272,11 +272,14 @@ Partial Public Class PERPAY
                     Dim iTotLen As Int32 = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arrByte(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim iPtr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(iTotLen)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, iPtr, True)
-                    Runtime.InteropServices.Marshal.Copy(iPtr, arrByte, 0, iTotLen)
-                    ' The buffer is released as soon as its bytes are in arrByte; nothing reads
-                    ' the pointer after this.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(iPtr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, iPtr, True)
+                        Runtime.InteropServices.Marshal.Copy(iPtr, arrByte, 0, iTotLen)
+                        ' The buffer is released as soon as its bytes are in arrByte; nothing reads
+                        ' the pointer after this.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(iPtr)
+                    End Try
                     ReturnVal = ByteArrayToString(arrByte)
                     Return ReturnVal
                 Catch ex As Exception

@@ -158,11 +158,14 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
 
                     ' Writes each Char array into the buffer as ANSI bytes, in layout order.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    ' Freed only after the copy into arr, because arr then holds the only managed
-                    ' copy of the bytes.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                        ' Freed only after the copy into arr, because arr then holds the only managed
+                        ' copy of the bytes.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(arr)
                 Catch e As Exception
                     ' Shows the error to the user, then rethrows. Callers always get an

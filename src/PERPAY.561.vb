@@ -631,11 +631,14 @@ Partial Public Class PERPAY
                ' Memory from AllocHGlobal is not garbage collected, so it has to be released by
                ' FreeHGlobal once the bytes are copied out.
                Dim ptr As IntPtr = Marshal.AllocHGlobal(iLen)
-               Marshal.StructureToPtr(Me, ptr, True)
-               Marshal.Copy(ptr, aBytes, 0, iLen)
-               ' Released before the conversion to text, because aBytes already holds its own copy
-               ' of the record.
-               Marshal.FreeHGlobal(ptr)
+               Try
+                  Marshal.StructureToPtr(Me, ptr, True)
+                  Marshal.Copy(ptr, aBytes, 0, iLen)
+                  ' Released before the conversion to text, because aBytes already holds its own copy
+                  ' of the record.
+               Finally
+                  Marshal.FreeHGlobal(ptr)
+               End Try
                ' Each byte becomes one character through Chr, so the string has exactly as many
                ' characters as the record has bytes. Chr maps bytes above 127 through the current
                ' ANSI code page, so those characters depend on the machine's culture settings.

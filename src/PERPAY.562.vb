@@ -157,11 +157,14 @@ Partial Public Class PERPAY
                     ' The buffer and ByteArray both hold exactly iLength bytes; ByteArray's
                     ' upper bound is SizeOf - 1, so it has SizeOf elements.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iLength)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    ' Copies the marshaled bytes into the managed array so the unmanaged block
-                    ' can be freed before the string is built.
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, ByteArray, 0, iLength)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        ' Copies the marshaled bytes into the managed array so the unmanaged block
+                        ' can be freed before the string is built.
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, ByteArray, 0, iLength)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return (ByteArrayToString(ByteArray))
 
                 Catch ex As Exception

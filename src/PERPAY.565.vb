@@ -153,10 +153,13 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(intSizeOfStruct)
                     ' Each Char array is written into a fixed slot of its SizeConst length, so
                     ' every array should hold exactly that many characters before conversion.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, intSizeOfStruct)
-                    ' The unmanaged block is freed only when every step before it succeeds.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, intSizeOfStruct)
+                        ' The unmanaged block is freed only when every step before it succeeds.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     ' The message box waits until the user closes it, and only then is the

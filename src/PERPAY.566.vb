@@ -158,10 +158,13 @@ Partial Public Class PERPAY
                     ptr = Marshal.AllocHGlobal(arrSize)
                     'copy the structure to ptr and marshal it
                     ' from managed to unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, arrSize)
-                    'and free the space
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, arrSize)
+                        'and free the space
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes one character, so the string is exactly the record size,
                     ' e.g. 1024 characters.
                     AsString = ByteArrayToString(arr)

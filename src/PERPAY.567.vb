@@ -40,9 +40,12 @@ Partial Public Class PERPAY
                     ' long, 44 for this layout.
                     Dim bytes(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim pHpStruct As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(InflatedSize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, pHpStruct, True)
-                    Runtime.InteropServices.Marshal.Copy(pHpStruct, bytes, 0, InflatedSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(pHpStruct)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, pHpStruct, True)
+                        Runtime.InteropServices.Marshal.Copy(pHpStruct, bytes, 0, InflatedSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(pHpStruct)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     ' A message box is shown and blocks until dismissed, then the error is
@@ -123,9 +126,12 @@ Partial Public Class PERPAY
                     Dim InflatedSize = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim bytes(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim pHpStruct As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(InflatedSize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, pHpStruct, True)
-                    Runtime.InteropServices.Marshal.Copy(pHpStruct, bytes, 0, InflatedSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(pHpStruct)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, pHpStruct, True)
+                        Runtime.InteropServices.Marshal.Copy(pHpStruct, bytes, 0, InflatedSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(pHpStruct)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & "PERPAY and structure>" & "XPI_D_EMP_PAY_DED.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -187,9 +187,12 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' Each Char array is converted to ANSI bytes and written at its field's
                     ' fixed offset.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, buffer, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, buffer, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(buffer)
                 Catch ex As Exception
                     ' The dialog is modal and blocks until dismissed, and the

@@ -131,11 +131,14 @@ Partial Public Class PERPAY
                     ptr = Marshal.AllocHGlobal(Len)
                     ' Each Char array must hold exactly its SizeConst elements. If the array
                     ' length does not match the declared length, marshaling throws.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytearr, 0, Len)
-                    ' The unmanaged buffer belongs to this method and is released only after its
-                    ' bytes are copied into bytearr.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytearr, 0, Len)
+                        ' The unmanaged buffer belongs to this method and is released only after its
+                        ' bytes are copied into bytearr.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' The string has one character per byte, so its length equals the record size
                     ' of 330.
                     Return ByteArrayToString(bytearr)
@@ -306,9 +309,12 @@ Partial Public Class PERPAY
                     ptr = Marshal.AllocHGlobal(Len)
                     ' The same exact-length rule applies here: each array must match the SizeConst
                     ' of this layout, not the one in HPStruct.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytearr, 0, Len)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytearr, 0, Len)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' The result has one character per byte, so its length is 482.
                     Return ByteArrayToString(bytearr)
                 Catch ex As Exception

@@ -28,11 +28,14 @@ Partial Public Class PERPAY
                     ' StructureToPtr writes the whole layout and Copy reads intStructSize bytes
                     ' back.
                     Dim ptrStruct As IntPtr = Marshal.AllocHGlobal(intStructSize)
-                    Marshal.StructureToPtr(Me, ptrStruct, True)
-                    ' The bytes have to be copied out before FreeHGlobal; once freed, the buffer
-                    ' may no longer be read.
-                    Marshal.Copy(ptrStruct, bytes, 0, intStructSize)
-                    Marshal.FreeHGlobal(ptrStruct)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrStruct, True)
+                        ' The bytes have to be copied out before FreeHGlobal; once freed, the buffer
+                        ' may no longer be read.
+                        Marshal.Copy(ptrStruct, bytes, 0, intStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrStruct)
+                    End Try
                     AsString = ByteArrayToString(bytes)
                 Catch ex As Exception
                     ' Every handler in this file shows the error in a message box and then throws

@@ -231,11 +231,14 @@ Partial Public Class PERPAY
                     arraySize = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArray(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim pointer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(arraySize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, pointer, True)
-                    ' Copies exactly the record length, so byteArray holds one byte per record
-                    ' position.
-                    Runtime.InteropServices.Marshal.Copy(pointer, byteArray, 0, arraySize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(pointer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, pointer, True)
+                        ' Copies exactly the record length, so byteArray holds one byte per record
+                        ' position.
+                        Runtime.InteropServices.Marshal.Copy(pointer, byteArray, 0, arraySize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(pointer)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>XPI_D_BELRERA_RET_C.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -301,9 +304,12 @@ Partial Public Class PERPAY
                     arraySize = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteArray(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim pointer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(arraySize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, pointer, True)
-                    Runtime.InteropServices.Marshal.Copy(pointer, byteArray, 0, arraySize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(pointer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, pointer, True)
+                        Runtime.InteropServices.Marshal.Copy(pointer, byteArray, 0, arraySize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(pointer)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>XPI_D_BELRERA_RET_C.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

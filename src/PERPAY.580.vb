@@ -201,11 +201,14 @@ Partial Public Class PERPAY
                     Dim MySize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim bytePtr = Marshal.AllocHGlobal(MySize)
-                    Marshal.StructureToPtr(Me, bytePtr, True)
-                    Marshal.Copy(bytePtr, byteArray, 0, MySize)
-                    ' The bytes have already been copied into byteArray, so the unmanaged block
-                    ' can be released before the conversion.
-                    Marshal.FreeHGlobal(bytePtr)
+                    Try
+                        Marshal.StructureToPtr(Me, bytePtr, True)
+                        Marshal.Copy(bytePtr, byteArray, 0, MySize)
+                        ' The bytes have already been copied into byteArray, so the unmanaged block
+                        ' can be released before the conversion.
+                    Finally
+                        Marshal.FreeHGlobal(bytePtr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>XPI_D_BELRERA_RET_D.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

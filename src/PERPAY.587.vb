@@ -24,11 +24,14 @@ Partial Public Class PERPAY
                     Dim ptr = Marshal.AllocHGlobal(size)
                     ' StructureToPtr writes only to unmanaged memory, so the layout goes to the
                     ' HGlobal block first and is then copied back into the managed buffer.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' This copy has to run before FreeHGlobal, because the block cannot be read
-                    ' once it is freed.
-                    Marshal.Copy(ptr, buf, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' This copy has to run before FreeHGlobal, because the block cannot be read
+                        ' once it is freed.
+                        Marshal.Copy(ptr, buf, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     sret = ByteArrayToString(buf)
                 Catch ex As Exception
                     ' The message box waits until it is closed, and only then is the exception
@@ -144,9 +147,12 @@ Partial Public Class PERPAY
                     Dim size = Marshal.SizeOf(Me), buf = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptr = Marshal.AllocHGlobal(size)
                     ' The copy into buf below must run before FreeHGlobal releases this block.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, buf, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, buf, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     sret = ByteArrayToString(buf)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>XPI_D_BELRERA_RET_PCA.  " & _

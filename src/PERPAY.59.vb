@@ -192,11 +192,14 @@ Partial Public Class PERPAY
                     Dim s As Integer = Marshal.SizeOf(Me)
                     Dim MyByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(s)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes are copied into managed memory before the unmanaged block is
-                    ' released on the next line. Swapping these two steps would read freed memory.
-                    Marshal.Copy(ptr, MyByteArray, 0, s)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes are copied into managed memory before the unmanaged block is
+                        ' released on the next line. Swapping these two steps would read freed memory.
+                        Marshal.Copy(ptr, MyByteArray, 0, s)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(MyByteArray)
                 Catch ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_APP_POSITION.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

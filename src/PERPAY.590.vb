@@ -408,11 +408,14 @@ Partial Public Class PERPAY
                     Dim p As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iLen)  'allocate memory requirement of unmanaged code
                     ' This writes every field at its layout offset in the buffer, in the same
                     ' order as the declarations.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
-                    ' The copy has to happen before the buffer is released on the next line,
-                    ' because the bytes are not readable once it is freed.
-                    System.Runtime.InteropServices.Marshal.Copy(p, arr, 0, iLen)  'creates managed byte array
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(p)  'release allocated memory
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
+                        ' The copy has to happen before the buffer is released on the next line,
+                        ' because the bytes are not readable once it is freed.
+                        System.Runtime.InteropServices.Marshal.Copy(p, arr, 0, iLen)  'creates managed byte array
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(p)  'release allocated memory
+                    End Try
                     ' The text is built from the whole marshaled buffer, so its length follows the
                     ' layout size and not any trimmed field content.
                     result = ByteArrayToString(arr)

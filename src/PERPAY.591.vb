@@ -71,11 +71,14 @@ Partial Public Class PERPAY
                ' the marshaled size.
                Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                Dim NewIntPtr As IntPtr = Marshal.AllocHGlobal(size)
-               Marshal.StructureToPtr(Me, NewIntPtr, True)
-               ' The copy must finish before the free on the next line, because the byte array is
-               ' the only thing that outlives the unmanaged buffer.
-               Marshal.Copy(NewIntPtr, byteArray, 0, size)
-               Marshal.FreeHGlobal(NewIntPtr)
+               Try
+                  Marshal.StructureToPtr(Me, NewIntPtr, True)
+                  ' The copy must finish before the free on the next line, because the byte array is
+                  ' the only thing that outlives the unmanaged buffer.
+                  Marshal.Copy(NewIntPtr, byteArray, 0, size)
+               Finally
+                  Marshal.FreeHGlobal(NewIntPtr)
+               End Try
                Return ByteArrayToString(byteArray)
             Catch ex As Exception
                MsgBox("Error in Internal AsString.  Class>PERPAY and structure>XPI_D_BELRERA_RET_PCB.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

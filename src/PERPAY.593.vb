@@ -192,9 +192,12 @@ Partial Public Class PERPAY
                     ReDim theBuffer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                     Dim nextOne As IntPtr
                     nextOne = System.Runtime.InteropServices.Marshal.AllocHGlobal(TheSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, nextOne, True)
-                    System.Runtime.InteropServices.Marshal.Copy(nextOne, theBuffer, 0, TheSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(nextOne)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, nextOne, True)
+                        System.Runtime.InteropServices.Marshal.Copy(nextOne, theBuffer, 0, TheSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(nextOne)
+                    End Try
                     Result = ByteArrayToString(theBuffer)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>XPI_D_PAYROLL_DEF.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

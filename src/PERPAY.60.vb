@@ -20,9 +20,12 @@ Partial Public Class PERPAY
                     Dim sizeOfStruct As Integer = Marshal.SizeOf(GetType(QDBIStruct))
                     Dim bytes(Marshal.SizeOf(GetType(QDBIStruct)) - 1) As Byte
                     Dim hGlobal = Marshal.AllocHGlobal(sizeOfStruct)
-                    Marshal.StructureToPtr(Me, hGlobal, True)
-                    Marshal.Copy(hGlobal, bytes, 0, sizeOfStruct)
-                    Marshal.FreeHGlobal(hGlobal)
+                    Try
+                        Marshal.StructureToPtr(Me, hGlobal, True)
+                        Marshal.Copy(hGlobal, bytes, 0, sizeOfStruct)
+                    Finally
+                        Marshal.FreeHGlobal(hGlobal)
+                    End Try
                     value = ByteArrayToString(bytes)
                 Catch ex As Exception
                     ' The error is shown to the user first and then thrown again, so callers still

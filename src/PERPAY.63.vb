@@ -96,10 +96,13 @@ Partial Public Class PERPAY
                     ' fixed-width bytes come out in field order.
                     ptrdata = Marshal.AllocHGlobal(myObjectSize)
 
-                    Marshal.StructureToPtr(Me, ptrdata, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrdata, True)
 
-                    Marshal.Copy(ptrdata, rawdatastream, 0, myObjectSize)
-                    Marshal.FreeHGlobal(ptrdata)
+                        Marshal.Copy(ptrdata, rawdatastream, 0, myObjectSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrdata)
+                    End Try
 
                     AsString = ByteArrayToString(rawdatastream)
 

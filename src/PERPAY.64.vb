@@ -42,9 +42,12 @@ Partial Public Class PERPAY
 					' the fixed-width byte image is what gets copied out.
 					Dim bytDataArray(Marshal.SizeOf(Me) - 1) As Byte
 					Dim memIntPtr0 As IntPtr = Marshal.AllocHGlobal(lngStructSize)
-					Marshal.StructureToPtr(Me, memIntPtr0, True)
-					Marshal.Copy(memIntPtr0, bytDataArray, 0, lngStructSize)
-					Marshal.FreeHGlobal(memIntPtr0)
+					Try
+						Marshal.StructureToPtr(Me, memIntPtr0, True)
+						Marshal.Copy(memIntPtr0, bytDataArray, 0, lngStructSize)
+					Finally
+						Marshal.FreeHGlobal(memIntPtr0)
+					End Try
 					' Each byte becomes one character, so a 60-byte record yields a 60-character
 					' string.
 					AsString = ByteArrayToString(bytDataArray)

@@ -156,11 +156,14 @@ Partial Public Class PERPAY
                     ' fills it exactly.
                     Dim ByteArray(0 To Marshal.SizeOf(Of HPStruct)(Me) - 1) As Byte
                     Dim pTemp As IntPtr = Marshal.AllocHGlobal(Structsize)
-                    Marshal.StructureToPtr(Of HPStruct)(Me, pTemp, True)
-                    ' The bytes must be copied out before FreeHGlobal below, because the unmanaged
-                    ' block is not valid after it is released.
-                    Marshal.Copy(pTemp, ByteArray, 0, Structsize)
-                    Marshal.FreeHGlobal(pTemp)
+                    Try
+                        Marshal.StructureToPtr(Of HPStruct)(Me, pTemp, True)
+                        ' The bytes must be copied out before FreeHGlobal below, because the unmanaged
+                        ' block is not valid after it is released.
+                        Marshal.Copy(pTemp, ByteArray, 0, Structsize)
+                    Finally
+                        Marshal.FreeHGlobal(pTemp)
+                    End Try
 
                     Return ByteArrayToString(ByteArray)
 

@@ -56,9 +56,12 @@ Partial Public Class PERPAY
                ptr = Marshal.AllocHGlobal(size)
                ' Copying through unmanaged memory lays the fields out back to back with no
                ' separators, in declaration order.
-               Marshal.StructureToPtr(Me, ptr, True)
-               Marshal.Copy(ptr, arr, 0, size)
-               Marshal.FreeHGlobal(ptr)
+               Try
+                  Marshal.StructureToPtr(Me, ptr, True)
+                  Marshal.Copy(ptr, arr, 0, size)
+               Finally
+                  Marshal.FreeHGlobal(ptr)
+               End Try
                AsString = ByteArrayToString(arr)
             Catch Ex As Exception
                MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_BFTE_CTL_HDR.  message>" & Ex.Message.ToString & "<stacktrace>" & Ex.StackTrace.ToString)
@@ -170,9 +173,12 @@ Partial Public Class PERPAY
                Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                Dim ptr As IntPtr
                ptr = Marshal.AllocHGlobal(size)
-               Marshal.StructureToPtr(Me, ptr, True)
-               Marshal.Copy(ptr, arr, 0, size)
-               Marshal.FreeHGlobal(ptr)
+               Try
+                  Marshal.StructureToPtr(Me, ptr, True)
+                  Marshal.Copy(ptr, arr, 0, size)
+               Finally
+                  Marshal.FreeHGlobal(ptr)
+               End Try
                AsString = ByteArrayToString(arr)
             Catch Ex As Exception
                MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_BFTE_CTL_HDR.  message>" & Ex.Message.ToString & "<stacktrace>" & Ex.StackTrace.ToString)

@@ -26,10 +26,13 @@ Partial Public Class PERPAY
                     Dim byteArray(0 To SizeOf(Me) - 1) As Byte
                     Dim buffer As IntPtr
                     buffer = System.Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
-                    System.Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, iSize)
-                    ' The buffer is freed only after Copy has taken the bytes out.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
+                        System.Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, iSize)
+                        ' The buffer is freed only after Copy has taken the bytes out.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception

@@ -306,11 +306,14 @@ Partial Public Class PERPAY
                     Dim pTemp As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(bSize)
                     ' Each Char is written as one ANSI byte. A character outside the current ANSI
                     ' code page may not come back unchanged when the text is read back.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pTemp, True)
-                    System.Runtime.InteropServices.Marshal.Copy(pTemp, byteArray, 0, bSize)
-                    ' byteArray is a managed copy at this point, so the unmanaged block is no
-                    ' longer needed.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pTemp)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pTemp, True)
+                        System.Runtime.InteropServices.Marshal.Copy(pTemp, byteArray, 0, bSize)
+                        ' byteArray is a managed copy at this point, so the unmanaged block is no
+                        ' longer needed.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pTemp)
+                    End Try
                     ' One character per byte, so the string length matches the record length.
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception

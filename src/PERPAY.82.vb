@@ -15,11 +15,14 @@ Partial Public Class PERPAY
                     Dim buffer(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim pHP As IntPtr = Marshal.AllocHGlobal(int32StructSize)
-                    Marshal.StructureToPtr(Me, pHP, True)
-                    ' The bytes are copied out before the unmanaged block is freed; the buffer
-                    ' must not be read after FreeHGlobal.
-                    Marshal.Copy(pHP, buffer, 0, int32StructSize)
-                    Marshal.FreeHGlobal(pHP)
+                    Try
+                        Marshal.StructureToPtr(Me, pHP, True)
+                        ' The bytes are copied out before the unmanaged block is freed; the buffer
+                        ' must not be read after FreeHGlobal.
+                        Marshal.Copy(pHP, buffer, 0, int32StructSize)
+                    Finally
+                        Marshal.FreeHGlobal(pHP)
+                    End Try
 
                     Return ByteArrayToString(buffer)
 

@@ -29,9 +29,12 @@ Partial Public Class PERPAY
                     ' Marshaling to unmanaged memory produces the fixed-width byte layout. The
                     ' bytes are then copied into byteArray, so the unmanaged buffer can be freed
                     ' right after.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, prt, True)
-                    System.Runtime.InteropServices.Marshal.Copy(prt, byteArray, 0, intSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(prt)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, prt, True)
+                        System.Runtime.InteropServices.Marshal.Copy(prt, byteArray, 0, intSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(prt)
+                    End Try
                     ' Each byte becomes one character through Chr, so the string has as many
                     ' characters as the structure has marshaled bytes.
                     AsString = ByteArrayToString(byteArray)

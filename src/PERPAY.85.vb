@@ -192,9 +192,12 @@ Partial Public Class PERPAY
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     Dim Arr As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim Ptr As IntPtr = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, Arr, 0, Size)
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, Arr, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
                     ' Each marshaled byte becomes one character, so the result is exactly 96
                     ' characters long.
                     Return ByteArrayToString(Arr)
@@ -317,9 +320,12 @@ Partial Public Class PERPAY
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     Dim Arr As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim Ptr As IntPtr = Marshal.AllocHGlobal(Size)
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, Arr, 0, Size)
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, Arr, 0, Size)
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_CONT_HISTORY.  message>" & (ex.Message.ToString() & ("<stacktrace>" & ex.StackTrace.ToString())))

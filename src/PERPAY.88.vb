@@ -186,9 +186,12 @@ Partial Public Class PERPAY
                     ' The buffer has exactly the structure size, so the copy yields one byte per
                     ' record position.
                     Dim iptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(mySize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, iptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(iptr, myOutput, 0, mySize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(iptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, iptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(iptr, myOutput, 0, mySize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(iptr)
+                    End Try
                     ' One character is produced per byte, so the string length equals the
                     ' structure size of 146.
                     Return (LorroZo.Databases.PERPAY.D_DEDUCT_HISTORY.HPStruct.ByteArrayToString(myOutput))
@@ -303,9 +306,12 @@ Partial Public Class PERPAY
                     mySize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim myOutput(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim iptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(mySize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, iptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(iptr, myOutput, 0, mySize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(iptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, iptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(iptr, myOutput, 0, mySize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(iptr)
+                    End Try
                     Return (ByteArrayToString(myOutput))
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_DEDUCT_HISTORY.  message>" _

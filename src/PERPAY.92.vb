@@ -207,11 +207,14 @@ Partial Public Class PERPAY
                     ' Under the structure's default ANSI character set, each Char is narrowed to
                     ' one byte. The marshaled size therefore equals the record's character width,
                     ' 250, rather than twice it.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    ' AllocHGlobal memory is not garbage collected, so it is freed here, after the
-                    ' bytes have been copied into arr.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                        ' AllocHGlobal memory is not garbage collected, so it is freed here, after the
+                        ' bytes have been copied into arr.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(arr)
                 Catch ex As Exception
                     ' The error is shown in a message box and then rethrown as an

@@ -131,9 +131,12 @@ Partial Public Class PERPAY
                     ' Marshal.Copy to fill.
                     ReDim bytearray(Marshal.SizeOf(Me) - 1)
                     Dim i As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, i, True)
-                    Marshal.Copy(i, bytearray, 0, size)
-                    Marshal.FreeHGlobal(i)
+                    Try
+                        Marshal.StructureToPtr(Me, i, True)
+                        Marshal.Copy(i, bytearray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(i)
+                    End Try
                     Return ByteArrayToString(bytearray)
                 Catch ex As Exception
                     ' The user sees a dialog first, and the caller then gets an

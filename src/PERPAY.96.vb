@@ -245,9 +245,12 @@ Partial Public Class PERPAY
                     ' exactly its SizeConst slot, so the bytes copied next are the fixed-width
                     ' record image. Reordering, adding or resizing a field above shifts every
                     ' later column of that image.
-                    StructureToPtr(Me, myIntPtr, True)
-                    Copy(myIntPtr, myByteArray, 0, myStringLen)
-                    FreeHGlobal(myIntPtr)
+                    Try
+                        StructureToPtr(Me, myIntPtr, True)
+                        Copy(myIntPtr, myByteArray, 0, myStringLen)
+                    Finally
+                        FreeHGlobal(myIntPtr)
+                    End Try
                     ' Bytes become characters one for one, so the returned string has exactly
                     ' SizeOf(Me) characters. NUL bytes are kept in place as Chr(0) rather than
                     ' trimmed.

@@ -133,11 +133,14 @@ Partial Public Class PERPAY
                     ' Allocate some unmanaged memory to put our structure in.  Again no need for VB specific IntPtr.
                     Dim i As IntPtr = Marshal.AllocHGlobal(structSize)
                     ' Copy our data structure to the unmanaged memory.
-                    Marshal.StructureToPtr(Me, i, True)
-                    ' Copy the data contained in the unmanaged memory to our byte array.
-                    Marshal.Copy(i, byteStructure, 0, structSize)
-                    ' Now free the memory used by the unmanaged piece so no memory leaks occur.
-                    Marshal.FreeHGlobal(i)
+                    Try
+                        Marshal.StructureToPtr(Me, i, True)
+                        ' Copy the data contained in the unmanaged memory to our byte array.
+                        Marshal.Copy(i, byteStructure, 0, structSize)
+                        ' Now free the memory used by the unmanaged piece so no memory leaks occur.
+                    Finally
+                        Marshal.FreeHGlobal(i)
+                    End Try
                     ' Append our byte array data to our outgoing string.
                     Return ByteArrayToString(byteStructure)
 

@@ -131,11 +131,14 @@ Partial Public Class PERPAY
 
                     ' Under the default ANSI marshalling each Char becomes one byte, which
                     ' keeps the byte count equal to the sum of the widths.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, unmanagedPointer, True)
-                    System.Runtime.InteropServices.Marshal.Copy(unmanagedPointer, byteArray, 0, structSize)
-                    ' Marshal.Copy has already moved the bytes into the managed array, so the
-                    ' unmanaged block can be freed before the string is built.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(unmanagedPointer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, unmanagedPointer, True)
+                        System.Runtime.InteropServices.Marshal.Copy(unmanagedPointer, byteArray, 0, structSize)
+                        ' Marshal.Copy has already moved the bytes into the managed array, so the
+                        ' unmanaged block can be freed before the string is built.
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(unmanagedPointer)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
@@ -228,9 +231,12 @@ Partial Public Class PERPAY
                     Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim unmanagedPointer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(structSize)
 
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, unmanagedPointer, True)
-                    System.Runtime.InteropServices.Marshal.Copy(unmanagedPointer, byteArray, 0, structSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(unmanagedPointer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, unmanagedPointer, True)
+                        System.Runtime.InteropServices.Marshal.Copy(unmanagedPointer, byteArray, 0, structSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(unmanagedPointer)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception

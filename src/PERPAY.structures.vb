@@ -35,10 +35,13 @@ Partial Public Structure D_EMP_COMMENT
                 Dim tSize As Integer = Marshal.SizeOf(Me)
                 Dim byteArray(Marshal.SizeOf(Me) - 1) As [Byte]
                 Dim pTELTANORBuff As IntPtr = Marshal.AllocHGlobal(tSize)
-                Marshal.StructureToPtr(Me, pTELTANORBuff, True)
-                Marshal.Copy(pTELTANORBuff, byteArray, 0, tSize)
-                ' Free only after the copy, because byteArray must already hold all tSize bytes.
-                Marshal.FreeHGlobal(pTELTANORBuff)
+                Try
+                    Marshal.StructureToPtr(Me, pTELTANORBuff, True)
+                    Marshal.Copy(pTELTANORBuff, byteArray, 0, tSize)
+                    ' Free only after the copy, because byteArray must already hold all tSize bytes.
+                Finally
+                    Marshal.FreeHGlobal(pTELTANORBuff)
+                End Try
                 ' One character per byte, so the result is exactly 96 characters long.
                 AsString = ByteArrayToString(byteArray)
             Catch ex As Exception
@@ -121,9 +124,12 @@ Partial Public Structure D_EMP_COMMENT
                 Dim tSize As Integer = Marshal.SizeOf(Me)
                 Dim byteArray(Marshal.SizeOf(Me) - 1) As [Byte]
                 Dim pTELTANORBuff As IntPtr = Marshal.AllocHGlobal(tSize)
-                Marshal.StructureToPtr(Me, pTELTANORBuff, True)
-                Marshal.Copy(pTELTANORBuff, byteArray, 0, tSize)
-                Marshal.FreeHGlobal(pTELTANORBuff)
+                Try
+                    Marshal.StructureToPtr(Me, pTELTANORBuff, True)
+                    Marshal.Copy(pTELTANORBuff, byteArray, 0, tSize)
+                Finally
+                    Marshal.FreeHGlobal(pTELTANORBuff)
+                End Try
                 ' One character per byte, so the result is exactly 100 characters long.
                 AsString = ByteArrayToString(byteArray)
             Catch ex As Exception

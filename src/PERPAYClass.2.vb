@@ -89,9 +89,12 @@ Partial Public Class PERPAY
 					Dim myBuffer As Integer = SizeOf(Me)
 					Dim myBytes(SizeOf(Me) - 1) As Byte
 					Dim myIntPtr As IntPtr = AllocHGlobal(myBuffer)
-					StructureToPtr(Me, myIntPtr, True)
-					Copy(myIntPtr, myBytes, 0, myBuffer)
-					FreeHGlobal(myIntPtr)
+					Try
+						StructureToPtr(Me, myIntPtr, True)
+						Copy(myIntPtr, myBytes, 0, myBuffer)
+					Finally
+						FreeHGlobal(myIntPtr)
+					End Try
 					Return ByteArrayToString(myBytes)
 				Catch ex As Exception
 					' MsgBox is modal, so the rethrow below waits until the user closes the
@@ -230,9 +233,12 @@ Partial Public Class PERPAY
                     Dim myBuffer As Integer = SizeOf(Me)
                     Dim myBytes(SizeOf(Me) - 1) As Byte
                     Dim myIntPtr As IntPtr = AllocHGlobal(myBuffer)
-                    StructureToPtr(Me, myIntPtr, True)
-                    Copy(myIntPtr, myBytes, 0, myBuffer)
-                    FreeHGlobal(myIntPtr)
+                    Try
+                        StructureToPtr(Me, myIntPtr, True)
+                        Copy(myIntPtr, myBytes, 0, myBuffer)
+                    Finally
+                        FreeHGlobal(myIntPtr)
+                    End Try
                     Return ByteArrayToString(myBytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXILIMRF.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

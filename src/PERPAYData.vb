@@ -48,15 +48,18 @@ Partial Public Class PERPAY
                     '
                     'Copy structure from managed to unmanaged memory.
                     '
-                    Marshal.StructureToPtr(Me, Dest, True)
-                    '
-                    'Copy from unmanaged memory to the byte array MyStr().
-                    '
-                    Marshal.Copy(Dest, MyStr, 0, Size)
-                    '
-                    'Free the allocated memory on the unmanaged heap.
-                    '
-                    Marshal.FreeHGlobal(Dest)
+                    Try
+                        Marshal.StructureToPtr(Me, Dest, True)
+                        '
+                        'Copy from unmanaged memory to the byte array MyStr().
+                        '
+                        Marshal.Copy(Dest, MyStr, 0, Size)
+                        '
+                        'Free the allocated memory on the unmanaged heap.
+                        '
+                    Finally
+                        Marshal.FreeHGlobal(Dest)
+                    End Try
                     '
                     'Return the HP structure as a string.
                     '
@@ -203,15 +206,18 @@ Partial Public Class PERPAY
                     '
                     'Copy structure from managed to unmanaged memory.
                     '
-                    Marshal.StructureToPtr(Me, Dest, True)
-                    '
-                    'Copy from unmanaged memory to the byte array MyStr().
-                    '
-                    Marshal.Copy(Dest, MyStr, 0, Size)
-                    '
-                    'Free the allocated memory on the unmanaged heap.
-                    '
-                    Marshal.FreeHGlobal(Dest)
+                    Try
+                        Marshal.StructureToPtr(Me, Dest, True)
+                        '
+                        'Copy from unmanaged memory to the byte array MyStr().
+                        '
+                        Marshal.Copy(Dest, MyStr, 0, Size)
+                        '
+                        'Free the allocated memory on the unmanaged heap.
+                        '
+                    Finally
+                        Marshal.FreeHGlobal(Dest)
+                    End Try
                     '
                     'Return the QDBI structure as a string.
                     '
@@ -585,15 +591,18 @@ Partial Public Class PERPAY
                     '
                     'Copy structure from managed to unmanaged memory.
                     '
-                    Marshal.StructureToPtr(Me, Dest, True)
-                    '
-                    'Copy from unmanaged memory to the byte array MyStr().
-                    '
-                    Marshal.Copy(Dest, MyStr, 0, Size)
-                    '
-                    'Free the allocated memory on the unmanaged heap.
-                    '
-                    Marshal.FreeHGlobal(Dest)
+                    Try
+                        Marshal.StructureToPtr(Me, Dest, True)
+                        '
+                        'Copy from unmanaged memory to the byte array MyStr().
+                        '
+                        Marshal.Copy(Dest, MyStr, 0, Size)
+                        '
+                        'Free the allocated memory on the unmanaged heap.
+                        '
+                    Finally
+                        Marshal.FreeHGlobal(Dest)
+                    End Try
                     '
                     'Return the HP structure as a string.
                     '

@@ -305,11 +305,14 @@ Partial Public Class PERPAY
 
                     ' StructureToPtr writes the fields into unmanaged memory in their declared
                     ' order, each at its SizeConst width.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
-                    Runtime.InteropServices.Marshal.Copy(p, byteArray, 0, size)
-                    ' The unmanaged block can be freed here because byteArray already holds its
-                    ' own copy of the bytes.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
+                        Runtime.InteropServices.Marshal.Copy(p, byteArray, 0, size)
+                        ' The unmanaged block can be freed here because byteArray already holds its
+                        ' own copy of the bytes.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                    End Try
 
                     AsString = ByteArrayToString(byteArray)
                 Catch generatedExceptionName As System.Exception

@@ -147,11 +147,14 @@ Partial Public Class PERPAY
                     Dim ptr1 As IntPtr = Marshal.AllocHGlobal(siStruct)
                     ' The fields are written in declaration order with no padding between the
                     ' one-byte characters, producing the record exactly as laid out above.
-                    Marshal.StructureToPtr(Me, ptr1, True)
-                    Marshal.Copy(ptr1, tmp1, 0, siStruct)
-                    ' The bytes are already in the managed array, so the unmanaged buffer can be
-                    ' released before the conversion to text.
-                    Marshal.FreeHGlobal(ptr1)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr1, True)
+                        Marshal.Copy(ptr1, tmp1, 0, siStruct)
+                        ' The bytes are already in the managed array, so the unmanaged buffer can be
+                        ' released before the conversion to text.
+                    Finally
+                        Marshal.FreeHGlobal(ptr1)
+                    End Try
                     Return ByteArrayToString(tmp1)
                 Catch ex As Exception
                     ' The user sees the error first, and it is then raised again as an

@@ -70,11 +70,14 @@ Partial Public Class PERPAY
                     Dim asize As Integer = Marshal.SizeOf(Me)
                     Dim asByte(Marshal.SizeOf(Me) - 1) As Byte
                     Dim I As IntPtr = Marshal.AllocHGlobal(asize)
-                    Marshal.StructureToPtr(Me, I, True)
-                    Marshal.Copy(I, asByte, 0, asize)
-                    ' The block is freed only after Marshal.Copy has taken the bytes out; freeing
-                    ' it first would leave Copy reading released memory.
-                    Marshal.FreeHGlobal(I)
+                    Try
+                        Marshal.StructureToPtr(Me, I, True)
+                        Marshal.Copy(I, asByte, 0, asize)
+                        ' The block is freed only after Marshal.Copy has taken the bytes out; freeing
+                        ' it first would leave Copy reading released memory.
+                    Finally
+                        Marshal.FreeHGlobal(I)
+                    End Try
                     Return ByteArrayToString(asByte)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_CONTRACT_TYPE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -350,11 +353,14 @@ Partial Public Class PERPAY
                     Dim asize As Integer = Marshal.SizeOf(Me)
                     Dim asByte(Marshal.SizeOf(Me) - 1) As Byte
                     Dim I As IntPtr = Marshal.AllocHGlobal(asize)
-                    Marshal.StructureToPtr(Me, I, True)
-                    Marshal.Copy(I, asByte, 0, asize)
-                    ' The block is freed only after Marshal.Copy has taken the bytes out; freeing
-                    ' it first would leave Copy reading released memory.
-                    Marshal.FreeHGlobal(I)
+                    Try
+                        Marshal.StructureToPtr(Me, I, True)
+                        Marshal.Copy(I, asByte, 0, asize)
+                        ' The block is freed only after Marshal.Copy has taken the bytes out; freeing
+                        ' it first would leave Copy reading released memory.
+                    Finally
+                        Marshal.FreeHGlobal(I)
+                    End Try
                     Return ByteArrayToString(asByte)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_CONTROL_GROUP.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -34,11 +34,14 @@ Partial Public Class PERPAY
                     ' Allocate some memory
                     pStruct = Marshal.AllocHGlobal(iSize)
                     ' Copy our structure to the memory
-                    Marshal.StructureToPtr(Me, pStruct, True)
-                    ' Copy from the pointer to our byte array
-                    Marshal.Copy(pStruct, byteArray, 0, iSize)
-                    ' Free our pointer
-                    Marshal.FreeHGlobal(pStruct)
+                    Try
+                        Marshal.StructureToPtr(Me, pStruct, True)
+                        ' Copy from the pointer to our byte array
+                        Marshal.Copy(pStruct, byteArray, 0, iSize)
+                        ' Free our pointer
+                    Finally
+                        Marshal.FreeHGlobal(pStruct)
+                    End Try
                     sRtn = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     ' Every failure is first shown in a modal message box, which blocks until it
@@ -163,11 +166,14 @@ Partial Public Class PERPAY
                     ' Allocate some memory
                     pStruct = Marshal.AllocHGlobal(iSize)
                     ' Copy our structure to the memory
-                    Marshal.StructureToPtr(Me, pStruct, True)
-                    ' Copy from the pointer to our byte array
-                    Marshal.Copy(pStruct, byteArray, 0, iSize)
-                    ' Free our pointer
-                    Marshal.FreeHGlobal(pStruct)
+                    Try
+                        Marshal.StructureToPtr(Me, pStruct, True)
+                        ' Copy from the pointer to our byte array
+                        Marshal.Copy(pStruct, byteArray, 0, iSize)
+                        ' Free our pointer
+                    Finally
+                        Marshal.FreeHGlobal(pStruct)
+                    End Try
                     sRtn = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXLAPARO.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -267,11 +273,14 @@ Partial Public Class PERPAY
                     ' Allocate some memory
                     pStruct = Marshal.AllocHGlobal(iSize)
                     ' Copy our structure to the memory
-                    Marshal.StructureToPtr(Me, pStruct, True)
-                    ' Copy from the pointer to our byte array
-                    Marshal.Copy(pStruct, byteArray, 0, iSize)
-                    ' Free our pointer
-                    Marshal.FreeHGlobal(pStruct)
+                    Try
+                        Marshal.StructureToPtr(Me, pStruct, True)
+                        ' Copy from the pointer to our byte array
+                        Marshal.Copy(pStruct, byteArray, 0, iSize)
+                        ' Free our pointer
+                    Finally
+                        Marshal.FreeHGlobal(pStruct)
+                    End Try
                     sRtn = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>TXLAPARO.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

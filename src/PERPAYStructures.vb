@@ -69,11 +69,14 @@ Partial Public Class PERPAY
                     Dim bufferSize As Integer = Marshal.SizeOf(Me)
                     Dim arrBuffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim varPtr As IntPtr = Marshal.AllocHGlobal(bufferSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, varPtr, True)
-                    ' The bytes must be copied out before FreeHGlobal releases the block they are
-                    ' read from.
-                    System.Runtime.InteropServices.Marshal.Copy(varPtr, arrBuffer, 0, bufferSize)
-                    Marshal.FreeHGlobal(varPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, varPtr, True)
+                        ' The bytes must be copied out before FreeHGlobal releases the block they are
+                        ' read from.
+                        System.Runtime.InteropServices.Marshal.Copy(varPtr, arrBuffer, 0, bufferSize)
+                    Finally
+                        Marshal.FreeHGlobal(varPtr)
+                    End Try
                     ' Each byte becomes one character through Chr, which uses the current ANSI
                     ' code page. Bytes above 127 can therefore map differently on machines with
                     ' different code pages.

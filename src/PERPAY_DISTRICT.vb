@@ -71,13 +71,16 @@ Partial Public Class PERPAY
 					Dim ptr As IntPtr = Marshal.AllocHGlobal(iStructLength)
 
 					' Copy the struct into the IntPtr
-					Marshal.StructureToPtr(Me, ptr, True)
+					Try
+						Marshal.StructureToPtr(Me, ptr, True)
 
-					' Copy the Data into the byteArray
-					Marshal.Copy(ptr, byteArray, 0, iStructLength)
+						' Copy the Data into the byteArray
+						Marshal.Copy(ptr, byteArray, 0, iStructLength)
 
-					' Free the GlobalHTnterop Allocation
-					Marshal.FreeHGlobal(ptr)
+						' Free the GlobalHTnterop Allocation
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 
 					' Return the byteArray as a byte stream
 					Return ByteArrayToString(byteArray)
@@ -332,13 +335,16 @@ Partial Public Class PERPAY
 					Dim ptr As IntPtr = Marshal.AllocHGlobal(iStructLength)
 
 					' Copy the struct into the IntPtr
-					Marshal.StructureToPtr(Me, ptr, True)
+					Try
+						Marshal.StructureToPtr(Me, ptr, True)
 
-					' Copy the Data into the byteArray
-					Marshal.Copy(ptr, byteArray, 0, iStructLength)
+						' Copy the Data into the byteArray
+						Marshal.Copy(ptr, byteArray, 0, iStructLength)
 
-					' Free the GlobalHTnterop Allocation
-					Marshal.FreeHGlobal(ptr)
+						' Free the GlobalHTnterop Allocation
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 
 					' Return the byteArray as a byte stream
 					Return ByteArrayToString(byteArray)

@@ -154,9 +154,12 @@ Partial Public Class PERPAY
                     ptr = Marshal.AllocHGlobal(size)
                     ' The buffer from AllocHGlobal is not cleared, and the next line copies
                     ' exactly size bytes out of it.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, a, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, a, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(a)
                 Catch ex As Exception
                     ' The box appears before the rethrow, so callers still receive an

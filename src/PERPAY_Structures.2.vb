@@ -188,12 +188,15 @@ Partial Public Class PERPAY
 					Dim rawreturnData As IntPtr = Marshal.AllocHGlobal(iTotalBytes)
 					' Writes the fixed-width fields into the unmanaged buffer in declaration
 					' order; this is where the SizeConst widths take effect.
-					Marshal.StructureToPtr(Me, rawreturnData, True)
-					' Copies the whole record out before the unmanaged buffer is released below.
-					Marshal.Copy(rawreturnData, rawDatas, 0, iTotalBytes)
-					' The buffer is freed as soon as its bytes are copied, since only the managed
-					' array is used from here on.
-					Marshal.FreeHGlobal(rawreturnData)
+					Try
+						Marshal.StructureToPtr(Me, rawreturnData, True)
+						' Copies the whole record out before the unmanaged buffer is released below.
+						Marshal.Copy(rawreturnData, rawDatas, 0, iTotalBytes)
+						' The buffer is freed as soon as its bytes are copied, since only the managed
+						' array is used from here on.
+					Finally
+						Marshal.FreeHGlobal(rawreturnData)
+					End Try
 					sValue = ByteArrayToString(rawDatas)
 					Return sValue
 				Catch ex As Exception

@@ -376,11 +376,14 @@ Partial Public Class PERPAY
                     ' shorter or longer array makes StructureToPtr raise an ArgumentException,
                     ' which ends up in the Catch below. Characters outside the system ANSI code
                     ' page cannot keep their value in one byte.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The copy covers exactly structsize bytes, so the byte array holds the record
-                    ' with no terminator or trailing padding.
-                    Marshal.Copy(ptr, bytes, 0, structsize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The copy covers exactly structsize bytes, so the byte array holds the record
+                        ' with no terminator or trailing padding.
+                        Marshal.Copy(ptr, bytes, 0, structsize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(bytes)
 
                 Catch ex As Exception

@@ -87,9 +87,12 @@ Partial Public Class PERPAY
                     ' The unmanaged block lives only between AllocHGlobal and FreeHGlobal. Its
                     ' bytes are copied into Buffer before the block is released.
                     VoucherPointer = Marshal.AllocHGlobal(Length)
-                    Marshal.StructureToPtr(Me, VoucherPointer, True)
-                    Marshal.Copy(VoucherPointer, Buffer, 0, Length)
-                    Marshal.FreeHGlobal(VoucherPointer)
+                    Try
+                        Marshal.StructureToPtr(Me, VoucherPointer, True)
+                        Marshal.Copy(VoucherPointer, Buffer, 0, Length)
+                    Finally
+                        Marshal.FreeHGlobal(VoucherPointer)
+                    End Try
                     AsString = ByteArrayToString(Buffer)
                 Catch ex As Exception
                     ' The user sees the message box first, and the caller then gets an

@@ -128,9 +128,12 @@ Partial Public Class PERPAY
                     Dim sourceSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim bytes As Byte() = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim iRetPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(sourceSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, iRetPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(iRetPtr, bytes, 0, sourceSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(iRetPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, iRetPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(iRetPtr, bytes, 0, sourceSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(iRetPtr)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & _

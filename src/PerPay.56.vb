@@ -246,11 +246,14 @@ Partial Public Class PERPAY
 
                     ' The structure is written into unmanaged memory and copied back as raw
                     ' bytes, so the byte array has the marshalled layout, not the managed one.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    ' The unmanaged block is freed before conversion, so the returned string
-                    ' does not depend on that memory.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                        ' The unmanaged block is freed before conversion, so the returned string
+                        ' does not depend on that memory.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch excep As System.Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_ABT_INT_RULES.  message>" + (excep.Message).ToString + "<stacktrace>" + (excep.StackTrace).ToString)

@@ -220,11 +220,14 @@ Partial Public Class PERPAY
                     Dim RecSize As Int32 = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(RecSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The bytes must be copied out before the unmanaged block is freed on the next
-                    ' line.
-                    Marshal.Copy(ptr, arr, 0, RecSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The bytes must be copied out before the unmanaged block is freed on the next
+                        ' line.
+                        Marshal.Copy(ptr, arr, 0, RecSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     ' The original exception is not attached as InnerException. Its message and

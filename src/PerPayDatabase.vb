@@ -49,9 +49,12 @@ Partial Public Class PERPAY
                     Dim DataSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pDest As IntPtr = Marshal.AllocHGlobal(DataSize)
-                    Marshal.StructureToPtr(Me, pDest, True)
-                    Marshal.Copy(pDest, byteArray, 0, DataSize)
-                    Marshal.FreeHGlobal(pDest)
+                    Try
+                        Marshal.StructureToPtr(Me, pDest, True)
+                        Marshal.Copy(pDest, byteArray, 0, DataSize)
+                    Finally
+                        Marshal.FreeHGlobal(pDest)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     ' A failure shows a message box and then throws a new ApplicationException
@@ -144,9 +147,12 @@ Partial Public Class PERPAY
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim pDest As IntPtr = Marshal.AllocHGlobal(DataSize)
-                    Marshal.StructureToPtr(Me, pDest, True)
-                    Marshal.Copy(pDest, byteArray, 0, DataSize)
-                    Marshal.FreeHGlobal(pDest)
+                    Try
+                        Marshal.StructureToPtr(Me, pDest, True)
+                        Marshal.Copy(pDest, byteArray, 0, DataSize)
+                    Finally
+                        Marshal.FreeHGlobal(pDest)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_EMP_TEACH_HIST.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

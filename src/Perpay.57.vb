@@ -71,11 +71,14 @@ Partial Public Class PERPAY
                     Dim iRecordSize As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
                     Dim qdbiBuffer(Marshal.SizeOf(Of QDBIStruct)(Me) - 1) As Byte
                     Dim qdbiBufferPtr As IntPtr = Marshal.AllocHGlobal(iRecordSize) 'Alloc a buffer
-                    Marshal.StructureToPtr(Of QDBIStruct)(Me, qdbiBufferPtr, True) 'Copy record to buffer
-                    ' The byte array is sized to iRecordSize, so the whole marshaled record is
-                    ' copied with nothing left over.
-                    Marshal.Copy(qdbiBufferPtr, qdbiBuffer, 0, iRecordSize) 'Copy from buffer to byte array
-                    Marshal.FreeHGlobal(qdbiBufferPtr) 'Free the buffer
+                    Try
+                        Marshal.StructureToPtr(Of QDBIStruct)(Me, qdbiBufferPtr, True) 'Copy record to buffer
+                        ' The byte array is sized to iRecordSize, so the whole marshaled record is
+                        ' copied with nothing left over.
+                        Marshal.Copy(qdbiBufferPtr, qdbiBuffer, 0, iRecordSize) 'Copy from buffer to byte array
+                    Finally
+                        Marshal.FreeHGlobal(qdbiBufferPtr) 'Free the buffer
+                    End Try
                     Return ByteArrayToString(qdbiBuffer) 'Return the string
                 Catch ex As Exception
                     ' The dialog is shown before the rethrow. The new ApplicationException carries

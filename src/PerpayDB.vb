@@ -20,11 +20,14 @@ Partial Public Class PERPAY
                     Dim length As Integer = Marshal.SizeOf(Me)
                     Dim byteArray As Byte() = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(length)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, length)
-                    ' The bytes are copied out before FreeHGlobal, so the returned string never
-                    ' refers to unmanaged memory.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, length)
+                        ' The bytes are copied out before FreeHGlobal, so the returned string never
+                        ' refers to unmanaged memory.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     ' This shows a blocking message box and then still throws. The original

@@ -222,11 +222,14 @@ Public Class QSSCUSTM
                     l_HPSize = Marshal.SizeOf(Me)
                     ReDim l_ByteArray(Marshal.SizeOf(Me) - 1)
                     l_StructPtr = Marshal.AllocHGlobal(l_HPSize)
-                    Marshal.StructureToPtr(Me, l_StructPtr, True)
-                    Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_HPSize)
-                    ' The bytes are already in l_ByteArray, so the unmanaged block can be released
-                    ' before the string is built.
-                    Marshal.FreeHGlobal(l_StructPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, l_StructPtr, True)
+                        Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_HPSize)
+                        ' The bytes are already in l_ByteArray, so the unmanaged block can be released
+                        ' before the string is built.
+                    Finally
+                        Marshal.FreeHGlobal(l_StructPtr)
+                    End Try
                     Return ByteArrayToString(l_ByteArray)
                 Catch exp As Exception
                     ' A failure here shows a message box and throws. The public AsString that
@@ -326,9 +329,12 @@ Public Class QSSCUSTM
                     l_QDBISize = Marshal.SizeOf(Me)
                     ReDim l_ByteArray(Marshal.SizeOf(Me) - 1)
                     l_StructPtr = Marshal.AllocHGlobal(l_QDBISize)
-                    Marshal.StructureToPtr(Me, l_StructPtr, True)
-                    Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_QDBISize)
-                    Marshal.FreeHGlobal(l_StructPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, l_StructPtr, True)
+                        Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_QDBISize)
+                    Finally
+                        Marshal.FreeHGlobal(l_StructPtr)
+                    End Try
                     Return ByteArrayToString(l_ByteArray)
                 Catch exp As Exception
                     MsgBox("Error in Internal AsString.  Class>QSSCUSTM and structure>DISTRICT.  message>" & exp.Message.ToString & "<stacktrace>" & exp.StackTrace.ToString)
@@ -481,9 +487,12 @@ Public Class QSSCUSTM
                 l_HPSize = Marshal.SizeOf(Me)
                 ReDim l_ByteArray(Marshal.SizeOf(Me) - 1)
                 l_StructPtr = Marshal.AllocHGlobal(l_HPSize)
-                Marshal.StructureToPtr(Me, l_StructPtr, True)
-                Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_HPSize)
-                Marshal.FreeHGlobal(l_StructPtr)
+                Try
+                    Marshal.StructureToPtr(Me, l_StructPtr, True)
+                    Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_HPSize)
+                Finally
+                    Marshal.FreeHGlobal(l_StructPtr)
+                End Try
                 Return ByteArrayToString(l_ByteArray)
             End Function
 
@@ -651,9 +660,12 @@ Public Class QSSCUSTM
                     l_HPSize = Marshal.SizeOf(Me)
                     ReDim l_ByteArray(Marshal.SizeOf(Me) - 1)
                     l_StructPtr = Marshal.AllocHGlobal(l_HPSize)
-                    Marshal.StructureToPtr(Me, l_StructPtr, True)
-                    Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_HPSize)
-                    Marshal.FreeHGlobal(l_StructPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, l_StructPtr, True)
+                        Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_HPSize)
+                    Finally
+                        Marshal.FreeHGlobal(l_StructPtr)
+                    End Try
                     Return ByteArrayToString(l_ByteArray)
                 Catch exp As Exception
                     MsgBox("Error in Internal AsString.  Class>QSSCUSTM and structure>USERSEC1024.  message>" & exp.Message.ToString & "<stacktrace>" & exp.StackTrace.ToString)
@@ -722,9 +734,12 @@ Public Class QSSCUSTM
                     l_QDBISize = Marshal.SizeOf(Me)
                     ReDim l_ByteArray(Marshal.SizeOf(Me) - 1)
                     l_StructPtr = Marshal.AllocHGlobal(l_QDBISize)
-                    Marshal.StructureToPtr(Me, l_StructPtr, True)
-                    Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_QDBISize)
-                    Marshal.FreeHGlobal(l_StructPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, l_StructPtr, True)
+                        Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_QDBISize)
+                    Finally
+                        Marshal.FreeHGlobal(l_StructPtr)
+                    End Try
                     Return ByteArrayToString(l_ByteArray)
                 Catch exp As Exception
                     MsgBox("Error in Internal AsString.  Class>QSSCUSTM and structure>USERSEC1024.  message>" & exp.Message.ToString & "<stacktrace>" & exp.StackTrace.ToString)
@@ -916,9 +931,12 @@ Public Class QSSCUSTM
                     l_HPSize = Marshal.SizeOf(Me)
                     ReDim l_ByteArray(Marshal.SizeOf(Me) - 1)
                     l_StructPtr = Marshal.AllocHGlobal(l_HPSize)
-                    Marshal.StructureToPtr(Me, l_StructPtr, True)
-                    Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_HPSize)
-                    Marshal.FreeHGlobal(l_StructPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, l_StructPtr, True)
+                        Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_HPSize)
+                    Finally
+                        Marshal.FreeHGlobal(l_StructPtr)
+                    End Try
                     Return ByteArrayToString(l_ByteArray)
                 Catch exp As Exception
                     MsgBox("Error in Internal AsString.  Class>QSSCUSTM and structure>USERSEC2048.  message>" & exp.Message.ToString & "<stacktrace>" & exp.StackTrace.ToString)
@@ -991,9 +1009,12 @@ Public Class QSSCUSTM
                     l_QDBISize = Marshal.SizeOf(Me)
                     ReDim l_ByteArray(Marshal.SizeOf(Me) - 1)
                     l_StructPtr = Marshal.AllocHGlobal(l_QDBISize)
-                    Marshal.StructureToPtr(Me, l_StructPtr, True)
-                    Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_QDBISize)
-                    Marshal.FreeHGlobal(l_StructPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, l_StructPtr, True)
+                        Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_QDBISize)
+                    Finally
+                        Marshal.FreeHGlobal(l_StructPtr)
+                    End Try
                     Return ByteArrayToString(l_ByteArray)
                 Catch exp As Exception
                     MsgBox("Error in Internal AsString.  Class>QSSCUSTM and structure>USERSEC2048.  message>" & exp.Message.ToString & "<stacktrace>" & exp.StackTrace.ToString)
@@ -1184,9 +1205,12 @@ Public Class QSSCUSTM
                     l_HPSize = Marshal.SizeOf(Me)
                     ReDim l_ByteArray(Marshal.SizeOf(Me) - 1)
                     l_StructPtr = Marshal.AllocHGlobal(l_HPSize)
-                    Marshal.StructureToPtr(Me, l_StructPtr, True)
-                    Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_HPSize)
-                    Marshal.FreeHGlobal(l_StructPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, l_StructPtr, True)
+                        Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_HPSize)
+                    Finally
+                        Marshal.FreeHGlobal(l_StructPtr)
+                    End Try
                     Return ByteArrayToString(l_ByteArray)
                 Catch exp As Exception
                     MsgBox("Error in Internal AsString.  Class>QSSCUSTM and structure>USERSEC256.  message>" & exp.Message.ToString & "<stacktrace>" & exp.StackTrace.ToString)
@@ -1256,9 +1280,12 @@ Public Class QSSCUSTM
                     l_QDBISize = Marshal.SizeOf(Me)
                     ReDim l_ByteArray(Marshal.SizeOf(Me) - 1)
                     l_StructPtr = Marshal.AllocHGlobal(l_QDBISize)
-                    Marshal.StructureToPtr(Me, l_StructPtr, True)
-                    Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_QDBISize)
-                    Marshal.FreeHGlobal(l_StructPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, l_StructPtr, True)
+                        Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_QDBISize)
+                    Finally
+                        Marshal.FreeHGlobal(l_StructPtr)
+                    End Try
                     Return ByteArrayToString(l_ByteArray)
                 Catch exp As Exception
                     MsgBox("Error in Internal AsString.  Class>QSSCUSTM and structure>USERSEC256.  message>" & exp.Message.ToString & "<stacktrace>" & exp.StackTrace.ToString)
@@ -1449,9 +1476,12 @@ Public Class QSSCUSTM
                     l_HPSize = Marshal.SizeOf(Me)
                     ReDim l_ByteArray(Marshal.SizeOf(Me) - 1)
                     l_StructPtr = Marshal.AllocHGlobal(l_HPSize)
-                    Marshal.StructureToPtr(Me, l_StructPtr, True)
-                    Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_HPSize)
-                    Marshal.FreeHGlobal(l_StructPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, l_StructPtr, True)
+                        Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_HPSize)
+                    Finally
+                        Marshal.FreeHGlobal(l_StructPtr)
+                    End Try
                     Return ByteArrayToString(l_ByteArray)
                 Catch exp As Exception
                     MsgBox("Error in Internal AsString.  Class>QSSCUSTM and structure>USERSEC80.  message>" & exp.Message.ToString & "<stacktrace>" & exp.StackTrace.ToString)
@@ -1523,9 +1553,12 @@ Public Class QSSCUSTM
                     l_QDBISize = Marshal.SizeOf(Me)
                     ReDim l_ByteArray(Marshal.SizeOf(Me) - 1)
                     l_StructPtr = Marshal.AllocHGlobal(l_QDBISize)
-                    Marshal.StructureToPtr(Me, l_StructPtr, True)
-                    Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_QDBISize)
-                    Marshal.FreeHGlobal(l_StructPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, l_StructPtr, True)
+                        Marshal.Copy(l_StructPtr, l_ByteArray, 0, l_QDBISize)
+                    Finally
+                        Marshal.FreeHGlobal(l_StructPtr)
+                    End Try
                     Return ByteArrayToString(l_ByteArray)
                 Catch exp As Exception
                     MsgBox("Error in Internal AsString.  Class>QSSCUSTM and structure>USERSEC80.  message>" & exp.Message.ToString & "<stacktrace>" & exp.StackTrace.ToString)

@@ -212,9 +212,12 @@ Partial Public Class RETSYS
                Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                ' True asks the marshaller to release old field contents at ptr before writing; the
                ' block was only just allocated.
-               Marshal.StructureToPtr(Me, ptr, True)
-               Marshal.Copy(ptr, a, 0, size)
-               Marshal.FreeHGlobal(ptr)
+               Try
+                  Marshal.StructureToPtr(Me, ptr, True)
+                  Marshal.Copy(ptr, a, 0, size)
+               Finally
+                  Marshal.FreeHGlobal(ptr)
+               End Try
                ' The buffer is freed before conversion because the bytes are already copied into
                ' a.
                Return ByteArrayToString(a)

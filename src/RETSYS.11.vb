@@ -112,9 +112,12 @@ Partial Public Class RETSYS
                     Dim bArrayPtr As IntPtr = Marshal.AllocHGlobal(numBytes)
                     ' Chars are written as single ANSI bytes, so numBytes matches the record
                     ' width.
-                    Marshal.StructureToPtr(Me, bArrayPtr, True)
-                    Marshal.Copy(bArrayPtr, byteArray, 0, numBytes)
-                    Marshal.FreeHGlobal(bArrayPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, bArrayPtr, True)
+                        Marshal.Copy(bArrayPtr, byteArray, 0, numBytes)
+                    Finally
+                        Marshal.FreeHGlobal(bArrayPtr)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception

@@ -89,11 +89,14 @@ Partial Public Class RETSYS
                     Dim totalBytes As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteBuffer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim dataPointer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(totalBytes)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, dataPointer, True)
-                    ' The bytes must be copied into managed memory before FreeHGlobal releases the
-                    ' block below. After that the pointer can no longer be read.
-                    System.Runtime.InteropServices.Marshal.Copy(dataPointer, byteBuffer, 0, totalBytes)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(dataPointer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, dataPointer, True)
+                        ' The bytes must be copied into managed memory before FreeHGlobal releases the
+                        ' block below. After that the pointer can no longer be read.
+                        System.Runtime.InteropServices.Marshal.Copy(dataPointer, byteBuffer, 0, totalBytes)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(dataPointer)
+                    End Try
                     ' Each byte becomes one character, so the string is as long as the layout.
                     Return ByteArrayToString(byteBuffer)
                 Catch ex As System.Exception
@@ -227,9 +230,12 @@ Partial Public Class RETSYS
                     Dim totalBytes As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim byteBuffer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim dataPointer As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(totalBytes)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, dataPointer, True)
-                    System.Runtime.InteropServices.Marshal.Copy(dataPointer, byteBuffer, 0, totalBytes)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(dataPointer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, dataPointer, True)
+                        System.Runtime.InteropServices.Marshal.Copy(dataPointer, byteBuffer, 0, totalBytes)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(dataPointer)
+                    End Try
                     Return ByteArrayToString(byteBuffer)
                 Catch ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>RETSYS and structure>D_PERS_EXTRA.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

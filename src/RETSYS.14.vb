@@ -205,11 +205,14 @@ Partial Public Class RETSYS
                         lSize = Marshal.SizeOf(Of QDBIStruct)(Me)
                         ReDim byBuff(Marshal.SizeOf(Of QDBIStruct)(Me) - 1)
                         ptrBuff = Marshal.AllocHGlobal(lSize)
-                        Marshal.StructureToPtr(Of QDBIStruct)(Me, ptrBuff, True)
-                        ' The bytes are copied out before FreeHGlobal, since ptrBuff must not be
-                        ' read after the block is released.
-                        Marshal.Copy(ptrBuff, byBuff, 0, lSize)
-                        Marshal.FreeHGlobal(ptrBuff)
+                        Try
+                            Marshal.StructureToPtr(Of QDBIStruct)(Me, ptrBuff, True)
+                            ' The bytes are copied out before FreeHGlobal, since ptrBuff must not be
+                            ' read after the block is released.
+                            Marshal.Copy(ptrBuff, byBuff, 0, lSize)
+                        Finally
+                            Marshal.FreeHGlobal(ptrBuff)
+                        End Try
                         Return ByteArrayToString(byBuff)
                     Catch ex As Exception
                         MsgBox("Error in Internal AsString. " & _
@@ -341,9 +344,12 @@ Partial Public Class RETSYS
                         ptrBuff = Marshal.AllocHGlobal(lSize)
                         ' StructureToPtr writes the six character arrays as 32 consecutive bytes,
                         ' which are then copied into byBuff.
-                        Marshal.StructureToPtr(Of HPStruct)(Me, ptrBuff, True)
-                        Marshal.Copy(ptrBuff, byBuff, 0, lSize)
-                        Marshal.FreeHGlobal(ptrBuff)
+                        Try
+                            Marshal.StructureToPtr(Of HPStruct)(Me, ptrBuff, True)
+                            Marshal.Copy(ptrBuff, byBuff, 0, lSize)
+                        Finally
+                            Marshal.FreeHGlobal(ptrBuff)
+                        End Try
                         Return ByteArrayToString(byBuff)
                     Catch ex As Exception
                         MsgBox("Error in Internal AsString. " & _

@@ -219,9 +219,12 @@ Partial Public Class RETSYS
                     n = Marshal.SizeOf(Me)
                     ReDim bArray(Marshal.SizeOf(Me) - 1)
                     iPtr = Marshal.AllocHGlobal(n)
-                    Marshal.StructureToPtr(Me, iPtr, True)
-                    Marshal.Copy(iPtr, bArray, 0, n)
-                    Marshal.FreeHGlobal(iPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, iPtr, True)
+                        Marshal.Copy(iPtr, bArray, 0, n)
+                    Finally
+                        Marshal.FreeHGlobal(iPtr)
+                    End Try
                     AsString = ByteArrayToString(bArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>RETSYS and structure>D_PERS_RATES.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

@@ -122,11 +122,14 @@ Partial Public Structure D_PERS_RATES
         Dim Len As Integer = Marshal.SizeOf(Me)
         Dim mbuf(0 To Marshal.SizeOf(Me) - 1) As Byte
         Dim ptr As IntPtr = Marshal.AllocHGlobal(Len)
-        Marshal.StructureToPtr(Me, ptr, True)
-        ' The record's bytes come back in field order, so byte N of the result is displacement N
-        ' of the record.
-        Marshal.Copy(ptr, mbuf, 0, Len)
-        Marshal.FreeHGlobal(ptr)
+        Try
+          Marshal.StructureToPtr(Me, ptr, True)
+          ' The record's bytes come back in field order, so byte N of the result is displacement N
+          ' of the record.
+          Marshal.Copy(ptr, mbuf, 0, Len)
+        Finally
+          Marshal.FreeHGlobal(ptr)
+        End Try
         Return ByteArrayToString(mbuf)
       Catch ex As Exception
         ' After the dialog, callers always see an ApplicationException whatever failed. The first

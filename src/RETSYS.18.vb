@@ -224,9 +224,12 @@ Partial Public Class RETSYS
 					Dim Size As Integer = Marshal.SizeOf(Me)
 					Dim arr(Marshal.SizeOf(Me) - 1) As Byte
 					Dim ptr As IntPtr = Marshal.AllocHGlobal(Size)
-					Marshal.StructureToPtr(Me, ptr, True)
-					Marshal.Copy(ptr, arr, 0, Size)
-					Marshal.FreeHGlobal(ptr)
+					Try
+						Marshal.StructureToPtr(Me, ptr, True)
+						Marshal.Copy(ptr, arr, 0, Size)
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 					' Each byte becomes one character, so the text has exactly Size characters.
 					AsString = ByteArrayToString(arr)
 				Catch ex As Exception

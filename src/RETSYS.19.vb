@@ -56,9 +56,12 @@ Partial Public Class RETSYS
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(nSize)
                     ' The buffer is filled from this struct and read straight back, so the bytes
                     ' are the packed fixed-width record rather than the managed layout.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, nSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, nSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(arr)
                 Catch ex As Exception
                     ' MsgBox blocks until the user dismisses it, and only then is the exception

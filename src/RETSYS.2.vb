@@ -142,11 +142,14 @@ Partial Public Class RETSYS
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     '    '//Copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    '    '//Copy directly to byte array.
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    '    '//Release unmanaged memory.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        '    '//Copy directly to byte array.
+                        Marshal.Copy(ptr, bytes, 0, size)
+                        '    '//Release unmanaged memory.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>RETSYS and structure>D_RET_AZ_MASTER.  " &
@@ -436,11 +439,14 @@ Partial Public Class RETSYS
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     '    '//Copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    '    '//Copy directly to byte array.
-                    Marshal.Copy(ptr, bytes, 0, size)
-                    '    '//Release unmanaged memory.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        '    '//Copy directly to byte array.
+                        Marshal.Copy(ptr, bytes, 0, size)
+                        '    '//Release unmanaged memory.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>RET_CA_MASTER_STRS.  " &

@@ -55,9 +55,12 @@ Partial Public Class RETSYS
                     ' The buffer, the byte array and the copy all use the same marshaled size of
                     ' 38 bytes, so the string covers the whole record and nothing beyond it.
                     Dim bufferPtr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, bufferPtr, True)
-                    Marshal.Copy(bufferPtr, byteArr, 0, iSize)
-                    Marshal.FreeHGlobal(bufferPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, bufferPtr, True)
+                        Marshal.Copy(bufferPtr, byteArr, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(bufferPtr)
+                    End Try
 
                     AsString = ByteArrayToString(byteArr)
                 Catch ex As Exception
@@ -229,9 +232,12 @@ Partial Public Class RETSYS
                     ' The buffer, the byte array and the copy all use the same marshaled size of
                     ' 43 bytes.
                     Dim bufferPtr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, bufferPtr, True)
-                    Marshal.Copy(bufferPtr, byteArr, 0, iSize)
-                    Marshal.FreeHGlobal(bufferPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, bufferPtr, True)
+                        Marshal.Copy(bufferPtr, byteArr, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(bufferPtr)
+                    End Try
 
                     AsString = ByteArrayToString(byteArr)
                 Catch ex As Exception

@@ -40,9 +40,12 @@ Partial Public Class RETSYS
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' Each Char array is written as SizeConst single bytes at its sequential
                     ' offset.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' The byte array is exactly Marshal.SizeOf(Me) long, and each byte becomes one
                     ' character, so the string is as wide as the fixed-width record.
                     Return ByteArrayToString(arr)
@@ -213,9 +216,12 @@ Partial Public Class RETSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>RETSYS and structure>D_PERS_SC_USE_TY.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

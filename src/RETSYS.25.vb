@@ -12,11 +12,14 @@ Partial Public Class RETSYS
 					Dim sz As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(sz)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, strPtr, True)
-					System.Runtime.InteropServices.Marshal.Copy(strPtr, byteArray, 0, sz)
-					' The buffer is freed before conversion because byteArray already holds its
-					' own copy of the bytes.
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(strPtr)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, strPtr, True)
+						System.Runtime.InteropServices.Marshal.Copy(strPtr, byteArray, 0, sz)
+						' The buffer is freed before conversion because byteArray already holds its
+						' own copy of the bytes.
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(strPtr)
+					End Try
 					Return ByteArrayToString(byteArray)
 				Catch E As System.Exception
 					' MsgBox blocks until the user closes it, and only then is the error raised;
@@ -308,9 +311,12 @@ Partial Public Class RETSYS
 					Dim sz As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(sz)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, strPtr, True)
-					System.Runtime.InteropServices.Marshal.Copy(strPtr, byteArray, 0, sz)
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(strPtr)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, strPtr, True)
+						System.Runtime.InteropServices.Marshal.Copy(strPtr, byteArray, 0, sz)
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(strPtr)
+					End Try
 					Return ByteArrayToString(byteArray)
 				Catch E As System.Exception
 					MsgBox("Error in Internal AsString.  Class>RETSYS and structure>D_RCA_ACCUM.  message>" & E.Message.ToString & "<stacktrace>" & E.StackTrace.ToString)

@@ -128,11 +128,14 @@ Partial Public Class RETSYS
                     ReDim QDBIByteArray(Marshal.SizeOf(Me) - 1)
                     ptr = Marshal.AllocHGlobal(BufferSize)
 
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The copy must finish before FreeHGlobal, because the byte array is the only
-                    ' thing that outlives the unmanaged buffer.
-                    Marshal.Copy(ptr, QDBIByteArray, 0, BufferSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The copy must finish before FreeHGlobal, because the byte array is the only
+                        ' thing that outlives the unmanaged buffer.
+                        Marshal.Copy(ptr, QDBIByteArray, 0, BufferSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     Return ByteArrayToString(QDBIByteArray)
                 Catch ex As Exception

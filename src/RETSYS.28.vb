@@ -52,9 +52,12 @@ Partial Public Class RETSYS
 					BuffLen = Marshal.SizeOf(Me)
 					Dim b(Marshal.SizeOf(Me) - 1) As Byte
 					Dim pnt As IntPtr = Marshal.AllocHGlobal(BuffLen)
-					Marshal.StructureToPtr(Me, pnt, True)
-					Marshal.Copy(pnt, b, 0, BuffLen)
-					Marshal.FreeHGlobal(pnt)
+					Try
+						Marshal.StructureToPtr(Me, pnt, True)
+						Marshal.Copy(pnt, b, 0, BuffLen)
+					Finally
+						Marshal.FreeHGlobal(pnt)
+					End Try
 					AsString = ByteArrayToString(b)
 				Catch ex As Exception
 					' The error is shown to the user and then raised again as an

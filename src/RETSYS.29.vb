@@ -95,9 +95,12 @@ Partial Public Class RETSYS
                     Dim _Data(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr
                     ptr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, _Data, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, _Data, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(_Data)
                 Catch _Exception As Exception
                     MsgBox("Error in Internal AsString.  Class>RETSYS and structure>D_RCA_PRL_CODES.  " &

@@ -72,9 +72,12 @@ Partial Public Class RETSYS
                     Dim sz As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim Arr(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr = Runtime.InteropServices.Marshal.AllocHGlobal(sz)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, Arr, 0, sz)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, Arr, 0, sz)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
                 Catch ex As Exception
                     ' The message box blocks until it is dismissed, then the error is rethrown
@@ -170,9 +173,12 @@ Partial Public Class RETSYS
                     Dim sz As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim Arr(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr = Runtime.InteropServices.Marshal.AllocHGlobal(sz)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, Arr, 0, sz)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, Arr, 0, sz)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(Arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>RETSYS and structure>D_RCA_SUBS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -47,9 +47,12 @@ Partial Public Class RETSYS
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Size)
                     ' The public AsString fills every field at its declared width before calling
                     ' this, so the copied bytes line up with the layout.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, Buf, 0, Size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, Buf, 0, Size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(Buf)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & NameOf(RETSYS) & " and structure>" & NameOf(D_RET_MASTER) & ".  message>" & ex.Message.ToString &
@@ -149,9 +152,12 @@ Partial Public Class RETSYS
                     Dim Size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim Buf(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Size)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, Buf, 0, Size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, Buf, 0, Size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(Buf)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & NameOf(RETSYS) & " and structure>" & NameOf(D_RET_MASTER) & ".  message>" & ex.Message.ToString &

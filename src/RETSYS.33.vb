@@ -189,9 +189,12 @@ Partial Public Class RETSYS
 
                     ' The bytes are copied into the managed array before the block is freed,
                     ' because the handle cannot be read after FreeHGlobal.
-                    Marshal.StructureToPtr(Me, handle, True)
-                    Marshal.Copy(handle, byteArray, 0, [Redim])
-                    Marshal.FreeHGlobal(handle)
+                    Try
+                        Marshal.StructureToPtr(Me, handle, True)
+                        Marshal.Copy(handle, byteArray, 0, [Redim])
+                    Finally
+                        Marshal.FreeHGlobal(handle)
+                    End Try
 
                     Return (ByteArrayToString(byteArray))
                 Catch ex As Exception
@@ -300,9 +303,12 @@ Partial Public Class RETSYS
                     Dim byteArray(CInt(Marshal.SizeOf(Me) - 1)) As Byte
                     Dim handle As IntPtr = Marshal.AllocHGlobal([Redim])
 
-                    Marshal.StructureToPtr(Me, handle, True)
-                    Marshal.Copy(handle, byteArray, 0, [Redim])
-                    Marshal.FreeHGlobal(handle)
+                    Try
+                        Marshal.StructureToPtr(Me, handle, True)
+                        Marshal.Copy(handle, byteArray, 0, [Redim])
+                    Finally
+                        Marshal.FreeHGlobal(handle)
+                    End Try
 
                     Return (ByteArrayToString(byteArray))
                 Catch ex As Exception

@@ -112,10 +112,13 @@ Partial Public Class RETSYS
                     Dim DataSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pThis As IntPtr = Marshal.AllocHGlobal(DataSize)
-                    Marshal.StructureToPtr(Me, pThis, True)
-                    ' The bytes must be copied out before FreeHGlobal releases the buffer.
-                    Marshal.Copy(pThis, byteArray, 0, DataSize)
-                    Marshal.FreeHGlobal(pThis)
+                    Try
+                        Marshal.StructureToPtr(Me, pThis, True)
+                        ' The bytes must be copied out before FreeHGlobal releases the buffer.
+                        Marshal.Copy(pThis, byteArray, 0, DataSize)
+                    Finally
+                        Marshal.FreeHGlobal(pThis)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     ' MsgBox blocks until the user dismisses it, and only then is the same
@@ -301,9 +304,12 @@ Partial Public Class RETSYS
                     Dim DataSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pThis As IntPtr = Marshal.AllocHGlobal(DataSize)
-                    Marshal.StructureToPtr(Me, pThis, True)
-                    Marshal.Copy(pThis, byteArray, 0, DataSize)
-                    Marshal.FreeHGlobal(pThis)
+                    Try
+                        Marshal.StructureToPtr(Me, pThis, True)
+                        Marshal.Copy(pThis, byteArray, 0, DataSize)
+                    Finally
+                        Marshal.FreeHGlobal(pThis)
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>RETSYS and structure>D_STRS_TRANS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -486,10 +486,13 @@ Partial Public Class RETSYS
                     Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 
                     Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(tsize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
 
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, tsize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, tsize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' Bytes become characters one for one, so the string has one character per
                     ' record byte, 58 for this layout.

@@ -31,13 +31,16 @@ Partial Public Class RETSYS
                     ptr = Marshal.AllocHGlobal(size)
 
                     ' Copy to the unmanaged memory.
-                    Marshal.StructureToPtr(Me, ptr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
 
-                    ' Copy to the byte array.
-                    Marshal.Copy(ptr, arr, 0, size)
+                        ' Copy to the byte array.
+                        Marshal.Copy(ptr, arr, 0, size)
 
-                    ' Free the unmanaged memory.
-                    Marshal.FreeHGlobal(ptr)
+                        ' Free the unmanaged memory.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' Copy to the string.
                     Return ByteArrayToString(arr)

@@ -121,11 +121,14 @@ Partial Public Class RETSYS
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
 
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, byarr, 0, iSize)
-                    ' The unmanaged buffer is released before conversion, since byarr already
-                    ' holds its own copy of the bytes.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, byarr, 0, iSize)
+                        ' The unmanaged buffer is released before conversion, since byarr already
+                        ' holds its own copy of the bytes.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return (ByteArrayToString(byarr))
 
                 Catch sex As Exception
@@ -332,9 +335,12 @@ Partial Public Class RETSYS
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
 
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    Runtime.InteropServices.Marshal.Copy(ptr, byarr, 0, iSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        Runtime.InteropServices.Marshal.Copy(ptr, byarr, 0, iSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return (ByteArrayToString(byarr))
 
                 Catch sex As Exception

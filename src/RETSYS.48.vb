@@ -219,13 +219,16 @@ Partial Public Class RETSYS
                     Dim ptrItem As IntPtr = Marshal.AllocHGlobal(StringSize)
 
                     'Copy structure to allocated memory
-                    Marshal.StructureToPtr(Me, ptrItem, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrItem, True)
 
-                    'Copy from allocated memory to structure
-                    Marshal.Copy(ptrItem, itmBuffer, 0, StringSize)
-                    ' The unmanaged block is freed only after Marshal.Copy has taken the bytes out
-                    ' of it.
-                    Marshal.FreeHGlobal(ptrItem)
+                        'Copy from allocated memory to structure
+                        Marshal.Copy(ptrItem, itmBuffer, 0, StringSize)
+                        ' The unmanaged block is freed only after Marshal.Copy has taken the bytes out
+                        ' of it.
+                    Finally
+                        Marshal.FreeHGlobal(ptrItem)
+                    End Try
                     ' Each byte becomes one character, so the returned string has one character
                     ' per byte of the structure.
                     AsString = ByteArrayToString(itmBuffer)
@@ -375,12 +378,15 @@ Partial Public Class RETSYS
                     Dim ptrItem As IntPtr = Marshal.AllocHGlobal(StringSize)
 
                     'Copy structure to allocated memory
-                    Marshal.StructureToPtr(Me, ptrItem, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrItem, True)
 
-                    'Copy from allocated memory to structure
-                    Marshal.Copy(ptrItem, itmBuffer, 0, StringSize)
+                        'Copy from allocated memory to structure
+                        Marshal.Copy(ptrItem, itmBuffer, 0, StringSize)
 
-                    Marshal.FreeHGlobal(ptrItem)
+                    Finally
+                        Marshal.FreeHGlobal(ptrItem)
+                    End Try
                     AsString = ByteArrayToString(itmBuffer)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>RETSYS and structure>M_RCA_DISTRICT.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

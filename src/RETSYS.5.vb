@@ -195,9 +195,12 @@ Partial Public Class RETSYS
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(ByteLen)
                     ' Each Char array field is written at its fixed offset, one byte per
                     ' character, into the ByteLen bytes just allocated.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, ByteLen)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, ByteLen)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>RETSYS and structure>D_MASTER_PERS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -72,11 +72,14 @@ Partial Public Class RETSYS
                     start = Marshal.AllocHGlobal(len)
                     ' Each char array must have exactly its SizeConst length. The marshaler throws
                     ' ArgumentException when an embedded array does not match its declared length.
-                    Marshal.StructureToPtr(Me, start, True)
-                    Marshal.Copy(start, myBytes, 0, len)
-                    ' The buffer is freed only after Marshal.Copy has taken all len bytes out of
-                    ' it.
-                    Marshal.FreeHGlobal(start)
+                    Try
+                        Marshal.StructureToPtr(Me, start, True)
+                        Marshal.Copy(start, myBytes, 0, len)
+                        ' The buffer is freed only after Marshal.Copy has taken all len bytes out of
+                        ' it.
+                    Finally
+                        Marshal.FreeHGlobal(start)
+                    End Try
 
                     AsString = ByteArrayToString(myBytes)
                 Catch ex As Exception
@@ -233,9 +236,12 @@ Partial Public Class RETSYS
                     len = Marshal.SizeOf(Me)
                     Dim myBytes(Marshal.SizeOf(Me) - 1) As Byte
                     start = Marshal.AllocHGlobal(len)
-                    Marshal.StructureToPtr(Me, start, True)
-                    Marshal.Copy(start, myBytes, 0, len)
-                    Marshal.FreeHGlobal(start)
+                    Try
+                        Marshal.StructureToPtr(Me, start, True)
+                        Marshal.Copy(start, myBytes, 0, len)
+                    Finally
+                        Marshal.FreeHGlobal(start)
+                    End Try
 
                     AsString = ByteArrayToString(myBytes)
                 Catch ex As Exception

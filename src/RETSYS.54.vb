@@ -107,9 +107,12 @@ Partial Public Class RETSYS
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
                     ' The bytes are copied out before the unmanaged buffer is freed two lines
                     ' below. After that, the bytes array holds the only copy.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(bytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>RETSYS and structure>M_RCA_GLOBAL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

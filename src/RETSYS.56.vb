@@ -180,9 +180,12 @@ Partial Public Class RETSYS
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim buffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim Ptr As IntPtr = Marshal.AllocHGlobal(iSize)
-                    Marshal.StructureToPtr(Me, Ptr, True)
-                    Marshal.Copy(Ptr, buffer, 0, iSize)
-                    Marshal.FreeHGlobal(Ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, Ptr, True)
+                        Marshal.Copy(Ptr, buffer, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(Ptr)
+                    End Try
                     ' The bytes are copied out of unmanaged memory before conversion, so the
                     ' string is built from managed data only.
                     AsString = ByteArrayToString(buffer)

@@ -285,9 +285,12 @@ Partial Public Class RETSYS
                     Dim mPtr As IntPtr = Marshal.AllocHGlobal(size)
 
                     ' Each Char array is written at its fixed offset with its declared length.
-                    Marshal.StructureToPtr(Me, mPtr, True)
-                    Marshal.Copy(mPtr, arr, 0, size)
-                    Marshal.FreeHGlobal(mPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, mPtr, True)
+                        Marshal.Copy(mPtr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(mPtr)
+                    End Try
 
                     ' Converts each byte to one character, so the result keeps the record's byte
                     ' layout.

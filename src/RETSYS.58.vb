@@ -235,9 +235,12 @@ Partial Public Class RETSYS
 					Dim tempLength As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim tempHPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(tempLength)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, tempHPtr, True)
-					Runtime.InteropServices.Marshal.Copy(tempHPtr, byteArray, 0, tempLength)
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(tempHPtr)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, tempHPtr, True)
+						Runtime.InteropServices.Marshal.Copy(tempHPtr, byteArray, 0, tempLength)
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(tempHPtr)
+					End Try
 					' Each byte becomes one character through Chr, so the string is exactly as
 					' long as the struct. FromString turns it back into bytes with the ANSI code
 					' page, so packed bytes above 127 rely on both directions using the same code
@@ -321,9 +324,12 @@ Partial Public Class RETSYS
 					Dim tempLength As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim tempHPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(tempLength)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, tempHPtr, True)
-					Runtime.InteropServices.Marshal.Copy(tempHPtr, byteArray, 0, tempLength)
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(tempHPtr)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, tempHPtr, True)
+						Runtime.InteropServices.Marshal.Copy(tempHPtr, byteArray, 0, tempLength)
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(tempHPtr)
+					End Try
 					ReturnString = ByteArrayToString(byteArray)
 				Catch ex As Exception
 					MsgBox("Error in Internal AsString.  Class>RETSYS and structure>M_RCA_LIMIT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString())

@@ -18,9 +18,12 @@ Partial Public Class RETSYS
                     iLen = Marshal.SizeOf(Me)
                     ReDim byteArray(Marshal.SizeOf(Me) - 1)
                     NextChunk = Marshal.AllocHGlobal(iLen)
-                    Marshal.StructureToPtr(Me, NextChunk, True)
-                    Marshal.Copy(NextChunk, byteArray, 0, iLen)
-                    Marshal.FreeHGlobal(NextChunk)
+                    Try
+                        Marshal.StructureToPtr(Me, NextChunk, True)
+                        Marshal.Copy(NextChunk, byteArray, 0, iLen)
+                    Finally
+                        Marshal.FreeHGlobal(NextChunk)
+                    End Try
                     ' Each byte maps to one Char through Chr, so the string has one character per
                     ' layout byte and character offsets match field offsets.
                     str = ByteArrayToString(byteArray)
@@ -353,9 +356,12 @@ Partial Public Class RETSYS
                     ' bytes.
                     ReDim byteArray(Marshal.SizeOf(Me) - 1)
                     NextChunk = Marshal.AllocHGlobal(iLen)
-                    Marshal.StructureToPtr(Me, NextChunk, True)
-                    Marshal.Copy(NextChunk, byteArray, 0, iLen)
-                    Marshal.FreeHGlobal(NextChunk)
+                    Try
+                        Marshal.StructureToPtr(Me, NextChunk, True)
+                        Marshal.Copy(NextChunk, byteArray, 0, iLen)
+                    Finally
+                        Marshal.FreeHGlobal(NextChunk)
+                    End Try
                     ' Each byte maps to one Char through Chr, so the string has one character per
                     ' layout byte and character offsets match field offsets.
                     str = ByteArrayToString(byteArray)

@@ -124,9 +124,12 @@ Partial Public Class RETSYS
                iStructSize = Marshal.SizeOf(Me)
                ReDim structArray(Marshal.SizeOf(Me) - 1)
                Dim structIntPtr As IntPtr = Marshal.AllocHGlobal(iStructSize)
-               Marshal.StructureToPtr(Me, structIntPtr, True)
-               Marshal.Copy(structIntPtr, structArray, 0, iStructSize)
-               Marshal.FreeHGlobal(structIntPtr)
+               Try
+                  Marshal.StructureToPtr(Me, structIntPtr, True)
+                  Marshal.Copy(structIntPtr, structArray, 0, iStructSize)
+               Finally
+                  Marshal.FreeHGlobal(structIntPtr)
+               End Try
 
                sRet = ByteArrayToString(structArray)
 

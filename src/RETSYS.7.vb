@@ -135,9 +135,12 @@ Partial Public Class RETSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim a(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, a, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, a, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' ByteArrayToString yields one character per byte, so the result is exactly
                     ' the layout width, 104 characters.
                     Return ByteArrayToString(a)
@@ -255,9 +258,12 @@ Partial Public Class RETSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim a(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, a, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, a, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' The result is one character per byte, so it is exactly the 131-character
                     ' layout width.
                     Return ByteArrayToString(a)

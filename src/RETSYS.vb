@@ -109,9 +109,12 @@ Partial Public Class RETSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim Buffer(Marshal.SizeOf(Me) - 1) As Byte
                     Dim Pntr As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, Pntr, True)
-                    Marshal.Copy(Pntr, Buffer, 0, size)
-                    Marshal.FreeHGlobal(Pntr)
+                    Try
+                        Marshal.StructureToPtr(Me, Pntr, True)
+                        Marshal.Copy(Pntr, Buffer, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(Pntr)
+                    End Try
                     ' Each byte becomes exactly one character through Chr, so the returned string
                     ' is as long as the record. Bytes above 127 are mapped through the current
                     ' ANSI code page.

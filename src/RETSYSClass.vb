@@ -101,11 +101,14 @@ Partial Public Class RETSYS
                     Dim ptr As System.IntPtr = Marshal.AllocHGlobal(Size)
 
                     ' Convert structure to IntPtr and copy to byte array
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, Size)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, Size)
 
-                    ' Free allocated memory
-                    Marshal.FreeHGlobal(ptr)
+                        ' Free allocated memory
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     retVal = ByteArrayToString(bytes)
                 Catch ex As Exception

@@ -74,13 +74,16 @@ Partial Public Class RETSYS
                     Dim myPointermem As IntPtr = Marshal.AllocHGlobal(mySize)
 
                     ' Create a pointer to the structure
-                    Marshal.StructureToPtr(Me, myPointermem, True)
+                    Try
+                        Marshal.StructureToPtr(Me, myPointermem, True)
 
-                    ' Now copy from the pointer to the buffer
-                    Marshal.Copy(myPointermem, myBuffer, 0, mySize)
+                        ' Now copy from the pointer to the buffer
+                        Marshal.Copy(myPointermem, myBuffer, 0, mySize)
 
-                    ' Free the pointer 
-                    Marshal.FreeHGlobal(myPointermem)
+                        ' Free the pointer 
+                    Finally
+                        Marshal.FreeHGlobal(myPointermem)
+                    End Try
 
                     ' Convert to string
                     AsString = ByteArrayToString(myBuffer)
@@ -211,13 +214,16 @@ Partial Public Class RETSYS
                     Dim myPointermem As IntPtr = Marshal.AllocHGlobal(mySize)
 
                     ' Create a pointer to the structure
-                    Marshal.StructureToPtr(Me, myPointermem, True)
+                    Try
+                        Marshal.StructureToPtr(Me, myPointermem, True)
 
-                    ' Now copy from the pointer to the buffer
-                    Marshal.Copy(myPointermem, myBuffer, 0, mySize)
+                        ' Now copy from the pointer to the buffer
+                        Marshal.Copy(myPointermem, myBuffer, 0, mySize)
 
-                    ' Free the pointer 
-                    Marshal.FreeHGlobal(myPointermem)
+                        ' Free the pointer 
+                    Finally
+                        Marshal.FreeHGlobal(myPointermem)
+                    End Try
 
                     ' Convert to string
                     AsString = ByteArrayToString(myBuffer)

@@ -286,9 +286,12 @@ Partial Public Class RETSYS
                     ' exactly SizeOf characters long.
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim iBuffer As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, iBuffer, True)
-                    Marshal.Copy(iBuffer, byteArray, 0, size)
-                    Marshal.FreeHGlobal(iBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, iBuffer, True)
+                        Marshal.Copy(iBuffer, byteArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(iBuffer)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString." & _

@@ -78,11 +78,14 @@ Partial Public Class RETSYS
                     iLen = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iLen)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, iLen)
-                    ' Freed before conversion, because arr already holds its own copy of the
-                    ' bytes.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, iLen)
+                        ' Freed before conversion, because arr already holds its own copy of the
+                        ' bytes.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>RETSYS and structure>M_RCA_GLOBAL.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

@@ -227,9 +227,12 @@ Partial Public Class STRSYS
                     ReDim byteArray(Marshal.SizeOf(Me) - 1)
 
                     StructPtr = Marshal.AllocHGlobal(arraySize)
-                    Marshal.StructureToPtr(Me, StructPtr, True)
-                    Marshal.Copy(StructPtr, byteArray, 0, arraySize)
-                    Marshal.FreeHGlobal(StructPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, StructPtr, True)
+                        Marshal.Copy(StructPtr, byteArray, 0, arraySize)
+                    Finally
+                        Marshal.FreeHGlobal(StructPtr)
+                    End Try
 
                     Return STRSYS.CREDIT.HPStruct.ByteArrayToString(byteArray)
 
@@ -362,9 +365,12 @@ Partial Public Class STRSYS
                     ReDim byteArray(Marshal.SizeOf(Me) - 1)
 
                     StructPtr = Marshal.AllocHGlobal(arraySize)
-                    Marshal.StructureToPtr(Me, StructPtr, True)
-                    Marshal.Copy(StructPtr, byteArray, 0, arraySize)
-                    Marshal.FreeHGlobal(StructPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, StructPtr, True)
+                        Marshal.Copy(StructPtr, byteArray, 0, arraySize)
+                    Finally
+                        Marshal.FreeHGlobal(StructPtr)
+                    End Try
 
                     Return STRSYS.CREDIT.QDBIStruct.ByteArrayToString(byteArray)
 

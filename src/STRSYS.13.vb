@@ -175,9 +175,12 @@ Partial Public Class STRSYS
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(structsize)
                     ' StructureToPtr writes each Char array as single ANSI bytes at the offsets
                     ' set by the layout.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, byteArray, 0, structsize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, byteArray, 0, structsize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' One byte becomes one character, so the returned string has exactly as many
                     ' characters as the record has bytes.

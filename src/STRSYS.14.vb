@@ -178,9 +178,12 @@ Partial Public Class STRSYS
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(Len1)
                     ' StructureToPtr writes the fixed-width marshaled form, so the unmanaged
                     ' buffer holds exactly Len1 bytes of record text.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, Len1)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, Len1)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes one character, so the string length equals the marshaled
                     ' size.
                     AsString = ByteArrayToString(arr)

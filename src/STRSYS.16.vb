@@ -180,13 +180,16 @@ Partial Public Class STRSYS
         ptrToHPStruct = System.Runtime.InteropServices.Marshal.AllocHGlobal(HPStructSize)
 
         'Copy the structure (Me) into the unmanaged memory block
-        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrToHPStruct, True)
+        Try
+          System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrToHPStruct, True)
 
-        'Copy the unmanaged memory block into a managed byteArray
-        System.Runtime.InteropServices.Marshal.Copy(ptrToHPStruct, byteArray, 0, HPStructSize)
+          'Copy the unmanaged memory block into a managed byteArray
+          System.Runtime.InteropServices.Marshal.Copy(ptrToHPStruct, byteArray, 0, HPStructSize)
 
-        'Free the unmanaged memory block allocated to the pointer
-        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrToHPStruct)
+          'Free the unmanaged memory block allocated to the pointer
+        Finally
+          System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrToHPStruct)
+        End Try
 
         'Turn the byte array into a string
         AsString = ByteArrayToString(byteArray)
@@ -379,13 +382,16 @@ Partial Public Class STRSYS
         ptrToStruct = System.Runtime.InteropServices.Marshal.AllocHGlobal(QDBIStructSize)
 
         'Copy the structure (Me) into the unmanaged memory block
-        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrToStruct, True)
+        Try
+          System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrToStruct, True)
 
-        'Copy the unmanaged memory block into a managed byteArray
-        System.Runtime.InteropServices.Marshal.Copy(ptrToStruct, byteArray, 0, QDBIStructSize)
+          'Copy the unmanaged memory block into a managed byteArray
+          System.Runtime.InteropServices.Marshal.Copy(ptrToStruct, byteArray, 0, QDBIStructSize)
 
-        'Free the unmanaged memory block allocated to the pointer
-        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrToStruct)
+          'Free the unmanaged memory block allocated to the pointer
+        Finally
+          System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrToStruct)
+        End Try
 
         'Turn the byte array into a string
         AsString = ByteArrayToString(byteArray)

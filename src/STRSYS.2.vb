@@ -58,10 +58,13 @@ Partial Public Class STRSYS
 					Dim Data(Marshal.SizeOf(Me) - 1) As Byte
 
 					Dim intptr As IntPtr = Marshal.AllocHGlobal(iStructureLength)
-					Marshal.StructureToPtr(Me, intptr, True)
-					Marshal.Copy(intptr, Data, 0, iStructureLength)
-					' The unmanaged buffer must outlive the Copy and is released before returning.
-					Marshal.FreeHGlobal(intptr)
+					Try
+						Marshal.StructureToPtr(Me, intptr, True)
+						Marshal.Copy(intptr, Data, 0, iStructureLength)
+						' The unmanaged buffer must outlive the Copy and is released before returning.
+					Finally
+						Marshal.FreeHGlobal(intptr)
+					End Try
 
 					Return ByteArrayToString(Data)
 
@@ -168,9 +171,12 @@ Partial Public Class STRSYS
 					Dim Data(Marshal.SizeOf(Me) - 1) As Byte
 
 					Dim intptr As IntPtr = Marshal.AllocHGlobal(iStructureLength)
-					Marshal.StructureToPtr(Me, intptr, True)
-					Marshal.Copy(intptr, Data, 0, iStructureLength)
-					Marshal.FreeHGlobal(intptr)
+					Try
+						Marshal.StructureToPtr(Me, intptr, True)
+						Marshal.Copy(intptr, Data, 0, iStructureLength)
+					Finally
+						Marshal.FreeHGlobal(intptr)
+					End Try
 
 					Return ByteArrayToString(Data)
 

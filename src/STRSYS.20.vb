@@ -52,9 +52,12 @@ Partial Public Class STRSYS
                     ' returned string has one character per record byte.
                     BArray = New [Byte](Marshal.SizeOf(Me) - 1) {}
                     bufferPtr = Marshal.AllocHGlobal(MySize)
-                    Marshal.StructureToPtr(Me, bufferPtr, True)
-                    Marshal.Copy(bufferPtr, BArray, 0, MySize)
-                    Marshal.FreeHGlobal(bufferPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, bufferPtr, True)
+                        Marshal.Copy(bufferPtr, BArray, 0, MySize)
+                    Finally
+                        Marshal.FreeHGlobal(bufferPtr)
+                    End Try
                     stuff = ByteArrayToString(BArray)
                     Return stuff
                 Catch e As Exception
@@ -166,9 +169,12 @@ Partial Public Class STRSYS
                     MySize = Marshal.SizeOf(Me)
                     BArray = New [Byte](Marshal.SizeOf(Me) - 1) {}
                     bufferPtr = Marshal.AllocHGlobal(MySize)
-                    Marshal.StructureToPtr(Me, bufferPtr, True)
-                    Marshal.Copy(bufferPtr, BArray, 0, MySize)
-                    Marshal.FreeHGlobal(bufferPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, bufferPtr, True)
+                        Marshal.Copy(bufferPtr, BArray, 0, MySize)
+                    Finally
+                        Marshal.FreeHGlobal(bufferPtr)
+                    End Try
                     stuff = ByteArrayToString(BArray)
                     Return stuff
                 Catch e As Exception
@@ -399,9 +405,12 @@ Partial Public Class STRSYS
                     MySize = Marshal.SizeOf(Me)
                     BArray = New [Byte](Marshal.SizeOf(Me) - 1) {}
                     bufferPtr = Marshal.AllocHGlobal(MySize)
-                    Marshal.StructureToPtr(Me, bufferPtr, True)
-                    Marshal.Copy(bufferPtr, BArray, 0, MySize)
-                    Marshal.FreeHGlobal(bufferPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, bufferPtr, True)
+                        Marshal.Copy(bufferPtr, BArray, 0, MySize)
+                    Finally
+                        Marshal.FreeHGlobal(bufferPtr)
+                    End Try
                     stuff = ByteArrayToString(BArray)
                     Return stuff
                 Catch e As Exception

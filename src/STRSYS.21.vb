@@ -29,11 +29,14 @@ Partial Public Class STRSYS
                     ' copied block.
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iStructSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, iStructSize)
-                    ' The block is released before the bytes are used, so only the managed copy in
-                    ' bytes survives.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, iStructSize)
+                        ' The block is released before the bytes are used, so only the managed copy in
+                        ' bytes survives.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     AsString = ByteArrayToString(bytes)
                 Catch ex As Exception
@@ -120,9 +123,12 @@ Partial Public Class STRSYS
 
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iStructSize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytes, 0, iStructSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, iStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     AsString = ByteArrayToString(bytes)
                 Catch ex As Exception

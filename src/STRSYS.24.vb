@@ -75,9 +75,12 @@ Partial Public Class STRSYS
                     Dim INTMAXLEN As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ByteStruct(0 To Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim StructPtr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(INTMAXLEN)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, StructPtr, True)
-                    Runtime.InteropServices.Marshal.Copy(StructPtr, ByteStruct, 0, INTMAXLEN)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(StructPtr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, StructPtr, True)
+                        Runtime.InteropServices.Marshal.Copy(StructPtr, ByteStruct, 0, INTMAXLEN)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(StructPtr)
+                    End Try
                     Return STRSYS.SITE.HPStruct.ByteArrayToString(ByteStruct)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>STRSYS and structure>SITE.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
@@ -183,9 +186,12 @@ Partial Public Class STRSYS
                     Dim INTMAXLEN As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ByteStruct(0 To Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim StructPtr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(INTMAXLEN)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, StructPtr, True)
-                    Runtime.InteropServices.Marshal.Copy(StructPtr, ByteStruct, 0, INTMAXLEN)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(StructPtr)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, StructPtr, True)
+                        Runtime.InteropServices.Marshal.Copy(StructPtr, ByteStruct, 0, INTMAXLEN)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(StructPtr)
+                    End Try
                     Return ByteArrayToString(ByteStruct)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>STRSYS and structure>SITE.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

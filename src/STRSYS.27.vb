@@ -219,9 +219,12 @@ Partial Public Class STRSYS
                     ' completely.
                     Dim byt(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim objPointer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(objSize)
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, objPointer, True)
-                    Runtime.InteropServices.Marshal.Copy(objPointer, byt, 0, objSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(objPointer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, objPointer, True)
+                        Runtime.InteropServices.Marshal.Copy(objPointer, byt, 0, objSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(objPointer)
+                    End Try
                     ' Each byte becomes one character, so the string length equals the record
                     ' width. Chr maps bytes above 127 through the current code page, and
                     ' FromString maps back through the system ANSI code page, so those bytes only

@@ -101,11 +101,14 @@ Partial Public Class STRSYS
                     Dim tmpSize As Integer = Marshal.SizeOf(Me)
                     Dim tmpBytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim tmpPtr As IntPtr = Marshal.AllocHGlobal(tmpSize)
-                    Marshal.StructureToPtr(Me, tmpPtr, True)
-                    Marshal.Copy(tmpPtr, tmpBytes, 0, tmpSize)
-                    ' The block must be freed before returning, because nothing else holds the
-                    ' pointer once this method exits.
-                    Marshal.FreeHGlobal(tmpPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, tmpPtr, True)
+                        Marshal.Copy(tmpPtr, tmpBytes, 0, tmpSize)
+                        ' The block must be freed before returning, because nothing else holds the
+                        ' pointer once this method exits.
+                    Finally
+                        Marshal.FreeHGlobal(tmpPtr)
+                    End Try
                     Return ByteArrayToString(tmpBytes)
                 Catch ex As System.Exception
                     ' The message box blocks until the user closes it, and only then is the

@@ -387,9 +387,12 @@ Partial Public Class STRSYS
                     ' StructureToPtr lays the fields out in unmanaged memory in declaration order.
                     ' Copying nLength bytes back yields the raw record. The unmanaged block is
                     ' released right after, so bArray is the only copy that survives.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, pMem, True)
-                    Runtime.InteropServices.Marshal.Copy(pMem, bArray, 0, nLength)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(pMem)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, pMem, True)
+                        Runtime.InteropServices.Marshal.Copy(pMem, bArray, 0, nLength)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(pMem)
+                    End Try
 
                     X = ByteArrayToString(bArray)
 

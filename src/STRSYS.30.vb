@@ -69,13 +69,16 @@ Partial Public Class STRSYS
                     Dim buff As IntPtr = Marshal.AllocHGlobal(len)
 
                     ' Copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, buff, True)
+                    Try
+                        Marshal.StructureToPtr(Me, buff, True)
 
-                    ' And copy the unmanaged memory to our byte array
-                    Marshal.Copy(buff, vals, 0, len)
+                        ' And copy the unmanaged memory to our byte array
+                        Marshal.Copy(buff, vals, 0, len)
 
-                    ' Now we release the memory we just used
-                    Marshal.FreeHGlobal(buff)
+                        ' Now we release the memory we just used
+                    Finally
+                        Marshal.FreeHGlobal(buff)
+                    End Try
                     Return ByteArrayToString(vals)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>STRSYS and structure>STOCK_CLASS.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())
@@ -343,13 +346,16 @@ Partial Public Class STRSYS
                     Dim buff As IntPtr = Marshal.AllocHGlobal(len)
 
                     ' Copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, buff, True)
+                    Try
+                        Marshal.StructureToPtr(Me, buff, True)
 
-                    ' And copy the unmanaged memory to our byte array
-                    Marshal.Copy(buff, vals, 0, len)
+                        ' And copy the unmanaged memory to our byte array
+                        Marshal.Copy(buff, vals, 0, len)
 
-                    ' Now we release the memory we just used
-                    Marshal.FreeHGlobal(buff)
+                        ' Now we release the memory we just used
+                    Finally
+                        Marshal.FreeHGlobal(buff)
+                    End Try
                     Return ByteArrayToString(vals)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>STRSYS and structure>STOCK_DESC.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())

@@ -20,11 +20,14 @@ Partial Public Class STRSYS
 
                     Dim structPointer As IntPtr = Marshal.AllocHGlobal(structsize)
 
-                    Marshal.StructureToPtr(Me, structPointer, True)
-                    Marshal.Copy(structPointer, bytes, 0, structsize)
-                    ' The bytes are already copied into the managed array, so the unmanaged block
-                    ' can be freed here.
-                    Marshal.FreeHGlobal(structPointer)
+                    Try
+                        Marshal.StructureToPtr(Me, structPointer, True)
+                        Marshal.Copy(structPointer, bytes, 0, structsize)
+                        ' The bytes are already copied into the managed array, so the unmanaged block
+                        ' can be freed here.
+                    Finally
+                        Marshal.FreeHGlobal(structPointer)
+                    End Try
 
                     AsString = ByteArrayToString(bytes)
                 Catch ex As Exception

@@ -214,13 +214,16 @@ Partial Public Class STRSYS
                     Dim ptrBuf As IntPtr = Marshal.AllocHGlobal(nStructSize)
 
                     'copy the structure contents to buffer.
-                    Marshal.StructureToPtr(Me, ptrBuf, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrBuf, True)
 
-                    'copy the contents of the unmanaged allocated heap memory to the managed memory byte array.
-                    Marshal.Copy(ptrBuf, bytebuffer, 0, nStructSize)
+                        'copy the contents of the unmanaged allocated heap memory to the managed memory byte array.
+                        Marshal.Copy(ptrBuf, bytebuffer, 0, nStructSize)
 
-                    'Free the unmanaged allocated heap memory.
-                    Marshal.FreeHGlobal(ptrBuf)
+                        'Free the unmanaged allocated heap memory.
+                    Finally
+                        Marshal.FreeHGlobal(ptrBuf)
+                    End Try
 
                     'convert the byte array to a string, 
                     'each element having an iso-8859-1-like encoding (basic ASCII + Latin alpha)

@@ -88,11 +88,14 @@ Partial Public Class STRSYS
                Dim HoldBuffer As IntPtr = Marshal.AllocHGlobal(ASize)
                ' Each Char array must hold at least as many elements as its SizeConst for the
                ' layout to fill.
-               Marshal.StructureToPtr(Me, HoldBuffer, True)
-               Marshal.Copy(HoldBuffer, b, 0, ASize)
-               ' The buffer is freed only after Marshal.Copy, because b holds the only copy of
-               ' the bytes.
-               Marshal.FreeHGlobal(HoldBuffer)
+               Try
+                  Marshal.StructureToPtr(Me, HoldBuffer, True)
+                  Marshal.Copy(HoldBuffer, b, 0, ASize)
+                  ' The buffer is freed only after Marshal.Copy, because b holds the only copy of
+                  ' the bytes.
+               Finally
+                  Marshal.FreeHGlobal(HoldBuffer)
+               End Try
                Return ByteArrayToString(b)
             Catch except As Exception
                ' Callers only ever get an ApplicationException. The original exception's type

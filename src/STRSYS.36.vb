@@ -103,9 +103,12 @@ Partial Public Class STRSYS
                     ReDim arr((Marshal.SizeOf(Me) - 1))
                     ptr = Marshal.AllocHGlobal(size)
                     ' Marshalling copies each Char array into its fixed-width slot.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     result = ByteArrayToString(arr)
 
                 Catch e As Exception
@@ -267,11 +270,14 @@ Partial Public Class STRSYS
                     size = Marshal.SizeOf(Me)
                     ReDim arr((Marshal.SizeOf(Me) - 1))
                     ptr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' The copy length is the full record, so the trailing fields are included even
-                    ' when they are blank.
-                    Marshal.Copy(ptr, arr, 0, size)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' The copy length is the full record, so the trailing fields are included even
+                        ' when they are blank.
+                        Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     result = ByteArrayToString(arr)
 
                 Catch e As Exception

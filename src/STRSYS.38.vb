@@ -57,11 +57,14 @@ Partial Public Class STRSYS
                     ' The buffer is exactly SizeOf bytes because StructureToPtr writes the
                     ' whole layout into it.
                     Dim pnt As IntPtr = Marshal.AllocHGlobal(sZ)
-                    Marshal.StructureToPtr(Me, pnt, True)
-                    Marshal.Copy(pnt, bytArray, 0, sZ)
-                    ' The block is freed only after Marshal.Copy has read it; freeing it
-                    ' earlier would copy released memory.
-                    Marshal.FreeHGlobal(pnt)
+                    Try
+                        Marshal.StructureToPtr(Me, pnt, True)
+                        Marshal.Copy(pnt, bytArray, 0, sZ)
+                        ' The block is freed only after Marshal.Copy has read it; freeing it
+                        ' earlier would copy released memory.
+                    Finally
+                        Marshal.FreeHGlobal(pnt)
+                    End Try
 
                     'Convert Byte Array to String
                     Return (ByteArrayToString(bytArray))
@@ -202,9 +205,12 @@ Partial Public Class STRSYS
                     'Traspose Structure to Byte Array
                     ReDim bytArray(Marshal.SizeOf(Me) - 1)
                     Dim pnt As IntPtr = Marshal.AllocHGlobal(sZ)
-                    Marshal.StructureToPtr(Me, pnt, True)
-                    Marshal.Copy(pnt, bytArray, 0, sZ)
-                    Marshal.FreeHGlobal(pnt)
+                    Try
+                        Marshal.StructureToPtr(Me, pnt, True)
+                        Marshal.Copy(pnt, bytArray, 0, sZ)
+                    Finally
+                        Marshal.FreeHGlobal(pnt)
+                    End Try
 
                     'Convert Byte Array to String
                     Return (ByteArrayToString(bytArray))

@@ -60,11 +60,14 @@ Partial Public Class STRSYS
                     Dim size_Renamed As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size_Renamed)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    ' The copy must finish before FreeHGlobal, because the unmanaged buffer cannot
-                    ' be read after it is freed.
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size_Renamed)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        ' The copy must finish before FreeHGlobal, because the unmanaged buffer cannot
+                        ' be read after it is freed.
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size_Renamed)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As System.Exception
                     ' The dialog waits for the user before the exception is raised. The new
@@ -161,9 +164,12 @@ Partial Public Class STRSYS
                     Dim size_Renamed As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size_Renamed)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size_Renamed)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size_Renamed)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>STRSYS and structure>STORES_ORDR_ITEM.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())

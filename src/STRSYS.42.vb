@@ -168,11 +168,14 @@ Partial Public Class STRSYS
 					iLen = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					ReDim bBytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
 					pHP = System.Runtime.InteropServices.Marshal.AllocHGlobal(iLen)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pHP, True)
-					System.Runtime.InteropServices.Marshal.Copy(pHP, bBytes, 0, iLen)
-					' The bytes are copied out before the block is released; the pointer must not
-					' be read after FreeHGlobal.
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(pHP)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pHP, True)
+						System.Runtime.InteropServices.Marshal.Copy(pHP, bBytes, 0, iLen)
+						' The bytes are copied out before the block is released; the pointer must not
+						' be read after FreeHGlobal.
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(pHP)
+					End Try
 					' Chr turns each byte into one character, with bytes above 127 mapped through
 					' the current ANSI code page.
 					Result = ByteArrayToString(bBytes)
@@ -273,9 +276,12 @@ Partial Public Class STRSYS
 					iLen = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					ReDim bBytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
 					pHP = System.Runtime.InteropServices.Marshal.AllocHGlobal(iLen)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pHP, True)
-					System.Runtime.InteropServices.Marshal.Copy(pHP, bBytes, 0, iLen)
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(pHP)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pHP, True)
+						System.Runtime.InteropServices.Marshal.Copy(pHP, bBytes, 0, iLen)
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(pHP)
+					End Try
 					Result = ByteArrayToString(bBytes)
 				Catch excp As Exception
 					MsgBox("Error in Internal AsString.  Class>STRSYS and structure>STORES_RECEIPT.  message>" & excp.Message.ToString & "<stacktrace>" & excp.StackTrace.ToString,0)

@@ -302,9 +302,12 @@ Partial Public Class STRSYS
                     iStructSize = Marshal.SizeOf(Me)
                     ReDim arrbyt(Marshal.SizeOf(Me) - 1)
                     iPtr = Marshal.AllocHGlobal(iStructSize)
-                    Marshal.StructureToPtr(Me, iPtr, True)
-                    Marshal.Copy(iPtr, arrbyt, 0, iStructSize)
-                    Marshal.FreeHGlobal(iPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, iPtr, True)
+                        Marshal.Copy(iPtr, arrbyt, 0, iStructSize)
+                    Finally
+                        Marshal.FreeHGlobal(iPtr)
+                    End Try
                     ' Each byte becomes one character, so the string length equals the layout
                     ' size.
                     AsString = ByteArrayToString(arrbyt)

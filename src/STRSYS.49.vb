@@ -53,9 +53,12 @@ Partial Public Class STRSYS
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
 
                     ' copy the structure to the byte array
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, barr, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, barr, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' convert the byte array to a string and send it back
                     AsString = ByteArrayToString(barr)
@@ -443,9 +446,12 @@ Partial Public Class STRSYS
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
 
                     ' copy the structure to the byte array
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, barr, 0, iSize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, barr, 0, iSize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     ' convert the byte array to a string and send it back
                     AsString = ByteArrayToString(barr)

@@ -93,9 +93,12 @@ Partial Public Class STRSYS
                Dim ptr As IntPtr = Marshal.AllocHGlobal(NewSize)
                ' The memory is copied out before it is freed, because temp must hold the bytes
                ' once ptr is released.
-               Marshal.StructureToPtr(Me, ptr, True)
-               Marshal.Copy(ptr, temp, 0, NewSize)
-               Marshal.FreeHGlobal(ptr)
+               Try
+                  Marshal.StructureToPtr(Me, ptr, True)
+                  Marshal.Copy(ptr, temp, 0, NewSize)
+               Finally
+                  Marshal.FreeHGlobal(ptr)
+               End Try
                Return ByteArrayToString(temp)
             Catch ex As System.Exception
                MsgBox("Error in Internal AsString.  Class>STRSYS and structure>WHOUSE_LOCATOR.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -128,9 +128,12 @@ Partial Public Class STRSYS
                     szLen = Marshal.SizeOf(Me)
                     ReDim Buf(Marshal.SizeOf(Me) - 1)
                     ptr = Marshal.AllocHGlobal(szLen)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Buf, 0, szLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Buf, 0, szLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(Buf)
                 Catch exp As Exception
                     MsgBox("Error in Internal AsString.  Class>STRSYS and structure>WHOUSE_SITE.  message>" + exp.Message.ToString + "<stacktrace>" + exp.StackTrace.ToString)
@@ -278,9 +281,12 @@ Partial Public Class STRSYS
                     szLen = Marshal.SizeOf(Me)
                     ReDim Buf(Marshal.SizeOf(Me) - 1)
                     ptr = Marshal.AllocHGlobal(szLen)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, Buf, 0, szLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, Buf, 0, szLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(Buf)
                 Catch exp As Exception
                     MsgBox("Error in Internal AsString.  Class>STRSYS and structure>WHOUSE_SITE.  message>" + exp.Message.ToString + "<stacktrace>" + exp.StackTrace.ToString)

@@ -76,9 +76,12 @@ Partial Public Class STRSYS
 					Dim strSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim ptrStr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(strSize)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrStr, True)
-					System.Runtime.InteropServices.Marshal.Copy(ptrStr, byteArray, 0, strSize)
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrStr)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrStr, True)
+						System.Runtime.InteropServices.Marshal.Copy(ptrStr, byteArray, 0, strSize)
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrStr)
+					End Try
 					Return ByteArrayToString(byteArray)
 				Catch ex As Exception
 					' Blocks on a message box before rethrowing. The new exception carries the
@@ -175,9 +178,12 @@ Partial Public Class STRSYS
 					Dim strSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
 					Dim ptrStr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(strSize)
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrStr, True)
-					System.Runtime.InteropServices.Marshal.Copy(ptrStr, byteArray, 0, strSize)
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrStr)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrStr, True)
+						System.Runtime.InteropServices.Marshal.Copy(ptrStr, byteArray, 0, strSize)
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrStr)
+					End Try
 					Return ByteArrayToString(byteArray)
 				Catch ex As Exception
 					MsgBox("Error in Internal AsString.  Class>STRSYS and structure>CANCEL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -52,9 +52,12 @@ Partial Public Class STRSYS
                     ' The unmanaged block is built in the layout above. Its bytes are copied out
                     ' before the block is freed.
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(BufferLen)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, ByteArray, 0, BufferLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, ByteArray, 0, BufferLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' One character per byte, so for this layout the string is 239 characters
                     ' long.
                     AsString = STRSYS.PL_ITEM.QDBIStruct.ByteArrayToString(ByteArray)

@@ -41,9 +41,12 @@ Partial Public Class STRSYS
                     BufferLen = Marshal.SizeOf(Me)
                     Dim ByteArray(0 To Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(BufferLen)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, ByteArray, 0, BufferLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, ByteArray, 0, BufferLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = STRSYS.PROGRAM_OPTION.HPStruct.ByteArrayToString(ByteArray)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>STRSYS and structure>PROGRAM_OPTION.  message>" & e.Message.ToString() & "<stacktrace>" & e.StackTrace.ToString())
@@ -121,9 +124,12 @@ Partial Public Class STRSYS
                     BufferLen = Marshal.SizeOf(Me)
                     Dim ByteArray(0 To Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(BufferLen)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, ByteArray, 0, BufferLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, ByteArray, 0, BufferLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = STRSYS.PROGRAM_OPTION.QDBIStruct.ByteArrayToString(ByteArray)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>STRSYS and structure>PROGRAM_OPTION.  message>" & e.Message.ToString() & "<stacktrace>" & e.StackTrace.ToString())

@@ -306,9 +306,12 @@ Partial Public Class SYSCTL
                     DataSize = Marshal.SizeOf(Me)
                     ReDim DataBuffer(Marshal.SizeOf(Me) - 1)
                     TempBuffer = Marshal.AllocHGlobal(DataSize)
-                    Marshal.StructureToPtr(Me, TempBuffer, True)
-                    Marshal.Copy(TempBuffer, DataBuffer, 0, DataSize)
-                    Marshal.FreeHGlobal(TempBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, TempBuffer, True)
+                        Marshal.Copy(TempBuffer, DataBuffer, 0, DataSize)
+                    Finally
+                        Marshal.FreeHGlobal(TempBuffer)
+                    End Try
                     Return (ByteArrayToString(DataBuffer))
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>D_CTL_OPTION.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -479,9 +482,12 @@ Partial Public Class SYSCTL
                     DataSize = Marshal.SizeOf(Me)
                     ReDim DataBuffer(Marshal.SizeOf(Me) - 1)
                     TempBuffer = Marshal.AllocHGlobal(DataSize)
-                    Marshal.StructureToPtr(Me, TempBuffer, True)
-                    Marshal.Copy(TempBuffer, DataBuffer, 0, DataSize)
-                    Marshal.FreeHGlobal(TempBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, TempBuffer, True)
+                        Marshal.Copy(TempBuffer, DataBuffer, 0, DataSize)
+                    Finally
+                        Marshal.FreeHGlobal(TempBuffer)
+                    End Try
                     Return (ByteArrayToString(DataBuffer))
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>D_CTL_OPTION.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

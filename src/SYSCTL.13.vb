@@ -161,9 +161,12 @@ Partial Public Class SYSCTL
                     buffer = System.Runtime.InteropServices.Marshal.AllocHGlobal(bufferSize)
                     ' The buffer is freed only after the bytes are copied out. Freeing it earlier
                     ' would leave nothing to copy.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
-                    System.Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, bufferSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
+                        System.Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, bufferSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
 
@@ -288,9 +291,12 @@ Partial Public Class SYSCTL
                     Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim buffer As IntPtr
                     buffer = System.Runtime.InteropServices.Marshal.AllocHGlobal(bufferSize)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
-                    System.Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, bufferSize)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
+                        System.Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, bufferSize)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
 

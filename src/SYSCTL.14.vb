@@ -35,10 +35,13 @@ Partial Public Class SYSCTL
                     ) = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim p As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
 
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
-                    ' The bytes are copied out before FreeHGlobal releases the unmanaged block.
-                    System.Runtime.InteropServices.Marshal.Copy(p, byteArray, 0, size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
+                        ' The bytes are copied out before FreeHGlobal releases the unmanaged block.
+                        System.Runtime.InteropServices.Marshal.Copy(p, byteArray, 0, size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
 
@@ -135,9 +138,12 @@ Partial Public Class SYSCTL
                     ) = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim p As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
 
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
-                    System.Runtime.InteropServices.Marshal.Copy(p, byteArray, 0, size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, p, True)
+                        System.Runtime.InteropServices.Marshal.Copy(p, byteArray, 0, size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(p)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
 

@@ -175,11 +175,14 @@ Partial Public Class SYSCTL
                     'allocate global memory
                     ptr = Marshal.AllocHGlobal(Size)
                     'copy structure to pointer
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    'copy pointer to byte array
-                    Marshal.Copy(ptr, byteArray, 0, Size)
-                    'dele the global memory
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        'copy pointer to byte array
+                        Marshal.Copy(ptr, byteArray, 0, Size)
+                        'dele the global memory
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     'get the contents to return
                     inStr = ByteArrayToString(byteArray)
@@ -296,11 +299,14 @@ Partial Public Class SYSCTL
                     'allocate global memory
                     ptr = Marshal.AllocHGlobal(Size)
                     'copy structure to pointer
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    'copy pointer to byte array
-                    Marshal.Copy(ptr, byteArray, 0, Size)
-                    'dele the global memory
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        'copy pointer to byte array
+                        Marshal.Copy(ptr, byteArray, 0, Size)
+                        'dele the global memory
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
 
                     'get the contents to return
                     inStr = ByteArrayToString(byteArray)

@@ -53,11 +53,14 @@ Partial Public Class SYSCTL
                     Dim hn As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
                     ' The unmanaged block is sized from SizeOf(Me), so it fits this structure
                     ' exactly.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, hn, True)
-                    ' The bytes must be copied out before FreeHGlobal below, because the block is
-                    ' gone once it is freed.
-                    System.Runtime.InteropServices.Marshal.Copy(hn, ho, 0, size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(hn)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, hn, True)
+                        ' The bytes must be copied out before FreeHGlobal below, because the block is
+                        ' gone once it is freed.
+                        System.Runtime.InteropServices.Marshal.Copy(hn, ho, 0, size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(hn)
+                    End Try
                     ' copy the memory to the string
                     AsString = ByteArrayToString(ho)
                 Catch ex As Exception
@@ -196,9 +199,12 @@ Partial Public Class SYSCTL
 
                     Dim ho(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim hn As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, hn, True)
-                    System.Runtime.InteropServices.Marshal.Copy(hn, ho, 0, size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(hn)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, hn, True)
+                        System.Runtime.InteropServices.Marshal.Copy(hn, ho, 0, size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(hn)
+                    End Try
                     ' copy the memory to the string
                     AsString = ByteArrayToString(ho)
                 Catch ex As Exception

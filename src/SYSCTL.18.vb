@@ -184,9 +184,12 @@ Partial Public Class SYSCTL
                     Dim ptr As IntPtr = AllocHGlobal(arrSize)
                     ' Each char array is copied into its fixed SizeConst slot. The public AsString
                     ' pads every text field to that width before this call.
-                    StructureToPtr(Me, ptr, True)
-                    Copy(ptr, ByteArr, 0, arrSize)
-                    FreeHGlobal(ptr)
+                    Try
+                        StructureToPtr(Me, ptr, True)
+                        Copy(ptr, ByteArr, 0, arrSize)
+                    Finally
+                        FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes one character through Chr, so the string has one character
                     ' per record byte. Chr maps bytes above 127 through the current ANSI code
                     ' page.
@@ -293,9 +296,12 @@ Partial Public Class SYSCTL
                     arrSize = SizeOf(Me)
                     Dim ByteArr(SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = AllocHGlobal(arrSize)
-                    StructureToPtr(Me, ptr, True)
-                    Copy(ptr, ByteArr, 0, arrSize)
-                    FreeHGlobal(ptr)
+                    Try
+                        StructureToPtr(Me, ptr, True)
+                        Copy(ptr, ByteArr, 0, arrSize)
+                    Finally
+                        FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(ByteArr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  " & _

@@ -36,9 +36,12 @@ Partial Public Class SYSCTL
 					' declared fixed-width layout. The buffer is freed once the bytes are copied
 					' out.
 					Dim pnt As IntPtr = Marshal.AllocHGlobal(b)
-					Marshal.StructureToPtr(Me, pnt, True)
-					Marshal.Copy(pnt, bytes, 0, b)
-					Marshal.FreeHGlobal(pnt)
+					Try
+						Marshal.StructureToPtr(Me, pnt, True)
+						Marshal.Copy(pnt, bytes, 0, b)
+					Finally
+						Marshal.FreeHGlobal(pnt)
+					End Try
 					Str = ByteArrayToString(bytes)
 					Return Str
 

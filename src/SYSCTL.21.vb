@@ -85,9 +85,12 @@ Partial Public Class SYSCTL
                     ' The structure is copied into unmanaged memory first. The bytes are then read
                     ' back so the string holds the packed ANSI layout rather than the managed
                     ' field values.
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bytArr, 0, lngLen)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytArr, 0, lngLen)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(bytArr)
                 Catch ex As Exception
                     ' Shows a blocking dialog, then rethrows. Callers see an ApplicationException

@@ -200,11 +200,14 @@ Partial Public Class SYSCTL
                     ' SizeOf is 182 here, so arr holds exactly one record.
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(stlen)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, stlen)
-                    ' Freed only after Marshal.Copy has taken the bytes out of the unmanaged
-                    ' block.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, stlen)
+                        ' Freed only after Marshal.Copy has taken the bytes out of the unmanaged
+                        ' block.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>D_OP_PROFILE_PRM.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
@@ -338,11 +341,14 @@ Partial Public Class SYSCTL
                     ' SizeOf is 194 here, so arr holds exactly one record.
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(stlen)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, stlen)
-                    ' Freed only after Marshal.Copy has taken the bytes out of the unmanaged
-                    ' block.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, stlen)
+                        ' Freed only after Marshal.Copy has taken the bytes out of the unmanaged
+                        ' block.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>D_OP_PROFILE_PRM.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

@@ -55,9 +55,12 @@ Partial Public Class SYSCTL
                     n = Marshal.SizeOf(Me)
                     ReDim bArr(Marshal.SizeOf(Me) - 1)
                     ptr = Marshal.AllocHGlobal(n)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, bArr, 0, n)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bArr, 0, n)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     AsString = ByteArrayToString(bArr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>D_PASSWORD_LOG.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

@@ -199,16 +199,19 @@ Partial Public Class SYSCTL
                     '* Marshal.StructureToPtr method, I really dont know why since i set
                     '* it to True and Microsoft Samples set it to False in their helper 
                     '* examples
-                    Marshal.StructureToPtr(Me, thPtr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, thPtr, True)
 
-                    '************************************************************************
-                    '* Copy the data in unmanaged memory block pointed to by the IntPtr 
-                    '* to the managed array 
-                    Marshal.Copy(thPtr, byteArray, 0, size)
+                        '************************************************************************
+                        '* Copy the data in unmanaged memory block pointed to by the IntPtr 
+                        '* to the managed array 
+                        Marshal.Copy(thPtr, byteArray, 0, size)
 
-                    '************************************************************************
-                    '* Free unmanaged memory (dont want memory leaks!!)
-                    Marshal.FreeHGlobal(thPtr)
+                        '************************************************************************
+                        '* Free unmanaged memory (dont want memory leaks!!)
+                    Finally
+                        Marshal.FreeHGlobal(thPtr)
+                    End Try
 
                     '************************************************************************
                     '* Convert the byteArray to string (what we return)

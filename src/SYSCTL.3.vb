@@ -46,9 +46,12 @@ Partial Public Class SYSCTL
 					Dim MySize As Integer = Marshal.SizeOf(Me)
 					Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
 					Dim native As IntPtr = Marshal.AllocHGlobal(MySize)
-					Marshal.StructureToPtr(Me, native, True)
-					Marshal.Copy(native, byteArray, 0, MySize)
-					Marshal.FreeHGlobal(native)
+					Try
+						Marshal.StructureToPtr(Me, native, True)
+						Marshal.Copy(native, byteArray, 0, MySize)
+					Finally
+						Marshal.FreeHGlobal(native)
+					End Try
 					Return ByteArrayToString(byteArray)
 				Catch ex As Exception
 					' The error is shown to the user first and then raised again as
@@ -134,9 +137,12 @@ Partial Public Class SYSCTL
 					Dim MySize As Integer = Marshal.SizeOf(Me)
 					Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
 					Dim native As IntPtr = Marshal.AllocHGlobal(MySize)
-					Marshal.StructureToPtr(Me, native, True)
-					Marshal.Copy(native, byteArray, 0, MySize)
-					Marshal.FreeHGlobal(native)
+					Try
+						Marshal.StructureToPtr(Me, native, True)
+						Marshal.Copy(native, byteArray, 0, MySize)
+					Finally
+						Marshal.FreeHGlobal(native)
+					End Try
 					Return ByteArrayToString(byteArray)
 				Catch ex As Exception
 					MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>D_ACC_TASK.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString())

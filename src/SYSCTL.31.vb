@@ -122,9 +122,12 @@ Partial Public Class SYSCTL
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim buffer As IntPtr = Marshal.AllocHGlobal(structSize)
 
-                    Marshal.StructureToPtr(Me, buffer, True)
-                    Marshal.Copy(buffer, byteArray, 0, structSize)
-                    Marshal.FreeHGlobal(buffer)
+                    Try
+                        Marshal.StructureToPtr(Me, buffer, True)
+                        Marshal.Copy(buffer, byteArray, 0, structSize)
+                    Finally
+                        Marshal.FreeHGlobal(buffer)
+                    End Try
 
                     ' The string has one character per marshalled byte, so its length equals the
                     ' structure size.
@@ -293,9 +296,12 @@ Partial Public Class SYSCTL
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim buffer As IntPtr = Marshal.AllocHGlobal(structSize)
 
-                    Marshal.StructureToPtr(Me, buffer, True)
-                    Marshal.Copy(buffer, byteArray, 0, structSize)
-                    Marshal.FreeHGlobal(buffer)
+                    Try
+                        Marshal.StructureToPtr(Me, buffer, True)
+                        Marshal.Copy(buffer, byteArray, 0, structSize)
+                    Finally
+                        Marshal.FreeHGlobal(buffer)
+                    End Try
 
                     Return ByteArrayToString(byteArray)
 

@@ -60,9 +60,12 @@ Partial Public Class SYSCTL
 					Dim objSize As Integer = Marshal.SizeOf(Me)
 					Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
 					Dim objPtr As IntPtr = Marshal.AllocHGlobal(objSize)
-					Marshal.StructureToPtr(Me, objPtr, True)
-					Marshal.Copy(objPtr, byteArray, 0, objSize)
-					Marshal.FreeHGlobal(objPtr)
+					Try
+						Marshal.StructureToPtr(Me, objPtr, True)
+						Marshal.Copy(objPtr, byteArray, 0, objSize)
+					Finally
+						Marshal.FreeHGlobal(objPtr)
+					End Try
 					functionReturnValue = ByteArrayToString(byteArray)
 
 				Catch ex As Exception

@@ -32,11 +32,14 @@ Partial Public Class SYSCTL
                     Dim lenInt As Integer = Marshal.SizeOf(Me)
                     Dim RtnValue(Marshal.SizeOf(Me) - 1) As Byte
                     Dim byteArray As System.IntPtr = Marshal.AllocHGlobal(lenInt)
-                    Marshal.StructureToPtr(Me, byteArray, True)
-                    ' The buffer is freed only after its bytes are copied out, so the returned
-                    ' string does not depend on unmanaged memory.
-                    Marshal.Copy(byteArray, RtnValue, 0, lenInt)
-                    Marshal.FreeHGlobal(byteArray)
+                    Try
+                        Marshal.StructureToPtr(Me, byteArray, True)
+                        ' The buffer is freed only after its bytes are copied out, so the returned
+                        ' string does not depend on unmanaged memory.
+                        Marshal.Copy(byteArray, RtnValue, 0, lenInt)
+                    Finally
+                        Marshal.FreeHGlobal(byteArray)
+                    End Try
                     Return ByteArrayToString(RtnValue)
                 Catch e As Exception
                     ' The message box appears before the rethrow, so every failure interrupts the

@@ -204,9 +204,12 @@ Partial Public Class SYSCTL
                     Dim size = Marshal.SizeOf(Me)
                     Dim bytes(Marshal.SizeOf(Me) - 1) As Byte
                     Dim structPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, structPtr, True)
-                    Marshal.Copy(structPtr, bytes, 0, size)
-                    Marshal.FreeHGlobal(structPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, structPtr, True)
+                        Marshal.Copy(structPtr, bytes, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(structPtr)
+                    End Try
 
                     AsString = ByteArrayToString(bytes)
 

@@ -54,11 +54,14 @@ Partial Public Class SYSCTL
                     ' allocate unmanaged memory to hold structure data
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' copy structure to unmanaged memory
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' copy from unmanaged memory to byte array
-                    Marshal.Copy(ptr, a, 0, size)
-                    ' free unmanaged memory allocated above
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' copy from unmanaged memory to byte array
+                        Marshal.Copy(ptr, a, 0, size)
+                        ' free unmanaged memory allocated above
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' convert byte array to string
                     Return ByteArrayToString(a)
 
@@ -197,11 +200,14 @@ Partial Public Class SYSCTL
                     ' allocate unmanaged memory to hold structure data
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     ' copy structure to unmanaged memory
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    ' copy from unmanaged memory to byte array
-                    Marshal.Copy(ptr, a, 0, size)
-                    ' free unmanaged memory allocated above
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        ' copy from unmanaged memory to byte array
+                        Marshal.Copy(ptr, a, 0, size)
+                        ' free unmanaged memory allocated above
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' convert byte array to string
                     Return ByteArrayToString(a)
 

@@ -125,11 +125,14 @@ Partial Public Class SYSCTL
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim structPointer As IntPtr = Marshal.AllocHGlobal(arraySize)
                     ' Each Char array is written into its fixed slot in declaration order.
-                    Marshal.StructureToPtr(Me, structPointer, True)
-                    Marshal.Copy(structPointer, arr, 0, arraySize)
-                    ' Freeing the unmanaged buffer here is possible because arr already holds a
-                    ' managed copy of every byte.
-                    Marshal.FreeHGlobal(structPointer)
+                    Try
+                        Marshal.StructureToPtr(Me, structPointer, True)
+                        Marshal.Copy(structPointer, arr, 0, arraySize)
+                        ' Freeing the unmanaged buffer here is possible because arr already holds a
+                        ' managed copy of every byte.
+                    Finally
+                        Marshal.FreeHGlobal(structPointer)
+                    End Try
                     str = ByteArrayToString(arr)
                 Catch ex As System.Exception
                     ' The message box blocks until it is dismissed, and only then is the exception
@@ -311,10 +314,13 @@ Partial Public Class SYSCTL
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim structPointer As IntPtr = Marshal.AllocHGlobal(arraySize)
                     ' Each Char array is written into its fixed slot in declaration order.
-                    Marshal.StructureToPtr(Me, structPointer, True)
-                    Marshal.Copy(structPointer, arr, 0, arraySize)
-                    ' The copy in arr keeps the bytes after the buffer is freed.
-                    Marshal.FreeHGlobal(structPointer)
+                    Try
+                        Marshal.StructureToPtr(Me, structPointer, True)
+                        Marshal.Copy(structPointer, arr, 0, arraySize)
+                        ' The copy in arr keeps the bytes after the buffer is freed.
+                    Finally
+                        Marshal.FreeHGlobal(structPointer)
+                    End Try
                     str = ByteArrayToString(arr)
                 Catch ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>D_USER.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -33,13 +33,16 @@ Partial Public Class SYSCTL
 					Dim ptr As IntPtr = Marshal.AllocHGlobal(iBufferLength)
 
 					'Move Structure to Pointer block of memory buf
-					Marshal.StructureToPtr(Me, ptr, True)
+					Try
+						Marshal.StructureToPtr(Me, ptr, True)
 
-					'Move Pointer to Byte Array
-					Marshal.Copy(ptr, buf, 0, iBufferLength)
+						'Move Pointer to Byte Array
+						Marshal.Copy(ptr, buf, 0, iBufferLength)
 
-					'Free structure information in buffer
-					Marshal.FreeHGlobal(ptr)
+						'Free structure information in buffer
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 
 					Return ByteArrayToString(buf)
 				Catch Excp As Exception
@@ -141,13 +144,16 @@ Partial Public Class SYSCTL
 					Dim ptr As IntPtr = Marshal.AllocHGlobal(iBufferLength)
 
 					'Move Structure to Pointer block of memory buf
-					Marshal.StructureToPtr(Me, ptr, True)
+					Try
+						Marshal.StructureToPtr(Me, ptr, True)
 
-					'Move Pointer to Byte Array
-					Marshal.Copy(ptr, buf, 0, iBufferLength)
+						'Move Pointer to Byte Array
+						Marshal.Copy(ptr, buf, 0, iBufferLength)
 
-					'Free structure information in buffer
-					Marshal.FreeHGlobal(ptr)
+						'Free structure information in buffer
+					Finally
+						Marshal.FreeHGlobal(ptr)
+					End Try
 
 					Return ByteArrayToString(buf)
 				Catch Excp As Exception

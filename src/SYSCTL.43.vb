@@ -57,10 +57,13 @@ Partial Public Class SYSCTL
           Dim pstruct As IntPtr = Marshal.AllocHGlobal(len)
 
           ' Copy the struct to unmanaged memory.
-          Marshal.StructureToPtr(Me, pstruct, True)
-          Marshal.Copy(pstruct, Stunpacked, 0, len)
+          Try
+            Marshal.StructureToPtr(Me, pstruct, True)
+            Marshal.Copy(pstruct, Stunpacked, 0, len)
 
-          Marshal.FreeHGlobal(pstruct)
+          Finally
+            Marshal.FreeHGlobal(pstruct)
+          End Try
 
           ' Each byte becomes one char through Chr, so the string has exactly one char per record
           ' byte.
@@ -170,10 +173,13 @@ Partial Public Class SYSCTL
           Dim pstruct As IntPtr = Marshal.AllocHGlobal(len)
 
           ' Copy the struct to unmanaged memory.
-          Marshal.StructureToPtr(Me, pstruct, True)
-          Marshal.Copy(pstruct, Stunpacked, 0, len)
+          Try
+            Marshal.StructureToPtr(Me, pstruct, True)
+            Marshal.Copy(pstruct, Stunpacked, 0, len)
 
-          Marshal.FreeHGlobal(pstruct)
+          Finally
+            Marshal.FreeHGlobal(pstruct)
+          End Try
 
           retval = ByteArrayToString(Stunpacked)
         Catch ex As Exception

@@ -167,9 +167,12 @@ Partial Public Class SYSCTL
                Dim len As Integer = Marshal.SizeOf(Me)
                Dim byteArray(0 To len - 1) As Byte
                Dim ptrMem As IntPtr = Marshal.AllocHGlobal(len)
-               Marshal.StructureToPtr(Me, ptrMem, True)
-               Marshal.Copy(ptrMem, byteArray, 0, len)
-               Marshal.FreeHGlobal(ptrMem)
+               Try
+                  Marshal.StructureToPtr(Me, ptrMem, True)
+                  Marshal.Copy(ptrMem, byteArray, 0, len)
+               Finally
+                  Marshal.FreeHGlobal(ptrMem)
+               End Try
                ' The result has one character per byte, so its length equals the record size (162
                ' for HPStruct).
                Return ByteArrayToString(byteArray)
@@ -287,9 +290,12 @@ Partial Public Class SYSCTL
                Dim len As Integer = Marshal.SizeOf(Me)
                Dim byteArray(0 To len - 1) As Byte
                Dim ptrMem As IntPtr = Marshal.AllocHGlobal(len)
-               Marshal.StructureToPtr(Me, ptrMem, True)
-               Marshal.Copy(ptrMem, byteArray, 0, len)
-               Marshal.FreeHGlobal(ptrMem)
+               Try
+                  Marshal.StructureToPtr(Me, ptrMem, True)
+                  Marshal.Copy(ptrMem, byteArray, 0, len)
+               Finally
+                  Marshal.FreeHGlobal(ptrMem)
+               End Try
                Return ByteArrayToString(byteArray)
             Catch ex As Exception
                MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>M_CLASS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

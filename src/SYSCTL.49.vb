@@ -89,11 +89,14 @@ Partial Public Class SYSCTL
                     Dim mysize As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(mysize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, mysize)
-                    ' The bytes are copied out before the unmanaged block is freed, and ptr
-                    ' must not be read after this line.
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, mysize)
+                        ' The bytes are copied out before the unmanaged block is freed, and ptr
+                        ' must not be read after this line.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ' Each byte becomes one character, so the returned string is exactly
                     ' mysize characters long.
                     ReturnValue = ByteArrayToString(arr)
@@ -245,9 +248,12 @@ Partial Public Class SYSCTL
                     Dim mysize As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(mysize)
-                    Marshal.StructureToPtr(Me, ptr, True)
-                    Marshal.Copy(ptr, arr, 0, mysize)
-                    Marshal.FreeHGlobal(ptr)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, arr, 0, mysize)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     ReturnValue = ByteArrayToString(arr)
                     Return ReturnValue
                 Catch ex As Exception

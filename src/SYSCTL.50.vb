@@ -281,11 +281,14 @@ Partial Public Class SYSCTL
 
                     ' StructureToPtr throws if any field array is shorter or longer than its
                     ' SizeConst.
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, dstBuffer, True)
-                    Runtime.InteropServices.Marshal.Copy(dstBuffer, b, 0, size)
-                    ' The bytes are already copied into b, so the unmanaged buffer is released
-                    ' before the string is built.
-                    Runtime.InteropServices.Marshal.FreeHGlobal(dstBuffer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, dstBuffer, True)
+                        Runtime.InteropServices.Marshal.Copy(dstBuffer, b, 0, size)
+                        ' The bytes are already copied into b, so the unmanaged buffer is released
+                        ' before the string is built.
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(dstBuffer)
+                    End Try
 
                     AsString = ByteArrayToString(b)
                 Catch ex As Exception
@@ -356,9 +359,12 @@ Partial Public Class SYSCTL
                     Dim b(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim dstBuffer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(size)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, dstBuffer, True)
-                    Runtime.InteropServices.Marshal.Copy(dstBuffer, b, 0, size)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(dstBuffer)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, dstBuffer, True)
+                        Runtime.InteropServices.Marshal.Copy(dstBuffer, b, 0, size)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(dstBuffer)
+                    End Try
 
                     AsString = ByteArrayToString(b)
                 Catch ex As Exception

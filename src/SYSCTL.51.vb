@@ -34,9 +34,12 @@ Partial Public Class SYSCTL
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pStr As IntPtr = Marshal.AllocHGlobal(structSize) 'AllocHGlobal allocates memory from unmanaged memory of the specified size (in bytes)
-                    Marshal.StructureToPtr(Me, pStr, True) 'Copy data from a structure object to unmanaged memory.
-                    Marshal.Copy(pStr, byteArray, 0, structSize) 'Copy data from an unmanaged memory pointer to a managed 8-bit unsigned integer array.
-                    Marshal.FreeHGlobal(pStr) 'Frees previously allocated unmanaged memory.
+                    Try
+                        Marshal.StructureToPtr(Me, pStr, True) 'Copy data from a structure object to unmanaged memory.
+                        Marshal.Copy(pStr, byteArray, 0, structSize) 'Copy data from an unmanaged memory pointer to a managed 8-bit unsigned integer array.
+                    Finally
+                        Marshal.FreeHGlobal(pStr) 'Frees previously allocated unmanaged memory.
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>M_SYSTEM_ID.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -115,9 +118,12 @@ Partial Public Class SYSCTL
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pStr As IntPtr = Marshal.AllocHGlobal(structSize) 'AllocHGlobal allocates memory from unmanaged memory of the specified size (in bytes)
-                    Marshal.StructureToPtr(Me, pStr, True) 'Copy data from a structure object to unmanaged memory.
-                    Marshal.Copy(pStr, byteArray, 0, structSize) 'Copy data from an unmanaged memory pointer to a managed 8-bit unsigned integer array.
-                    Marshal.FreeHGlobal(pStr) 'Frees previously allocated unmanaged memory.
+                    Try
+                        Marshal.StructureToPtr(Me, pStr, True) 'Copy data from a structure object to unmanaged memory.
+                        Marshal.Copy(pStr, byteArray, 0, structSize) 'Copy data from an unmanaged memory pointer to a managed 8-bit unsigned integer array.
+                    Finally
+                        Marshal.FreeHGlobal(pStr) 'Frees previously allocated unmanaged memory.
+                    End Try
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>M_SYSTEM_ID.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -20,9 +20,12 @@ Partial Public Class SYSCTL
                     ' This is the same size as sizer, so Copy fills the array exactly.
                     Dim buf() As Byte = New Byte(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}   ' We are creating a byte array on the spot 
                     Dim pStruct As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(sizer) '  We then allocate some memory for the use of the pointer
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pStruct, True) ' Then we marshal (put in order in the memory) the information
-                    System.Runtime.InteropServices.Marshal.Copy(pStruct, buf, 0, sizer) 'And we place it into the byte array (I beleive it is faster this way)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pStruct) ' We then free up the memory
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pStruct, True) ' Then we marshal (put in order in the memory) the information
+                        System.Runtime.InteropServices.Marshal.Copy(pStruct, buf, 0, sizer) 'And we place it into the byte array (I beleive it is faster this way)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pStruct) ' We then free up the memory
+                    End Try
                     AsString = ByteArrayToString(buf) ' And Return it as a string
 
                 Catch ex As Exception
@@ -127,9 +130,12 @@ Partial Public Class SYSCTL
                     ' This follows the same sequence as HPStruct.AsString: marshal into unmanaged
                     ' memory, copy sizer bytes out, free the memory, then turn each byte into one
                     ' character.
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pStruct, True)
-                    System.Runtime.InteropServices.Marshal.Copy(pStruct, buf, 0, sizer)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(pStruct)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pStruct, True)
+                        System.Runtime.InteropServices.Marshal.Copy(pStruct, buf, 0, sizer)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(pStruct)
+                    End Try
                     AsString = ByteArrayToString(buf)
 
                 Catch ex As Exception

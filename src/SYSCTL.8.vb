@@ -89,11 +89,14 @@ Partial Public Class SYSCTL
 
 					' The buffer was allocated just above with exactly lSize bytes. StructureToPtr
 					' writes lSize bytes into it, and Copy reads back the same count.
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuffer, True)
-					System.Runtime.InteropServices.Marshal.Copy(ptrBuffer, byteArray, 0, lSize)
-					' The buffer must be freed after the Copy and before returning. The string is
-					' built from the managed byteArray, not from the unmanaged memory.
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuffer)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuffer, True)
+						System.Runtime.InteropServices.Marshal.Copy(ptrBuffer, byteArray, 0, lSize)
+						' The buffer must be freed after the Copy and before returning. The string is
+						' built from the managed byteArray, not from the unmanaged memory.
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuffer)
+					End Try
 					Return ByteArrayToString(byteArray)
 				Catch e As System.Exception
 					' The MsgBox blocks until it is dismissed, and only then does the rethrow
@@ -236,9 +239,12 @@ Partial Public Class SYSCTL
 					' of re-allocating for every call.  It's a fine point, however.
 					Dim ptrBuffer As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(lSize)
 
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuffer, True)
-					System.Runtime.InteropServices.Marshal.Copy(ptrBuffer, byteArray, 0, lSize)
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuffer)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuffer, True)
+						System.Runtime.InteropServices.Marshal.Copy(ptrBuffer, byteArray, 0, lSize)
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuffer)
+					End Try
 					Return ByteArrayToString(byteArray)
 				Catch e As System.Exception
 					MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>D_APPLICATION.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

@@ -29,9 +29,12 @@ Partial Public Class SYSCTL
                     ReDim B(Marshal.SizeOf(Me) - 1)
 
                     PTR = Marshal.AllocHGlobal(S)
-                    Marshal.StructureToPtr(Me, PTR, True)
-                    Marshal.Copy(PTR, B, 0, S)
-                    Marshal.FreeHGlobal(PTR)
+                    Try
+                        Marshal.StructureToPtr(Me, PTR, True)
+                        Marshal.Copy(PTR, B, 0, S)
+                    Finally
+                        Marshal.FreeHGlobal(PTR)
+                    End Try
 
                     Return ByteArrayToString(B)
                 Catch ex As Exception

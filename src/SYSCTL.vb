@@ -375,9 +375,12 @@ Partial Public Class SYSCTL
 
                     ' The structure is marshalled into unmanaged memory and copied back as raw
                     ' bytes, so the result follows the marshalled layout, not the managed one.
-                    Marshal.StructureToPtr(Me, buff, True)
-                    Marshal.Copy(buff, byteArray, 0, objSize)
-                    Marshal.FreeHGlobal(buff)
+                    Try
+                        Marshal.StructureToPtr(Me, buff, True)
+                        Marshal.Copy(buff, byteArray, 0, objSize)
+                    Finally
+                        Marshal.FreeHGlobal(buff)
+                    End Try
 
                     'now convert to a  string
                     AsString = ByteArrayToString(byteArray)

@@ -110,15 +110,18 @@ Partial Public Class SYSCTL
                     Dim intPtr As IntPtr = Marshal.AllocHGlobal(intSize)
 
                     ' Copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, intPtr, True)
-                    ' The StructureToPtr above passes fDeleteOld=True on uninitialized
-                    ' AllocHGlobal memory. The marshaller finds nothing to release there only
-                    ' because every field is an inline ByValArray; a field marshalled as a pointer
-                    ' would change that.
-                    Marshal.Copy(intPtr, arrRawData, 0, intSize)
+                    Try
+                        Marshal.StructureToPtr(Me, intPtr, True)
+                        ' The StructureToPtr above passes fDeleteOld=True on uninitialized
+                        ' AllocHGlobal memory. The marshaller finds nothing to release there only
+                        ' because every field is an inline ByValArray; a field marshalled as a pointer
+                        ' would change that.
+                        Marshal.Copy(intPtr, arrRawData, 0, intSize)
 
-                    ' free the allocated memory
-                    Marshal.FreeHGlobal(intPtr)
+                        ' free the allocated memory
+                    Finally
+                        Marshal.FreeHGlobal(intPtr)
+                    End Try
 
                     'return String
                     Return ByteArrayToString(arrRawData)

@@ -24,9 +24,12 @@ Partial Public Class STRSYS
                     Dim br(Marshal.SizeOf(Me) - 1) As Byte
                     Dim myPtr As IntPtr = Marshal.AllocHGlobal(intSize)
 
-                    Marshal.StructureToPtr(Me, myPtr, True)
-                    Marshal.Copy(myPtr, br, 0, intSize)
-                    Marshal.FreeHGlobal(myPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, myPtr, True)
+                        Marshal.Copy(myPtr, br, 0, intSize)
+                    Finally
+                        Marshal.FreeHGlobal(myPtr)
+                    End Try
                     Return ByteArrayToString(br)
 
                 Catch Ex As Exception
@@ -255,9 +258,12 @@ Partial Public Class STRSYS
                     Dim br(Marshal.SizeOf(Me) - 1) As Byte
                     Dim myPtr As IntPtr = Marshal.AllocHGlobal(intSize)
 
-                    Marshal.StructureToPtr(Me, myPtr, True)
-                    Marshal.Copy(myPtr, br, 0, intSize)
-                    Marshal.FreeHGlobal(myPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, myPtr, True)
+                        Marshal.Copy(myPtr, br, 0, intSize)
+                    Finally
+                        Marshal.FreeHGlobal(myPtr)
+                    End Try
                     Return ByteArrayToString(br)
 
                 Catch Ex As Exception

@@ -37,9 +37,12 @@ Partial Public Class SYSCTL
                     ' objsize bytes, 216 for HP under the default ANSI character marshalling.
                     Dim bytearr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrbuf As IntPtr = Marshal.AllocHGlobal(objsize)
-                    Marshal.StructureToPtr(Me, ptrbuf, True)
-                    Marshal.Copy(ptrbuf, bytearr, 0, objsize)
-                    Marshal.FreeHGlobal(ptrbuf)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrbuf, True)
+                        Marshal.Copy(ptrbuf, bytearr, 0, objsize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrbuf)
+                    End Try
                     Return (ByteArrayToString(bytearr))
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>D_ACC_USER_MOD.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString())
@@ -119,9 +122,12 @@ Partial Public Class SYSCTL
                     Dim objsize As Integer = Marshal.SizeOf(Me)
                     Dim bytearr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrbuf As IntPtr = Marshal.AllocHGlobal(objsize)
-                    Marshal.StructureToPtr(Me, ptrbuf, True)
-                    Marshal.Copy(ptrbuf, bytearr, 0, objsize)
-                    Marshal.FreeHGlobal(ptrbuf)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrbuf, True)
+                        Marshal.Copy(ptrbuf, bytearr, 0, objsize)
+                    Finally
+                        Marshal.FreeHGlobal(ptrbuf)
+                    End Try
                     Return (ByteArrayToString(bytearr))
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>D_ACC_USER_MOD.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString())

@@ -63,9 +63,12 @@ Partial Public Class SYSCTL
                     buffer = Marshal.AllocHGlobal(iLen)
                     ' Char arrays are written as single ANSI bytes, so each field takes exactly
                     ' its SizeConst bytes in the buffer.
-                    Marshal.StructureToPtr(Me, buffer, True)
-                    Marshal.Copy(buffer, iByteArray, 0, iLen)
-                    Marshal.FreeHGlobal(buffer)
+                    Try
+                        Marshal.StructureToPtr(Me, buffer, True)
+                        Marshal.Copy(buffer, iByteArray, 0, iLen)
+                    Finally
+                        Marshal.FreeHGlobal(buffer)
+                    End Try
                     Return ByteArrayToString(iByteArray)
                 Catch ex As Exception
                     ' The box blocks until the user closes it, and the exception is raised only
@@ -165,9 +168,12 @@ Partial Public Class SYSCTL
                     Dim iByteArray() As Byte = New Byte(Marshal.SizeOf(Me) - 1) {}
                     Dim buffer As IntPtr
                     buffer = Marshal.AllocHGlobal(iLen)
-                    Marshal.StructureToPtr(Me, buffer, True)
-                    Marshal.Copy(buffer, iByteArray, 0, iLen)
-                    Marshal.FreeHGlobal(buffer)
+                    Try
+                        Marshal.StructureToPtr(Me, buffer, True)
+                        Marshal.Copy(buffer, iByteArray, 0, iLen)
+                    Finally
+                        Marshal.FreeHGlobal(buffer)
+                    End Try
                     Return ByteArrayToString(iByteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>D_OP_PROFILE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -43,9 +43,12 @@ Partial Public Class PERPAY
                     leng = Marshal.SizeOf(Me)
                     ReDim exArr(Marshal.SizeOf(Me) - 1)
                     structPtr = Marshal.AllocHGlobal(leng)
-                    Marshal.StructureToPtr(Me, structPtr, True)
-                    Marshal.Copy(structPtr, exArr, 0, leng)
-                    Marshal.FreeHGlobal(structPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, structPtr, True)
+                        Marshal.Copy(structPtr, exArr, 0, leng)
+                    Finally
+                        Marshal.FreeHGlobal(structPtr)
+                    End Try
 
                     AsString = ByteArrayToString(exArr)
 
@@ -147,9 +150,12 @@ Partial Public Class PERPAY
                     leng = Marshal.SizeOf(Me)
                     ReDim exArr(Marshal.SizeOf(Me) - 1)
                     structPtr = Marshal.AllocHGlobal(leng)
-                    Marshal.StructureToPtr(Me, structPtr, True)
-                    Marshal.Copy(structPtr, exArr, 0, leng)
-                    Marshal.FreeHGlobal(structPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, structPtr, True)
+                        Marshal.Copy(structPtr, exArr, 0, leng)
+                    Finally
+                        Marshal.FreeHGlobal(structPtr)
+                    End Try
 
                     AsString = ByteArrayToString(exArr)
 

@@ -298,9 +298,12 @@ Partial Public Class PERPAY
                     Dim hpStrucAsByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pStruc As IntPtr = Marshal.AllocHGlobal(hpStrucLen)
 
-                    Marshal.StructureToPtr(Me, pStruc, True)
-                    Marshal.Copy(pStruc, hpStrucAsByteArray, 0, hpStrucLen)
-                    Marshal.FreeHGlobal(pStruc)
+                    Try
+                        Marshal.StructureToPtr(Me, pStruc, True)
+                        Marshal.Copy(pStruc, hpStrucAsByteArray, 0, hpStrucLen)
+                    Finally
+                        Marshal.FreeHGlobal(pStruc)
+                    End Try
 
                     AsStringValue = ByteArrayToString(hpStrucAsByteArray)
 

@@ -168,9 +168,12 @@ Partial Public Class MENU
                     Dim iLen As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim i As IntPtr = Marshal.AllocHGlobal(iLen)
-                    Marshal.StructureToPtr(Me, i, True)
-                    Marshal.Copy(i, arr, 0, iLen)
-                    Marshal.FreeHGlobal(i)
+                    Try
+                        Marshal.StructureToPtr(Me, i, True)
+                        Marshal.Copy(i, arr, 0, iLen)
+                    Finally
+                        Marshal.FreeHGlobal(i)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     ' Each failure shows a message box and then throws. The public AsString
@@ -354,9 +357,12 @@ Partial Public Class MENU
                     Dim iLen As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim i As IntPtr = Marshal.AllocHGlobal(iLen)
-                    Marshal.StructureToPtr(Me, i, True)
-                    Marshal.Copy(i, arr, 0, iLen)
-                    Marshal.FreeHGlobal(i)
+                    Try
+                        Marshal.StructureToPtr(Me, i, True)
+                        Marshal.Copy(i, arr, 0, iLen)
+                    Finally
+                        Marshal.FreeHGlobal(i)
+                    End Try
                     Return ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & GetType(MENU).Name & " and structure>" & GetType(USERS).Name & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString())

@@ -375,12 +375,15 @@ Partial Public Structure W2REC15
                 ReDim bArr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
                 Dim ptrBuf As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(nLen)
                 ' Writes each Char array into its fixed slot, one byte per Char, in field order.
-                System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuf, True)
-                ' Copies the whole buffer, all nLen bytes, so the byte array mirrors the record
-                ' exactly.
-                System.Runtime.InteropServices.Marshal.Copy(ptrBuf, bArr, 0, nLen)
-                ' The buffer is released here, and bArr then holds the only copy of the bytes.
-                System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuf)
+                Try
+                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrBuf, True)
+                    ' Copies the whole buffer, all nLen bytes, so the byte array mirrors the record
+                    ' exactly.
+                    System.Runtime.InteropServices.Marshal.Copy(ptrBuf, bArr, 0, nLen)
+                    ' The buffer is released here, and bArr then holds the only copy of the bytes.
+                Finally
+                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuf)
+                End Try
                 ' Chr returns one Char per byte, so the text is exactly as long as the record,
                 ' 1024 characters. Each character sits at the same offset as its byte.
                 AsString = ByteArrayToString(bArr)

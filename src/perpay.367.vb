@@ -76,11 +76,14 @@ Partial Public Class PERPAY
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
 
-                    Marshal.StructureToPtr(Me, ptr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
 
-                    Marshal.Copy(ptr, arr, 0, size)
+                        Marshal.Copy(ptr, arr, 0, size)
 
-                    Marshal.FreeHGlobal(ptr)
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
 
                 Catch ex As Exception
@@ -203,14 +206,17 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
 
                     ' Copy from the struct to the unmanaged memory block.
-                    Marshal.StructureToPtr(Me, ptr, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptr, True)
 
-                    ' Copy from the unmanaged memory to the byte array.
-                    Marshal.Copy(ptr, arr, 0, size)
+                        ' Copy from the unmanaged memory to the byte array.
+                        Marshal.Copy(ptr, arr, 0, size)
 
-                    ' Freed before the string is built, because arr already holds the copied bytes
-                    ' after Marshal.Copy.
-                    Marshal.FreeHGlobal(ptr)
+                        ' Freed before the string is built, because arr already holds the copied bytes
+                        ' after Marshal.Copy.
+                    Finally
+                        Marshal.FreeHGlobal(ptr)
+                    End Try
                     Return ByteArrayToString(arr)
 
                 Catch ex As Exception
