@@ -243,7 +243,7 @@ Partial Public Class BDEVOL
                     ' The Ansi conversion turns each character back into one byte through the
                     ' system code page. This mirrors the per-byte Chr mapping used when the string
                     ' was built.
-                    Dim ptr As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim myQDBIStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     ' The structure fields are filled before the buffer is freed, so the result
                     ' does not depend on the freed memory.

@@ -60,7 +60,7 @@ Partial Public Class BDEVOL
       Friend Function FromString(ByVal str As String) As HPStruct
         Try
           Dim size As Integer = Marshal.SizeOf(Me)
-          Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
           Dim retObject As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
           Marshal.FreeHGlobal(ptr)
           Return retObject
@@ -146,7 +146,7 @@ Partial Public Class BDEVOL
       Friend Function FromString(ByVal str As String) As QDBIStruct
         Try
           Dim size As Integer = Marshal.SizeOf(Me)
-          Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
           Dim retObject As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
           Marshal.FreeHGlobal(ptr)
           Return retObject

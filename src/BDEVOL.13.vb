@@ -78,7 +78,7 @@ Partial Public Class BDEVOL
                     Dim Size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' This converts to ANSI, one byte per character, with a terminating zero. That
                     ' matches the one-byte-per-Char layout.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim retval As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return retval
@@ -183,7 +183,7 @@ Partial Public Class BDEVOL
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim Size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim retval As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return retval

@@ -330,7 +330,7 @@ Partial Public Class BDEVOL
                     ' The string is converted to ANSI bytes in unmanaged memory.
                     ' PtrToStructure then reads the whole layout from that buffer, so str must
                     ' hold at least a full record.
-                    Dim ptrTemp As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrTemp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     TempStruct = CType(Marshal.PtrToStructure(ptrTemp, Me.GetType), HPStruct)
                     ' The parsed structure is managed data, so the ANSI buffer can be freed
                     ' right away.

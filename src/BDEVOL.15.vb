@@ -29,7 +29,7 @@ Partial Public Class BDEVOL
                            ' ANSI byte per character, so the structure is read from those bytes
                            ' rather than from the managed string. The string must hold at least
                            ' as many characters as the structure's marshaled size.
-                           Dim myPointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                           Dim myPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                            Dim myObject As QDBIStruct = CType(Marshal.PtrToStructure(myPointer, Me.GetType), QDBIStruct)
                            ' The buffer is freed only after PtrToStructure has copied the fields
                            ' out into myObject.

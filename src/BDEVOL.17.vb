@@ -416,7 +416,7 @@ Partial Public Class BDEVOL
                     ' StringToHGlobalAnsi makes an ANSI copy of str, one byte per character.
                     ' PtrToStructure then splits that copy into the fixed-width fields in
                     ' declaration order, so str is expected to hold one whole record.
-                    intptrStruct = Marshal.StringToHGlobalAnsi(str)
+                    intptrStruct = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     FromString = CType(Marshal.PtrToStructure(intptrStruct, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(intptrStruct)
 

@@ -50,7 +50,7 @@ Partial Public Class BDEVOL
                     Marshal.SizeOf(Me)
                     ' Copies the text as ANSI with one byte per character plus a terminating null,
                     ' which mirrors the byte-per-character form that AsString produces.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     FromString = result

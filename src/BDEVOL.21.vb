@@ -326,7 +326,7 @@ Partial Public Class BDEVOL
           ' StringToHGlobalAnsi writes one byte per character plus a terminating null.
           ' PtrToStructure then reads the full marshaled size from that buffer, so str needs at
           ' least that many characters, 741 for this layout.
-          Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+          Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
           ' PtrToStructure builds a new instance from the buffer, so Me is left unchanged. Callers
           ' must use the returned value.
           Dim s As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(i, Me.GetType()), QDBIStruct)

@@ -101,7 +101,7 @@ Partial Public Class BDEVOL
                     Dim StringIntPtr As IntPtr 'This is actually a "C" type char* (ptr to array of c chars, i.e., a zero ending string)
                     ' The ANSI copy holds Len(str) + 1 bytes, including the terminating zero, in
                     ' unmanaged memory that has to be released with FreeHGlobal.
-                    StringIntPtr = Marshal.StringToHGlobalAnsi(str)
+                    StringIntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim o As Object
                     ' PtrToStructure reads Marshal.SizeOf bytes from the ANSI copy. For this
                     ' layout that is 24: 8 + 4×4, one byte per Char under the default Ansi char
@@ -189,7 +189,7 @@ Partial Public Class BDEVOL
                     Dim Size As Integer
                     Size = Marshal.SizeOf(Me)
                     Dim StringIntPtr As IntPtr 'This is actually a "C" type char* (ptr to array of c chars, i.e., a zero ending string)
-                    StringIntPtr = Marshal.StringToHGlobalAnsi(str)
+                    StringIntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim o As Object
                     ' The same read applies to this layout: five 8-byte fields make 40 bytes, so
                     ' str must carry at least 40 characters in field order.

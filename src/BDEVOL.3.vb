@@ -96,7 +96,7 @@ Partial Public Class BDEVOL
           Dim tSize As Integer = Marshal.SizeOf(Me)
           Dim structureptr As IntPtr = New IntPtr
           ' The string is converted to ANSI bytes, so the layout assumes one byte per character.
-          structureptr = Marshal.StringToHGlobalAnsi(str)
+          structureptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tSize)))
           Dim result = Marshal.PtrToStructure(structureptr, Me.GetType)
           Marshal.FreeHGlobal(structureptr)
           FromString = CType(result, HPStruct)

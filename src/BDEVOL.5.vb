@@ -42,7 +42,7 @@ Partial Public Class BDEVOL
                     ' The string is copied as ANSI text, one byte per char, and PtrToStructure
                     ' then reads a full record from that buffer. The caller is expected to pass at
                     ' least the record length.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     ' PtrToStructure returns a managed copy, so the unmanaged buffer can be
                     ' released before the result is returned.
@@ -132,7 +132,7 @@ Partial Public Class BDEVOL
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return result

@@ -36,7 +36,7 @@ Partial Public Class BDEVOL
                    Dim iSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                    ' Converted with the system ANSI code page, one byte per character, matching
                    ' how Chr maps bytes in ByteArrayToString.
-                   Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                   Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                    ' Reads Marshal.SizeOf(Me) bytes from the start of the converted text, so str
                    ' is expected to hold at least one full record.
                    Dim hpret As HPStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
@@ -121,7 +121,7 @@ Partial Public Class BDEVOL
            Friend Function FromString(ByVal str As String) As QDBIStruct
                Try
                    Dim iSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                   Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                   Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                    Dim hpret As QDBIStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                    Return hpret

@@ -293,7 +293,7 @@ Partial Public Class BENMGT
                     ' The string is converted to ANSI with one byte per character, to match
                     ' the one-byte Char marshalling of the fields. A character that has no
                     ' ANSI equivalent is replaced during conversion.
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
                     ' Me is passed only to get the struct's type. None of Me's field values
                     ' are read.
                     tmp = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)

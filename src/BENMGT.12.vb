@@ -131,7 +131,7 @@ Partial Public Class BENMGT
                         Dim ptr As IntPtr
                         ' The copy holds one byte per character in the ANSI code page plus a
                         ' terminating null, which matches the one-byte-per-Char layout.
-                        ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                        ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lSize)))
                         Dim s As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                         System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                         Return s

@@ -240,7 +240,7 @@ Partial Public Class BENMGT
                     ' length of str, so str must hold at least one whole record, 104 characters
                     ' for this layout. Each character becomes one byte in the system ANSI code
                     ' page.
-                    Dim strPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     Dim workstruct As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(strPtr, Me.GetType), HPStruct)
                     ' The char arrays in workstruct are managed copies made by PtrToStructure, so
                     ' the unmanaged buffer can be released here.

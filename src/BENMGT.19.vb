@@ -43,7 +43,7 @@ Partial Public Class BENMGT
                     Marshal.SizeOf(Me)
                     ' PtrToStructure reads the full structure size from this block, so the input
                     ' must be at least that many ANSI characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return result

@@ -38,7 +38,7 @@ Partial Public Class BENMGT
                     ' StringToHGlobalAnsi writes one byte per character in the system ANSI
                     ' code page plus a terminating null; PtrToStructure then reads SizeOf(Me)
                     ' bytes, so str must hold at least that many characters.
-                    Dim buffer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structureByteSize)))
                     Dim retStruct As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
                     Return retStruct

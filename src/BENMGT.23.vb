@@ -221,7 +221,7 @@ Partial Public Class BENMGT
                     ' The string is copied as ANSI bytes with a terminating zero. PtrToStructure
                     ' reads the full record length from that copy, so str should hold at least 54
                     ' characters.
-                    Dim structBlockPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim structBlockPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructLen)))
                     FromString = CType(Marshal.PtrToStructure(structBlockPtr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(structBlockPtr)
                 Catch ex As Exception
@@ -323,7 +323,7 @@ Partial Public Class BENMGT
                     intStructLen = Marshal.SizeOf(Me)
                     ' As in the HP layout, str should hold at least 67 characters, the QDBI record
                     ' length.
-                    Dim structBlockPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim structBlockPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructLen)))
                     FromString = CType(Marshal.PtrToStructure(structBlockPtr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(structBlockPtr)
                 Catch ex As Exception

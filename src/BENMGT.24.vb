@@ -215,7 +215,7 @@ Partial Public Class BENMGT
                     ' The input is converted to ANSI bytes and the struct is read from the start
                     ' of that buffer. str must hold at least the 104 record characters, and any
                     ' characters past the record size are not read.
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As HPStruct = CType(Marshal.PtrToStructure(buffer, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(buffer)
                     FromString = result
@@ -302,7 +302,7 @@ Partial Public Class BENMGT
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The same rule as in the HP layout applies, with 67 characters for this
                     ' record.
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(buffer, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(buffer)
                     FromString = result

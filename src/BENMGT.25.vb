@@ -309,7 +309,7 @@ Partial Public Class BENMGT
                     ' The input must be at least as long as the layout (106 or 75 characters),
                     ' since PtrToStructure reads the full layout size from this buffer; each
                     ' character becomes one ANSI byte.
-                    Dim myIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(stractualsize)))
                     Dim returnstruct As HPStruct = CType(Marshal.PtrToStructure(myIntPtr, Me.GetType()), HPStruct)
                     ' PtrToStructure has already copied the arrays into managed memory, so the
                     ' buffer can be freed before returning.
@@ -414,7 +414,7 @@ Partial Public Class BENMGT
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim stractualsize As Integer = Marshal.SizeOf(Me)
-                    Dim myIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(stractualsize)))
                     Dim returnstruct As QDBIStruct = CType(Marshal.PtrToStructure(myIntPtr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(myIntPtr)
                     Return returnstruct

@@ -127,7 +127,7 @@ Partial Public Class BENMGT
                     ' The ANSI copy is one byte per character plus a trailing zero. PtrToStructure
                     ' then reads exactly SizeOf(Me) bytes, so str must hold a full 234-character
                     ' record. Anything past that length is ignored.
-                    Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
                     ' Me.GetType() only supplies the layout. Every field of the result comes from
                     ' the buffer, not from Me.
                     Dim tmp As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(myIntPtr, Me.GetType()), HPStruct)

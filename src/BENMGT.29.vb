@@ -81,7 +81,7 @@ Partial Public Class BENMGT
                     ' StringToHGlobalAnsi writes one byte per character plus a terminator, and
                     ' PtrToStructure then reads a full record from that memory. So str is
                     ' expected to carry at least the full record length.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retStruct As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return (retStruct)

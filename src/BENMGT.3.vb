@@ -88,7 +88,7 @@ Partial Public Class BENMGT
                     Dim lSize As Integer = Marshal.SizeOf(Me)
 
                     'Allocate the memory
-                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lSize)))
 
                     'Marshal the pointer from unmanaged to managed memory
                     Dim obj As Object = Marshal.PtrToStructure(iPtr, Me.GetType)
@@ -171,7 +171,7 @@ Partial Public Class BENMGT
                     Dim lSize As Integer = Marshal.SizeOf(Me)
 
                     'Allocate the memory
-                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lSize)))
 
                     'Marshal the pointer from unmanaged to managed memory
                     Dim obj As Object = Marshal.PtrToStructure(iPtr, Me.GetType)

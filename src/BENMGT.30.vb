@@ -33,7 +33,7 @@ Partial Public Class BENMGT
                 ' the record length.
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim i As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim i As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim z As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(i, Me.GetType), LorroZo.Databases.BENMGT.M_PKG_ASSIGN.HPStruct)
                     ' PtrToStructure has already copied the bytes into z, so the unmanaged
                     ' buffer can be freed before returning.

@@ -236,7 +236,7 @@ Partial Public Class BENMGT
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ptr As IntPtr
-                    ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As New M_PLAN_CODE.HPStruct
                     ' PtrToStructure reads the full layout width from the copied buffer, so str is
                     ' expected to hold at least 304 characters. StringToHGlobalAnsi writes one
@@ -371,7 +371,7 @@ Partial Public Class BENMGT
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ptr As IntPtr
-                    ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As New M_PLAN_CODE.QDBIStruct
                     ' Same precondition as the HP layout: str is expected to hold at least 282
                     ' characters. PtrToStructure reads that many bytes from a buffer sized by str.

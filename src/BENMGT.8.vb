@@ -237,7 +237,7 @@ Partial Public Class BENMGT
                     ' only the string length plus a terminator. Fields read with COMP3ToVar and
                     ' COMPToVar arrive here as characters, so each character must map to one byte
                     ' in the ANSI code page.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 
                     Dim output As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
 
@@ -406,7 +406,7 @@ Partial Public Class BENMGT
                     iSize = Marshal.SizeOf([GetType]())
 
                     ' Same rule as the HP layout, with at least 111 characters needed.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 
                     Dim output As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
 

@@ -184,7 +184,7 @@ Partial Public Class BENMGT
                     ' StringToHGlobalAnsi converts each character to the ANSI code page.
                     ' Characters with no ANSI equivalent do not survive the conversion to the
                     ' same value.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim result As HPStruct = CType(obj, HPStruct)
                     Marshal.FreeHGlobal(ptr)

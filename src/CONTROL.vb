@@ -88,7 +88,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retVal As CONTROL.HPStruct = CType(Marshal.PtrToStructure(i, Me.GetType), CONTROL.HPStruct)
                     Marshal.FreeHGlobal(i)
                     Return retVal
@@ -169,7 +169,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retVal As CONTROL.QDBIStruct = CType(Marshal.PtrToStructure(i, Me.GetType), CONTROL.QDBIStruct)
                     Marshal.FreeHGlobal(i)
                     Return retVal

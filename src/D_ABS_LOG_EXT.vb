@@ -60,7 +60,7 @@ Partial Public Class PERPAY
                     'get the len of THIS structure
                     size = Marshal.SizeOf(Me)
                     'copy string into mpe string buffer
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     'now copy data into this instance
                     obj = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     'free the allocation

@@ -103,7 +103,7 @@ Partial Public Class GLDSYS
                 Dim oResult As QDBIStruct = Nothing
                 Try
                     Dim itemSize As Int32 = Marshal.SizeOf(Me)
-                    Dim item As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim item As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(itemSize)))
                     Dim tRet = Marshal.PtrToStructure(item, Me.GetType())
                     oResult = CType(tRet, QDBIStruct)
                     ' PtrToStructure has already copied the data into managed fields, so the
@@ -180,7 +180,7 @@ Partial Public Class GLDSYS
                 Dim oResult As HPStruct = Nothing
                 Try
                     Dim itemSize As Int32 = Marshal.SizeOf(Me)
-                    Dim item As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim item As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(itemSize)))
                     Dim tRet = Marshal.PtrToStructure(item, Me.GetType())
                     oResult = CType(tRet, HPStruct)
                     Marshal.FreeHGlobal(item)

@@ -125,7 +125,7 @@ Partial Public Class FASSET
                     Dim iSize As Integer =
                         Marshal.SizeOf(Me)
                     Dim iPtr As IntPtr =
-                        Marshal.StringToHGlobalAnsi(str)
+                        Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim theStruct As QDBIStruct =
                         CType(Marshal.PtrToStructure(iPtr, Me.GetType),
                         QDBIStruct)

@@ -78,7 +78,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retVal As D_MACRO_DEF.HPStruct = CType(Marshal.PtrToStructure(i, Me.GetType), D_MACRO_DEF.HPStruct)
                     Marshal.FreeHGlobal(i)
                     Return retVal
@@ -159,7 +159,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retVal As D_MACRO_DEF.QDBIStruct = CType(Marshal.PtrToStructure(i, Me.GetType), D_MACRO_DEF.QDBIStruct)
                     Marshal.FreeHGlobal(i)
                     Return retVal

@@ -166,7 +166,7 @@ Partial Public Structure D_PERS_ID_XREF
 				Dim iSize As Integer = Marshal.SizeOf(Me)
 				' The ANSI copy uses one byte per character, the same width as each Char in the
 				' layout.
-				Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(str)
+				Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
 				Dim rStruct As New D_PERS_ID_XREF.HPStruct
 				rStruct = CType(Marshal.PtrToStructure(pnt, Me.GetType), D_PERS_ID_XREF.HPStruct)
 				Marshal.FreeHGlobal(pnt)
@@ -250,7 +250,7 @@ Partial Public Structure D_PERS_ID_XREF
 		Friend Function FromString(ByVal str As String) As D_PERS_ID_XREF.QDBIStruct
 			Try
 				Dim iSize As Integer = Marshal.SizeOf(Me)
-				Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(str)
+				Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
 				Dim rStruct As New D_PERS_ID_XREF.QDBIStruct
 				rStruct = CType(Marshal.PtrToStructure(pnt, Me.GetType), D_PERS_ID_XREF.QDBIStruct)
 				Marshal.FreeHGlobal(pnt)

@@ -79,7 +79,7 @@ Partial Public Class PERPAY
 
                     Marshal.SizeOf(Me)
                     ' Allocate unmanaged memory for conversion.
-                    TempPtr = Marshal.StringToHGlobalAnsi(str)
+                    TempPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' From that memory, build up a new struct.
                     tempStruct = CType(Marshal.PtrToStructure(TempPtr, Me.GetType), HPStruct)
                     ' Release the unmanaged memory.
@@ -250,7 +250,7 @@ Partial Public Class PERPAY
 
                     Marshal.SizeOf(Me)
                     ' Allocate unmanaged memory for conversion.
-                    TempPtr = Marshal.StringToHGlobalAnsi(str)
+                    TempPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' From that memory, build up a new struct.
                     tempStruct = CType(Marshal.PtrToStructure(TempPtr, Me.GetType), QDBIStruct)
                     ' Release the unmanaged memory.

@@ -66,7 +66,7 @@ Partial Public Class SYSCTL
             Friend Function FromString(str As String) As HPStruct
                 Try
                     Dim mySize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim myPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim myPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                     Dim oSkill As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(myPtr, Me.GetType()), HPStruct)
                     ' The parsed copy no longer needs the unmanaged buffer, so it is freed before
                     ' returning.
@@ -163,7 +163,7 @@ Partial Public Class SYSCTL
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim mySize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim myPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim myPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                     Dim oSkill As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(myPtr, Me.GetType()), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(myPtr)
                     FromString = oSkill

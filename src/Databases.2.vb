@@ -209,7 +209,7 @@ Partial Public Structure M_EMP_PP_EX
                     ' returned structure gets its own managed arrays, which is why the buffer can
                     ' be freed right after the copy.
                     If str IsNot Nothing AndAlso str.Length < sl Then str = str.PadRight(sl)
-                    ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sl)))
                     Dim aStructure As New HPStruct
                     ' PtrToStructure fills the fields in declaration order, one byte per Char
                     ' under the default ANSI marshalling, so the input is cut into columns only by
@@ -339,7 +339,7 @@ Partial Public Structure M_EMP_PP_EX
 
                     ' The same ANSI conversion applies here, and the buffer can be freed because
                     ' PtrToStructure copies into new managed arrays.
-                    ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sl)))
                     Dim aStructure As New QDBIStruct
                     ' The columns come from declaration order and sizeconst alone, so str needs at
                     ' least 170 characters for this layout. Inserting, removing or reordering a

@@ -78,7 +78,7 @@ Partial Public Class ECOMRC
                     Dim s As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Converts str with the system ANSI code page and appends a terminating zero.
                     ' Characters outside that code page may not come back unchanged.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(s)))
                     ' Me.GetType is QDBIStruct, so the cast on the next line always succeeds.
                     Dim o As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim qs As QDBIStruct = CType(o, QDBIStruct)

@@ -218,7 +218,7 @@ Partial Public Class ECOMRC
 				Try
 
 					Dim size As Integer = Marshal.SizeOf(Me)
-					Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim entry As QDBIStruct = DirectCast(Marshal.PtrToStructure(pnt, [GetType]()), QDBIStruct)
 					Marshal.FreeHGlobal(pnt)
 

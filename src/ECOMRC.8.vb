@@ -246,7 +246,7 @@ Partial Public Class ECOMRC
                     ' StringToHGlobalAnsi copies str as ANSI bytes plus a terminating zero.
                     ' PtrToStructure then reads SizeOf bytes from that copy, so str must hold at
                     ' least a full record of 138 characters.
-                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strSize)))
                     Dim s = Marshal.PtrToStructure(strPtr, Me.GetType())
                     Dim mfStruct As D_ECOM_USER_XREF.HPStruct = If(s Is Nothing, New D_ECOM_USER_XREF.HPStruct(), DirectCast(s, D_ECOM_USER_XREF.HPStruct))
                     ' The structure's arrays now hold their own copies of the bytes, so the
@@ -406,7 +406,7 @@ Partial Public Class ECOMRC
                     Dim strSize As Integer = Marshal.SizeOf(Me)
                     ' Same precondition as the HP reader: str must cover the full 145-byte QDBI
                     ' record.
-                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strSize)))
                     Dim s = Marshal.PtrToStructure(strPtr, Me.GetType())
                     Dim mfStruct As D_ECOM_USER_XREF.QDBIStruct = If(s Is Nothing, New D_ECOM_USER_XREF.QDBIStruct(), DirectCast(s, D_ECOM_USER_XREF.QDBIStruct))
                     Marshal.FreeHGlobal(strPtr)

@@ -75,7 +75,7 @@ Partial Public Class ECOMRC
                     ' The input is copied as ANSI text, one byte per character, and the structure
                     ' is read from the start of that copy. The string must therefore hold the full
                     ' 110-character record.
-                    Dim myBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myMarshalSize)))
                     obj = CType(Marshal.PtrToStructure(myBuffer, Me.GetType), ECOMRC.M_ECOM_ID_MASTER.HPStruct)
                     Marshal.FreeHGlobal(myBuffer)
                 Catch ex As Exception
@@ -191,7 +191,7 @@ Partial Public Class ECOMRC
                     Dim myMarshalSize As Integer = Marshal.SizeOf(Me)
                     ' The string must hold the full 122-character QDBI record, as in
                     ' HPStruct.FromString.
-                    Dim myBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myMarshalSize)))
                     obj = CType(Marshal.PtrToStructure(myBuffer, Me.GetType), ECOMRC.M_ECOM_ID_MASTER.QDBIStruct)
                     Marshal.FreeHGlobal(myBuffer)
                 Catch ex As Exception

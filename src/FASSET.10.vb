@@ -332,7 +332,7 @@ Partial Public Class FASSET
           Dim objSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
           ' Characters are converted to single ANSI bytes, and ByteArrayToString maps them back
           ' with Chr. Only characters representable in the ANSI code page survive a round trip.
-          Dim buffer As System.IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+          Dim buffer As System.IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
           ' PtrToStructure reads SizeOf bytes from the copied buffer, so str must hold at least 42
           ' characters.
           Dim retStruct As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType), FASSET.DISP_REASON.HPStruct)
@@ -446,7 +446,7 @@ Partial Public Class FASSET
       Friend Function FromString(ByVal str As String) As QDBIStruct
         Try
           Dim objSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-          Dim buffer As System.IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+          Dim buffer As System.IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
           ' PtrToStructure reads SizeOf bytes from the copied buffer, so str must hold at least 67
           ' characters.
           Dim retStruct As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType), FASSET.DISP_REASON.QDBIStruct)

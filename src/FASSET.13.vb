@@ -154,7 +154,7 @@ Partial Public Class FASSET
 					' StringToHGlobalAnsi writes one byte per character plus a terminating zero.
 					' PtrToStructure then reads a full record's worth of bytes from that buffer,
 					' so str is expected to hold at least one whole record.
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
 					Dim buf As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
 
 					Marshal.FreeHGlobal(ptr)

@@ -63,7 +63,7 @@ Partial Public Class FASSET
                     Dim rHPStruct As HPStruct = Nothing
                     ' The string is copied to unmanaged memory as ANSI, one byte per character, to
                     ' match the byte-sized character columns.
-                    Dim newBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim newBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arraySize)))
                     rHPStruct = CType(Marshal.PtrToStructure(newBuffer, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(newBuffer)
                     Return rHPStruct
@@ -153,7 +153,7 @@ Partial Public Class FASSET
                 Try
                     Dim arraySize As Integer = Marshal.SizeOf(Me)
                     Dim rQDBIStruct As QDBIStruct = Nothing
-                    Dim newBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim newBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arraySize)))
                     rQDBIStruct = CType(Marshal.PtrToStructure(newBuffer, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(newBuffer)
                     Return rQDBIStruct

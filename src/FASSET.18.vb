@@ -142,7 +142,7 @@ Partial Public Class FASSET
                     ' The string is converted to ANSI bytes and PtrToStructure reads
                     ' Marshal.SizeOf(Me) bytes from the start. The string should therefore carry a
                     ' full 616-character record in the field order above.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Only Me.GetType is used here. The parsed record comes back as a new value
                     ' and Me is left unchanged, so the caller must keep the return value.
                     Dim retVal As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)

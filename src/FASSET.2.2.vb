@@ -287,7 +287,7 @@ Partial Public Class FASSET
                     Dim nSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' str must be at least 42 characters long, because PtrToStructure reads a full
                     ' record from the start of the copied buffer.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     Dim returnValue As CATEGORY.HPStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), CATEGORY.HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     FromString = returnValue

@@ -182,7 +182,7 @@ Partial Public Class FASSET
                     Dim u As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
                     ' Get a pointer to an object in the unmanaged heap.
-                    Dim hglobal As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim hglobal As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(u)))
 
                     ' Marshall that unmanaged object to a managed object.
                     Dim objNewData As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(hglobal, Me.GetType())
@@ -276,7 +276,7 @@ Partial Public Class FASSET
                     Dim u As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
                     ' Get a pointer to an object in the unmanaged heap.
-                    Dim hglobal As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim hglobal As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(u)))
 
                     ' Marshall that unmanaged object to a managed object.
                     Dim objNewData As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(hglobal, Me.GetType())

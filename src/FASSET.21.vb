@@ -24,7 +24,7 @@ Partial Public Class FASSET
                     iSize = Marshal.SizeOf(Me)
 
                     Dim iTemp As New IntPtr
-                    iTemp = Marshal.StringToHGlobalAnsi(str)
+                    iTemp = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ans = CType(Marshal.PtrToStructure(iTemp, Me.GetType), QDBIStruct)
                     ' PtrToStructure has already copied the bytes into the managed structure, so
                     ' the unmanaged buffer is freed here because the garbage collector never

@@ -73,7 +73,7 @@ Partial Public Class FASSET
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tmp As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     ' The ANSI buffer is no longer needed once PtrToStructure has copied the
                     ' bytes into the new record.
@@ -168,7 +168,7 @@ Partial Public Class FASSET
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tmp As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return tmp

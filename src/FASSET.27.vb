@@ -281,7 +281,7 @@ Partial Public Class FASSET
                     ' Converts with the ANSI code page and appends a terminating null. A
                     ' 604-character string gives a 605-byte buffer, covering the 604 bytes
                     ' read next. For a Nothing string the pointer is IntPtr.Zero.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Each field takes exactly SizeConst bytes with no stop at a null byte.
                     ' With a zero pointer PtrToStructure returns Nothing, and CType turns that
                     ' into an HPStruct whose arrays are all Nothing.

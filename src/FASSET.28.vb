@@ -51,7 +51,7 @@ Partial Public Class FASSET
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim length As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
                     Dim o As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim s As QDBIStruct = CType(o, QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

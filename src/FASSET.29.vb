@@ -45,7 +45,7 @@ Partial Public Class FASSET
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim aStruct As HPStruct = Marshal.PtrToStructure(ptr, Me.GetType)
                     Marshal.FreeHGlobal(ptr)
                     Return aStruct
@@ -184,7 +184,7 @@ Partial Public Class FASSET
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim aStruct As QDBIStruct = Marshal.PtrToStructure(ptr, Me.GetType)
                     Marshal.FreeHGlobal(ptr)
                     Return aStruct

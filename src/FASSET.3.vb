@@ -59,7 +59,7 @@ Partial Public Class FASSET
           Dim mySize As Integer = Marshal.SizeOf(Me)
           ' StringToHGlobalAnsi copies str into a new unmanaged ANSI buffer. PtrToStructure then
           ' reads the full record width from it, so str must be at least 48 characters long.
-          Dim myPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim myPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
           '- New Definitions-- 2012-11-22
           Dim myRetVal As HPStruct = CType(Marshal.PtrToStructure(myPtr, Me.GetType), HPStruct)
           ' The buffer can be freed only after PtrToStructure has copied the characters into
@@ -161,7 +161,7 @@ Partial Public Class FASSET
 
           Dim mySize As Integer = Marshal.SizeOf(Me)
           ' As in the HP layout, str must hold the full 73-character record.
-          Dim myPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim myPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
           '- New Definitions-- 2012-11-22
           Dim myRetVal As QDBIStruct = CType(Marshal.PtrToStructure(myPtr, Me.GetType), QDBIStruct)
           Marshal.FreeHGlobal(myPtr)

@@ -72,7 +72,7 @@ Partial Public Class FASSET
 
                     ' The string is converted to the system ANSI code page, so characters
                     ' outside it may not come back unchanged in the fields.
-                    Dim buffer_Renamed As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer_Renamed As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
 
                     Dim newObj As QDBIStruct
 
@@ -428,7 +428,7 @@ Partial Public Class FASSET
 
                     Dim iSize As Integer = Marshal.SizeOf(Me)
 
-                    Dim buffer_Renamed As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer_Renamed As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
 
                     Dim newObj As HPStruct
 
@@ -562,7 +562,7 @@ Partial Public Class FASSET
 
                     Dim iSize As Integer = Marshal.SizeOf(Me)
 
-                    Dim buffer_Renamed As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer_Renamed As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
 
                     Dim newObj As QDBIStruct
 

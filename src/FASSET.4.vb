@@ -58,7 +58,7 @@ Partial Public Class FASSET
                         ' The string must be at least as long as the record. PtrToStructure reads
                         ' a record-sized block from the start of the ANSI copy, and characters
                         ' past that block are ignored.
-                        Dim nohp As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                        Dim nohp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NumBytes)))
                         Dim dummy As HPStruct = CType _
                             (Marshal.PtrToStructure(nohp, Me.GetType), HPStruct)
 
@@ -164,7 +164,7 @@ Partial Public Class FASSET
                     Try
                         Dim NumBytes As Integer = Marshal.SizeOf(Me)
 
-                        Dim nohp As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                        Dim nohp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NumBytes)))
                         Dim dummy As QDBIStruct = CType _
                             (Marshal.PtrToStructure(nohp, Me.GetType), QDBIStruct)
 

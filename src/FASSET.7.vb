@@ -270,7 +270,7 @@ Partial Public Class FASSET
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return result
@@ -374,7 +374,7 @@ Partial Public Class FASSET
                     Marshal.SizeOf(Me)
                     ' This has the same precondition as the MPE layout, but str must hold at least
                     ' 127 characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return result

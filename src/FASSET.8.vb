@@ -57,7 +57,7 @@ Partial Public Class FASSET
                     ' StringToHGlobalAnsi copies str as single-byte characters plus a terminating
                     ' null, and PtrToStructure then reads Marshal.SizeOf bytes from its start, so
                     ' str must hold at least one full record.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     ' Me only supplies the type here, so the result does not depend on the field
                     ' values of the instance this is called on.
                     Dim returnValue As BC_XREF.HPStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), BC_XREF.HPStruct)
@@ -195,7 +195,7 @@ Partial Public Class FASSET
                     Dim nSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string must be at least 47 characters long; the audit fields are its
                     ' last 24.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     Dim returnValue As BC_XREF.QDBIStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), BC_XREF.QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     FromString = returnValue

@@ -64,7 +64,7 @@ Partial Public Class FASSET
                     'read size of this structure into ssize
                     Dim ssize As Integer = Marshal.SizeOf(Me)
                     'allocate memory for struct (returns pointer IntPtr)
-                    Dim myheapptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myheapptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ssize)))
                     'copy struct from memory to temporary structure
                     Dim tempstruct As CATEGORY.QDBIStruct = CType(Marshal.PtrToStructure(myheapptr, Me.GetType), CATEGORY.QDBIStruct)
                     'free memory
@@ -176,7 +176,7 @@ Partial Public Class FASSET
                     'read size of this structure into ssize
                     Dim ssize As Integer = Marshal.SizeOf(Me)
                     'allocate memory for struct (returns pointer IntPtr)
-                    Dim myheapptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myheapptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ssize)))
                     'copy struct from memory to temporary structure
                     Dim tempstruct As CONDITION.HPStruct = CType(Marshal.PtrToStructure(myheapptr, Me.GetType), CONDITION.HPStruct)
                     'free memory
@@ -266,7 +266,7 @@ Partial Public Class FASSET
                     'read size of this structure into ssize
                     Dim ssize As Integer = Marshal.SizeOf(Me)
                     'allocate memory for struct (returns pointer IntPtr)
-                    Dim myheapptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myheapptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ssize)))
                     'copy struct from memory to temporary structure
                     Dim tempstruct As CONDITION.QDBIStruct = CType(Marshal.PtrToStructure(myheapptr, Me.GetType), CONDITION.QDBIStruct)
                     'free memory

@@ -299,7 +299,7 @@ Partial Public Class FASSET
                     ' StringToHGlobalAnsi writes str in the ANSI code page, and PtrToStructure
                     ' then reads SizeOf(Me) bytes from that buffer. So str should hold at least 44
                     ' characters for this layout.
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tempObj As Object
                     tempObj = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim fromObj As Databases.FASSET.ASSET_DESC.HPStruct
@@ -436,7 +436,7 @@ Partial Public Class FASSET
 
                     ' PtrToStructure reads SizeOf(Me) bytes here, so str should hold at least 71
                     ' characters for the QDBI layout.
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tempObj As Object
                     tempObj = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim fromObj As Databases.FASSET.ASSET_DESC.QDBIStruct

@@ -85,7 +85,7 @@ Partial Public Structure D_REQ_QUEUE_USER
                 ' PtrToStructure reads exactly SizeOf bytes from this buffer. The string must
                 ' therefore hold at least that many characters, one per byte after ANSI
                 ' conversion, or the layout is filled from memory past the text.
-                ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                 [structure] = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                 System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                 FromString = [structure]
@@ -193,7 +193,7 @@ Partial Public Structure D_REQ_QUEUE_USER
                 Dim [structure] As QDBIStruct
 
                 size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                 [structure] = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                 System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                 FromString = [structure]

@@ -263,7 +263,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(str As String) As HPStruct
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads exactly the layout width, 94 bytes, from the start
                     ' of the ANSI copy. Characters past that width are ignored, and str has to
                     ' hold at least that many characters.
@@ -361,7 +361,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' The layout width here is 105 bytes. str has to hold at least 105
                     ' characters, and anything beyond that is ignored.
                     Dim i As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, [GetType]())

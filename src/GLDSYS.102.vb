@@ -349,7 +349,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As GLDSYS.D_REQ_RULE_ACCT.QDBIStruct
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads the full layout size from the ANSI copy of str, so str
                     ' must hold at least the whole QDBI layout of 91 characters.
                     Dim q As GLDSYS.D_REQ_RULE_ACCT.QDBIStruct = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)

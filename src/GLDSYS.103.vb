@@ -398,7 +398,7 @@ Partial Public Class GLDSYS
                     ' The string is copied one byte per character, and PtrToStructure then
                     ' reads the full record size from that copy, so str must be at least as
                     ' long as the record.
-                    Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(returnSize)))
 
                     readData = CType(Marshal.PtrToStructure(pointer, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(pointer)

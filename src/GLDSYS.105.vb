@@ -73,7 +73,7 @@ Partial Public Class GLDSYS
                     ' full layout width from that buffer. So str is expected to hold at least
                     ' one character per layout byte: 124 for the native layout, 133 for QDBI.
                     ' Characters outside the current code page do not survive the conversion.
-                    Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Me only supplies the target type. The result is built from str alone, so
                     ' the contents of the instance it is called on do not matter.
                     Dim structOut As HPStruct = CType(Marshal.PtrToStructure(pnt, Me.GetType), GLDSYS.D_REQ_USER_GROUP.HPStruct)
@@ -175,7 +175,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim structOut As QDBIStruct = CType(Marshal.PtrToStructure(pnt, Me.GetType), GLDSYS.D_REQ_USER_GROUP.QDBIStruct)
                     Marshal.FreeHGlobal(pnt)
                     Return structOut

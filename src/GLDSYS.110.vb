@@ -263,7 +263,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim obj As Object
                     obj = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim dummy As QDBIStruct

@@ -47,7 +47,7 @@ Partial Public Class GLDSYS
 	                 Dim QSSsizehp As Integer = Marshal.SizeOf(Me)
 	                 ' The string is converted to ANSI, one byte per character, to match the
 	                 ' one-byte Char fields of the layout.
-	                 Dim ptHP As IntPtr = Marshal.StringToHGlobalAnsi(str)
+	                 Dim ptHP As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(QSSsizehp)))
 	                 Dim strHP As HPStruct = CType (Marshal.PtrToStructure(ptHP, Me.GetType()),HPStruct)
 	                 Marshal.FreeHGlobal(ptHP)
 	                 FromString = strHP
@@ -145,7 +145,7 @@ Partial Public Class GLDSYS
 				Try
 		            '* GET RECORD LENGTH
 	                 Dim QSSsizehp As Integer = Marshal.SizeOf(Me)
-	                 Dim ptHP As IntPtr = Marshal.StringToHGlobalAnsi(str)
+	                 Dim ptHP As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(QSSsizehp)))
 	                 Dim strHP As QDBIStruct = CType (Marshal.PtrToStructure(ptHP, Me.GetType()),QDBIStruct)
 	                 Marshal.FreeHGlobal(ptHP)
 	                 FromString = strHP

@@ -46,7 +46,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     Dim myHPStruct As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(myIntPtr, Me.GetType), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
                     Return myHPStruct
@@ -130,7 +130,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     Dim myQDBIStruct As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(myIntPtr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
                     Return myQDBIStruct

@@ -17,7 +17,7 @@ Partial Public Class GLDSYS
 
                     ' The text is copied to unmanaged memory as ANSI bytes so the marshaller
                     ' can read it with the fixed-width layout.
-                    Dim i as IntPTR = marshal.StringToHGlobalAnsi(str)
+                    Dim i as IntPTR = marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(marshal.SizeOf(Me))))
                     Dim tmp As Object = Marshal.PtrToStructure(i, Me.[GetType]())
                     ' When the marshaller returns Nothing, an empty structure is returned
                     ' instead.
@@ -107,7 +107,7 @@ Partial Public Class GLDSYS
 
                     ' The text is copied to unmanaged memory as ANSI bytes so the marshaller
                     ' can read it with the fixed-width layout.
-                    Dim i as IntPTR = marshal.StringToHGlobalAnsi(str)
+                    Dim i as IntPTR = marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(marshal.SizeOf(Me))))
                     Dim tmp As Object = Marshal.PtrToStructure(i, Me.[GetType]())
                     ' When the marshaller returns Nothing, an empty structure is returned
                     ' instead.

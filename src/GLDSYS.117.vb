@@ -155,7 +155,7 @@ Partial Public Class GLDSYS
                     bytLen = Marshal.SizeOf(Me)
                     ' The string is copied as one byte per character in the system ANSI code page,
                     ' plus a terminating zero byte.
-                    Dim intptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim intptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bytLen)))
                     ' Each field is filled from its offset, for example VeeNo from characters 3 to
                     ' 8 of the string.
                     Dim hp2 As HPStruct = DirectCast(Marshal.PtrToStructure(intptr, Me.[GetType]()), HPStruct)

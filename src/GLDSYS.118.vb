@@ -118,7 +118,7 @@ Partial Public Class GLDSYS
                 Try
                     'copy the byte array into the Structure...
                     Dim myBufferSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptrBuf As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrBuf As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myBufferSize)))
                     Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptrBuf, Me.GetType)
                     Dim newStruct As HPStruct = If(obj Is Nothing, New HPStruct, DirectCast(obj, HPStruct))
                     ' Freed only after PtrToStructure has copied the bytes into the managed
@@ -238,7 +238,7 @@ Partial Public Class GLDSYS
                 Try
                     'copy the byte array into the Structure...
                     Dim myBufferSize As Integer = Marshal.SizeOf(Me)
-                    Dim ptrBuf As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrBuf As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myBufferSize)))
                     Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptrBuf, Me.GetType)
                     Dim newStruct As QDBIStruct = If(obj Is Nothing, New QDBIStruct, DirectCast(obj, QDBIStruct))
                     Marshal.FreeHGlobal(ptrBuf)

@@ -284,7 +284,7 @@ Partial Public Class GLDSYS
                     ' carry the whole record at one character per byte. For bytes above 127, the
                     ' ANSI conversion here and Chr in ByteArrayToString must map characters the
                     ' same way, or binary fields change on the round trip.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result1 As Object = Marshal.PtrToStructure(ptr, [GetType]())
                     ' A Nothing result becomes a default HPStruct whose arrays are Nothing.
                     Dim result As HPStruct = If((result1 Is Nothing), New HPStruct(), CType(result1, HPStruct))

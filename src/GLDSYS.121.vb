@@ -132,7 +132,7 @@ Partial Public Class GLDSYS
                     ' The ANSI copy has one byte per character plus a terminating zero.
                     ' PtrToStructure reads a full record from it, so str should hold at least a
                     ' full record's worth of characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' Each field takes the next SizeConst characters of str in declaration order.
                     Dim rt As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

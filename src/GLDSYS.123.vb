@@ -243,7 +243,7 @@ Partial Public Class GLDSYS
                         If str IsNot Nothing AndAlso str.Length < myLen Then
                             str = str.PadRight(myLen)
                         End If
-                        Dim myBuff As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                        Dim myBuff As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
                         Dim newHPStruct As HPStruct
                         newHPStruct = CType(Marshal.PtrToStructure(myBuff, Me.GetType()), HPStruct)
                         Marshal.FreeHGlobal(myBuff)
@@ -382,7 +382,7 @@ Partial Public Class GLDSYS
                 Friend Function FromString(ByVal str As String) As QDBIStruct
                     Try
                         Dim myLen As Integer = Marshal.SizeOf(Me)
-                        Dim myBuff As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                        Dim myBuff As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
                         Dim newQDBIStruct As QDBIStruct
                         newQDBIStruct = CType(Marshal.PtrToStructure(myBuff, Me.GetType()), QDBIStruct)
                         Marshal.FreeHGlobal(myBuff)

@@ -84,7 +84,7 @@ Partial Public Class GLDSYS
         Try
           Dim Size As Integer = Marshal.SizeOf(Me)
 
-          Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
           ' PtrToStructure reads Marshal.SizeOf bytes from the ANSI copy of str, so str must hold
           ' at least the full 236-character record.
           Dim S As HPStruct = CType(Marshal.PtrToStructure(Ptr, Me.GetType), HPStruct)

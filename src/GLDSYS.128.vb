@@ -44,7 +44,7 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads Marshal.SizeOf of this structure from the ANSI copy, so
                     ' str must be at least that long.
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Copy from allocated memory
                     Dim res As Object = Marshal.PtrToStructure(p, Me.GetType)
                     ' When PtrToStructure returns Nothing, a default QDBIStruct is returned, and
@@ -374,7 +374,7 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes, and PtrToStructure reads the
                     ' structure's full size from them, so str must be at least 28 characters long.
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Copy from allocated memory
                     Dim res As Object = Marshal.PtrToStructure(p, Me.GetType)
                     ' When PtrToStructure returns Nothing, a default HPStruct is returned, and its
@@ -480,7 +480,7 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads the full structure size from the ANSI copy, so str must
                     ' be at least 41 characters long.
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Copy from allocated memory
                     Dim res As Object = Marshal.PtrToStructure(p, Me.GetType)
                     FromString = If(res Is Nothing, CType(New QDBIStruct, M_APC_ODOMETER.QDBIStruct), CType(res, M_APC_ODOMETER.QDBIStruct))

@@ -309,7 +309,7 @@ Partial Public Class GLDSYS
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating null.
                     ' PtrToStructure then reads SizeOf(Me) bytes, so str must carry at least 78
                     ' characters for this layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Fields are filled in declaration order, so each field takes the next
                     ' SizeConst bytes of str.
                     AppMgmtInfoF = CType(Marshal.PtrToStructure(ptr, Me.GetType), M_BUYER_MASTER.HPStruct)
@@ -402,7 +402,7 @@ Partial Public Class GLDSYS
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The same rule applies here with this layout's size: str must carry at least
                     ' 93 characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     AppMgmtInfoF = CType(Marshal.PtrToStructure(ptr, Me.GetType), M_BUYER_MASTER.QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                 Catch ex1 As Exception

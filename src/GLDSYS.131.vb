@@ -294,7 +294,7 @@ Partial Public Class GLDSYS
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim ptrIn As IntPtr 'Create pointer to array in managed memory
 
-                    ptrIn = Marshal.StringToHGlobalAnsi(str) 'Allocate memory copy byte array to that memory.
+                    ptrIn = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize))) 'Allocate memory copy byte array to that memory.
                     Dim inObj As Object = Marshal.PtrToStructure(ptrIn, Me.GetType)
                     tmpStruct = If(inObj Is Nothing, New HPStruct, CType(inObj, HPStruct)) 'PtrToStructure returns an object, and inObject can not have a NULL value.  
                     'So, if NULL is returned, then create a new instance and return that.  This will then set inObj to a non-null value.  Now, 
@@ -413,7 +413,7 @@ Partial Public Class GLDSYS
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim ptrIn As IntPtr 'Create pointer to array in managed memory
 
-                    ptrIn = Marshal.StringToHGlobalAnsi(str) 'Allocate memory copy byte array to that memory.
+                    ptrIn = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize))) 'Allocate memory copy byte array to that memory.
                     Dim inObj As Object = Marshal.PtrToStructure(ptrIn, Me.GetType)
                     tmpStruct = If(inObj Is Nothing, New QDBIStruct, CType(inObj, QDBIStruct)) 'PtrToStructure returns an object, and inObject can not have a NULL value.  
                     'So, if NULL is returned, then create a new instance and return that.  This will then set inObj to a non-null value.  Now, 

@@ -154,7 +154,7 @@ Partial Public Class GLDSYS
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one ANSI byte per character plus a terminator.
                     ' PtrToStructure then reads the structure's full size from that buffer.
-                    Dim hptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim hptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     rtrnStruct = CType(Marshal.PtrToStructure(hptr, Me.GetType), M_CONTROL_OBJS.HPStruct)
                     Marshal.FreeHGlobal(hptr)
                     Return rtrnStruct
@@ -238,7 +238,7 @@ Partial Public Class GLDSYS
                 Try
                     Dim rtrnStruct As M_CONTROL_OBJS.QDBIStruct
                     Dim iSize As Integer = Marshal.SizeOf(Me)
-                    Dim hptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim hptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     rtrnStruct = CType(Marshal.PtrToStructure(hptr, Me.GetType), M_CONTROL_OBJS.QDBIStruct)
                     Marshal.FreeHGlobal(hptr)
                     Return rtrnStruct

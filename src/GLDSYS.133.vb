@@ -314,7 +314,7 @@ Partial Public Class GLDSYS
                     ' The text is converted to ANSI bytes with a terminating zero, and
                     ' PtrToStructure then reads the record length from the start. A 72-character
                     ' string yields fields at the same offsets as AsString writes them.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim stru As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
 
                     retVal = If(stru IsNot Nothing, CType(stru, HPStruct), CType(New HPStruct, HPStruct))
@@ -423,7 +423,7 @@ Partial Public Class GLDSYS
 
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim stru As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
 
                     retVal = If(stru IsNot Nothing, CType(stru, QDBIStruct), CType(New QDBIStruct, QDBIStruct))

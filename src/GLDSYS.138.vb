@@ -185,7 +185,7 @@ Partial Public Class GLDSYS
                     ' terminating null. PtrToStructure then reads a full record's worth of bytes
                     ' from that buffer, so str is expected to hold at least as many characters as
                     ' the record has bytes.
-                    Dim iPtr1 As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr1 As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLength)))
                     ' Me.GetType is QDBIStruct, so the cast matches the type PtrToStructure
                     ' builds.
                     Dim temp As QDBIStruct = CType(Marshal.PtrToStructure(iPtr1, Me.GetType), QDBIStruct)

@@ -254,7 +254,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim intval As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intval)))
                     Dim obj As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return obj
@@ -343,7 +343,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim intval As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intval)))
                     Dim obj As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return obj

@@ -106,7 +106,7 @@ Partial Public Class GLDSYS
                ' StringToHGlobalAnsi copies the string into unmanaged memory. PtrToStructure then
                ' reads the full marshalled size (28 here) from that buffer, so the input must
                ' supply at least that many characters.
-               Dim mmstPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim mmstPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                Dim mmst As HPStruct = DirectCast(Marshal.PtrToStructure(mmstPtr, Me.GetType()), HPStruct)
                ' Freeing is only possible here because PtrToStructure has already copied the
                ' arrays into managed Char arrays.
@@ -255,7 +255,7 @@ Partial Public Class GLDSYS
          Friend Function FromString(ByVal str As String) As QDBIStruct
             Try
                Dim Size As Integer = Marshal.SizeOf(Me)
-               Dim mmstPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim mmstPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                Dim mmst As QDBIStruct = DirectCast(Marshal.PtrToStructure(mmstPtr, Me.GetType()), QDBIStruct)
                Marshal.FreeHGlobal(mmstPtr)
                Return mmst

@@ -154,7 +154,7 @@ Partial Public Class GLDSYS
                     Dim iLen As Integer = Marshal.SizeOf(Me)
 
                     '' Allocate appropriate memory
-                    Dim pMem As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pMem As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
 
                     '' Create the return structure
                     qDbiReturn = CType(Marshal.PtrToStructure(pMem, Me.GetType), QDBIStruct)

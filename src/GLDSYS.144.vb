@@ -17,7 +17,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct   'reads from fixed-length (column-aligned) 
                 Try
                     Dim size As Int32 = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim iPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim structObj As Object = Runtime.InteropServices.Marshal.PtrToStructure(iPtr, Me.GetType)
                     ' For a structure, assigning Nothing gives a default record whose character
                     ' arrays are all Nothing.
@@ -139,7 +139,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct   'reads from fixed-length (column-aligned) 
                 Try
                     Dim size As Int32 = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim iPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim structObj As Object = Runtime.InteropServices.Marshal.PtrToStructure(iPtr, Me.GetType)
                     If structObj Is Nothing Then FromString = Nothing Else FromString = DirectCast(structObj, QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(iPtr)

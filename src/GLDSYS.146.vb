@@ -74,7 +74,7 @@ Partial Public Class GLDSYS
                     ' The string is converted through the system ANSI code page and a null
                     ' terminator is added; this method allocates the block and frees it after the
                     ' read.
-                    Dim intPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim intPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim HPObj As HPStruct = CType(Marshal.PtrToStructure(intPtr, Me.GetType()), HPStruct)
                     ' PtrToStructure has already copied the fields into HPObj, so the block can be
                     ' freed here.
@@ -172,7 +172,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
-                    Dim intPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim intPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim QDBIObj As QDBIStruct = CType(Marshal.PtrToStructure(intPtr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(intPtr)
                     FromString = QDBIObj

@@ -90,7 +90,7 @@ Partial Public Class GLDSYS
                     structSize = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes the string as ANSI bytes plus a terminating zero;
                     ' PtrToStructure then reads Marshal.SizeOf bytes from that block.
-                    ptrMemBlock = Marshal.StringToHGlobalAnsi(str)
+                    ptrMemBlock = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     objHPStruct = Marshal.PtrToStructure(ptrMemBlock, Me.GetType)
                     ' If unmarshalling yields Nothing, a default structure is returned, with all
                     ' its arrays Nothing.
@@ -205,7 +205,7 @@ Partial Public Class GLDSYS
                 Dim objQDBIStruct As Object
                 Try
                     structSize = Marshal.SizeOf(Me)
-                    ptrMemBlock = Marshal.StringToHGlobalAnsi(str)
+                    ptrMemBlock = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     objQDBIStruct = Marshal.PtrToStructure(ptrMemBlock, Me.GetType)
                     Dim ret As QDBIStruct = If(objQDBIStruct Is Nothing, local, DirectCast(objQDBIStruct, QDBIStruct))
                     Marshal.FreeHGlobal(ptrMemBlock)

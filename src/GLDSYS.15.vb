@@ -68,7 +68,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim HPStructLen As Integer = Marshal.SizeOf(Me)
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(HPStructLen)))
                     Dim HPStructOut As HPStruct = CType( _
                             Marshal.PtrToStructure(p, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(p)
@@ -190,7 +190,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim QDBIStructLen As Integer = Marshal.SizeOf(Me)
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(QDBIStructLen)))
                     Dim QDBIStructOut As QDBIStruct = CType( _
                             Marshal.PtrToStructure(p, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(p)

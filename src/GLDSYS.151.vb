@@ -276,7 +276,7 @@ Partial Public Class GLDSYS
                     Dim mySize As Integer = Marshal.SizeOf(Me)
                     ' The same read applies to this layout, so the caller must pass at least
                     ' 200 ANSI characters.
-                    Dim myBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                     Dim myTempObj As Object = Marshal.PtrToStructure(myBuffer, Me.GetType)
                     Dim myObj As QDBIStruct = CType(myTempObj, QDBIStruct)
                     Marshal.FreeHGlobal(myBuffer)

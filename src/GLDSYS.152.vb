@@ -314,7 +314,7 @@ Partial Public Class GLDSYS
                     ' StringToHGlobalAnsi copies str as ANSI bytes plus a terminating zero.
                     ' PtrToStructure then reads SizeOf(Me) bytes, 24 here, from that copy, so str
                     ' is expected to hold a full record.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     FromString = result
@@ -395,7 +395,7 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' PtrToStructure reads SizeOf(Me) bytes, 37 here, from the ANSI copy of str,
                     ' so str is expected to hold a full interface record.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     FromString = result

@@ -66,7 +66,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As PAYROLL_ENC.HPStruct
                 Try
                     Dim lsize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lsize)))
                     Dim obj = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim strct As PAYROLL_ENC.HPStruct = CType(obj, PAYROLL_ENC.HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -152,7 +152,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As PAYROLL_ENC.QDBIStruct
                 Try
                     Dim lsize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lsize)))
                     Dim obj = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim strct As PAYROLL_ENC.QDBIStruct = CType(obj, PAYROLL_ENC.QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

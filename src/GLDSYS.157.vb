@@ -170,7 +170,7 @@ Partial Public Class GLDSYS
                     ' PtrToStructure then reads a full record from that buffer, so str must hold
                     ' at least a record's worth of characters. Characters outside the ANSI code
                     ' page may not survive the conversion unchanged.
-                    Dim ptrStruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     ' A new structure is returned. Me is used only for its type and is not
                     ' changed, so callers must use the return value.
                     returnStructure = DirectCast(Marshal.PtrToStructure(ptrStruct, Me.GetType()), QDBIStruct)

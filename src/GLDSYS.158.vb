@@ -72,7 +72,7 @@ Partial Public Class GLDSYS
                     ' The string must supply at least the 88 bytes of this layout after ANSI
                     ' conversion, because PtrToStructure copies the full structure size from the
                     ' buffer whatever the string's length.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim retVal As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return retVal
@@ -172,7 +172,7 @@ Partial Public Class GLDSYS
                     ' As in the HP layout, the string must supply at least the 125 bytes this
                     ' layout spans, because PtrToStructure copies the full structure size from the
                     ' buffer.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim retVal As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return retVal

@@ -165,7 +165,7 @@ Partial Public Class GLDSYS
                     ' This writes one byte per character in the system ANSI code page plus a
                     ' trailing zero, matching the one-byte char fields. The buffer has to be freed
                     ' once the structure has been read from it.
-                    Dim mPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim mPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StructSize)))
                     Dim tStruct As HPStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(mPtr, Me.GetType()), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(mPtr)
 

@@ -117,7 +117,7 @@ Partial Public Class GLDSYS
                     ' StringToHGlobalAnsi turns each character into one byte using the system ANSI
                     ' code page and adds a null terminator. PtrToStructure then reads SizeOf bytes
                     ' from that buffer, so str is expected to hold at least one full record.
-                    Dim bte As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim bte As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = Marshal.PtrToStructure(bte, Me.GetType)
                     Dim qdbiStruct As QDBIStruct = CType(obj, QDBIStruct)
                     Marshal.FreeHGlobal(bte)

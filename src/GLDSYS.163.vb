@@ -170,7 +170,7 @@ Partial Public Class GLDSYS
                     Dim myobj As Object
                     len = Marshal.SizeOf(Me)
 
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
 
                     myobj = Marshal.PtrToStructure(ptr, Me.GetType())
 

@@ -80,7 +80,7 @@ Partial Public Class GLDSYS
                     Dim iTypeSize As Integer = Marshal.SizeOf(Me)
                     ' The ANSI copy uses one byte per character, which matches the
                     ' one-byte-per-character text that ByteArrayToString produces.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iTypeSize)))
                     Dim retStruct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     ReturnValue = retStruct
@@ -187,7 +187,7 @@ Partial Public Class GLDSYS
                 Dim ReturnValue As QDBIStruct
                 Try
                     Dim iTypeSize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iTypeSize)))
                     Dim retStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     ReturnValue = retStruct

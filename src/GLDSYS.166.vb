@@ -210,7 +210,7 @@ Partial Public Class GLDSYS
                Friend Function FromString(ByVal str As String) As HPStruct
                    Try
                        Marshal.SizeOf(Me)
-                       Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                       Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                        Dim result As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                        Marshal.FreeHGlobal(ptr)
                        Return result

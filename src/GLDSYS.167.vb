@@ -48,7 +48,7 @@ Partial Public Class GLDSYS
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     ' The input must be at least as long as this record: PtrToStructure reads the
                     ' full marshalled size from the ANSI copy of str.
-                    Dim buf As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buf As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     Dim newStruct = CType(Marshal.PtrToStructure(buf, Me.GetType), QDBIStruct)
                     ' The buffer is freed only after PtrToStructure has copied its bytes into the
                     ' new structure.
@@ -475,7 +475,7 @@ Partial Public Class GLDSYS
                     ' StringToHGlobalAnsi writes one byte per character through the ANSI code
                     ' page. PtrToStructure then reads the full record size from that buffer, so
                     ' str should be at least GetSize("HP-format") characters long.
-                    Dim buf As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buf As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     Dim newStruct = CType(Marshal.PtrToStructure(buf, Me.GetType), HPStruct)
                     ' PtrToStructure has already copied the arrays into managed memory, so the
                     ' buffer can be freed before returning.

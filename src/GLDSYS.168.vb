@@ -78,7 +78,7 @@ Partial Public Class GLDSYS
                     Dim nSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character in the ANSI code page plus
                     ' a terminating zero, so the block is Len(str)+1 bytes.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     ' PtrToStructure reads the full marshaled size from the block, so str should
                     ' hold at least that many characters, 85 for this layout.
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)

@@ -217,7 +217,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim structsize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim pointer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pointer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structsize)))
                     Dim test As QDBIStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(pointer, Me.GetType()), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(pointer)
                     Return test

@@ -59,7 +59,7 @@ Partial Public Class GLDSYS
                 Try
                     'Create buffer to store string
                     Dim Size As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 
                     'Return marshalled data structure from pointer
                     Dim q = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
@@ -160,7 +160,7 @@ Partial Public Class GLDSYS
                 Try
                     'Create buffer to store string
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     'Return marshalled data structure from pointer
                     Dim q = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

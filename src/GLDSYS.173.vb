@@ -283,7 +283,7 @@ Partial Public Class GLDSYS
                     ' PtrToStructure reads the full record size from this ANSI copy, one byte per
                     ' character, so str must hold at least a whole record: 167 characters for
                     ' QDBI, 166 for HP.
-                    myPointer = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    myPointer = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MarshalSize)))
                     myStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(myPointer, [GetType]()), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(myPointer)
 
@@ -395,7 +395,7 @@ Partial Public Class GLDSYS
                 Try
                     'Marshall String into myStruct
                     Dim MarshalSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    myPointer = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    myPointer = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MarshalSize)))
                     myStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(myPointer, [GetType]()), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(myPointer)
 

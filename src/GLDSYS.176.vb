@@ -203,7 +203,7 @@ Partial Public Class GLDSYS
       Friend Function FromString(ByVal str As String) As HPStruct
       Try
         Dim bytearraysize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-        Dim bytesPTR As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+        Dim bytesPTR As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bytearraysize)))
         ' PtrToStructure copies the bytes into new arrays, so the buffer can be released right
         ' after.
         Dim returnValue As HPStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(bytesPTR, Me.GetType), HPStruct)

@@ -92,7 +92,7 @@ Partial Public Class GLDSYS
 			Friend Function FromString(ByVal str As String) As QDBIStruct
 				Try
 					Dim size As Integer = Marshal.SizeOf(Me)
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					' PtrToStructure copies the bytes into a new managed value, which is why the
 					' buffer can be freed right after.
 					Dim myStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)

@@ -244,7 +244,7 @@ Partial Public Class GLDSYS
                     Dim obj2 As QDBIStruct
                     Dim iHPLen As Int32 = Marshal.SizeOf(Me)
                     Dim i As Object
-                    Dim myPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iHPLen)))
 
                     i = Marshal.PtrToStructure(myPtr, Me.GetType)
                     If i Is Nothing Then obj2 = New QDBIStruct Else obj2 = CType(i, QDBIStruct)

@@ -242,7 +242,7 @@ Partial Public Class GLDSYS
           ' The string is copied out as ANSI, one byte per character, so field offsets line up
           ' with the output of AsString. The input has to hold a full 70-character record for
           ' PtrToStructure to read.
-          Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+          Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSizeOf)))
           Dim objRES As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
           System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
           FromString = objRES
@@ -341,7 +341,7 @@ Partial Public Class GLDSYS
           Dim objSizeOf As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
           ' The string is copied out as ANSI, one byte per character, so field offsets line up
           ' with the output of AsString. The input has to hold a full 83-character record.
-          Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+          Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSizeOf)))
           Dim objRES As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
           System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
           FromString = objRES

@@ -82,7 +82,7 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string is converted with the system ANSI code page, so characters
                     ' outside that page do not keep their value.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' This reads the full record length from the start of the block, so str must
                     ' hold at least that many characters.
                     Dim retStruct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
@@ -189,7 +189,7 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The input must be at least 161 characters, or the read below goes past the
                     ' converted text.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim retStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
 
                     Marshal.FreeHGlobal(ptr)

@@ -164,7 +164,7 @@ Partial Public Class GLDSYS
                     ' The string is copied as ANSI bytes with a trailing null. PtrToStructure
                     ' then reads a fixed 474 bytes from that copy, whatever the string length,
                     ' so callers must pass at least 474 characters in the HP layout.
-                    ptrStr = Marshal.StringToHGlobalAnsi(str)
+                    ptrStr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strSize)))
 
                     'convert pointer to object
                     Dim objNewStruct As Object

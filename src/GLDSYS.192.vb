@@ -79,7 +79,7 @@ Partial Public Class GLDSYS
 			        ' StringToHGlobalAnsi writes one byte per character plus a terminating
 			        ' null. PtrToStructure then reads 92 bytes, so str must hold at least 92
 			        ' characters for a full MPE record.
-			        Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+			        Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 
 					' PtrToStructure builds a new structure with its own char arrays. That is
 					' why Ptr can be freed on the next lines without affecting the returned
@@ -193,7 +193,7 @@ Partial Public Class GLDSYS
 			        Dim iObjSize As Integer = Marshal.SizeOf(me)
 			        ' PtrToStructure reads 128 bytes here, so str must hold at least 128
 			        ' characters for a full QDBI record.
-			        Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+			        Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 
 					Dim structObj As Object = Marshal.PtrToStructure(Ptr, Me.GetType())
 					Dim returnStruct As QDBIStruct = If(IsNothing(structObj), New QDBIStruct, CType(structObj, QDBIStruct))

@@ -54,7 +54,7 @@ Partial Public Class GLDSYS
 					' The text is copied as ANSI and read back field by field in declaration
 					' order. str is expected to hold at least a full record of GetSize characters
 					' in the same layout.
-					Dim strptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim strptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim UserDefStruct As HPStruct = CType(Marshal.PtrToStructure(strptr, Me.GetType()), HPStruct)
 					Marshal.FreeHGlobal(strptr)
 					Return UserDefStruct
@@ -134,7 +134,7 @@ Partial Public Class GLDSYS
 			Friend Function FromString(ByVal str As String) As QDBIStruct
 				Try
 					Dim size As Integer = Marshal.SizeOf(Me)
-					Dim strptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim strptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim UserDefStruct As QDBIStruct = CType(Marshal.PtrToStructure(strptr, Me.GetType()), QDBIStruct)
 					Marshal.FreeHGlobal(strptr)
 					Return UserDefStruct

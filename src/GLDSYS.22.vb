@@ -50,7 +50,7 @@ Partial Public Class GLDSYS
                     ' The string is turned into ANSI bytes, and PtrToStructure then reads the full
                     ' record width from them. For every field to come from the input, str must
                     ' hold at least 96 characters.
-                    Dim Temp As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim Temp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BufferLen)))
                     Dim result As BALANCE_POST.HPStruct = CType(Marshal.PtrToStructure(Temp, Me.GetType()), BALANCE_POST.HPStruct)
                     Marshal.FreeHGlobal(Temp)
                     Return result
@@ -130,7 +130,7 @@ Partial Public Class GLDSYS
                     Dim BufferLen As Integer = Marshal.SizeOf(Me)
                     ' As in the HP record, str must hold at least the full 151 characters for
                     ' every field to come from the input.
-                    Dim Temp As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim Temp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BufferLen)))
                     Dim result As BALANCE_POST.QDBIStruct = CType(Marshal.PtrToStructure(Temp, Me.GetType()), BALANCE_POST.QDBIStruct)
                     Marshal.FreeHGlobal(Temp)
                     Return result

@@ -107,7 +107,7 @@ Partial Public Class GLDSYS
                     ' StringToHGlobalAnsi converts with the system ANSI code page. PtrToStructure
                     ' then reads Marshal.SizeOf(Me) bytes from the start, so str must hold at
                     ' least 96 characters, and characters past that are ignored.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim structObj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim returnFromString As HPStruct = CType(structObj, HPStruct)
                     ' PtrToStructure copies the bytes into new managed arrays, so the buffer can
@@ -234,7 +234,7 @@ Partial Public Class GLDSYS
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' The same rule holds here with 123 characters; anything after the 123rd
                     ' character is ignored.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim structObj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim returnFromString As QDBIStruct = CType(structObj, QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

@@ -105,7 +105,7 @@ Partial Public Class GLDSYS
                ' The string is copied as ANSI bytes, and PtrToStructure reads Marshal.SizeOf
                ' bytes from that copy. The input should supply the full record width of 132
                ' characters.
-               Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                Dim s As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                ' If PtrToStructure gives Nothing, a default HPStruct is returned and all of its
                ' arrays are Nothing.

@@ -126,7 +126,7 @@ Partial Public Class GLDSYS
                 Dim RetVar As BUDGET_CONTROL.QDBIStruct
                 Try
                     Dim Size As Integer = Marshal.SizeOf(Me)
-                    Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     RetVar = CType(Marshal.PtrToStructure(pointer, Me.GetType), BUDGET_CONTROL.QDBIStruct)
                     Marshal.FreeHGlobal(pointer)
                     FromString = RetVar

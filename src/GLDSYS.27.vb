@@ -65,7 +65,7 @@ Partial Public Class GLDSYS
                     Dim sz As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI with a trailing null, and PtrToStructure
                     ' reads sz bytes from it, so str should hold at least sz characters.
-                    Dim start As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim start As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim ret As HPStruct = DirectCast(Marshal.PtrToStructure(start, Me.GetType), HPStruct)
 
                     ' PtrToStructure copies the data into new managed arrays, so the unmanaged
@@ -167,7 +167,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim sz As Integer = Marshal.SizeOf(Me)
-                    Dim start As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim start As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     ' As in HPStruct.FromString, str should hold at least 42 characters.
                     Dim ret As QDBIStruct = DirectCast(Marshal.PtrToStructure(start, Me.GetType), QDBIStruct)
 

@@ -181,7 +181,7 @@ Partial Public Class GLDSYS
                     ' length of str, so str must hold at least 86 characters, and any extra
                     ' characters are ignored. StringToHGlobalAnsi narrows each character to one
                     ' ANSI byte before the read.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim parsedStruc As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return parsedStruc
@@ -298,7 +298,7 @@ Partial Public Class GLDSYS
                     size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
                     ' Same rule as the HP layout, but here str must hold at least 101 characters.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim parsedStruc As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return parsedStruc

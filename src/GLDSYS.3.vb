@@ -187,7 +187,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim lBuffLen As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lBuffLen)))
                     ' PtrToStructure reads Marshal.SizeOf bytes from the copied text. str is
                     ' expected to hold the whole record: 38 characters for this layout and 45 for
                     ' QDBI.
@@ -259,7 +259,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim lBuffLen As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lBuffLen)))
                     Dim temp As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, (Me.GetType)), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return temp

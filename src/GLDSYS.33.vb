@@ -213,7 +213,7 @@ Partial Public Class GLDSYS
                     ' The copy is made in the system ANSI code page. PtrToStructure then reads
                     ' Marshal.SizeOf(HPStruct) bytes from it, so str should be at least one full
                     ' record long.
-                    Dim nPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim nPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim o As HPStruct
                     o = CType(Marshal.PtrToStructure(nPtr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(nPtr)

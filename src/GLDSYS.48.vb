@@ -35,7 +35,7 @@ Partial Public Class GLDSYS
                     ' The ANSI buffer must hold at least Marshal.SizeOf(Me) bytes, because
                     ' PtrToStructure reads that many. So str should be at least that many
                     ' characters long.
-                    Dim bar As IntPtr = Marshal.StringToHGlobalAnsi(myString)
+                    Dim bar As IntPtr = Marshal.StringToHGlobalAnsi(If(myString Is Nothing, myString, myString.PadRight(myInt)))
                     ' PtrToStructure builds a new copy, so Me is left unchanged and callers must
                     ' use the returned value.
                     Dim st2 As HPStruct = DirectCast(Marshal.PtrToStructure(bar, Me.[GetType]()), HPStruct)

@@ -97,7 +97,7 @@ Partial Public Class GLDSYS
 
                     ' StringToHGlobalAnsi converts through the system ANSI code page and appends a
                     ' terminating null.
-                    Dim ptrNew As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrNew As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructLength)))
                     Dim StructNew As HPStruct = CType(Marshal.PtrToStructure(ptrNew, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptrNew)
 

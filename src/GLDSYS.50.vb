@@ -65,7 +65,7 @@ Partial Public Class GLDSYS
                     ' both sides run under the same code page, because packed-decimal bytes above
                     ' 127 pass through it. PtrToStructure then reads Marshal.SizeOf(Me) bytes, so
                     ' the ANSI form of str must be at least that long.
-                    ptrStructure = Marshal.StringToHGlobalAnsi(str)
+                    ptrStructure = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     buffer = Marshal.PtrToStructure(ptrStructure, (Me.GetType))
                     tempStruct = CType(buffer, QDBIStruct)
 

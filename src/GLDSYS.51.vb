@@ -192,7 +192,7 @@ Partial Public Class GLDSYS
                     sng = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Converts str to ANSI bytes with a trailing null in unmanaged memory. This
                     ' matches the one-byte-per-character layout that AsString produces.
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sng)))
                     ' [GetType]() is the type of Me, so the block is read back as the same
                     ' structure type and cast to it.
                     tasktype = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr,
@@ -447,7 +447,7 @@ Partial Public Class GLDSYS
                     sng = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The one-byte ANSI conversion here is what lets a string from AsString come
                     ' back with the same field offsets.
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sng)))
                     tasktype = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr,
                                                                                            [GetType]()), 
                                      QDBIStruct)

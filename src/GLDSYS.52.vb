@@ -106,7 +106,7 @@ Partial Public Class GLDSYS
                     length = Marshal.SizeOf(Me)
                     ' Converts the text to ANSI bytes, one byte per character, which matches
                     ' what ByteArrayToString produced.
-                    pTemp = Marshal.StringToHGlobalAnsi(str)
+                    pTemp = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
                     ' Me.GetType() is HPStruct, so the marshalled layout above drives the
                     ' parse.
                     oTemp = Marshal.PtrToStructure(pTemp, Me.GetType())

@@ -57,7 +57,7 @@ Partial Public Class GLDSYS
                 Dim sti As Integer
                 Try
                     sti = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sti)))
                     Dim stuff = Marshal.PtrToStructure(ptr, thingy.[GetType]())
                     Dim s = If(stuff Is Nothing, New QDBIStruct(), DirectCast(stuff, QDBIStruct))
                     Dim thingy2 As QDBIStruct = s
@@ -149,7 +149,7 @@ Partial Public Class GLDSYS
 
                 Try
                     sti = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sti)))
                     Dim stuff = Marshal.PtrToStructure(ptr, TMPStruct.[GetType]())
                     Dim s = If(stuff Is Nothing, New HPStruct(), DirectCast(stuff, HPStruct))
                     Dim TMPStruct2 As HPStruct = s

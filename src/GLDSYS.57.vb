@@ -15,7 +15,7 @@ Partial Public Class GLDSYS
                     ' The string is copied to unmanaged memory as ANSI, one byte per character
                     ' plus a trailing null, so field offsets in QDBIStruct are byte positions
                     ' within the fixed-width record.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 
                     ' PtrToStructure builds a managed copy of the fields, so the returned value
                     ' stays valid after the unmanaged buffer is released below.

@@ -213,7 +213,7 @@ Partial Public Class GLDSYS
                     ' PtrToStructure reads a full record's width from that buffer, so a shorter
                     ' input is first padded with spaces to 186 characters.
                     If str IsNot Nothing Then str = str.PadRight(FixedSize)
-                    Dim pd As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pd As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(FixedSize)))
                     ' Me supplies only the target type here; its own field values are not read.
                     Dim tramp As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(pd, Me.GetType)
                     Dim RetVal As HPStruct
@@ -345,7 +345,7 @@ Partial Public Class GLDSYS
                     Dim FixedSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The same width rule applies here: the input should hold at least 167
                     ' characters, and a Nothing input yields a default structure.
-                    Dim pd As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pd As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(FixedSize)))
                     Dim tramp As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(pd, Me.GetType)
                     Dim RetVal As QDBIStruct
                     If tramp Is Nothing Then

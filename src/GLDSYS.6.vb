@@ -234,7 +234,7 @@ Partial Public Class GLDSYS
                     Dim szStruct As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero,
                     ' so characters outside the ANSI code page do not survive the round trip.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(szStruct)))
                     ' PtrToStructure reads the structure's full marshalled size from the buffer,
                     ' so str should be at least that long.
                     Dim retSt As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)

@@ -146,7 +146,7 @@ Private Structure HPStruct
                         ' terminating zero byte. PtrToStructure then reads Marshal.SizeOf(Me)
                         ' bytes from that buffer, so str should hold at least a full record: 166
                         ' or 215 characters.
-                        Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                        Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                         ' The result is a new value and Me is left unchanged, so callers must use
                         ' the returned structure.
                         Dim strct As HPStruct = DirectCast(
@@ -337,7 +337,7 @@ Private Structure QDBIStruct
                 Friend Function FromString(ByVal str As String) As QDBIStruct
                     Try
                         Dim len As Integer = Marshal.SizeOf(Me)
-                        Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                        Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                         Dim strct As QDBIStruct = DirectCast(
                             Marshal.PtrToStructure(ptr, Me.GetType),
                             QDBIStruct)

@@ -354,7 +354,7 @@ Partial Public Class GLDSYS
                     Dim iLen As Integer = Marshal.SizeOf(Me)
 
                     'Allocate the space for the converter on the unmanaged .NET side
-                    Dim ip As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ip As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
 
                     'Note this can only move a byte stream per Microsoft.  The unicode does not function here, it is ANSI only.
                     Dim result As HPStruct = CType(Marshal.PtrToStructure(ip, Me.GetType()), HPStruct)

@@ -248,7 +248,7 @@ Partial Public Class GLDSYS
                     Dim tempSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' str must be at least 126 characters, the full QDBI record width, because
                     ' PtrToStructure reads that many bytes from this buffer.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tempSize)))
                     Dim tempObject As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim myStructure As QDBIStruct = If(tempObject Is Nothing, New QDBIStruct, DirectCast(tempObject, QDBIStruct))
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)

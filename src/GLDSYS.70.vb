@@ -112,7 +112,7 @@ Partial Public Class GLDSYS
                     ' The string is copied out as ANSI bytes. PtrToStructure then reads a full
                     ' record width from this buffer, so the caller must pass a string at least as
                     ' long as the layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     Dim temp As D_FUNDS_XFR_DEF.HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), D_FUNDS_XFR_DEF.HPStruct)
                     ' PtrToStructure has already copied the data into a managed value, so freeing
                     ' the buffer here does not affect the result.
@@ -250,7 +250,7 @@ Partial Public Class GLDSYS
                     ' The string is copied out as ANSI bytes. PtrToStructure then reads a full
                     ' record width from this buffer, so the caller must pass a string at least as
                     ' long as the layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     Dim temp As D_FUNDS_XFR_DEF.QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), D_FUNDS_XFR_DEF.QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     FromString = temp

@@ -115,7 +115,7 @@ Partial Public Class GLDSYS
                     ' StringToHGlobalAnsi narrows each character to one byte through the ANSI
                     ' code page, which matches the one-byte-per-field-character marshalling
                     ' used on output.
-                    Dim ptrBuf As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrBuf As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Length)))
                     Dim obj As Object
                     obj = Marshal.PtrToStructure(ptrBuf, Me.GetType)
                     ' The returned copy is independent of ptrBuf, so freeing the buffer next

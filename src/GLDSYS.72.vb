@@ -71,7 +71,7 @@ Partial Public Class GLDSYS
                     Dim pstr As IntPtr
                     ' The unmanaged copy is ANSI, one byte per character, followed by a
                     ' terminating zero, and is freed once PtrToStructure has read from it.
-                    pstr = Marshal.StringToHGlobalAnsi(str)
+                    pstr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                     Dim b As QDBIStruct = Marshal.PtrToStructure(pstr, Me.GetType)
                     Marshal.FreeHGlobal(pstr)
                     Return b

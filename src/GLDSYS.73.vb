@@ -145,7 +145,7 @@ Partial Public Class GLDSYS
           ' The string goes through the system ANSI code page with a null terminator appended, and
           ' PtrToStructure reads SizeOf bytes from it. The input must therefore hold at least 130
           ' characters, one byte each, to fill every field.
-          Dim ptrTemp As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim ptrTemp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tempSize)))
           Dim strTemp As HPStruct = CType(Marshal.PtrToStructure(ptrTemp, Me.GetType), HPStruct)
           Marshal.FreeHGlobal(ptrTemp)
           Return strTemp
@@ -257,7 +257,7 @@ Partial Public Class GLDSYS
           Dim tempSize As Integer = Marshal.SizeOf(Me)
           ' The same rule applies as in the HP layout. The string needs at least 144 single-byte
           ' characters for PtrToStructure to fill every field.
-          Dim ptrTemp As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim ptrTemp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tempSize)))
           Dim strTemp As QDBIStruct = CType(Marshal.PtrToStructure(ptrTemp, Me.GetType), QDBIStruct)
           Marshal.FreeHGlobal(ptrTemp)
           Return strTemp

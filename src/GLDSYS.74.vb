@@ -407,7 +407,7 @@ Partial Public Class GLDSYS
                     ' The characters are turned into bytes with the ANSI code page, matching the
                     ' one-byte Char marshaling of the fields. A terminating zero byte is added
                     ' after the string.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim myStruct As HPStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.[GetType]()), HPStruct)
                     ' PtrToStructure has already copied every field into managed arrays, so the
                     ' buffer can be freed before returning.

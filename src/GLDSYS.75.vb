@@ -12,7 +12,7 @@ Partial Public Class GLDSYS
                 Try
                     Dim size As Integer
                     size = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim newObj As Object
                     newObj = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim q As QDBIStruct = If(newObj Is Nothing, New QDBIStruct, CType(newObj, QDBIStruct))

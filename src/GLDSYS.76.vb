@@ -21,7 +21,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As D_IC_RULE_GRP.HPStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim returnStruct As Object = Marshal.PtrToStructure(ptr, Me.[GetType]())
                     Dim st As HPStruct = If(returnStruct Is Nothing, New HPStruct(), DirectCast(returnStruct, HPStruct))
                     Marshal.FreeHGlobal(ptr)
@@ -129,7 +129,7 @@ Partial Public Class GLDSYS
                     ' terminating null. PtrToStructure then reads the full record length from that
                     ' buffer, so str should be at least the record length. Fields are filled from
                     ' the front of the string in declaration order.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim returnStruct As Object = Marshal.PtrToStructure(ptr, Me.[GetType]())
                     Dim st As QDBIStruct = If(returnStruct Is Nothing, New QDBIStruct(), DirectCast(returnStruct, QDBIStruct))
                     ' Freeing here follows PtrToStructure, which has already copied the char

@@ -52,7 +52,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim input As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim input As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads Marshal.SizeOf bytes (98 here) from the ANSI copy of
                     ' str, so str is expected to carry the whole record. Characters past 98 are
                     ' not read.
@@ -142,7 +142,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim input As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim input As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim retval As QDBIStruct = CType(Marshal.PtrToStructure(input, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(input)
                     FromString = retval

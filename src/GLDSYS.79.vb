@@ -93,7 +93,7 @@ Partial Public Class GLDSYS
                     ' StringToHGlobalAnsi writes one byte per character plus a terminator. The
                     ' string should be at least the record length, because PtrToStructure reads a
                     ' full structure's worth of bytes from this buffer.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     formttd = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                 Catch ex As Exception
@@ -214,7 +214,7 @@ Partial Public Class GLDSYS
                 Dim formttd As QDBIStruct
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     formttd = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                 Catch ex As Exception

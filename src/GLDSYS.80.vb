@@ -115,7 +115,7 @@ Partial Public Class GLDSYS
                     ' PtrToStructure reads that many bytes from a buffer sized only to the
                     ' string plus its terminator. Each character becomes one byte through the
                     ' system ANSI code page.
-                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nStructSize)))
                     DH_NOTEPADTemp = CType(Marshal.PtrToStructure(iPtr, Me.GetType()), GLDSYS.D_NOTEPAD.HPStruct)
                     Marshal.FreeHGlobal(iPtr)
                     FromString = DH_NOTEPADTemp
@@ -203,7 +203,7 @@ Partial Public Class GLDSYS
                     ' str must hold at least a full record (105 characters for this layout).
                     ' PtrToStructure reads that many bytes from a buffer sized only to the
                     ' string plus its terminator.
-                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nStructSize)))
                     DH_NOTEPADTemp = CType(Marshal.PtrToStructure(iPtr, Me.GetType()), GLDSYS.D_NOTEPAD.QDBIStruct)
                     Marshal.FreeHGlobal(iPtr)
                     FromString = DH_NOTEPADTemp

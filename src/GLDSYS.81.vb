@@ -305,7 +305,7 @@ Partial Public Class GLDSYS
           ' single-byte code page, a string made by ByteArrayToString therefore returns to its
           ' original bytes. PtrToStructure then reads SizeOf(Me) bytes, so str must hold at
           ' least the full 94-character record.
-          Dim PfdintPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim PfdintPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(PfdcntHP)))
           Dim PfdffIO As HPStruct = CType(Marshal.PtrToStructure(PfdintPtr, Me.GetType), HPStruct)
           Marshal.FreeHGlobal(PfdintPtr)
           returnVal = PfdffIO
@@ -394,7 +394,7 @@ Partial Public Class GLDSYS
         Dim returnVal As QDBIStruct
         Try
           Dim PfdcntQDBI As Integer = Marshal.SizeOf(Me)
-          Dim PfdintPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim PfdintPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(PfdcntQDBI)))
           ' str must hold at least 140 characters, since PtrToStructure reads the full structure
           ' size from the converted string.
           Dim PfdQDBIIO As QDBIStruct = CType(Marshal.PtrToStructure(PfdintPtr, Me.GetType), QDBIStruct)

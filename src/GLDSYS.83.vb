@@ -41,7 +41,7 @@ Partial Public Class GLDSYS
                 ' so the string should hold at least a full record's worth of characters.
                 Try
                     Dim len As Integer = Marshal.SizeOf(Me)
-                    Dim pMem As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pMem As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     Dim tempStruct As Object = Marshal.PtrToStructure(pMem, Me.GetType)
                     Dim returnValue As QDBIStruct
                     If tempStruct Is Nothing Then

@@ -198,7 +198,7 @@ Partial Public Class GLDSYS
                     ' StringToHGlobalAnsi turns each character into one byte of the system ANSI
                     ' code page. Under a single-byte code page this is what lines characters up
                     ' with the byte offsets of the layout.
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     ' str must be at least one full record long, 116 characters here.
                     ' PtrToStructure reads SizeOf(Me) bytes from a buffer only as long as str plus
                     ' its terminator, and characters past 116 are ignored.
@@ -317,7 +317,7 @@ Partial Public Class GLDSYS
                     Dim tmp As GLDSYS.D_PO_RECEIPT.QDBIStruct
 
                     iLen = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     ' Same rule as the MPE layout, with a record length of 167 characters.
                     tmp = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), D_PO_RECEIPT.QDBIStruct)
                     ' If there are any strings (or arrays) in the structure data

@@ -335,7 +335,7 @@ Partial Public Class GLDSYS
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim recStruct As HPStruct = CType(Marshal.PtrToStructure(pStruct, Me.GetType), HPStruct)
                     ' The structure is copied out of the buffer before it is freed, so recStruct
                     ' does not depend on pStruct.

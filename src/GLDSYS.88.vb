@@ -72,7 +72,7 @@ Private Structure QDBIStruct
 			Dim mySize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 			' PtrToStructure reads the full layout size from this buffer, so str should be at
 			' least as long as the layout.
-			Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+			Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
 			Dim result As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(strPtr, Me.GetType), QDBIStruct)
 			' The buffer is freed only after PtrToStructure has copied its contents into result.
 			System.Runtime.InteropServices.Marshal.FreeHGlobal(strPtr)

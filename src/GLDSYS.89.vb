@@ -93,7 +93,7 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a trailing null,
                     ' matching the one-byte-per-char layout the fields are marshalled with.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads SizeOf bytes from the buffer, so str must be at least
                     ' the record length or the read runs past the copied data. Characters beyond
                     ' the record length are ignored.
@@ -262,7 +262,7 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string must be at least 55 characters long, because PtrToStructure reads
                     ' that many bytes.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim t As QDBIStruct = Marshal.PtrToStructure(ptr, Me.GetType())
                     Marshal.FreeHGlobal(ptr)
 

@@ -367,7 +367,7 @@ Partial Public Class GLDSYS
                     ' the ANSI copy of str. Callers must pass the whole fixed-width record.
                     StringSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' ALLOCATE MEMORY, AND POINT TO IT.
-                    TempIntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    TempIntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StringSize)))
                     ' COPY THE BYTES FROM MEMORY INTO THE STRUCTURE.
                     TempHPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(TempIntPtr, Me.GetType), HPStruct)
                     ' FREE THE HGLOBAL MEMORY.

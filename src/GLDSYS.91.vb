@@ -18,7 +18,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim obj As Object = Marshal.PtrToStructure(pStr, Me.GetType)
                     FromString = If(obj IsNot Nothing, CType(obj, QDBIStruct), Nothing)
                     ' The buffer is released only after PtrToStructure has copied its contents

@@ -96,7 +96,7 @@ Partial Public Class GLDSYS
                     Dim sizeOfStruct As Int32 = Marshal.SizeOf(Me)
                     ' The string is copied one byte per character through the system ANSI code
                     ' page, matching the one-byte-per-character offsets the layout assumes.
-                    Dim intPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim intPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizeOfStruct)))
                     ' PtrToStructure reads Marshal.SizeOf(Me) bytes from the buffer, so the input
                     ' must hold at least the full record width of 146 characters. Fields are taken
                     ' by position, so a record shifted by one character misreads every field after
@@ -283,7 +283,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As System.String) As D_REQ_APP_ROUTE.QDBIStruct
                 Try
                     Dim sizeOfStruct As Int32 = Marshal.SizeOf(Me)
-                    Dim intPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim intPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizeOfStruct)))
                     ' PtrToStructure reads Marshal.SizeOf(Me) bytes, so the input must hold at
                     ' least the 143 characters of this layout. A shift of one character misreads
                     ' every later field.

@@ -35,7 +35,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As GLDSYS.D_REQ_COPY.QDBIStruct
                 Try
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim ostruct As QDBIStruct = Marshal.PtrToStructure(pStruct, Me.GetType)
                     Marshal.FreeHGlobal(pStruct)
                     Return ostruct
@@ -123,7 +123,7 @@ Partial Public Class GLDSYS
                     ' The text is converted to ANSI bytes here, so each character of the
                     ' record takes one byte, matching the one byte per character used when the
                     ' record was built.
-                    Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim ostruct As HPStruct = Marshal.PtrToStructure(pStruct, Me.GetType)
                     Marshal.FreeHGlobal(pStruct)
                     Return ostruct

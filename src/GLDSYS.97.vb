@@ -315,7 +315,7 @@ Partial Public Class GLDSYS
                     ' The string is converted to ANSI, one byte per character, and PtrToStructure
                     ' reads Marshal.SizeOf(Me) bytes from it. For the HP fields declared here, str
                     ' should therefore hold at least 160 characters.
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tSize)))
                     Dim tmpPoHPRec As HPStruct = Marshal.PtrToStructure(p, Me.GetType())
                     Marshal.FreeHGlobal(p)
                     Return tmpPoHPRec

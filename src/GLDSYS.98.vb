@@ -44,7 +44,7 @@ Partial Public Class GLDSYS
                     ' The string is copied to unmanaged memory as ANSI text, one byte per
                     ' character, with a terminating null. PtrToStructure then reads the layout's
                     ' size from that address.
-                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 
                     Dim Result As Object = Marshal.PtrToStructure(Ptr, Me.GetType())
                     ' If marshaling returns Nothing, an all-default structure comes back instead.
@@ -326,7 +326,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim Size As Integer = Marshal.SizeOf(Me)
-                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 
                     Dim Result As Object = Marshal.PtrToStructure(Ptr, Me.GetType())
                     Dim Res As HPStruct = If(Result Is Nothing, New HPStruct, CType(Result, HPStruct))

@@ -86,7 +86,7 @@ Partial Public Class GLDSYS
 
 					' Writes one byte per character plus a trailing null. Characters outside the
 					' ANSI code page do not keep their value.
-					Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim newStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
 					' The new structure was built from the unmanaged copy before the block is
 					' freed, so it does not depend on that memory.

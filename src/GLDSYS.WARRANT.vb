@@ -117,7 +117,7 @@ Partial Public Class GLDSYS
                     ' The string is copied as ANSI, one byte per character plus a terminating
                     ' zero. str should hold at least the record length, 150 characters here,
                     ' because PtrToStructure reads that many bytes.
-                    pArray = Marshal.StringToHGlobalAnsi(str)
+                    pArray = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     UDT = Marshal.PtrToStructure(pArray, Me.GetType)
 
                     'free the allocated memory
@@ -288,7 +288,7 @@ Partial Public Class GLDSYS
                     Size = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI with a terminating zero. str should hold at
                     ' least 188 characters because PtrToStructure reads the full record length.
-                    pArray = Marshal.StringToHGlobalAnsi(str)
+                    pArray = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     UDT = Marshal.PtrToStructure(pArray, Me.GetType)
 
                     'free the allocated memory

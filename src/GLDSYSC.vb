@@ -95,7 +95,7 @@ Partial Public Class GLDSYS
                     ' str must hold at least as many characters as the struct size (50 here),
                     ' because PtrToStructure reads that many bytes from the ANSI buffer;
                     ' characters beyond that are not read.
-                    Dim pstruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pstruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(hostStructSize)))
                     ' This returns a new struct and leaves this instance unchanged, so callers
                     ' must use the return value.
                     Dim ms As HPStruct = CType(Marshal.PtrToStructure(pstruct, Me.GetType), HPStruct)
@@ -212,7 +212,7 @@ Partial Public Class GLDSYS
                     hostStructSize = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' str must hold at least 63 characters, the QDBI struct size, because
                     ' PtrToStructure reads that many bytes from the ANSI buffer.
-                    Dim pstruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pstruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(hostStructSize)))
                     Dim ms As QDBIStruct = CType(Marshal.PtrToStructure(pstruct, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(pstruct)
                     Return ms

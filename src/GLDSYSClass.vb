@@ -116,7 +116,7 @@ Partial Public Class GLDSYS
                     ' The string should hold at least one full record, because PtrToStructure
                     ' copies the structure's whole size from this buffer whatever the string
                     ' length.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ANewHPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     FromString = ANewHPStruct
@@ -249,7 +249,7 @@ Friend AuditTime() As Char      ''''252(8)
                     System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' As in the HP version, str should hold at least 260 characters, because
                     ' PtrToStructure reads the full structure size from this buffer.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ANewHPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     FromString = ANewHPStruct

@@ -27,7 +27,7 @@ Partial Public Class GLDSYS
 
                     Dim i As Integer = Marshal.SizeOf(Me)
 
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
                     Dim tmp As Object = Marshal.PtrToStructure(buffer, Me.GetType())
                     Dim rv As QDBIStruct

@@ -23,7 +23,7 @@ Partial Public Structure PO_REQ_CONTROL
 
                 'Marshall the array in the structure.
 
-                Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                 Dim strct As Object
                 strct = Marshal.PtrToStructure(ptr, Me.GetType)
                 Dim retVal As HPStruct
@@ -162,7 +162,7 @@ Partial Public Structure PO_REQ_CONTROL
 
                 'Marshall the array in the structure.
 
-                Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                 Dim strct As Object
                 ' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI copy, so str must
                 ' hold at least that many single-byte characters.

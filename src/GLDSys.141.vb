@@ -502,7 +502,7 @@ Partial Public Class GLDSYS
                     ' StringToHGlobalAnsi writes one ANSI byte per character plus a terminating
                     ' null. str is expected to hold a whole record of Marshal.SizeOf(Me)
                     ' characters (132).
-                    bufferSend = Marshal.StringToHGlobalAnsi(str)
+                    bufferSend = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' PtrToStructure copies the bytes into new managed arrays, so the unmanaged
                     ' buffer can be freed right after.
                     Dim objBuf As Object = Marshal.PtrToStructure(bufferSend, Me.GetType())

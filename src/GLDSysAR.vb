@@ -174,7 +174,7 @@ Partial Public Class GLDSYS
                     ' then reads a full HP record (192 bytes) from that buffer whatever the string
                     ' length. So str must hold at least one complete record, and any characters
                     ' past it are ignored.
-                    Dim ptrMemory As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrMemory As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructSize)))
                     Dim tmpStruct As HPStruct = Marshal.PtrToStructure(ptrMemory, Me.GetType)
                     Marshal.FreeHGlobal(ptrMemory)
                     FromString = tmpStruct
@@ -266,7 +266,7 @@ Partial Public Class GLDSYS
                     Dim iStructSize As Integer = Marshal.SizeOf(Me)
                     ' As with the HP layout, str must hold at least a full QDBI record of 185
                     ' characters, because PtrToStructure reads that many bytes from the ANSI copy.
-                    Dim ptrMemory As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrMemory As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructSize)))
                     Dim tmpStruct As QDBIStruct = Marshal.PtrToStructure(ptrMemory, Me.GetType)
                     Marshal.FreeHGlobal(ptrMemory)
                     FromString = tmpStruct

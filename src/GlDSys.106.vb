@@ -83,7 +83,7 @@ Partial Public Class GLDSYS
                     Dim myStructLength As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is converted to one byte per character in the system ANSI code
                     ' page. This matches the one-byte Char fields of the layout.
-                    Dim iPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myStructLength)))
                     Dim RecordStruct As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(iPtr, Me.GetType), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(iPtr)
                     FromString = RecordStruct
@@ -191,7 +191,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim myStructLength As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim iPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myStructLength)))
                     Dim RecordStruct As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(iPtr, Me.GetType), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(iPtr)
                     FromString = RecordStruct

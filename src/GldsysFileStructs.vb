@@ -69,7 +69,7 @@ Partial Public Class GLDSYS
 					' The string is converted to ANSI bytes and SizeOf bytes are read from that
 					' copy. str must therefore hold a whole record: 99 characters for HP, 113 for
 					' QDBI.
-					ptr = Marshal.StringToHGlobalAnsi(str)
+					ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim tmp As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
 					Marshal.FreeHGlobal(ptr)
 					Return tmp
@@ -158,7 +158,7 @@ Partial Public Class GLDSYS
 				Try
 					Dim size As Integer = Marshal.SizeOf(Me)
 					Dim ptr As IntPtr
-					ptr = Marshal.StringToHGlobalAnsi(str)
+					ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim tmp As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
 					Marshal.FreeHGlobal(ptr)
 					Return tmp

@@ -176,7 +176,7 @@ Partial Public Class PERPAY
                     Dim l_int_Ptr As IntPtr
                     ' The ANSI copy uses one byte per character, so characters outside the current
                     ' code page may not survive the round trip.
-                    l_int_Ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    l_int_Ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_int_StructureSize)))
                     retstruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(l_int_Ptr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(l_int_Ptr)
                     Return retstruct

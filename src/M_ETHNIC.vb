@@ -76,7 +76,7 @@ Partial Class PERPAY
                 Try
                     Dim numBytes As Integer = Marshal.SizeOf(Me) 'just wanted to know how many bytes the object requires.
                     'Marshal the object as an unmanaged block of memory.
-                    Dim myIntPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myIntPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(numBytes)))
                     'So I can use the PtrToStructure method to retrieve the data for right now and return to the user.
                     Dim myObject As Object = Marshal.PtrToStructure(myIntPtr, Me.GetType)
                     FromString = CType(myObject, PERPAY.M_ETHNIC.HPStruct)
@@ -173,7 +173,7 @@ Partial Class PERPAY
                 Try
                     Dim numBytes As Integer = Marshal.SizeOf(Me) 'just wanted to know how many bytes the object requires.
                     'Marshal the object as an unmanaged block of memory.
-                    Dim myIntPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myIntPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(numBytes)))
                     'So I can use the PtrToStructure method to retrieve the data for right now and return to the user.
                     Dim myObject As Object = Marshal.PtrToStructure(myIntPtr, Me.GetType)
                     FromString = CType(myObject, PERPAY.M_ETHNIC.QDBIStruct)

@@ -151,7 +151,7 @@ Partial Public Class PERPAY
                     Dim sz As Integer = Marshal.SizeOf(GetType(HPStruct))
 
                     'Pure Marshalling
-                    Dim ptr1 As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr1 As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim RetVal As HPStruct = CType(Marshal.PtrToStructure(ptr1, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr1)
                     Return RetVal
@@ -246,7 +246,7 @@ Partial Public Class PERPAY
                     Dim sz As Integer = Marshal.SizeOf(GetType(QDBIStruct))
 
                     'Pure Marshalling
-                    Dim ptr1 As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr1 As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim RetVal As QDBIStruct = CType(Marshal.PtrToStructure(ptr1, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr1)
                     Return RetVal

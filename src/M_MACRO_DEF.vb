@@ -57,7 +57,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retVal As M_MACRO_DEF.HPStruct = CType(Marshal.PtrToStructure(i, Me.GetType), M_MACRO_DEF.HPStruct)
                     Marshal.FreeHGlobal(i)
                     Return retVal
@@ -138,7 +138,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retVal As M_MACRO_DEF.QDBIStruct = CType(Marshal.PtrToStructure(i, Me.GetType), M_MACRO_DEF.QDBIStruct)
                     Marshal.FreeHGlobal(i)
                     Return retVal

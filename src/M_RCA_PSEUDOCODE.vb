@@ -234,7 +234,7 @@ Partial Public Class RETSYS
                     ' page. PtrToStructure then reads Marshal.SizeOf bytes from the start, so the
                     ' first 6 characters become the pseudocode, the next 2 the sequence number,
                     ' and so on.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim rec As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     ' rec is a managed copy, so the unmanaged buffer can be released before
                     ' returning.

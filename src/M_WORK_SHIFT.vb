@@ -14,7 +14,7 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
 
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 
                     Dim mpestruct As QDBIStruct = DirectCast(Marshal.PtrToStructure(i, Me.GetType()), QDBIStruct)
                     ' PtrToStructure has already copied the bytes into the managed value, so the

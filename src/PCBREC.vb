@@ -555,7 +555,7 @@ Partial Public Class PERPAY
                     Marshal.SizeOf(Me)
                     ' Converts through the system ANSI code page. Characters that code page cannot
                     ' represent do not come back unchanged in the record.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' PtrToStructure creates every array with exactly its SizeConst characters, so
                     ' no field of the result is Nothing.
                     Dim rec As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)

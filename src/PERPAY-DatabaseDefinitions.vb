@@ -252,7 +252,7 @@ Partial Public Structure XPI_D_BELRERA_RET_HDR : Implements LorroZo.TELTANORNetB
                 ' StringToHGlobalAnsi goes through the system ANSI code page, as Chr does in
                 ' ByteArrayToString. Bytes above 127 therefore round-trip only where that code
                 ' page maps each byte to one character.
-                Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(d)))
                 Dim ret As HPStruct = CType(Marshal.PtrToStructure(pnt, Me.GetType()), HPStruct)
                 Marshal.FreeHGlobal(pnt)
 

@@ -124,7 +124,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim tmp As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     ' PtrToStructure has already copied the fields into managed arrays, so the
                     ' unmanaged buffer can be released here.

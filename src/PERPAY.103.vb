@@ -85,7 +85,7 @@ Partial Public Class PERPAY
                     Dim numSize As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads Marshal.SizeOf bytes from this ANSI copy, so str must
                     ' be at least as long as the layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(numSize)))
                     Dim x As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     ' Freed only when the read succeeds.
                     Marshal.FreeHGlobal(ptr)
@@ -210,7 +210,7 @@ Partial Public Class PERPAY
                 Try
 
                     Dim numSize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(numSize)))
                     Dim x As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
 

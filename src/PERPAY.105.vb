@@ -153,7 +153,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts through the system ANSI code page, one byte per
                     ' character that code page can represent.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tmp As HPStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.[GetType]()), HPStruct)
                     ' An exception in PtrToStructure skips this line, and the unmanaged buffer
                     ' from StringToHGlobalAnsi is not released.
@@ -252,7 +252,7 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' str must hold at least 74 characters, the full QDBI record length.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tmp As QDBIStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.[GetType]()), QDBIStruct)
                     ' An exception in PtrToStructure skips this line, and the buffer is not
                     ' released.

@@ -105,7 +105,7 @@ Partial Public Class PERPAY
                     Dim lBufferSize As Integer = Marshal.SizeOf(Me)
 
                     ' Allocate an unmanaged buffer.
-                    Dim pBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lBufferSize)))
 
                     ' PtrToStructure copies SizeOf(Me) bytes out of the ANSI buffer, so str must
                     ' hold at least one full record (88 characters for this layout). The buffer is
@@ -217,7 +217,7 @@ Partial Public Class PERPAY
                     Dim lBufferSize As Integer = Marshal.SizeOf(Me)
 
                     ' Allocate an unmanaged buffer.
-                    Dim pBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lBufferSize)))
 
                     ' PtrToStructure copies SizeOf(Me) bytes, so str must hold at least one full
                     ' QDBI record (104 characters). The buffer stays allocated until this copy is

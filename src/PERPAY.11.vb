@@ -198,7 +198,7 @@ Partial Public Class PERPAY
                     ' Copies the string as one ANSI byte per character plus a terminating
                     ' null. A 1024-character string gives a 1025-byte buffer, which covers the
                     ' 1024 bytes read back.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     ' Me.GetType is HPStruct, so the DirectCast matches the type
                     ' PtrToStructure creates. Each Char array is rebuilt at its SizeConst
                     ' length.

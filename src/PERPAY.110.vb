@@ -175,7 +175,7 @@ Partial Public Class PERPAY
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     ' Get a pointer to unmanaged memory.
-                    Dim ptrStr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 
                     ' Use Marshal.PtrToStructure to create a managed structure and marshal data from the unmanaged
                     ' memory to the structure.
@@ -288,7 +288,7 @@ Partial Public Class PERPAY
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     ' Get a pointer to unmanaged memory.
-                    Dim ptrStr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 
                     ' Use Marshal.PtrToStructure to create a managed structure and marshal data from the unmanaged
                     ' memory to the structure.

@@ -75,7 +75,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim len As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     Dim myStruct As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
 

@@ -107,7 +107,7 @@ Partial Public Class PERPAY
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim qdbiSize As Integer = Marshal.SizeOf(Me)
-                    Dim byteArrayPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim byteArrayPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(qdbiSize)))
                     Dim hp As QDBIStruct = Marshal.PtrToStructure(byteArrayPtr, Me.GetType)
                     Marshal.FreeHGlobal(byteArrayPtr)
                     Return hp

@@ -160,7 +160,7 @@ Partial Public Class PERPAY
                 Try
                     Dim size = Marshal.SizeOf(Me)
                     ' Converts with the system ANSI code page and appends a terminating null byte.
-                    Dim pStr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Reads exactly Marshal.SizeOf(Me) bytes, 132 for this layout, from the start
                     ' of the converted text, so str should hold at least that many characters.
                     ' Characters past that length are ignored.
@@ -328,7 +328,7 @@ Partial Public Class PERPAY
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim size = Marshal.SizeOf(Me)
-                    Dim pStr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Reads 138 bytes, so str should hold at least 138 characters.
                     Dim a = CType(Marshal.PtrToStructure(pStr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(pStr)

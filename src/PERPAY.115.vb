@@ -245,7 +245,7 @@ Partial Public Class PERPAY
                     ' The string is turned into ANSI bytes here, and PtrToStructure reads a full
                     ' 50 bytes from that buffer. So str should hold at least one whole HP record.
                     ' Characters outside the ANSI code page do not survive this step.
-                    buffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    buffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StructureSize)))
                     ReturnValue = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType), D_EMP_DEGREE.HPStruct)
                     ' PtrToStructure has already copied the data into ReturnValue, so the buffer
                     ' can be freed before returning.
@@ -359,7 +359,7 @@ Partial Public Class PERPAY
                     ' The string is turned into ANSI bytes here, and PtrToStructure reads a full
                     ' 68 bytes from that buffer. So str should hold at least one whole QDBI
                     ' record.
-                    buffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    buffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StructureSize)))
                     ReturnValue = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType), D_EMP_DEGREE.QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
                     Return ReturnValue

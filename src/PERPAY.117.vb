@@ -48,7 +48,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The ANSI copy turns each character into one byte, matching the one-byte
                     ' fields of the layout.
-                    Dim StrPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim StrPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim strct As HPStruct = _
                         CType(Marshal.PtrToStructure(StrPtr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(StrPtr)
@@ -174,7 +174,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim StrPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim StrPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim strct As QDBIStruct = _
                         CType(Marshal.PtrToStructure(StrPtr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(StrPtr)

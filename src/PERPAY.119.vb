@@ -75,7 +75,7 @@ Partial Public Class PERPAY
                     Dim myLen As Integer = Marshal.SizeOf(Me)
                     ' Each character becomes one byte in the current ANSI code page, which matches
                     ' the one-byte Char fields.
-                    Dim myPointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
                     Dim myStruct As HPStruct = DirectCast(Marshal.PtrToStructure(myPointer, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(myPointer)
                     Return myStruct
@@ -191,7 +191,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim myLen As Integer = Marshal.SizeOf(Me)
-                    Dim myPointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
                     Dim myStruct As QDBIStruct = DirectCast(Marshal.PtrToStructure(myPointer, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(myPointer)
                     Return myStruct

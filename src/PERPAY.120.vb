@@ -265,7 +265,7 @@ Partial Public Class PERPAY
                     ' The text goes back through the ANSI code page. PtrToStructure then reads
                     ' SizeOf bytes from the start, so str should be a full record: 100
                     ' characters for HP.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object
                     obj = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim RtnStruc As HPStruct = CType(obj, HPStruct)

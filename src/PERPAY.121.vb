@@ -17,7 +17,7 @@ Partial Public Class PERPAY
                 Try
                     Dim NewRec_size As Integer = Marshal.SizeOf(Me) 'get the record size
                     Dim MemPointer As System.IntPtr 'tool to manupilate memory pointer
-                    MemPointer = Marshal.StringToHGlobalAnsi(str) 'Pointer to string
+                    MemPointer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NewRec_size))) 'Pointer to string
                     Dim NewRec_index As D_EMP_EXPERIENCE.QDBIStruct
                     ' As in the HP layout, str must hold at least a full QDBI record before it is
                     ' read into the structure.
@@ -335,7 +335,7 @@ Partial Public Class PERPAY
                     ' length.
                     Dim NewRec_size As Integer = Marshal.SizeOf(Me) 'get the record size
                     Dim MemPointer As System.IntPtr 'tool to manupilate memory pointer
-                    MemPointer = Marshal.StringToHGlobalAnsi(str) 'Pointer to string
+                    MemPointer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NewRec_size))) 'Pointer to string
                     Dim NewRec_index As D_EMP_INSERVICE.HPStruct
                     NewRec_index = CType(Marshal.PtrToStructure(MemPointer, Me.GetType), D_EMP_INSERVICE.HPStruct)
                     Marshal.FreeHGlobal(MemPointer)

@@ -71,7 +71,7 @@ Partial Public Class PERPAY
                     Dim srcLen As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes followed by a terminating null.
                     ' PtrToStructure below reads Marshal.SizeOf(Me) bytes from that copy.
-                    Dim srcPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim srcPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(srcLen)))
                     Dim U = DirectCast(Marshal.PtrToStructure(srcPtr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(srcPtr)
                     FromString = U

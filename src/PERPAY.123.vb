@@ -92,7 +92,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi converts through the system ANSI code page. This matches
                     ' the Chr used in ByteArrayToString, so binary bytes round-trip only when both
                     ' steps run under the same code page.
-                    Dim theArrayPointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim theArrayPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(theSize)))
                     Dim convStruct As HPStruct = DirectCast(Marshal.PtrToStructure(theArrayPointer, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(theArrayPointer)
                     Return convStruct
@@ -194,7 +194,7 @@ Partial Public Class PERPAY
 
                 Try
                     Dim theSize As Integer = Marshal.SizeOf(Me)
-                    Dim theArrayPointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim theArrayPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(theSize)))
                     Dim convStruct As QDBIStruct = DirectCast(Marshal.PtrToStructure(theArrayPointer, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(theArrayPointer)
                     Return convStruct

@@ -208,7 +208,7 @@ Partial Public Class PERPAY
                     ' because PtrToStructure reads Marshal.SizeOf bytes from the ANSI copy
                     ' whatever the string's length. Characters outside the ANSI code page do not
                     ' survive the copy unchanged.
-                    Dim pstr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pstr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lintSize)))
                     Dim lHPOut As HPStruct = CType(Marshal.PtrToStructure(pstr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(pstr)
                     Return lHPOut
@@ -330,7 +330,7 @@ Partial Public Class PERPAY
                     Dim lintSize As Integer = Marshal.SizeOf(Me)
                     ' The string must hold at least 134 characters, for the same reason as in
                     ' HPStruct.FromString.
-                    Dim pstr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pstr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lintSize)))
                     Dim lHPOut As QDBIStruct = CType(Marshal.PtrToStructure(pstr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(pstr)
                     Return lHPOut

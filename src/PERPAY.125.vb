@@ -85,7 +85,7 @@ Partial Public Class PERPAY
           ' The input must hold at least a full record of characters (see GetSize), because
           ' PtrToStructure reads that many bytes from the copied block. The copy uses the system
           ' ANSI code page, matching Chr in ByteArrayToString.
-          Dim ptr As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim ptr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
           Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
           Dim retStruct As HPStruct = If(obj Is Nothing, Nothing, CType(obj, HPStruct))
           Marshal.FreeHGlobal(ptr)

@@ -86,7 +86,7 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = IntPtr.Zero
                     Dim obj As Object = Nothing
 
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
                     obj = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     FromString = CType(obj, QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)

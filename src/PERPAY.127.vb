@@ -64,7 +64,7 @@ Partial Public Structure D_EMP_PAT_XTRA
                 ' The string is copied to unmanaged memory as ANSI, one byte per character.
                 ' PtrToStructure then reads the full record width from that copy, so the string
                 ' should be at least that many characters long.
-                Dim intptrStr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                Dim intptrStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                 Dim t As Object = Marshal.PtrToStructure(intptrStr, Me.GetType())
                 Dim newStruct As HPStruct
                 ' A Nothing result is replaced by an empty structure, so callers always receive a
@@ -157,7 +157,7 @@ Partial Public Structure D_EMP_PAT_XTRA
         Friend Function FromString(ByVal str As String) As QDBIStruct
             Try
                 Marshal.SizeOf(Me)
-                Dim intptrStr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                Dim intptrStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                 Dim t As Object = Marshal.PtrToStructure(intptrStr, Me.GetType())
                 Dim newStruct As QDBIStruct
                 If t Is Nothing Then

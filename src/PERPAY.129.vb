@@ -440,7 +440,7 @@ Partial Public Class PERPAY
                     ' The string is converted to ANSI text with a trailing null, one byte per
                     ' character under a single-byte code page, so character positions line up
                     ' with field offsets.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads Marshal.SizeOf bytes from the buffer into a new
                     ' HPStruct, filling each field in declaration order; Me is not changed and
                     ' only supplies the type.

@@ -482,7 +482,7 @@ Partial Public Class PERPAY
                     ' str is expected to hold a full record, because PtrToStructure reads the
                     ' whole 38-byte HPStruct layout from the ANSI copy of the string. Each
                     ' character is narrowed to one byte through the system ANSI code page.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim record As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     result = record

@@ -10,7 +10,7 @@ Partial Public Class PERPAY
                 Try
                     Dim strsize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' As in HPStruct.FromString, str must be at least as long as the QDBI record.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strsize)))
                     Dim obj As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim retValue As D_EMP_SITE_PREF.QDBIStruct
                     If obj Is Nothing Then
@@ -127,7 +127,7 @@ Partial Public Class PERPAY
                     ' PtrToStructure reads the full record length from this buffer whatever the
                     ' string's length. So str must hold at least GetSize characters of the
                     ' matching layout.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strsize)))
                     Dim obj As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim retValue As D_EMP_SKILLS.HPStruct
                     ' The Nothing branch still returns a usable empty structure.

@@ -83,7 +83,7 @@ Public Partial Structure D_EMP_SKILLS
 
                 ' StringToHGlobalAnsi converts through the ANSI code page and appends a null
                 ' terminator; the buffer is freed once PtrToStructure has copied the fields out.
-                Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(QDBISize)))
                 Dim retStruct As QDBIStruct = CType(Marshal.PtrToStructure(strPtr, Me.GetType), QDBIStruct)
                 Marshal.FreeHGlobal(strPtr)
 

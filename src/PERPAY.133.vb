@@ -17,7 +17,7 @@ Partial Public Class PERPAY
                     Dim lStructSize As Integer = Marshal.SizeOf(Me)
                     ' This is the same conversion as QDBIStruct.FromString. str needs at least
                     ' the structure size in characters, and the result is a new value, not Me.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lStructSize)))
                     Dim s As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return s
@@ -163,7 +163,7 @@ Partial Public Class PERPAY
                     ' str must hold at least as many characters as the structure size, because
                     ' PtrToStructure reads that many bytes from the ANSI copy. Characters
                     ' above 127 are converted through the system ANSI code page.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lStructSize)))
                     ' PtrToStructure copies the bytes into a new value, so the unmanaged
                     ' buffer can be freed before it is returned. Me is used only for its type;
                     ' its own fields are not changed.

@@ -78,7 +78,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character through the system ANSI
                     ' code page. PtrToStructure then reads the full structure size, so the input
                     ' must hold at least the 38 characters of this layout.
-                    Dim exPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi([str])
+                    Dim exPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If([str] Is Nothing, [str], [str].PadRight(strSize)))
 
                     retHPStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(exPtr, Me.GetType())
 
@@ -213,7 +213,7 @@ Partial Public Class PERPAY
 
                     ' PtrToStructure reads the full structure size from the ANSI copy, so the
                     ' input must hold at least the 50 characters of this layout.
-                    Dim exPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi([str])
+                    Dim exPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If([str] Is Nothing, [str], [str].PadRight(strSize)))
 
                     retHPStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(exPtr, Me.GetType())
 

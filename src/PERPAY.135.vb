@@ -307,7 +307,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes the string as ANSI bytes plus a terminating null.
                     ' PtrToStructure then reads the full record length from that pointer, so str
                     ' is expected to hold at least 36 characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sLen)))
                     Dim sHold As HPStruct = CType(Marshal.PtrToStructure(ptr, [GetType]), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return sHold
@@ -400,7 +400,7 @@ Partial Public Class PERPAY
                     Dim sLen As Integer = Marshal.SizeOf(Me)
                     ' The input is expected to hold at least 52 characters, since PtrToStructure
                     ' reads the whole record length from the copied ANSI bytes.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sLen)))
                     Dim sHold As QDBIStruct = CType(Marshal.PtrToStructure(ptr, [GetType]), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return sHold

@@ -81,7 +81,7 @@ Partial Public Class PERPAY
 
                     Dim len As Integer = Marshal.SizeOf(Me)
 
-                    Dim buf As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buf As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     ' PtrToStructure reads the full record length, 84 bytes here, from the ANSI
                     ' copy, and StringToHGlobalAnsi adds only one null byte after the text, so str
                     ' must hold at least a full record.
@@ -202,7 +202,7 @@ Partial Public Class PERPAY
 
                     Dim len As Integer = Marshal.SizeOf(Me)
 
-                    Dim buf As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buf As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     ' PtrToStructure reads 143 bytes here, so str must hold at least 143
                     ' characters.
                     Dim result As PERPAY.D_FORM_CONTROL.QDBIStruct = DirectCast(Marshal.PtrToStructure(buf, Me.GetType), PERPAY.D_FORM_CONTROL.QDBIStruct)

@@ -260,7 +260,7 @@ Partial Public Class PERPAY
 			Friend Function FromString(ByVal str As String) As HPStruct
 				Try
 					Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-					Dim tBuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim tBuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim returnValue As HPStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(tBuffer, Me.GetType), HPStruct)
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(tBuffer)
 					Return returnValue
@@ -351,7 +351,7 @@ Partial Public Class PERPAY
 					Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' As in HPStruct.FromString, str is expected to hold at least one full QDBI
 					' record.
-					Dim tBuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim tBuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim returnValue As QDBIStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(tBuffer, Me.GetType), QDBIStruct)
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(tBuffer)
 					Return returnValue

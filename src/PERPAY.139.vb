@@ -337,7 +337,7 @@ Partial Public Class PERPAY
                     Dim unmanagedMemory As IntPtr
                     ' StringToHGlobalAnsi converts the text back through the ANSI code page, which
                     ' reverses the Chr mapping used when the record was built.
-                    unmanagedMemory = Marshal.StringToHGlobalAnsi(str)
+                    unmanagedMemory = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     ' Me supplies only the type. PtrToStructure builds a separate structure from
                     ' the unmanaged copy.
                     Dim res As HPStruct = CType(Marshal.PtrToStructure(unmanagedMemory, Me.GetType), HPStruct)

@@ -330,7 +330,7 @@ Partial Public Class PERPAY
                     Dim lWorkSize As Integer = Marshal.SizeOf(Me)
                     ' Converts with the system ANSI code page, which gives one byte per character
                     ' on single-byte code pages, plus a terminating null.
-                    Dim srcbuff As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim srcbuff As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lWorkSize)))
                     ' PtrToStructure reads the full marshalled size (1024 bytes) from the buffer,
                     ' so the input string is expected to be at least one whole record long. Text
                     ' past that length is not read.

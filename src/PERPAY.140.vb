@@ -78,7 +78,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes with a trailing null, so each
                     ' character becomes one byte in the buffer the fields are read from.
-                    Dim pBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     Dim m As Object = Marshal.PtrToStructure(pBuffer, Me.GetType)
                     Dim m2 As QDBIStruct

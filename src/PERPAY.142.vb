@@ -144,7 +144,7 @@ Partial Public Class PERPAY
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     ' The layout expects one byte per character. A two-byte-per-character copy
                     ' would double every field offset.
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)  'do not use Marshal.StringToHGlobalAuto 
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))  'do not use Marshal.StringToHGlobalAuto 
                     Dim dest As HPStruct = CType(Marshal.PtrToStructure(buffer, Me.GetType), HPStruct)  'copy buffer memory to internal copy
                     Marshal.FreeHGlobal(buffer)     'deallocate the buffer memory
                     Return dest
@@ -237,7 +237,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)  'do not use Marshal.StringToHGlobalAuto 
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))  'do not use Marshal.StringToHGlobalAuto 
                     Dim dest As QDBIStruct = CType(Marshal.PtrToStructure(buffer, Me.GetType), QDBIStruct)  'copy buffer memory to internal copy
                     Marshal.FreeHGlobal(buffer)     'deallocate the buffer memory
                     Return dest

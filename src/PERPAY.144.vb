@@ -190,7 +190,7 @@ Partial Public Class PERPAY
                     ' and a terminating null is added. PtrToStructure then reads the full
                     ' record size from offset 0, so str is expected to be at least 108
                     ' characters.
-                    Dim strBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
 
                     Dim sTempHP As Object = Marshal.PtrToStructure(strBuffer, Me.GetType())
                     ' PtrToStructure returns a boxed copy. If it returns Nothing, a default
@@ -338,7 +338,7 @@ Partial Public Class PERPAY
                     Dim sQDBITemp As New QDBIStruct()
 
                     Dim objSize As Integer = Marshal.SizeOf(Me)
-                    Dim strBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
 
                     Dim sTempQDBI As Object = Marshal.PtrToStructure(strBuffer, Me.GetType())
                     sQDBITemp = If(sTempQDBI Is Nothing, New QDBIStruct(), DirectCast(sTempQDBI, QDBIStruct))

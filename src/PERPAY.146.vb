@@ -117,7 +117,7 @@ Partial Public Class PERPAY
                     Dim len As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character in the system ANSI code
                     ' page, plus a terminator.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     Dim mystruct As HPStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.[GetType]()), HPStruct)
                     ' PtrToStructure has already copied the bytes into mystruct, so the unmanaged
                     ' buffer can be released here.
@@ -268,7 +268,7 @@ Partial Public Class PERPAY
                 Try
 
                     Dim len As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     Dim mystruct As QDBIStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.[GetType]()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return mystruct

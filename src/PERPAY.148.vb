@@ -108,7 +108,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes the string in the system ANSI code page, so
                     ' column positions match the SizeConst widths. The string is expected to hold
                     ' a full record, which is 139 characters for this layout.
-                    MyBuffer = Marshal.StringToHGlobalAnsi(str)
+                    MyBuffer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MyNumBytes)))
                     ' PtrToStructure builds a new structure, and Me supplies only its type. So
                     ' calling this on the shared default instance is enough, but the result has to
                     ' be assigned to be kept.
@@ -237,7 +237,7 @@ Partial Public Class PERPAY
                 Try
                     Dim MyNumBytes As Integer = Marshal.SizeOf(Me)
                     Dim MyBuffer As IntPtr
-                    MyBuffer = Marshal.StringToHGlobalAnsi(str)
+                    MyBuffer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MyNumBytes)))
                     Dim MyFSStruct As HPStruct = CType(Marshal.PtrToStructure(MyBuffer, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(MyBuffer)
                     Return MyFSStruct

@@ -304,7 +304,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes in unmanaged memory. This matches the
                     ' one-byte-per-character layout that PtrToStructure reads.
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     [structure] = CType(Marshal.PtrToStructure(buffer, Me.GetType), QDBIStruct)
                     ' The structure has already been copied out of the buffer, so freeing the
                     ' buffer here does not affect the returned value.

@@ -91,7 +91,7 @@ Partial Public Class PERPAY
                     Dim HPSize As Integer = Marshal.SizeOf(Me)
                     ' str is expected to hold a full record of this layout, one byte per
                     ' character. Characters past the record width are not read.
-                    Dim IntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim IntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(HPSize)))
                     ' PtrToStructure copies the bytes into new managed arrays, so the unmanaged
                     ' buffer can be freed on the next line.
                     Dim HPstruct As HPStruct = CType(Marshal.PtrToStructure(IntPtr, Me.GetType), HPStruct)

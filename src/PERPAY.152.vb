@@ -202,7 +202,7 @@ Partial Public Class PERPAY
                     ' full record; anything longer is cut off. StringToHGlobalAnsi converts
                     ' through the system ANSI code page, so characters outside it do not come
                     ' through unchanged.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(CbSize)))
                     ' Copy data from unmanaged memory block to the managed object.
                     Dim tempStruct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -317,7 +317,7 @@ Partial Public Class PERPAY
 
                     ' The same rule applies as in the HP reader, with a full record of 76
                     ' characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(CbSize)))
                     ' Copy data from unmanaged memory block to the managed object.
                     Dim tempStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

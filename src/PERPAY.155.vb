@@ -369,7 +369,7 @@ Partial Public Class PERPAY
                ' PtrToStructure below reads the full structure size from this buffer, so str must
                ' hold at least one whole record. StringToHGlobalAnsi converts through the system
                ' ANSI code page and appends a trailing null.
-               Dim pLocal As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim pLocal As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                FromString = CType(Marshal.PtrToStructure(pLocal, Me.GetType), HPStruct)
                Marshal.FreeHGlobal(pLocal)
             Catch ex As Exception

@@ -252,7 +252,7 @@ Partial Public Class PERPAY
       Friend Function FromString(ByVal str As String) As QDBIStruct
          Try
             Dim QDBISize As Integer = Marshal.SizeOf(Me)
-            Dim ptrQDBI As IntPtr = Marshal.StringToHGlobalAnsi(str)
+            Dim ptrQDBI As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(QDBISize)))
             Dim obj As Object = Marshal.PtrToStructure(ptrQDBI, Me.GetType)
             ' A Nothing result gives a default structure whose arrays are all Nothing, not a blank
             ' record.

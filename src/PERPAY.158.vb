@@ -117,7 +117,7 @@ Partial Public Class PERPAY
 					BuffSize = Marshal.SizeOf(Me)
 					' Converts to the system ANSI code page, one byte per char, which matches the
 					' one byte per char that AsString produces through Chr.
-					tmp = Marshal.StringToHGlobalAnsi(str)
+					tmp = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BuffSize)))
 					Dim tmpStruct As HPStruct = CType(Marshal.PtrToStructure(tmp, Me.GetType), HPStruct)
 					Marshal.FreeHGlobal(tmp)
 					Return tmpStruct
@@ -253,7 +253,7 @@ Partial Public Class PERPAY
 
 				Try
 					BuffSize = Marshal.SizeOf(Me)
-					tmp = Marshal.StringToHGlobalAnsi(str)
+					tmp = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BuffSize)))
 					Dim tmpStruct As QDBIStruct = CType(Marshal.PtrToStructure(tmp, Me.GetType), QDBIStruct)
 					Marshal.FreeHGlobal(tmp)
 					Return tmpStruct

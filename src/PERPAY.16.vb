@@ -48,7 +48,7 @@ Partial Public Class PERPAY
                     anInt = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI, one byte per character, which is the width the
                     ' fixed Char slots are read back with.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(anInt)))
                     ' PtrToStructure reads a full record's width from the buffer, so str must be
                     ' at least as long as the layout: 70 characters for HP, 71 for QDBI.
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
@@ -134,7 +134,7 @@ Partial Public Class PERPAY
                 Try
                     Dim anInt As Integer, ptr As IntPtr
                     anInt = Marshal.SizeOf(Me)
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(anInt)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim structToRet As QDBIStruct = If(obj Is Nothing, New QDBIStruct(), CType(obj, QDBIStruct))
                     Marshal.FreeHGlobal(ptr)

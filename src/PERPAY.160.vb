@@ -19,7 +19,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim result As QDBIStruct = CType(obj, QDBIStruct)
                     ' The structure already holds its own copy of the data here, so the unmanaged

@@ -81,7 +81,7 @@ Partial Public Class PERPAY
                     ' through the system ANSI code page, as Chr does in ByteArrayToString, so a
                     ' string made by AsString maps back to the same bytes under a single-byte code
                     ' page.
-                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(A)))
                     ' Me is left unchanged; the caller must use the returned value.
                     Dim bob As HPStruct = Marshal.PtrToStructure(Ptr, Me.GetType)
                     Marshal.FreeHGlobal(Ptr)
@@ -180,7 +180,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim A As Integer = Marshal.SizeOf(Me)
-                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(A)))
                     ' str must have at least 210 characters for this layout, since PtrToStructure
                     ' reads that many bytes. Me is left unchanged; use the returned value.
                     Dim bob As QDBIStruct = Marshal.PtrToStructure(Ptr, Me.GetType)

@@ -141,7 +141,7 @@ Partial Public Class PERPAY
                     ' reads exactly SizeOf(Me) bytes, so str must hold at least that many
                     ' characters: 268 for HPStruct and 300 for QDBIStruct. A shorter string
                     ' leaves the later fields filled from memory past the copied text.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim p1 As HPStruct
                     p1 = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)

@@ -173,7 +173,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character for single-byte code
                     ' pages, plus a terminating zero. The input is expected to hold a full record,
                     ' at least Marshal.SizeOf(Me) characters.
-                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' This returns a new value and leaves Me unchanged, so callers must use the
                     ' result. PtrToStructure reads exactly the record width from the start of the
                     ' buffer, and characters past that width are ignored.

@@ -103,7 +103,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character, so str must already carry
                     ' the record's raw bytes as characters. It must be at least 156 characters
                     ' long, because PtrToStructure reads the full structure size from this buffer.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     strct = CType(obj, HPStruct)
                     ' The buffer can be freed right away because PtrToStructure copies the

@@ -344,7 +344,7 @@ Partial Public Class PERPAY
                     Dim len As Integer = Marshal.SizeOf(Me)
 
                     'get pointer to unmanaged memory of length len
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
 
                     'marshal data from pointer to object (to property struct)
                     Dim newStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)

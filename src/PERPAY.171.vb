@@ -171,7 +171,7 @@ Partial Public Class PERPAY
                     size = Marshal.SizeOf(Me)
                     ' Each character becomes one byte in the system ANSI code page, followed by a
                     ' terminating null.
-                    stuff = Marshal.StringToHGlobalAnsi(str)
+                    stuff = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads the full record width from the buffer, so str must be
                     ' at least that many characters long. A new value is returned, and this
                     ' instance only supplies the type.

@@ -186,7 +186,7 @@ Partial Public Class PERPAY
                     ' Precondition: str must be at least the full record width, because
                     ' PtrToStructure reads a whole record from this copy. The copy uses the system
                     ' ANSI code page, one byte per character, plus a terminating null.
-                    Dim iPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim newStruct As Object = Runtime.InteropServices.Marshal.PtrToStructure(iPtr, Me.GetType)
                     ' Falls back to a default record, with all arrays Nothing, if PtrToStructure
                     ' returned nothing.

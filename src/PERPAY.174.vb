@@ -80,7 +80,7 @@ Partial Public Class PERPAY
                     ' Marshal.SizeOf bytes from this buffer. The buffer holds the ANSI bytes of
                     ' str plus a terminator. On a single-byte code page each character becomes one
                     ' byte, so a field's position in str equals its offset in the record.
-                    ptrMem = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptrMem = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(stSize)))
                     retStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(ptrMem, Me.GetType), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptrMem)
                     Return retStruct
@@ -180,7 +180,7 @@ Partial Public Class PERPAY
                     Dim ptrMem As IntPtr
                     Dim retStruct As QDBIStruct
                     stSize = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ptrMem = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptrMem = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(stSize)))
                     ' As in the HP layout, str must be at least as long as the record, here 122
                     ' characters.
                     retStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(ptrMem, Me.GetType), QDBIStruct)

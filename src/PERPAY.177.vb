@@ -21,7 +21,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As D_PC_ASN_DETAIL.HPStruct
                 Try
                     Dim len As Integer = Runtime.InteropServices.Marshal.SizeOf(Of HPStruct)(Me)
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Runtime.InteropServices.Marshal.SizeOf(Me))))
 
                     ' As with the QDBI layout, the text must cover the whole record, and the
                     ' buffer must not be freed until this read is done.
@@ -156,7 +156,7 @@ Partial Public Class PERPAY
                     ' The text must be at least as long as the record. PtrToStructure reads SizeOf
                     ' bytes from a buffer that holds only the ANSI text and one terminator, and
                     ' characters with no ANSI mapping are converted lossily.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Runtime.InteropServices.Marshal.SizeOf(Me))))
 
                     Dim val As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
 

@@ -406,7 +406,7 @@ Partial Public Class PERPAY
                     ' Copies str as ANSI bytes with a terminating zero. The struct below is
                     ' read as a full SizeOf bytes from this buffer, so str should hold at
                     ' least the record width in characters.
-                    Dim bytes As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim bytes As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(byteSize)))
                     ' Each field takes the next SizeConst bytes in order, so a string produced
                     ' by AsString restores the same field values.
                     Dim t As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(bytes, Me.GetType), HPStruct)

@@ -98,7 +98,7 @@ Partial Public Class PERPAY
                     Dim intSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is copied at one byte per char, the same one-byte-per-char form
                     ' that AsString produces.
-                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     Dim retVal As HPStruct
 
                     ' PtrToStructure reads exactly one record's worth of bytes from the start of
@@ -245,7 +245,7 @@ Partial Public Class PERPAY
                 Try
 
                     Dim intSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     Dim retVal As QDBIStruct
 
                     Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())

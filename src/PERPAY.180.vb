@@ -156,7 +156,7 @@ Partial Public Class PERPAY
                ' StringToHGlobalAnsi converts the characters to the ANSI code page and appends a
                ' null terminator. Characters above 127 therefore round-trip with AsString only
                ' under the same code page.
-               Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lSize)))
                ' Me.GetType is QDBIStruct, so the buffer is read with the same field layout that
                ' AsString writes.
                Dim Retval As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)

@@ -178,7 +178,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating null,
                     ' so str is expected to hold the record as one character per byte, the form
                     ' AsString produces.
-                    Dim ptStRead As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptStRead As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' PtrToStructure builds a new value from the unmanaged copy of str, and Me is
                     ' left unchanged, so callers must use the returned structure.
                     Dim st = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptStRead, Me.GetType), HPStruct)
@@ -257,7 +257,7 @@ Partial Public Class PERPAY
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim iSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptStRead As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptStRead As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' PtrToStructure builds a new value from the unmanaged copy of str, and Me is
                     ' left unchanged, so callers must use the returned structure.
                     Dim st = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptStRead, Me.GetType), QDBIStruct)

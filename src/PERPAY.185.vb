@@ -221,7 +221,7 @@ Partial Public Class PERPAY
                     ' Each character becomes one ANSI byte to match the one-byte fields, and a
                     ' null terminator is added. Characters outside the system ANSI code page may
                     ' not come back unchanged.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' PtrToStructure reads Marshal.SizeOf(HPStruct) bytes, which is 412, from the
                     ' buffer, so str must carry the full record width. Each field array comes back
                     ' with exactly its SizeConst characters.

@@ -225,7 +225,7 @@ Partial Public Class PERPAY
                     ' into unmanaged memory, which the garbage collector never reclaims. The
                     ' FreeHGlobal below must run only after PtrToStructure has copied the data
                     ' out.
-                    inter = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    inter = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Me.GetType is QDBIStruct, so the bytes are read back with the same field
                     ' layout that AsString wrote them with.
                     rvStruct = Runtime.InteropServices.Marshal.PtrToStructure(inter, Me.GetType)

@@ -280,7 +280,7 @@ Partial Public Class PERPAY
                     Dim mysize As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes so each character fills one record
                     ' position before the structure is read over it.
-                    Dim stringPointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim stringPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mysize)))
                     HPStruct = CType(Marshal.PtrToStructure(stringPointer, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(stringPointer)
                     Return HPStruct

@@ -59,7 +59,7 @@ Partial Public Class PERPAY
 				Dim ManagedStruct As Object
 				Try
 					Dim StructSize As Integer = Marshal.SizeOf(Me)
-					pReturnedStruct = Marshal.StringToHGlobalAnsi(str)
+					pReturnedStruct = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StructSize)))
 					ManagedStruct = Marshal.PtrToStructure(pReturnedStruct, Me.GetType)
 					' If nothing was produced, the result falls back to a default QDBIStruct.
 					oStruct = If(ManagedStruct Is Nothing, New QDBIStruct, CType(ManagedStruct, QDBIStruct))

@@ -208,7 +208,7 @@ Partial Public Class PERPAY
                     Dim res As D_PC_RANGE_DEF.HPStruct
                     ' Copied as ANSI, one byte per character, with a terminating null that the
                     ' record length does not count.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads SizeOf(Me) bytes, 184 here, from the copied buffer,
                     ' so str should be at least that long.
                     Dim x As Object = Marshal.PtrToStructure(ptr, Me.GetType())

@@ -19,7 +19,7 @@ Partial Public Class PERPAY
                     Dim intSize As Integer = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI, one byte per character, so the record text
                     ' lines up byte for byte with the fixed-length QDBI layout.
-                    Dim intPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim intPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     Dim strO As Object = Runtime.InteropServices.Marshal.PtrToStructure(intPtr, Me.GetType())
                     ' If PtrToStructure returns Nothing, a default structure is returned instead
                     ' of letting the cast fail.

@@ -17,7 +17,7 @@ Partial Public Class PERPAY
                     ' The buffer holds one ANSI byte per character. PtrToStructure reads the
                     ' structure's byte size from it, so str should be at least that many
                     ' characters long.
-                    Dim zPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim zPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLength)))
                     Dim tmp As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(zPtr, Me.GetType())
                     Dim st As HPStruct = If(tmp IsNot Nothing, CType(tmp, HPStruct), Nothing)
                     ' st is already a copied value, so the unmanaged buffer can be released

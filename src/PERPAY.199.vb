@@ -22,7 +22,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
 
                     ' Allocate some memory to hold the data.
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' Copy the unmanaged memory into the structure.
                     Dim tmp As Object = Marshal.PtrToStructure(buffer, Me.GetType)
@@ -130,7 +130,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
 
                     ' Allocate some memory to hold the data.
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' Copy the unmanaged memory into the structure.
                     Dim tmp As Object = Marshal.PtrToStructure(buffer, Me.GetType)

@@ -237,7 +237,7 @@ Partial Public Class PERPAY
 
 					'Marshal data from an unmanaged block of memory to a newly allocated managed object of the specified type.
 					'' http://msdn.microsoft.com/en-us/library/system.runtime.interopservices.marshal.ptrtostructure%28v=vs.80%29.aspx
-					Dim psLocalString As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim psLocalString As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 					' StringToHGlobalAnsi writes one byte per character plus a terminating zero.
 					' PtrToStructure reads 20 bytes from that block.
 					Dim i As Object = Marshal.PtrToStructure(psLocalString, Me.GetType())
@@ -339,7 +339,7 @@ Partial Public Class PERPAY
 
 					'Marshal data from an unmanaged block of memory to a newly allocated managed object of the specified type.
 					'' http://msdn.microsoft.com/en-us/library/system.runtime.interopservices.marshal.ptrtostructure%28v=vs.80%29.aspx
-					Dim psLocalString As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim psLocalString As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 					' Reads 33 bytes, so str must hold at least 33 characters.
 					Dim i As Object = Marshal.PtrToStructure(psLocalString, Me.GetType())
 					Dim retStruct As QDBIStruct

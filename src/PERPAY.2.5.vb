@@ -275,7 +275,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' After ANSI conversion, PtrToStructure reads Marshal.SizeOf(Me) bytes, so str
                     ' should carry a full 122-character record. Anything after that is ignored.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim buffer As HPStruct
                     buffer = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)

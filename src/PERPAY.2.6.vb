@@ -169,7 +169,7 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim ptr As IntPtr = IntPtr.Zero
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim ret As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return ret
@@ -250,7 +250,7 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim ptr As IntPtr = IntPtr.Zero
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim ret As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return ret

@@ -83,7 +83,7 @@ Partial Public Class PERPAY
 
                     ' Converts each character to one ANSI byte and adds a terminating null; the
                     ' buffer belongs to this method.
-                    Dim pBuff As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pBuff As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StrSize)))
 
                     ' PtrToStructure reads the structure's marshaled size from the buffer and
                     ' copies it into a managed value, so the buffer can be freed afterwards.

@@ -124,7 +124,7 @@ Partial Public Structure D_PI_EMP_DETAIL : Implements IMasterfileRetriever
                 Dim objSize As Integer = Marshal.SizeOf(Me)
                 ' Encodes str through the system ANSI code page at one byte per character. This
                 ' matches the one-byte-per-character layout of the fields.
-                Dim ptrTemp As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                Dim ptrTemp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
                 Dim objTemp As Object = Marshal.PtrToStructure(ptrTemp, Me.GetType())
                 ' If nothing is produced, a default record is returned whose arrays are all
                 ' Nothing.
@@ -272,7 +272,7 @@ Partial Public Structure D_PI_EMP_DETAIL : Implements IMasterfileRetriever
         Friend Function FromString(ByVal str As String) As QDBIStruct
             Try
                 Dim objSize As Integer = Marshal.SizeOf(Me)
-                Dim ptrTemp As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                Dim ptrTemp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
                 Dim objTemp As Object = Marshal.PtrToStructure(ptrTemp, Me.GetType())
                 Dim tData As QDBIStruct = If(objTemp Is Nothing, New QDBIStruct(), CType(objTemp, QDBIStruct))
                 Marshal.FreeHGlobal(ptrTemp)

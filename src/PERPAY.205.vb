@@ -155,7 +155,7 @@ Partial Public Class PERPAY
                     ' The string is converted to ANSI in a new buffer, and PtrToStructure then
                     ' reads a whole record from that buffer, so str must hold at least the full
                     ' 76-character record.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim o = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     ' A Nothing result falls back to a default HPStruct whose arrays are Nothing.
                     Dim s As HPStruct = If((o Is Nothing), New HPStruct, CType(o, HPStruct))
@@ -293,7 +293,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' As in the HP layout, str must hold at least the full 113-character record,
                     ' because PtrToStructure reads the whole structure from the converted buffer.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim o = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim s As QDBIStruct = If((o Is Nothing), New QDBIStruct, CType(o, QDBIStruct))
                     ' The decoded structure holds its own arrays, so freeing the buffer here

@@ -210,7 +210,7 @@ Partial Public Class PERPAY
                     ' width comes from the structure type passed to PtrToStructure.
                     Dim lRecordSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     'get a pointer to unmanaged memory
-                    Dim sPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim sPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lRecordSize)))
                     'copy the data in the unmanaged memory pointer to this structure.
                     Dim l As New HPStruct
                     ' PtrToStructure reads a full record width from the buffer, 122 bytes for HP.
@@ -381,7 +381,7 @@ Partial Public Class PERPAY
                     ' value.
                     Dim lRecordSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     'get a pointer to unmanaged memory
-                    Dim sPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim sPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lRecordSize)))
                     'copy the data in the unmanaged memory pointer to this structure.
                     Dim l As New QDBIStruct
                     ' The same rule applies here with a 135-byte QDBI record: str is expected to

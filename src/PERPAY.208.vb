@@ -67,7 +67,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI bytes. With a single-byte code page that is one
                     ' byte per character, so character positions match the field offsets.
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim hstruct As HPStruct = CType(Marshal.PtrToStructure(p, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(p)
                     Return hstruct

@@ -98,7 +98,7 @@ Partial Public Class PERPAY
                 Try
 
                     Dim iSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ipbuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ipbuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim temp As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ipbuffer, [GetType]()), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ipbuffer)
                     Return temp

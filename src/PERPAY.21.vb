@@ -67,7 +67,7 @@ Partial Public Class PERPAY
                 'added for consistency
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim myIntPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim myIntPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim myStruct As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(myIntPtr, Me.GetType), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
                     Return myStruct
@@ -160,7 +160,7 @@ Partial Public Class PERPAY
                 'added for consistency
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim myIntPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim myIntPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim myStruct As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(myIntPtr, Me.GetType), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
                     Return myStruct

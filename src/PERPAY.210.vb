@@ -73,7 +73,7 @@ Partial Public Class PERPAY
                     ' over the fields in declaration order. The input is expected to be a whole HP
                     ' record of at least 178 characters. Fields are purely positional, so a record
                     ' shifted by one character misreads every later field.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mysize)))
                     Dim oStruct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return oStruct
@@ -167,7 +167,7 @@ Partial Public Class PERPAY
                     Dim mysize As Integer = Marshal.SizeOf(Me)
                     ' Works as in the HP layout, but the QDBI record is 191 bytes, so the input
                     ' string must hold at least 191 characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mysize)))
                     Dim oStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return oStruct

@@ -290,7 +290,7 @@ Partial Public Class PERPAY
                 Try
                     len = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Alloc a global and copy the string to that memory 
-                    buffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    buffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     ' Use PtrToStructure to get the structure object from the unmanaged pointer.
                     tmp = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType()), HPStruct)
                     ' free the previously allocated memory 

@@ -133,7 +133,7 @@ Partial Public Class PERPAY
                     ' PtrToStructure reads the full record width, so str must be at least that
                     ' long. Characters past the width are ignored. Characters with no ANSI mapping
                     ' do not come back unchanged.
-                    Dim q_ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim q_ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(q_size)))
                     ' Me supplies only the type. The parsed record is returned as a new value and
                     ' Me is left unchanged, so callers must use the return value.
                     retval = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(q_ptr, Me.GetType), QDBIStruct)

@@ -200,7 +200,7 @@ Partial Public Class PERPAY
                     ' Each character becomes one ANSI byte in the current code page, plus a
                     ' terminating zero. This mirrors the one-byte-per-character layout that
                     ' AsString produces.
-                    _buffer = Marshal.StringToHGlobalAnsi(str)
+                    _buffer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nStructSize)))
 
                     Dim oret As Object
                     ' Me.GetType() is QDBIStruct, so the fields are filled in declaration order

@@ -49,7 +49,7 @@ Partial Public Class PERPAY
                     ' PtrToStructure reads the full layout width from this buffer, so str must
                     ' hold at least 64 characters for the HP layout. The ANSI copy of str is one
                     ' byte per character.
-                    Dim MyPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim MyPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = Marshal.PtrToStructure(MyPtr, Me.GetType)
                     ' If nothing comes back, a default structure with unset arrays is returned.
                     Dim BfctBfte As HPStruct = If(obj Is Nothing, New HPStruct, DirectCast(obj, HPStruct))
@@ -140,7 +140,7 @@ Partial Public Class PERPAY
                     ' PtrToStructure reads the full layout width from this buffer, so str must
                     ' hold at least 89 characters for the QDBI layout. The ANSI copy of str is one
                     ' byte per character.
-                    Dim MyPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim MyPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = Marshal.PtrToStructure(MyPtr, Me.GetType)
                     Dim BfctBfte As QDBIStruct = If(obj Is Nothing, New QDBIStruct, DirectCast(obj, QDBIStruct))
                     Marshal.FreeHGlobal(MyPtr)

@@ -17,7 +17,7 @@ Partial Public Class PERPAY
         Friend Function FromString(ByVal str As String) As HPStruct
             Try
                 Dim size As Integer = Marshal.SizeOf(Of HPStruct)(Me)
-                Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 
                 Dim sampleInt As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(pStr, Me.GetType), HPStruct)
 
@@ -124,7 +124,7 @@ Partial Public Class PERPAY
         Friend Function FromString(ByVal str As String) As QDBIStruct
             Try
                 Dim size As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
-                Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 
                 Dim sampleInt As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(pStr, Me.GetType), QDBIStruct)
 

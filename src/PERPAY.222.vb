@@ -107,7 +107,7 @@ Partial Public Class PERPAY
                 Try
                     Dim sType As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
 
-                    Dim buffer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sType)))
 
                     Dim iStruct As Object
                     ' PtrToStructure reads the full marshaled width of HPStruct from the
@@ -259,7 +259,7 @@ Partial Public Class PERPAY
                 Try
                     Dim sType As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
 
-                    Dim buffer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sType)))
 
                     Dim iStruct As Object
                     ' PtrToStructure reads the full QDBIStruct width, which is 178 characters,

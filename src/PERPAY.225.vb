@@ -19,7 +19,7 @@ Partial Public Class PERPAY
                     ' The string is copied to unmanaged memory as ANSI text with a terminating
                     ' null. The structure is then read from that block at its marshalled size, so
                     ' the input must hold at least that many characters.
-                    buf = Marshal.StringToHGlobalAnsi(str)
+                    buf = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
                     Dim lpData = Marshal.PtrToStructure(buf, Me.GetType())
 
@@ -138,7 +138,7 @@ Partial Public Class PERPAY
                     ' The string is copied to unmanaged memory as ANSI text with a terminating
                     ' null. The structure is then read from that block at Marshal.SizeOf length,
                     ' so the input must hold at least that many characters.
-                    buf = Marshal.StringToHGlobalAnsi(str)
+                    buf = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
                     Dim lpData = Marshal.PtrToStructure(buf, Me.GetType())
 

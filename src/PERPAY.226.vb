@@ -67,7 +67,7 @@ Partial Public Class PERPAY
                     ' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy of str, so str must
                     ' hold at least one full record. Each character becomes one byte in the system
                     ' ANSI code page.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bytearray_size)))
                     HPtemp = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     FromString = HPtemp

@@ -109,7 +109,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim iStructsize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim pt1 As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pt1 As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructsize)))
                     Dim o As Object = Nothing
                     Dim outQDBIStruct As QDBIStruct
                     o = System.Runtime.InteropServices.Marshal.PtrToStructure(pt1, Me.GetType())
@@ -404,7 +404,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim iStructsize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim pt1 As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pt1 As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructsize)))
                     Dim o As Object = Nothing
                     Dim outHPStruct As HPStruct
                     o = System.Runtime.InteropServices.Marshal.PtrToStructure(pt1, Me.GetType())

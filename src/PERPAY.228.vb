@@ -106,7 +106,7 @@ Partial Public Class PERPAY
                     Dim length As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads the full record length from this buffer, so str should
                     ' hold at least 67 characters; characters past that are ignored.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
                     Dim result As PERPAY.M_ABS_REASON.QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), PERPAY.M_ABS_REASON.QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return result

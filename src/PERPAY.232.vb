@@ -51,7 +51,7 @@ Partial Public Class PERPAY
                     cbSize = Marshal.SizeOf(Me)
                     ' Each character becomes one byte in the system ANSI code page, which matches
                     ' the one byte per character record layout that AsString produces.
-                    Dim nIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim nIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(cbSize)))
                     Dim obj As Object
                     ' PtrToStructure reads Marshal.SizeOf bytes from the buffer, so the string
                     ' must follow the marshaled field layout byte for byte.

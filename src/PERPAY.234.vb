@@ -50,7 +50,7 @@ Partial Public Class PERPAY
                     ' The string is turned back into ANSI bytes, one per character, and
                     ' PtrToStructure reads a full record from them, so the string is expected to
                     ' hold at least the record size in characters.
-                    Dim tmpPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim tmpPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     tmpData = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(tmpPtr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(tmpPtr)
                     FromString = tmpData

@@ -257,7 +257,7 @@ Partial Public Class [PERPAY]
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero,
                     ' so str must hold at least the 108 characters of the layout for
                     ' PtrToStructure to read inside the allocated block.
-                    Dim structureHandle As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim structureHandle As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
 
                     ' PtrToStructure reads Marshal.SizeOf(HPStruct) bytes from the start of the
                     ' block in field order, so the field order and SizeConst values here define

@@ -135,7 +135,7 @@ Partial Public Class PERPAY
                   ' The string is copied out as ANSI, one byte per character. PtrToStructure then
                   ' reads the fields back in declaration order, so the characters in str must
                   ' follow this layout position by position.
-                  Dim PV As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                  Dim PV As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                   Dim ReturnValue As QDBIStruct = CType(Marshal.PtrToStructure(PV, Me.GetType), QDBIStruct)
                   Marshal.FreeHGlobal(PV)
                   Return ReturnValue

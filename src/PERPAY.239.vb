@@ -202,7 +202,7 @@ Partial Public Class PERPAY
                     ' whatever the string's length, so str must hold at least a full record of 240
                     ' characters. Characters outside the system ANSI code page are replaced in
                     ' this conversion and do not come back unchanged.
-                    Dim ptrData As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrData As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strLen)))
                     result = CType(Marshal.PtrToStructure(ptrData, Me.GetType), HPStruct)
                     ' PtrToStructure has already copied the bytes into new managed arrays, so the
                     ' buffer can be freed before result is used.

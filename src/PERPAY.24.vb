@@ -245,7 +245,7 @@ Partial Public Class PERPAY
                     MyStrLength = Marshal.SizeOf(Me)
 
                     ' Converts str to the system ANSI code page and adds a terminating zero byte.
-                    Dim MyStrPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim MyStrPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MyStrLength)))
                     Dim MyStr As HPStruct
                     ' PtrToStructure copies the bytes into a new structure, so the buffer can be
                     ' freed on the next line.
@@ -408,7 +408,7 @@ Partial Public Class PERPAY
                     Dim MyStrLength As New Integer
                     MyStrLength = Marshal.SizeOf(Me)
 
-                    Dim MyStrPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim MyStrPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MyStrLength)))
                     Dim MyStr As QDBIStruct
                     MyStr = CType(Marshal.PtrToStructure(MyStrPtr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(MyStrPtr)

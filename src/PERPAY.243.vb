@@ -235,7 +235,7 @@ Partial Public Class PERPAY
                     ' Each character becomes one byte in the system ANSI code page, so
                     ' character positions in str line up with byte offsets in the layout.
                     ' Characters outside that code page do not come back unchanged.
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     ' PtrToStructure reads the full marshaled width from ptr whatever the
                     ' length of str. The input is expected to hold at least 636 characters so
                     ' every field reads from the string.

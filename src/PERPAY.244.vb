@@ -268,7 +268,7 @@ Partial Public Class PERPAY
 
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim ptrBuffer As IntPtr
-                    ptrBuffer = Marshal.StringToHGlobalAnsi(str)
+                    ptrBuffer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' Fields are filled in declaration order, so character n of str lands in
                     ' whichever field covers offset n.
                     Dim [structure] As QDBIStruct = CType(Marshal.PtrToStructure(ptrBuffer, Me.GetType()), QDBIStruct)

@@ -252,7 +252,7 @@ Partial Public Class PERPAY
                Dim lintRecSize As Integer = Marshal.SizeOf(Me)
                ' The string is converted to ANSI bytes and read back field by field, so it is
                ' expected to hold one complete record as produced by AsString.
-               Dim myptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim myptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lintRecSize)))
                Dim lobjReturnStruct As PERPAY.M_ABT_ROLL_CODE.HPStruct = CType(Marshal.PtrToStructure(myptr, Me.GetType), PERPAY.M_ABT_ROLL_CODE.HPStruct)
                Marshal.FreeHGlobal(myptr)
                Return lobjReturnStruct
@@ -356,7 +356,7 @@ Partial Public Class PERPAY
          Friend Function FromString(ByVal str As String) As PERPAY.M_ABT_ROLL_CODE.QDBIStruct
             Try
                Dim lintRecSize As Integer = Marshal.SizeOf(Me)
-               Dim myptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim myptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lintRecSize)))
                Dim lobjReturnStruct As PERPAY.M_ABT_ROLL_CODE.QDBIStruct = CType(Marshal.PtrToStructure(myptr, Me.GetType), PERPAY.M_ABT_ROLL_CODE.QDBIStruct)
                Marshal.FreeHGlobal(myptr)
                Return lobjReturnStruct

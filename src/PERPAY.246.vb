@@ -257,7 +257,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi copies str as ANSI bytes plus a terminating null.
                     ' PtrToStructure then reads SizeOf bytes from that block, so str should be at
                     ' least 60 characters long.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim myA As HPStruct
                     myA = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -360,7 +360,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' As in HPStruct, PtrToStructure reads SizeOf bytes from the ANSI copy, so str
                     ' should be at least 73 characters long.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim myA As QDBIStruct
                     myA = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

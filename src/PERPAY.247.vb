@@ -60,7 +60,7 @@ Partial Public Class PERPAY
 					Dim structHandle As IntPtr
 					' str should hold at least one full record (GetSize characters), because
 					' PtrToStructure reads that many bytes from this ANSI copy.
-					structHandle = Marshal.StringToHGlobalAnsi(str)
+					structHandle = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 					Dim retStruct As HPStruct = DirectCast(Marshal.PtrToStructure(structHandle, Me.GetType), HPStruct)
 					Marshal.FreeHGlobal(structHandle)
 					FromString = retStruct
@@ -135,7 +135,7 @@ Partial Public Class PERPAY
 				Try
 					Dim structSize As Integer = Marshal.SizeOf(Me)
 					Dim structHandle As IntPtr
-					structHandle = Marshal.StringToHGlobalAnsi(str)
+					structHandle = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 					Dim retStruct As QDBIStruct = DirectCast(Marshal.PtrToStructure(structHandle, Me.GetType), QDBIStruct)
 					Marshal.FreeHGlobal(structHandle)
 					FromString = retStruct

@@ -252,7 +252,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim intSize As Integer = Marshal.SizeOf(Me)
-                    Dim strctbytes As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strctbytes As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     Dim strctresults As QDBIStruct = CType(Marshal.PtrToStructure(strctbytes, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(strctbytes)
                     Return strctresults
@@ -353,7 +353,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim intSize As Integer = Marshal.SizeOf(Me)
-                    Dim strctbytes As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strctbytes As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     Dim strctresults As HPStruct = CType(Marshal.PtrToStructure(strctbytes, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(strctbytes)
                     Return strctresults

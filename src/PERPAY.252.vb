@@ -88,7 +88,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim lSize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lSize)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim iStruct As HPStruct
                     If obj Is Nothing Then : iStruct = Nothing
@@ -215,7 +215,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim lSize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lSize)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim iStruct As QDBIStruct
                     If obj Is Nothing Then : iStruct = Nothing

@@ -71,7 +71,7 @@ Partial Public Class PERPAY
 
                     ' Copies the text as ANSI bytes plus a trailing null. This matches the
                     ' one-byte-per-Char layout that PtrToStructure reads back.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' Each Char array comes back at exactly its SizeConst length. The callers
                     ' rely on this when they build field strings with New String.
                     Dim tmpObj As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
@@ -173,7 +173,7 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
 
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim tmpObj As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return tmpObj

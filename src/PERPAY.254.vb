@@ -94,7 +94,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi copies the string as one byte per char plus a
                     ' terminating null. PtrToStructure then reads SizeOf(QDBIStruct) bytes, 69
                     ' here, so the input must be at least 69 characters long.
-                    Dim strptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim strptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     ' [GetType]() is the runtime type of Me, so the bytes are rebuilt in this same
                     ' layout.
                     Dim qdbi As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(strptr, [GetType]()), QDBIStruct)
@@ -419,7 +419,7 @@ Partial Public Structure M_COUNTRY_STATE
                     ' PtrToStructure then reads SizeOf(HPStruct) bytes, 54 here, from that buffer.
                     ' The input must therefore be at least 54 characters long. The fields come
                     ' back in a new structure and Me is not changed.
-                    Dim strptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim strptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     Dim hp As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(strptr, [GetType]()), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(strptr)
                     Return hp

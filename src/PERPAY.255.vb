@@ -43,7 +43,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim Size As Integer = Marshal.SizeOf(Me)
-                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     ' PtrToStructure returns Object. Option Strict Off lets it unbox to QDBIStruct
                     ' here without a cast.
                     Dim tmp As QDBIStruct = Marshal.PtrToStructure(strPtr, Me.GetType())
@@ -320,7 +320,7 @@ Partial Public Class PERPAY
                     ' Each character becomes one ANSI byte in the system code page. PtrToStructure
                     ' then reads the structure's full size from this buffer, so str is expected to
                     ' supply at least that many characters in field order.
-                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim tmp As HPStruct = Marshal.PtrToStructure(strPtr, Me.GetType())
                     Marshal.FreeHGlobal(strPtr)
                     Return tmp

@@ -15,7 +15,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim structSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     ' PtrToStructure copies the bytes into a new managed value, so the buffer can
                     ' be freed straight after without affecting the result.
                     Dim structobj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())

@@ -274,7 +274,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi copies the text and adds one terminating zero.
                     ' PtrToStructure then reads the full 134 bytes from that block, so the input
                     ' is expected to be at least 134 characters.
-                    l_tempPtr = Marshal.StringToHGlobalAnsi(str)
+                    l_tempPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Length)))
                     Dim l_temp As HPStruct
                     Dim l_tempObject As Object
                     ' Each ByValArray field is copied into a new managed array, so the result does
@@ -410,7 +410,7 @@ Partial Public Class PERPAY
                 Try
                     Dim l_tempPtr As IntPtr
                     Dim l_Length As Integer = Marshal.SizeOf(Me)
-                    l_tempPtr = Marshal.StringToHGlobalAnsi(str)
+                    l_tempPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Length)))
                     Dim l_temp As QDBIStruct
                     Dim l_tempObject As Object
                     l_tempObject = Marshal.PtrToStructure(l_tempPtr, Me.GetType())

@@ -422,7 +422,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per char plus a terminating null.
                     ' PtrToStructure then reads SizeOf(Me) bytes from that block, so str is
                     ' expected to hold a full 66-char record.
-                    Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructsize)))
 
                     FromString = CType(Marshal.PtrToStructure(pStruct, Me.GetType), HPStruct)
                     ' Freed only after PtrToStructure has copied the bytes into the returned

@@ -108,7 +108,7 @@ Partial Public Class PERPAY
                     Dim nLength As Integer
                     nLength = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Each character becomes one ANSI byte, followed by a terminating null.
-                    Dim pStr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pStr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nLength)))
                     ' Fields are filled from the buffer in declaration order, so the string
                     ' must follow the same byte layout that AsString produces.
                     Dim item As Object = Runtime.InteropServices.Marshal.PtrToStructure(pStr, Me.GetType)

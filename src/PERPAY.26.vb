@@ -80,7 +80,7 @@ Partial Public Class PERPAY
                     intStructSize = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI, one byte per character, which matches the
                     ' one-byte-per-character form that AsString produces.
-                    ptrStruct = Marshal.StringToHGlobalAnsi(str)
+                    ptrStruct = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructSize)))
 
                     ' PtrToStructure reads the full structure size from the buffer, so the input
                     ' is expected to be at least the record width. The result is a new value, and
@@ -149,7 +149,7 @@ Partial Public Class PERPAY
 
                     Dim intStructSize As Integer
                     intStructSize = Marshal.SizeOf(Me)
-                    Dim ptrStruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructSize)))
 
                     ' Like the QDBIStruct version, this reads the full HPStruct size from the ANSI
                     ' buffer and returns a new value.

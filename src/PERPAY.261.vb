@@ -193,7 +193,7 @@ Partial Public Class PERPAY
                     ' The input must be at least 104 characters long, the HP record width, because
                     ' PtrToStructure reads a full record from this buffer. Each character becomes
                     ' one ANSI byte, so characters outside the ANSI code page do not round-trip.
-                    Dim UniSrc As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim UniSrc As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
 
                     ' PtrToStructure builds a new boxed HPStruct from the buffer, and localstr is
                     ' that copy. The buffer is not referenced after this, so it can be freed on

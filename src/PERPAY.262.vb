@@ -62,7 +62,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim biSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim pstr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pstr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(biSize)))
                     Dim retVal As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(pstr, Me.GetType), QDBIStruct)
 
                     ' PtrToStructure has already copied the fields into retVal, so the buffer can

@@ -289,7 +289,7 @@ Partial Public Class PERPAY
                     Marshal.SizeOf(Me)
                     ' The string is copied as ANSI text, one byte per character under a
                     ' single-byte code page, which matches the one-byte Char columns.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' Only the first 390 bytes at the pointer are read into the fields; any text
                     ' in str beyond that is ignored.
                     Dim ret As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)

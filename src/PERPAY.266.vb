@@ -276,7 +276,7 @@ Partial Public Class PERPAY
 
                     ' PtrToStructure reads SizeOf(Me) bytes from this buffer, so str is expected
                     ' to carry at least a full record of characters.
-                    Dim fromBuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim fromBuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(numBytes)))
 
                     Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(fromBuffer, Me.GetType())
 
@@ -393,7 +393,7 @@ Partial Public Class PERPAY
                 Try
                     Dim numBytes As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
-                    Dim fromBuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim fromBuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(numBytes)))
 
                     Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(fromBuffer, Me.GetType())
 

@@ -80,7 +80,7 @@ Partial Public Class PERPAY
                ' The string is copied as ANSI bytes and read back as a record of SizeOf(Me) bytes,
                ' so its characters must line up with the field offsets. Me supplies only the type
                ' and size; the result is a new record.
-               Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+               Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                Dim ret As M_DICTIONARY.HPStruct = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                Return ret

@@ -69,7 +69,7 @@ Partial Public Class PERPAY
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes and read back in field declaration
                     ' order, so it should hold a full record in the same layout AsString produces.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim internalStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
 

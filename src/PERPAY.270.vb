@@ -147,7 +147,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi encodes str with the system ANSI code page and adds
                     ' a terminating zero. PtrToStructure then reads Marshal.SizeOf bytes (254)
                     ' whatever the length of str, so str must hold a whole record.
-                    pointer = Marshal.StringToHGlobalAnsi(str)
+                    pointer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(szBuf)))
                     obj1 = Marshal.PtrToStructure(pointer, Me.GetType())
                     If obj1 Is Nothing Then
                         hpstructTemp = New HPStruct()

@@ -92,7 +92,7 @@ Partial Public Class PERPAY
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character, matching the one-byte
                     ' chars that AsString produces.
-                    Dim pint As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pint As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim qAny As Object = Marshal.PtrToStructure(pint, Me.GetType())
                     Dim q As QDBIStruct = If(qAny Is Nothing, New QDBIStruct(), DirectCast(qAny, QDBIStruct))
                     ' PtrToStructure has already copied the bytes into new managed arrays, so the

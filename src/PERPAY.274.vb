@@ -216,7 +216,7 @@ Partial Public Class PERPAY
                     ' str.Length bytes plus a terminating zero. PtrToStructure then reads exactly
                     ' SizeOf(Me) bytes from that copy, so the text is expected to hold at least
                     ' 416 characters, one per byte, in the form AsString produces.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)  'Alloc Unmanaged memory to hold the structure ,copy Byte to structure,get structure from pointer
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))  'Alloc Unmanaged memory to hold the structure ,copy Byte to structure,get structure from pointer
                     ' The parsed record comes back as a new HPStruct. Me supplies only its type
                     ' and is left unchanged, so callers must take the return value.
                     Dim oStruct As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.[GetType]()), HPStruct)

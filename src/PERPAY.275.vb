@@ -63,7 +63,7 @@ Partial Public Class PERPAY
                     Dim iRecLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim tmpIntPtr As IntPtr
 
-                    tmpIntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    tmpIntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iRecLen)))
                     FromString = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(tmpIntPtr, Me.GetType()), QDBIStruct)
                     ' PtrToStructure has already copied the data into the returned value, so the
                     ' buffer is no longer needed.

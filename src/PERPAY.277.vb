@@ -108,7 +108,7 @@ Partial Public Class PERPAY
                     ' The string is copied as ANSI, one byte per character plus a terminator.
                     ' PtrToStructure then reads only the first 54 bytes, so str is expected to
                     ' hold a full record, and characters past 54 are ignored.
-                    Dim myIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim myIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MemSize)))
                     Dim tmpData As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(myIntPtr, Me.GetType()), HPStruct)
                     FromString = tmpData
                     ' This memory is freed only after PtrToStructure has copied it into new
@@ -222,7 +222,7 @@ Partial Public Class PERPAY
                     Dim MemSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Only the first 67 bytes of the ANSI copy are read, so str is expected to
                     ' hold a full record, and later characters are ignored.
-                    Dim myIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim myIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MemSize)))
                     Dim tmpData As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(myIntPtr, Me.GetType()), QDBIStruct)
                     FromString = tmpData
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)

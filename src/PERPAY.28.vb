@@ -147,7 +147,7 @@ Partial Public Class PERPAY
                     ' The text is converted to ANSI with the system code page, one byte per
                     ' character. PtrToStructure then reads Marshal.SizeOf bytes from the
                     ' start, so the text should hold at least 199 characters.
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
 
                     ' The char arrays are copied into managed memory here, which is why the
                     ' unmanaged buffer can be released on the next line.

@@ -390,7 +390,7 @@ Partial Public Class PERPAY
                     ' zero, and PtrToStructure below reads the full structure size from this
                     ' buffer, so str is expected to carry the whole 194-character record. A
                     ' Nothing string gives IntPtr.Zero here.
-                    Dim buffer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NumBytes)))
                     Dim itm = Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType())
                     ' PtrToStructure returns Nothing for IntPtr.Zero, and that becomes a default
                     ' HPStruct with every Char array left as Nothing. Otherwise the unboxed copy

@@ -126,7 +126,7 @@ Partial Public Class PERPAY
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim Count As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
-                    Dim ptrStruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' PtrToStructure reads the full structure size from the ANSI copy, so str is
                     ' expected to hold at least that many characters. Characters not in the ANSI
                     ' code page may arrive replaced.

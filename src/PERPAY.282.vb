@@ -185,7 +185,7 @@ Partial Public Class PERPAY
                     ' The string is converted to ANSI bytes plus a terminating null, and
                     ' PtrToStructure reads a full layout's worth from the start, so str is
                     ' expected to hold at least 54 characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tmpObj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     ' Falls back to an empty structure when no object comes back.
                     Dim record As M_EXP_TYPE.HPStruct =
@@ -310,7 +310,7 @@ Partial Public Class PERPAY
 
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tmpObj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim record As M_EXP_TYPE.QDBIStruct =
                         If((tmpObj Is Nothing), New M_EXP_TYPE.QDBIStruct(), CType(tmpObj, M_EXP_TYPE.QDBIStruct))

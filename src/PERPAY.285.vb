@@ -132,7 +132,7 @@ Partial Public Class PERPAY
                     Dim myLen As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating null,
                     ' matching the one-byte-per-character layout of the record.
-                    Dim myPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
                     Dim myResult As HPStruct = CType(Marshal.PtrToStructure(myPtr, Me.GetType), HPStruct)
                     ' PtrToStructure has already copied the fields into new managed arrays, so
                     ' freeing the block here leaves myResult intact.

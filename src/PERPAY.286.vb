@@ -17,7 +17,7 @@ Partial Public Class PERPAY
 				Try
 					Dim structSize As Integer = Marshal.SizeOf(Me)
 
-					Dim strPoint As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim strPoint As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 
 					' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI buffer, so str
 					' is expected to hold the full 69-character record.
@@ -359,7 +359,7 @@ Partial Public Class PERPAY
 				Try
 					Dim structSize As Integer = Marshal.SizeOf(Me)
 
-					Dim strPoint As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim strPoint As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 
 					' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI buffer, so str
 					' is expected to hold the full 56-character record.

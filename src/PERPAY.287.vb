@@ -43,7 +43,7 @@ Partial Public Class PERPAY
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads Marshal.SizeOf bytes from this ANSI copy, so the input
                     ' is expected to be a string as long as AsString returns.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     retVal = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                 Catch ex As Exception

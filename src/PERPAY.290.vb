@@ -144,7 +144,7 @@ Partial Public Class PERPAY
                     Marshal.SizeOf(Me)
                     ' PtrToStructure reads the whole 256-byte record from this buffer, so the
                     ' input is expected to be at least one full record long.
-                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' The result is a new structure, and the instance this is called on is left
                     ' unchanged.
                     Dim retObj As Object = Marshal.PtrToStructure(Ptr, Me.GetType())

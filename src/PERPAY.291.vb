@@ -19,7 +19,7 @@ Partial Public Class PERPAY
                     Dim tqdbi As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads the full size of this layout from the ANSI copy, so str
                     ' must be at least that many characters long.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tqdbi)))
                     Dim retval As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim m_qdbi As QDBIStruct = CType(retval, QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -367,7 +367,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero,
                     ' and PtrToStructure then reads SizeOf(HPStruct) bytes, 56 here. So str must
                     ' hold at least 56 characters. Characters beyond 56 are ignored.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tqdbi)))
                     Dim retval As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim m_hp As HPStruct = CType(retval, HPStruct)
                     ' The buffer is freed only after PtrToStructure has copied its bytes into the
@@ -476,7 +476,7 @@ Partial Public Class PERPAY
                     Dim tqdbi As Integer = Marshal.SizeOf(Me)
                     ' As in the HP layout, PtrToStructure reads SizeOf(QDBIStruct) bytes, 69 here,
                     ' so str must hold at least 69 characters. Characters beyond 69 are ignored.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tqdbi)))
                     Dim retval As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim m_qdbi As QDBIStruct = CType(retval, QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

@@ -64,7 +64,7 @@ Partial Public Class PERPAY
           ' PtrToStructure reads a full record's worth of bytes from this buffer. The string
           ' should therefore hold at least that many characters, because the ANSI copy adds only
           ' one terminating zero byte.
-          Dim ip As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+          Dim ip As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
           ' This builds and returns a new record from the string. Me supplies only the type and is
           ' left unchanged.
           Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ip, Me.[GetType]())
@@ -156,7 +156,7 @@ Partial Public Class PERPAY
       Friend Function FromString(ByVal str As String) As QDBIStruct
         Try
           Dim strsz As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(Me)
-          Dim ip As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+          Dim ip As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
           Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ip, Me.[GetType]())
           Dim retval As QDBIStruct = If(obj Is Nothing, New QDBIStruct(), CType(obj, QDBIStruct))
           System.Runtime.InteropServices.Marshal.FreeHGlobal(ip)

@@ -108,7 +108,7 @@ Partial Public Class PERPAY
                     ' reads SizeOf bytes from that copy. So str is expected to hold a full
                     ' 56-character record. The unmanaged copy is freed right after the structure
                     ' is read out.
-                    Dim ptrdummy As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrdummy As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
                     Dim ret As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptrdummy, Me.GetType()), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrdummy)
                     Return ret
@@ -190,7 +190,7 @@ Partial Public Class PERPAY
                     Dim myLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' PtrToStructure reads SizeOf bytes from the ANSI copy, so str is expected to
                     ' hold a full 69-character record.
-                    Dim ptrdummy As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrdummy As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
                     Dim ret As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptrdummy, Me.GetType()), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrdummy)
                     Return ret

@@ -129,7 +129,7 @@ Partial Public Class PERPAY
                     ' str must be at least as long as the record (64 here). PtrToStructure reads
                     ' SizeOf bytes from a buffer that holds only the string's characters plus a
                     ' terminator.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim dt As HPStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return dt
@@ -220,7 +220,7 @@ Partial Public Class PERPAY
                     Dim sz As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' str must hold at least 77 characters for the same reason as in the HP
                     ' reader.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim dt As QDBIStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return dt

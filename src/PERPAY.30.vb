@@ -266,7 +266,7 @@ Partial Public Class PERPAY
                     Dim Size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Each character becomes one byte through the system ANSI code page, which
                     ' matches the one-byte Char fields.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim rVal As EMP_ACH_DISTRIBUTION.HPStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), EMP_ACH_DISTRIBUTION.HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return rVal
@@ -395,7 +395,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As EMP_ACH_DISTRIBUTION.QDBIStruct
                 Try
                     Dim Size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim rVal As EMP_ACH_DISTRIBUTION.QDBIStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), EMP_ACH_DISTRIBUTION.QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return rVal

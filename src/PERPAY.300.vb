@@ -168,7 +168,7 @@ Implements IMasterfileRetriever
                     structSize = Marshal.SizeOf(Me)							                'Get fixed length size of structure data
                     ' Converts str to ANSI bytes, one per character, plus a trailing null. A
                     ' 238-character line gives 239 bytes.
-                    ptr = Marshal.StringToHGlobalAnsi(str)					                'Allocate the physical memory Locator pointer for string data
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))					                'Allocate the physical memory Locator pointer for string data
                     ' Reads exactly the structure's size from the start of the buffer, so
                     ' characters past 238 are ignored. str is expected to hold a full
                     ' 238-character record.

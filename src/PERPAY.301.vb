@@ -135,7 +135,7 @@ Partial Public Class PERPAY
                     size = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI, one byte per character, in the current code
                     ' page.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     result = CType(Marshal.PtrToStructure(ptr, Me.[GetType]), HPStruct)
 
                     ' PtrToStructure has already copied the bytes into managed arrays, so the
@@ -252,7 +252,7 @@ Partial Public Class PERPAY
 
                     size = Marshal.SizeOf(Me)
                     ' As with the HP layout, the input should be at least 67 characters long.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     result = CType(Marshal.PtrToStructure(ptr, Me.[GetType]), QDBIStruct)
 
                     Marshal.FreeHGlobal(ptr)

@@ -43,7 +43,7 @@ Partial Public Structure M_LIST_MASTER : Implements IMasterfileRetriever
       Try
 
         Dim thisSize As Integer = Marshal.SizeOf(Me)
-        Dim BytePointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+        Dim BytePointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(thisSize)))
         ' The result is a new value; Me is not written.
         Dim result As HPStruct = CType(Marshal.PtrToStructure(BytePointer, Me.GetType), HPStruct)
         Marshal.FreeHGlobal(BytePointer)
@@ -308,7 +308,7 @@ Partial Public Structure M_LIST_MASTER : Implements IMasterfileRetriever
       Try
 
         Dim thisSize As Integer = Marshal.SizeOf(Me)
-        Dim BytePointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+        Dim BytePointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(thisSize)))
         Dim result As QDBIStruct = CType(Marshal.PtrToStructure(BytePointer, Me.GetType), QDBIStruct)
         Marshal.FreeHGlobal(BytePointer)
         FromString = result

@@ -61,7 +61,7 @@ Partial Public Class PERPAY
                     ' The string is copied to unmanaged memory as ANSI bytes, and the
                     ' structure is read straight from that copy. For every field to come from
                     ' the input, str must hold at least the full 88-character record.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim strret As HPStruct = If(result Is Nothing, New HPStruct, CType(result, HPStruct))
                     Marshal.FreeHGlobal(ptr)
@@ -163,7 +163,7 @@ Partial Public Class PERPAY
 
                     ' As in the HP reader, str must hold at least the 101 characters of the
                     ' QDBI record for every field to come from the input.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim strret As QDBIStruct = If(result Is Nothing, New QDBIStruct, CType(result, QDBIStruct))
                     Marshal.FreeHGlobal(ptr)

@@ -94,7 +94,7 @@ Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
                 Dim pDataInUnmanagedMemory As IntPtr
                 ' The string is converted to the system ANSI code page and a terminating null is
                 ' added. Each character becomes one byte in this buffer.
-                pDataInUnmanagedMemory = Marshal.StringToHGlobalAnsi(str)
+                pDataInUnmanagedMemory = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 
                 Dim temp As HPStruct
 
@@ -201,7 +201,7 @@ Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
                 ' Convert your structure to an unmanaged byte Array
                 Dim pDataInUnmanagedMemory As IntPtr
-                pDataInUnmanagedMemory = Marshal.StringToHGlobalAnsi(str)
+                pDataInUnmanagedMemory = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 
                 Dim temp As QDBIStruct
 

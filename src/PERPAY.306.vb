@@ -23,7 +23,7 @@ Partial Public Class PERPAY
                     ' PtrToStructure reads Marshal.SizeOf(Me) bytes from this ANSI copy, one byte
                     ' per character, so str must hold at least that many characters for every
                     ' field to be taken from the record.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
 
                     Dim ans As M_MEDICAL.HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     ' The buffer is freed only after PtrToStructure has copied every char array
@@ -116,7 +116,7 @@ Partial Public Class PERPAY
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
 
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
 
                     Dim ans As M_MEDICAL.QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -238,7 +238,7 @@ Partial Public Class PERPAY
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
 
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
 
                     Dim ans As M_ODOMETER.HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)

@@ -74,7 +74,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' After ANSI conversion, PtrToStructure reads Marshal.SizeOf(Me) bytes, so str
                     ' should hold a full 39-character record. Characters beyond that are ignored.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim buffer As QDBIStruct
                     buffer = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

@@ -62,7 +62,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim myStructureSize As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myStructureSize)))
 
                     Dim myAns As QDBIStruct = DirectCast(Marshal.PtrToStructure(i, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(i)

@@ -52,7 +52,7 @@ Partial Public Class PERPAY
       Friend Function FromString(ByVal str As String) As HPStruct
         Try
           Dim StructSize As Integer = Marshal.SizeOf(Of HPStruct)(Me)
-          Dim unmanagedPointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim unmanagedPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
           ' PtrToStructure reads a full record width from the ANSI copy of str, so str is expected
           ' to hold a complete record.
           Dim retStruct As Object = Marshal.PtrToStructure(unmanagedPointer, Me.GetType)
@@ -136,7 +136,7 @@ Partial Public Class PERPAY
       Friend Function FromString(ByVal str As String) As QDBIStruct
         Try
           Dim StructSize As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
-          Dim unmanagedPointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim unmanagedPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
           Dim retStruct As Object = Marshal.PtrToStructure(unmanagedPointer, Me.GetType)
           Dim returnReadObject = If(retStruct Is Nothing, CType(New QDBIStruct(), QDBIStruct), CType(retStruct, QDBIStruct))
           Marshal.FreeHGlobal(unmanagedPointer)

@@ -311,7 +311,7 @@ Partial Public Class PERPAY
                     ' The string is copied as one ANSI byte per character and the fields are read
                     ' at fixed offsets in declaration order. For example, HP ExrSsn starts at
                     ' offset 15 (4 + 2 + 9) and QDBI ExrSsn at offset 7 (4 + 3).
-                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim retStruct As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(i, Me.GetType()), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(i)
                     Return retStruct
@@ -394,7 +394,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim sz As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim retStruct As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(i, Me.GetType()), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(i)
                     Return retStruct

@@ -46,7 +46,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character plus a trailing null. The
                     ' text must come from AsString and be at least sz characters long, because
                     ' PtrToStructure reads exactly sz bytes from it.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim o As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     sNewHP = DirectCast(o, HPStruct)
                     ' PtrToStructure has already copied the fields into a new value, so the buffer

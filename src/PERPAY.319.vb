@@ -34,7 +34,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string must hold at least as many characters as the marshaled record,
                     ' because PtrToStructure reads that many bytes from the ANSI copy.
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim s As QDBIStruct = CType(Marshal.PtrToStructure(i, [GetType]()), QDBIStruct)
                     ' The returned structure already holds its own copy of the fields, so the
                     ' buffer can be freed here.

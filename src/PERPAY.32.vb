@@ -76,7 +76,7 @@ Partial Public Class PERPAY
                     Dim iNow As IntPtr
                     ' The ANSI copy gives one byte per character. PtrToStructure then reads a full
                     ' record width from it, so str should hold at least 70 characters.
-                    iNow = Marshal.StringToHGlobalAnsi(str)
+                    iNow = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     Dim pStr As Object
                     pStr = Marshal.PtrToStructure(iNow, Me.GetType)
                     Dim ss As HPStruct
@@ -194,7 +194,7 @@ Partial Public Class PERPAY
                     Dim iNow As IntPtr
                     ' PtrToStructure reads the full record width from this copy, so str should
                     ' hold at least 71 characters.
-                    iNow = Marshal.StringToHGlobalAnsi(str)
+                    iNow = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     Dim pStr As Object
                     pStr = Marshal.PtrToStructure(iNow, Me.GetType)
                     Dim ss As QDBIStruct

@@ -225,7 +225,7 @@ Partial Public Class PERPAY
                     Dim DIASsize As Integer = Marshal.SizeOf(Me)
 
                     '---------allocate unmanaged memory
-                    Dim mystr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim mystr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DIASsize)))
 
                     '---------copy from unmanaged memory to structure
                     Dim retval As HPStruct = (CType(Marshal.PtrToStructure(mystr, Me.GetType), HPStruct))

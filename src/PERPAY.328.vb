@@ -113,7 +113,7 @@ Partial Public Class PERPAY
 					Dim size As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' The string is converted to ANSI bytes, one per character, so characters
 					' outside the ANSI code page do not come back as written.
-					Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
 					' If the marshaller yields Nothing, the result is a default structure whose
 					' arrays are all Nothing.
@@ -270,7 +270,7 @@ Partial Public Class PERPAY
 			Friend Function FromString(ByVal str As String) As QDBIStruct
 				Try
 					Dim size As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-					Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
 					Dim tmp As QDBIStruct = If(obj Is Nothing, Nothing, CType(obj, QDBIStruct))
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)

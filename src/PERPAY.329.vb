@@ -316,7 +316,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As M_PAY_CODE.HPStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim item As HPStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType()), M_PAY_CODE.HPStruct)
                     ' PtrToStructure has copied the data into item, so the unmanaged copy is no
                     ' longer needed.
@@ -436,7 +436,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As M_PAY_CODE.QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim item As QDBIStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType()), M_PAY_CODE.QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return item

@@ -213,7 +213,7 @@ Partial Public Class PERPAY
                     ' adds a terminating null. PtrToStructure then reads the full layout size from
                     ' that buffer, so str is expected to hold at least 54 characters here, one
                     ' byte each.
-                    ps = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ps = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nBytes)))
                     Dim tmpStruct As HPStruct
                     tmpStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(ps, Me.GetType())
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ps)
@@ -327,7 +327,7 @@ Partial Public Class PERPAY
                     Dim ps As IntPtr ' pointer to a structure
                     ' As for the HP layout, str is expected to hold at least the full 67
                     ' characters, one byte each.
-                    ps = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ps = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nBytes)))
                     Dim tmpStruct As QDBIStruct
                     tmpStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(ps, Me.GetType())
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ps)

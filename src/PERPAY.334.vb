@@ -77,7 +77,7 @@ Partial Public Class PERPAY
                     ' for single-byte code pages, and a terminating zero is appended.
                     ' PtrToStructure below reads SizeOf bytes from this block, so str must hold at
                     ' least that many characters (318).
-                    Dim iPtr2 As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr2 As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLength)))
                     ' Me supplies only the type here. The fields are read into a new value, and Me
                     ' is left unchanged.
                     Dim retval As PERPAY.M_PAY_NAME.HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(iPtr2, Me.GetType), PERPAY.M_PAY_NAME.HPStruct)

@@ -457,7 +457,7 @@ Partial Public Class PERPAY
 
 					' The string is converted to ANSI, one byte per character for single-byte code
 					' pages, matching the one-byte Char fields.
-					Dim brr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim brr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ISize)))
 
 					' PtrToStructure copies each fixed-size array into new managed arrays, so the
 					' result does not depend on the unmanaged buffer.

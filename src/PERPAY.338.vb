@@ -389,7 +389,7 @@ Partial Public Class PERPAY
                     ' This matches the one-byte-per-character marshalling of the Char fields. The
                     ' input is expected to be the complete record text, because PtrToStructure
                     ' then reads SizeOf(Me) bytes from the start of this buffer.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     ' Me.GetType is HPStruct, so the text is split into fields by the same
                     ' SizeConst widths that AsString writes with. The fields are filled in
                     ' declaration order.

@@ -233,7 +233,7 @@ Partial Public Class PERPAY
 
                     ' Each character becomes one byte in the system ANSI code page. Characters
                     ' outside that code page are replaced, so they do not come back unchanged.
-                    Ptr = Marshal.StringToHGlobalAnsi(str)
+                    Ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 
                     MyName = CType(Marshal.PtrToStructure(Ptr, Me.GetType()), QDBIStruct)
 

@@ -60,7 +60,7 @@ Partial Public Class PERPAY
                 Try
                     Dim iStructSize As Integer
                     iStructSize = Marshal.SizeOf(Me)
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructSize)))
                     Dim o As Object = Marshal.PtrToStructure(buffer, Me.GetType)
                     Dim retVal As HPStruct = If(o Is Nothing, New HPStruct, DirectCast(o, HPStruct))
                     Marshal.FreeHGlobal(buffer)
@@ -150,7 +150,7 @@ Partial Public Class PERPAY
                     Dim iStructSize As Integer
                     iStructSize = Marshal.SizeOf(Me)
 
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructSize)))
 
                     Dim o As Object = Marshal.PtrToStructure(buffer, Me.GetType)
 

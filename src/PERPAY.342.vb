@@ -151,7 +151,7 @@ Partial Public Class PERPAY
           Dim TmpSize As Integer = Marshal.SizeOf(Me)
           ' The ANSI copy holds Len(str) bytes plus a terminating null, while PtrToStructure reads
           ' the full record width, so str is expected to be at least 414 characters.
-          Dim ptr2 As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim ptr2 As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(TmpSize)))
           Dim D2 = Marshal.PtrToStructure(ptr2, Me.GetType)
           ' A Nothing string gives IntPtr.Zero, for which PtrToStructure returns Nothing. The
           ' result is then a default record whose arrays are all Nothing.

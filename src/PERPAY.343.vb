@@ -231,7 +231,7 @@ Partial Public Class PERPAY
                     ' The text is converted to ANSI with a terminating null. The fields are filled
                     ' from the first record-length bytes, so str is expected to hold one full
                     ' record.
-                    Dim tmppointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim tmppointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tmpSize)))
                     Dim tmp As QDBIStruct = CType(Marshal.PtrToStructure(tmppointer, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(tmppointer)
                     Return tmp

@@ -50,7 +50,7 @@ Partial Public Class PERPAY
                     ' The string is converted with the system ANSI code page and gets a
                     ' terminating null. PtrToStructure then reads a full record, so the string is
                     ' expected to hold at least the record length.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' Only the type of Me is used here; its field values play no part in the
                     ' result.
                     Dim o As Object = Marshal.PtrToStructure(ptr, Me.GetType)
@@ -135,7 +135,7 @@ Partial Public Class PERPAY
                 Dim mSt As QDBIStruct
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim o As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim pmSt As QDBIStruct = CType(o, QDBIStruct)
                     mSt = pmSt

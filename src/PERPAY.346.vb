@@ -100,7 +100,7 @@ Partial Public Class PERPAY
                     ' one-byte-per-character strings that ByteArrayToString produces. Bytes
                     ' above 127 only come back unchanged when the code page Chr used matches
                     ' the system ANSI code page.
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tSize)))
 
 
                     obj = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
@@ -226,7 +226,7 @@ Partial Public Class PERPAY
 
                     tSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tSize)))
 
 
                     obj = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)

@@ -73,7 +73,7 @@ Partial Public Class PERPAY
                     Marshal.SizeOf(Me)
                     ' The string is converted to the system ANSI code page before its bytes are
                     ' read into the fields.
-                    pnt = Marshal.StringToHGlobalAnsi(str)
+                    pnt = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim temp As HPStruct = CType(Marshal.PtrToStructure(pnt, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(pnt)
                     Return temp
@@ -168,7 +168,7 @@ Partial Public Class PERPAY
                     Dim pnt As IntPtr
 
                     Marshal.SizeOf(Me)
-                    pnt = Marshal.StringToHGlobalAnsi(str)
+                    pnt = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim temp As QDBIStruct = CType(Marshal.PtrToStructure(pnt, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(pnt)
                     Return temp

@@ -186,7 +186,7 @@ Partial Public Class PERPAY
                     arrSize = Marshal.SizeOf(Me)
                     ' Converts the string to ANSI bytes with a trailing null, which matches the
                     ' one-byte-per-character layout that PtrToStructure reads.
-                    intptr = Marshal.StringToHGlobalAnsi(str)
+                    intptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arrSize)))
                     ' PtrToStructure reads a full record width of 374 bytes from the buffer.
                     obj = Marshal.PtrToStructure(intptr, Me.GetType)
                     ' If no object comes back, a default HPStruct is returned, and its Char arrays

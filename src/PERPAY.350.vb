@@ -239,7 +239,7 @@ Partial Public Class PERPAY
                     ' terminating null, so a 332-character string becomes 333 bytes. The string
                     ' should be at least the record width, because only the first SizeOf(Me) bytes
                     ' are read and anything after them is ignored.
-                    Dim pBuff As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pBuff As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     ' Marshal string to structure.
                     retVal = System.Runtime.InteropServices.Marshal.PtrToStructure(pBuff, Me.GetType())
                     ' PtrToStructure has already copied the bytes into managed arrays in retVal,

@@ -250,7 +250,7 @@ Partial Public Class PERPAY
 
                     ' The text is converted to one byte per character through the ANSI code
                     ' page. A trailing null is added and never read for a full-width record.
-                    p = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    p = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intValue)))
                     ' PtrToStructure copies every field into new managed Char arrays of the
                     ' declared widths. After this call the result no longer depends on the
                     ' unmanaged buffer.

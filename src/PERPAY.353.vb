@@ -75,7 +75,7 @@ Partial Public Class PERPAY
 
                     ' The string is copied as ANSI, one byte per character, to match the one-byte
                     ' Char fields of the layout.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
                     ' PtrToStructure reads Marshal.SizeOf(HPStruct) bytes from the copied text, so
                     ' str should hold at least 78 characters, one per byte, in field order.
@@ -202,7 +202,7 @@ Partial Public Class PERPAY
                     'get the number of bytes in the struct.
                     i = Marshal.SizeOf(Me)
 
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
                     ' Same rule as the HP layout: str should hold at least 91 characters, one per
                     ' byte, in QDBI field order.

@@ -61,7 +61,7 @@ Partial Public Class PERPAY
                     Dim myStructSize As Integer = Marshal.SizeOf(Me)
                     ' The string is copied out as ANSI bytes and the structure is read from that
                     ' buffer, so str should hold at least a full 54-character record.
-                    Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myStructSize)))
                     ' PtrToStructure returns a boxed copy; the CType below unboxes it into the
                     ' result.
                     Dim theObject As Object = Marshal.PtrToStructure(pStruct, Me.GetType)
@@ -155,7 +155,7 @@ Partial Public Class PERPAY
                     Dim myStructSize As Integer = Marshal.SizeOf(Me)
                     ' The string is copied out as ANSI bytes and the structure is read from that
                     ' buffer, so str should hold at least a full 67-character record.
-                    Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myStructSize)))
                     Dim theObject As Object = Marshal.PtrToStructure(pStruct, Me.GetType)
                     theStruct = CType(theObject, QDBIStruct)
                     Marshal.FreeHGlobal(pStruct)

@@ -70,7 +70,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As PERPAY.M_REPORT_CODE.HPStruct
                 Try
                     Dim iDataSize As Integer = Marshal.SizeOf(Me)
-                    Dim pDataBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pDataBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iDataSize)))
                     ' PtrToStructure reads Marshal.SizeOf bytes (54 here) from the ANSI copy
                     ' of str, so str must supply at least that many characters. Only the
                     ' leading 54 are mapped, and anything after them is ignored.
@@ -167,7 +167,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As PERPAY.M_REPORT_CODE.QDBIStruct
                 Try
                     Dim iDataSize As Integer = Marshal.SizeOf(Me)
-                    Dim pDataBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pDataBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iDataSize)))
                     ' Same as the HP read, but 67 bytes are taken from the start of str.
                     Dim Result As QDBIStruct = CType(Marshal.PtrToStructure(pDataBuffer, Me.GetType()), QDBIStruct)
 

@@ -182,7 +182,7 @@ Partial Public Class PERPAY
                     ' str should hold a full 72-character record. StringToHGlobalAnsi converts it
                     ' through the ANSI code page, and PtrToStructure then reads the record width
                     ' in bytes from that buffer.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(sptrstr)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(sptrstr Is Nothing, sptrstr, sptrstr.PadRight(num1)))
                     objectvar = Marshal.PtrToStructure(ptr, Me.GetType)
                     Result = If(objectvar Is Nothing, New QDBIStruct, CType(objectvar, QDBIStruct))
                     Marshal.FreeHGlobal(ptr)
@@ -273,7 +273,7 @@ Partial Public Class PERPAY
                     sptrstr = str
                     ' str should hold a full 60-character record. It is converted through the ANSI
                     ' code page before PtrToStructure reads it.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(sptrstr)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(sptrstr Is Nothing, sptrstr, sptrstr.PadRight(num1)))
                     objectvar = Marshal.PtrToStructure(ptr, Me.GetType)
                     Result = If(objectvar Is Nothing, New HPStruct, CType(objectvar, HPStruct))
                     Marshal.FreeHGlobal(ptr)

@@ -110,7 +110,7 @@ Partial Public Class PERPAY
                     ' terminating zero byte. PtrToStructure then reads the full record length from
                     ' that buffer, so str must hold at least 54 single-byte characters for this
                     ' layout.
-                    Dim mem As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim mem As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     Dim NewData As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(mem, Me.GetType), HPStruct)
 
                     ' PtrToStructure has already copied the bytes into managed arrays, so the
@@ -288,7 +288,7 @@ Partial Public Class PERPAY
                     Dim structSize = System.Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(Me)
                     ' The same rule applies as for the MPE layout, but this record is 67 bytes, so
                     ' str must hold at least 67 single-byte characters.
-                    Dim mem As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim mem As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     Dim NewData As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(mem, Me.GetType), QDBIStruct)
 
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(mem)

@@ -73,7 +73,7 @@ Partial Public Class PERPAY
                     ' The text is converted to ANSI, and the structure is read as SizeOf(Me) bytes
                     ' from the start of that buffer, so the string is expected to carry the whole
                     ' record in field order.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strSize)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     ' A Nothing result gives an all-default structure instead of failing on the
                     ' cast.
@@ -176,7 +176,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim strSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strSize)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim retStruct As QDBIStruct = If(obj Is Nothing, New QDBIStruct(), CType(obj, QDBIStruct))
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)

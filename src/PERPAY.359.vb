@@ -239,7 +239,7 @@ Partial Public Class PERPAY
                     ' The string is copied to ANSI bytes and PtrToStructure reads a full record
                     ' from them, so str is expected to hold at least the whole record length for
                     ' its format.
-                    Dim hMem As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim hMem As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bufferSize)))
                     FromString = CType(Marshal.PtrToStructure(hMem, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(hMem)
                 Catch ex As Exception
@@ -325,7 +325,7 @@ Partial Public Class PERPAY
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim bufferSize As Integer = Marshal.SizeOf(Me)
-                    Dim hMem As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim hMem As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bufferSize)))
                     FromString = CType(Marshal.PtrToStructure(hMem, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(hMem)
                 Catch ex As Exception

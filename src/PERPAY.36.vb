@@ -248,7 +248,7 @@ Partial Public Class PERPAY
 
                     Dim size As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
                     ' Each character becomes one ANSI byte, followed by a terminating zero byte.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' PtrToStructure reads a full record's worth of bytes from the buffer whatever
                     ' the string length, so callers should pass text at least as long as the
                     ' record. The result is a new value: Me only supplies the type and is not

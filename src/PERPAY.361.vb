@@ -227,7 +227,7 @@ Partial Public Class PERPAY
                     ' PtrToStructure then reads the full record width, 196 bytes, from that
                     ' buffer. So str must be at least that long, and any binary COMP bytes in
                     ' it must be chars that the code page maps back to the same byte values.
-                    Dim pMyByteArray As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pMyByteArray As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     FromString = CType(Marshal.PtrToStructure(pMyByteArray, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(pMyByteArray)
 

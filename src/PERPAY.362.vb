@@ -138,7 +138,7 @@ Partial Public Class PERPAY
                ' str must hold at least the record length in characters, because PtrToStructure
                ' reads that many bytes from this copy whatever the string's length. The copy is
                ' ANSI, one byte per character plus a terminating zero.
-               Dim PSTemp As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim PSTemp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tCount)))
                ' The result is a new value; Me only supplies the type and size and is left
                ' unchanged.
                Dim rData As QDBIStruct = CType(Marshal.PtrToStructure(PSTemp, Me.GetType()), QDBIStruct)

@@ -255,7 +255,7 @@ Partial Public Class PERPAY
                     ' str must hold at least the full record (174 characters for HPStruct),
                     ' because PtrToStructure reads SizeOf(Me) bytes from this buffer whatever the
                     ' string length is.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(psize)))
                     Dim ret As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     ' A null result from PtrToStructure becomes a default HPStruct, whose arrays
                     ' are Nothing.

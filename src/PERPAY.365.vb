@@ -167,7 +167,7 @@ Partial Public Class PERPAY
                     Dim sizevar As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts each character to the current ANSI code
                     ' page and adds one terminating null byte.
-                    Dim buff As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim buff As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizevar)))
                     ' PtrToStructure reads SizeOf(Me) bytes from the buffer, so str is
                     ' expected to hold at least a full record of that many characters.
                     Dim obj As Object = Runtime.InteropServices.Marshal.PtrToStructure(buff, Me.GetType)

@@ -46,7 +46,7 @@ Partial Public Class PERPAY
           Dim intStructSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
           ' The string is converted to ANSI and PtrToStructure reads the full structure width from
           ' that buffer, so str must hold at least one full record of characters.
-          Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+          Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructSize)))
           Dim st As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
           System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
           Return st
@@ -160,7 +160,7 @@ Partial Public Class PERPAY
           Dim intStructSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
           ' As in the HP form, str must hold at least one full 69-character record, because the
           ' whole structure width is read from the converted buffer.
-          Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+          Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructSize)))
           Dim st As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
           System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
           Return st
@@ -493,7 +493,7 @@ Partial Public Class PERPAY
           Dim intStructSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
           ' str must hold at least one full 54-character record, because PtrToStructure reads the
           ' whole structure width from the converted buffer.
-          Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+          Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructSize)))
           Dim st As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
           System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
           Return st

@@ -52,7 +52,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim pin As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pin As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = Marshal.PtrToStructure(pin, Me.GetType())
                     Dim retVal As QDBIStruct = If(obj Is Nothing, Nothing, CType(obj, QDBIStruct))
                     Marshal.FreeHGlobal(pin)
@@ -175,7 +175,7 @@ Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
                 ' StringToHGlobalAnsi writes one byte per character plus a terminating null.
                 ' PtrToStructure then reads Marshal.SizeOf bytes from the start, so str is
                 ' expected to be at least the record length, e.g. 54 characters for HP.
-                Dim pin As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                Dim pin As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                 Dim obj As Object = Marshal.PtrToStructure(pin, Me.GetType())
                 Dim retVal As HPStruct = If(obj Is Nothing, Nothing, CType(obj, HPStruct))
                 Marshal.FreeHGlobal(pin)

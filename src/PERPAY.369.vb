@@ -131,7 +131,7 @@ Partial Public Class PERPAY
                     ' page, and PtrToStructure then reads SizeOf bytes, 118 here, from that
                     ' buffer. The input must hold at least one full record, with one byte per
                     ' character after conversion.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
                     FromString = CType(Marshal.PtrToStructure(ptr, Me.GetType), PERPAY.PAY_DEDUCTIONS.HPStruct)
                     Marshal.FreeHGlobal(ptr)
                 Catch ex As Exception
@@ -256,7 +256,7 @@ Partial Public Class PERPAY
                     Dim length As Integer = Marshal.SizeOf(Me)
                     ' As for the HP layout, the input must hold at least one full record, which is
                     ' 122 bytes here.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
                     FromString = CType(Marshal.PtrToStructure(ptr, Me.GetType), PERPAY.PAY_DEDUCTIONS.QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                 Catch ex As Exception

@@ -75,7 +75,7 @@ Partial Public Class PERPAY
                     constSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is written as ANSI bytes, one per character, so character
                     ' positions in str match field offsets in the record.
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(constSize)))
                     ' PtrToStructure reads the record's byte size from the ANSI copy of str
                     ' into a new value, so str is expected to hold at least that many ANSI
                     ' bytes. After this the native buffer is no longer needed and can be

@@ -35,7 +35,7 @@ Partial Public Class PERPAY
 			Friend Function FromString(str As String) As QDBIStruct
 				Try
 					Dim Size As Integer = Marshal.SizeOf(Me)
-					Dim StrPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim StrPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 					' PtrToStructure reads the full record size from the ANSI copy, so the string
 					' must hold one character per byte, as AsString builds it, and be at least as
 					' long as the record layout.

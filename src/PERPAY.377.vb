@@ -66,7 +66,7 @@ Partial Public Class PERPAY
                     Dim pntTempMem As IntPtr
 
                     'Allocate some temp memory for it.
-                    pntTempMem = Marshal.StringToHGlobalAnsi(str)
+                    pntTempMem = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lStructSize)))
 
                     'Copy the memory to the structure
                     objTempStruct = Marshal.PtrToStructure(pntTempMem, Me.GetType())

@@ -262,7 +262,7 @@ Partial Public Class PERPAY
                     ' terminating zero byte. PtrToStructure then reads SizeOf(Me) bytes, so str
                     ' must hold at least 2 characters. Characters the code page cannot represent
                     ' are replaced during the conversion.
-                    Dim strg As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim strg As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim ds1 As PERPAY.PCCREC.HPStruct = CType(
                         Runtime.InteropServices.Marshal.PtrToStructure(strg, Me.GetType), PERPAY.PCCREC.HPStruct)
                     ' The block is freed only after PtrToStructure has copied its bytes into ds1;

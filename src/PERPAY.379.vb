@@ -47,7 +47,7 @@ Partial Public Class PERPAY
                     ' The string is copied to unmanaged memory as ANSI, one byte per character.
                     ' PtrToStructure then reads a full record from this block, so str is expected
                     ' to hold at least the marshalled size of the structure.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     obj = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim retobj As QDBIStruct = Nothing
                     ' If no object comes back, a default QDBIStruct is returned in place of

@@ -89,7 +89,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi copies the text as ANSI bytes plus a terminating zero.
                     ' PtrToStructure then reads SizeOf(Me) bytes, so str must be at least the
                     ' record length; extra characters are ignored.
-                    Dim temp As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim temp As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lngStructSize)))
 
                     ' PtrToStructure builds a new value. Me supplies only the type and is left
                     ' unchanged.

@@ -227,7 +227,7 @@ Partial Public Class PERPAY
                Dim sizeStruct As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
                ' The string is converted to ANSI bytes in unmanaged memory, one byte per
                ' character, so the bytes line up with the character positions of the layout.
-               ptr = Marshal.StringToHGlobalAnsi(str)
+               ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                ' Me.GetType() is QDBIStruct here, so this reads the same layout that AsString
                ' writes.
                Dim rec As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)

@@ -66,7 +66,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim Size As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim retstruct As HPStruct = CType(Marshal.PtrToStructure(i, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(i)
                     FromString = retstruct

@@ -200,7 +200,7 @@ Partial Public Class PERPAY
           Dim bufferSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
           ' The string is converted to the ANSI code page with a trailing null, which matches the
           ' one-byte-per-character layout.
-          Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+          Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bufferSize)))
           ' PtrToStructure reads the full record size from the ANSI buffer, so str is expected to
           ' carry the whole record at one character per byte. Me supplies only the type; the
           ' parsed record is returned and Me is left unchanged.

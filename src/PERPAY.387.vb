@@ -94,7 +94,7 @@ Partial Public Class PERPAY
                     Dim iLen As Integer = Marshal.SizeOf(Me) ' so number of bytes the structure takes
                     ' Each character becomes one byte in the system ANSI code page, so character
                     ' positions line up with the SizeConst widths.
-                    Dim pStructure As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStructure As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim myStruct As HPStruct = CType(Marshal.PtrToStructure(pStructure, Me.GetType), HPStruct)
                     ' Freeing straight away is fine because PtrToStructure has already copied
                     ' every ByValArray into managed arrays.

@@ -87,7 +87,7 @@ Partial Public Class PERPAY
                     Dim iSize As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
                     ' StringToHGlobalAnsi writes one byte per character, which matches the
                     ' one-byte fields of the layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     temp = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return temp

@@ -118,7 +118,7 @@ Partial Public Class PERPAY
                ' that buffer. The input is expected to be a full-width record, one character per
                ' byte.
                Dim p_iSize As Integer = Marshal.SizeOf(Me)
-               Dim ptr1 As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim ptr1 As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(p_iSize)))
                ' PtrToStructure copies the bytes into a new instance, so the unmanaged buffer can
                ' be freed right after.
                retStruct = CType(Marshal.PtrToStructure(ptr1, Me.GetType), PERPAY.M_BFTE_SYS_PARMS.QDBIStruct)

@@ -101,7 +101,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The ANSI copy gives one byte per character, which matches the
                     ' one-byte-per-character layout that AsString writes.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim newHPStruct As HPStruct = CType(Marshal.PtrToStructure(ptr, [GetType]()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     FromString = newHPStruct

@@ -126,7 +126,7 @@ Partial Public Class PERPAY
                     BuffSize = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is copied to unmanaged memory as ANSI text, one byte per
                     ' character, matching the layout that AsString produces.
-                    DataPointer = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    DataPointer = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BuffSize)))
                     X = CType(Runtime.InteropServices.Marshal.PtrToStructure(DataPointer, Me.GetType()), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(DataPointer)
                 Catch ex As Exception

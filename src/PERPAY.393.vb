@@ -17,7 +17,7 @@ Partial Public Class PERPAY
                     Dim MyStructSize As Integer = Marshal.SizeOf(Me)
                     ' As with QDBIStruct, PtrToStructure reads Marshal.SizeOf(Me) bytes from
                     ' this ANSI copy, so the string should be at least that long.
-                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(str) 'Allocate memory for string.
+                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MyStructSize))) 'Allocate memory for string.
                     Dim structPtr As Object = Marshal.PtrToStructure(iPtr, Me.GetType()) 'Create structure object.
                     Dim iStruct As HPStruct = CType(structPtr, HPStruct) 'Cast the structure object to this structure.
                     Marshal.FreeHGlobal(iPtr) 'Free allocated memory.
@@ -131,7 +131,7 @@ Partial Public Class PERPAY
                     ' The string is copied as ANSI bytes with a trailing null. PtrToStructure
                     ' then reads the structure's full size from that copy, so the string
                     ' should hold at least 104 characters to fill every field.
-                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(str) 'Allocate memory for string.
+                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MyStructSize))) 'Allocate memory for string.
                     ' Each Char array is filled from consecutive bytes of the copy. For
                     ' example, SeqNo comes from bytes 12 through 15.
                     Dim structPtr As Object = Marshal.PtrToStructure(iPtr, Me.GetType()) 'Create structure object.

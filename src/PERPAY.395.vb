@@ -177,7 +177,7 @@ Partial Public Class PERPAY
                     ' code page would push later fields out of place. PtrToStructure reads the
                     ' full record width from here, so str should supply at least that many
                     ' characters.
-                    Dim stringPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim stringPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' Each Char array in the new structure is created with its SizeConst length
                     ' from the bytes at its offset.
                     retHPStruct = CType(Marshal.PtrToStructure(stringPtr, Me.GetType), HPStruct)

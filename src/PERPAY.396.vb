@@ -185,7 +185,7 @@ Partial Public Class PERPAY
                     ' byte-per-character form AsString produces. str should be at least as long as
                     ' the marshalled size, because PtrToStructure reads that many bytes from this
                     ' buffer.
-                    Dim mybuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim mybuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     Dim the_array As QDBIStruct
                     Dim qdbiStructObject As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(mybuffer, Me.GetType)
                     ' PtrToStructure returns a boxed value. If it returns Nothing, an all-default

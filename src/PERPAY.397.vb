@@ -92,7 +92,7 @@ Partial Public Class PERPAY
                     Dim NumOfBytes As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero.
                     ' PtrToStructure then reads SizeOf(Me) bytes from that block.
-                    Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NumOfBytes)))
                     Dim ReturnStruct As HPStruct = Nothing
                     ReturnStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(myIntPtr, Me.GetType())
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
@@ -211,7 +211,7 @@ Partial Public Class PERPAY
                     Dim NumOfBytes As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero.
                     ' PtrToStructure then reads SizeOf(Me) bytes from that block.
-                    Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NumOfBytes)))
                     Dim ReturnStruct As QDBIStruct = Nothing
                     ReturnStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(myIntPtr, Me.GetType())
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)

@@ -270,7 +270,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating null.
                     ' PtrToStructure then reads Marshal.SizeOf bytes from that copy, so str is
                     ' expected to supply at least the full layout length.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str) 'Allocate the memory and copy the string data
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size))) 'Allocate the memory and copy the string data
                     FromString = CType(Marshal.PtrToStructure(ptr, Me.GetType), PERPAY.PHST_D_FORMAT.QDBIStruct) 'Cast the unmanaged object into the structure
                     Marshal.FreeHGlobal(ptr) 'Release the memory
                 Catch excpError As System.Exception
@@ -322,7 +322,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me) 'Get the array size
                     ' Same conversion as the QDBI reader. Here str is expected to cover the 48
                     ' positions of this layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str) 'Allocate the memory and copy the string data
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size))) 'Allocate the memory and copy the string data
                     FromString = CType(Marshal.PtrToStructure(ptr, Me.GetType), PERPAY.PHST_D_FORMAT.HPStruct) 'Cast the unmanaged object into the structure
                     Marshal.FreeHGlobal(ptr) 'Release the memory
                 Catch excpError As System.Exception

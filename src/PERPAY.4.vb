@@ -199,7 +199,7 @@ Partial Public Class PERPAY
                     ' terminating zero. PtrToStructure then reads exactly Marshal.SizeOf bytes, so
                     ' str is expected to carry the full 1,024-character record, and characters
                     ' past position 1,024 are never read.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Me supplies only the target type. Me is not changed; a new HPStruct is
                     ' returned.
                     Dim s As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)

@@ -314,7 +314,7 @@ Partial Public Class PERPAY
                Dim objectsize As Integer = Marshal.SizeOf(Me)
                ' The string is converted to ANSI bytes, one per character, plus a terminating null
                ' in a newly allocated buffer.
-               Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objectsize)))
                ' PtrToStructure reads Marshal.SizeOf(Me) bytes from the buffer. The string is
                ' expected to hold a full record, with each column at the offset set by the field
                ' order.

@@ -909,7 +909,7 @@ Partial Public Class PERPAY
                     Dim mybufferSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(Me)
                     ' The ANSI copy holds one byte per character followed by a terminating
                     ' null, matching the narrowing done in AsString.
-                    Dim p As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     ' The marshaler copies each field into new managed arrays, so the
                     ' unmanaged block can be freed immediately afterwards.
                     Dim mystruct As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(p, Me.GetType), QDBIStruct)

@@ -40,7 +40,7 @@ Partial Public Class PERPAY
         Friend Function FromString(ByVal str As String) As QDBIStruct
             Try
                 Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                 Dim o As Object
 
                 o = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())

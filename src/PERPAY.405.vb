@@ -273,7 +273,7 @@ Partial Public Class PERPAY
                     ' ANSI code page, the reverse of Chr in ByteArrayToString. The string must
                     ' hold at least the 16 characters of this layout, because PtrToStructure reads
                     ' that many bytes from the buffer.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return result
@@ -354,7 +354,7 @@ Partial Public Class PERPAY
                     Marshal.SizeOf(Me)
                     ' The string must hold at least the 31 characters of this layout, because
                     ' PtrToStructure reads that many bytes from the buffer.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return result

@@ -59,7 +59,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi converts the text to the ANSI code page and appends a
                     ' terminating null. PtrToStructure then reads a full record from that buffer,
                     ' so str is expected to hold at least 58 characters.
-                    Dim AllocArea As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim AllocArea As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ByteCnt)))
                     Dim obj As Object = Marshal.PtrToStructure(AllocArea, Me.GetType)
                     ' Falls back to a default record, whose arrays are Nothing, if unmarshalling
                     ' yields no object.
@@ -166,7 +166,7 @@ Partial Public Class PERPAY
                     Dim ByteCnt As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads a full 83-byte record here, so str is expected to hold
                     ' at least 83 characters.
-                    Dim AllocArea As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim AllocArea As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ByteCnt)))
                     Dim obj As Object = Marshal.PtrToStructure(AllocArea, Me.GetType)
                     Dim temp As QDBIStruct = If(obj Is Nothing, New QDBIStruct(), CType(obj, QDBIStruct))
                     Marshal.FreeHGlobal(AllocArea)

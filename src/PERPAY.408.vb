@@ -365,7 +365,7 @@ Partial Public Class PERPAY
           ' str should hold at least the record length in characters (158 here), because the next
           ' step reads that many bytes from the buffer. Characters past the record length are
           ' ignored.
-          Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
           Dim strTemp As New HPStruct
           ' PtrToStructure reads Marshal.SizeOf bytes in field order and builds new managed Char
           ' arrays of each field's SizeConst length. For example, bytes 3 through 11 become
@@ -628,7 +628,7 @@ Partial Public Class PERPAY
 
           ' str should be at least 118 characters long, because PtrToStructure reads the full
           ' record width from this buffer. Extra characters are ignored.
-          Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
           Dim strTemp As New QDBIStruct
           strTemp = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
           ' PtrToStructure has already built managed copies of every field, so freeing the buffer

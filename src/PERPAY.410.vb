@@ -20,7 +20,7 @@ Partial Public Class PERPAY
             Friend Function FromString(str As String) As PERPAY.PYH_D_CL_SENIORITY.HPStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim strptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim retFromPtr As System.Object = System.Runtime.InteropServices.Marshal.PtrToStructure(strptr, Me.GetType)
                     FromString = If(retFromPtr Is Nothing, New PERPAY.PYH_D_CL_SENIORITY.HPStruct, CType(retFromPtr, PERPAY.PYH_D_CL_SENIORITY.HPStruct))
                     ' The buffer is released only after PtrToStructure has copied the fields into
@@ -227,7 +227,7 @@ Partial Public Class PERPAY
             Friend Function FromString(str As String) As PERPAY.PYH_D_CL_SENIORITY.QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim strptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim retFromPtr As System.Object = System.Runtime.InteropServices.Marshal.PtrToStructure(strptr, Me.GetType)
                     FromString = If(retFromPtr Is Nothing, New PERPAY.PYH_D_CL_SENIORITY.QDBIStruct, CType(retFromPtr, PERPAY.PYH_D_CL_SENIORITY.QDBIStruct))
                     Runtime.InteropServices.Marshal.FreeHGlobal(strptr)

@@ -151,7 +151,7 @@ Partial Public Class PERPAY
                     Dim oTemp As Object
                     ' Precondition: str must hold at least the full record, because PtrToStructure
                     ' reads the structure's whole size from this buffer.
-                    Dim nPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim nPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 
                     oTemp = Marshal.PtrToStructure(nPtr, Me.GetType)
 

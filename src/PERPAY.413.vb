@@ -110,7 +110,7 @@ Partial Public Class PERPAY
                     Dim intSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character in the system ANSI code
                     ' page, which matches the one-byte Char fields.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     ' A Nothing result from PtrToStructure becomes an empty structure, so callers
                     ' always get a value back.

@@ -78,7 +78,7 @@ Partial Public Class PERPAY
                 Dim intPtr As IntPtr
                 Try
                     iSize = Marshal.SizeOf(Me)
-                    intPtr = Marshal.StringToHGlobalAnsi(str)
+                    intPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     thisstruct = Marshal.PtrToStructure(intPtr, Me.GetType)
                     Marshal.FreeHGlobal(intPtr)
                     Return thisstruct
@@ -192,7 +192,7 @@ Partial Public Class PERPAY
                 Dim intPtr As IntPtr
                 Try
                     iSize = Marshal.SizeOf(Me)
-                    intPtr = Marshal.StringToHGlobalAnsi(str)
+                    intPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     thisstruct = Marshal.PtrToStructure(intPtr, Me.GetType)
                     Marshal.FreeHGlobal(intPtr)
                     Return thisstruct

@@ -93,7 +93,7 @@ Partial Public Class PERPAY
                     Dim StrLen As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi copies str into unmanaged memory as ANSI, one byte per
                     ' character, plus a terminating null.
-                    Dim p As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StrLen)))
                     ' PtrToStructure reads 98 bytes from that copy, so str is expected to hold at
                     ' least 98 characters. Characters beyond 98 are ignored.
                     FromString = CType(Runtime.InteropServices.Marshal.PtrToStructure(p, Me.GetType()), HPStruct)
@@ -215,7 +215,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim StrLen As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim p As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StrLen)))
                     ' PtrToStructure reads 115 bytes from the ANSI copy, so str is expected to
                     ' hold at least 115 characters.
                     FromString = CType(Runtime.InteropServices.Marshal.PtrToStructure(p, Me.GetType()), QDBIStruct)

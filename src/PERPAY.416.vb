@@ -86,7 +86,7 @@ Partial Public Class PERPAY
                 Try
                     Dim mysize As Integer = Marshal.SizeOf(Me)
                     Dim IntPointer As IntPtr
-                    IntPointer = Marshal.StringToHGlobalAnsi(str)
+                    IntPointer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mysize)))
                     FromString = Marshal.PtrToStructure(IntPointer, Me.GetType)
                     Marshal.FreeHGlobal(IntPointer)
                 Catch ex As Exception

@@ -69,7 +69,7 @@ Partial Public Class PERPAY
                     ' reads the full record length, so str must hold at least that many characters
                     ' (107 here). Characters the current ANSI code page cannot map do not survive
                     ' the copy.
-                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     FromString = CType(Marshal.PtrToStructure(iPtr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(iPtr)
                 Catch exp As Exception
@@ -354,7 +354,7 @@ Partial Public Class PERPAY
                     iSize = Marshal.SizeOf(Me)
                     ' The same rule applies here: str must be at least 1478 characters long, since
                     ' the full record is read from the ANSI copy.
-                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     FromString = CType(Marshal.PtrToStructure(iPtr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(iPtr)
                 Catch exp As Exception

@@ -211,7 +211,7 @@ Partial Public Class PERPAY
                     ' The string is converted to ANSI bytes with a terminating null. Fields are
                     ' read from the start of this buffer, so the string should be at least the
                     ' full record width of 214 characters.
-                    ptrItem = Marshal.StringToHGlobalAnsi(str)
+                    ptrItem = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lSize)))
                     Dim tempObject As Object
                     ' PtrToStructure reads Marshal.SizeOf bytes from the buffer and splits them
                     ' into the fields in the same order that AsString wrote them.

@@ -86,7 +86,7 @@ Partial Public Class PERPAY
                 Try
 
                     Dim hpSize As Integer = Marshal.SizeOf(Me)
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(hpSize)))
                     Dim ret As QDBIStruct = CType(Marshal.PtrToStructure(p, Me.GetType()), [QDBIStruct])
                     Marshal.FreeHGlobal(p)
                     FromString = ret
@@ -372,7 +372,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero,
                     ' and PtrToStructure then reads exactly SizeOf bytes. So str must hold at
                     ' least GetSize characters for the fields to be filled from it.
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(hpSize)))
                     Dim ret As HPStruct = CType(Marshal.PtrToStructure(p, Me.GetType()), [HPStruct])
                     ' PtrToStructure copies the bytes into ret, so the unmanaged block can be
                     ' freed before ret is returned.

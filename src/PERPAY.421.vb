@@ -18,7 +18,7 @@ Partial Public Class PERPAY
 
                     Dim ss As Integer = Marshal.SizeOf(Me)
 
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ss)))
                     Dim t As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
 
                     Marshal.FreeHGlobal(ptr)
@@ -314,7 +314,7 @@ Partial Public Class PERPAY
                     ' The ANSI buffer is read by position for the full marshaled size of HPStruct,
                     ' so the input must follow this layout's field order and widths: 8, 4, 256, 4,
                     ' 4 and 4, a total of 280 characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ss)))
                     Dim t As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
 
                     ' PtrToStructure has already copied the fields into managed arrays, so the
@@ -396,7 +396,7 @@ Partial Public Class PERPAY
 
                     ' Same positional read for the wide layout, whose widths are 8, 4, 512, 8, 8
                     ' and 8, a total of 548 characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ss)))
                     Dim t As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
 
                     Marshal.FreeHGlobal(ptr)

@@ -328,7 +328,7 @@ Partial Public Class PERPAY
                     Dim ptrBuffer As IntPtr
 
                     'Copy passed-in-string to the unmanaged memory.
-                    ptrBuffer = Marshal.StringToHGlobalAnsi(str)
+                    ptrBuffer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lngSize)))
                     ' PtrToStructure reads SizeOf(Me) bytes, 106 here, from the ANSI copy of str,
                     ' so str should hold at least that many characters.
                     Dim retVal As PERPAY.PYH_M_REP_CYCLE.HPStruct = CType(Marshal.PtrToStructure(ptrBuffer, Me.GetType), PERPAY.PYH_M_REP_CYCLE.HPStruct)
@@ -438,7 +438,7 @@ Partial Public Class PERPAY
                     Dim ptrBuffer As IntPtr
 
                     'Copy passed-in-string to the unmanaged memory.
-                    ptrBuffer = Marshal.StringToHGlobalAnsi(str)
+                    ptrBuffer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lngSize)))
                     ' The input is first narrowed to one byte per character, then read back as 238
                     ' bytes, that is 119 UTF-16 characters. AsString emits one character per byte,
                     ' so its output reads back here byte for byte. Plain 16-bit text passed

@@ -167,7 +167,7 @@ Partial Public Class PERPAY
 
                     I1 = Marshal.SizeOf(Me)
 
-                    tPtr = Marshal.StringToHGlobalAnsi(str)
+                    tPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(I1)))
 
                     theStruct = DirectCast(Marshal.PtrToStructure(tPtr, DirectCast(Me, Object).GetType()), HPStruct)
 
@@ -351,7 +351,7 @@ Partial Public Class PERPAY
 
                     I1 = Marshal.SizeOf(Me)
 
-                    tPtr = Marshal.StringToHGlobalAnsi(str)
+                    tPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(I1)))
 
                     theStruct = DirectCast(Marshal.PtrToStructure(tPtr, DirectCast(Me, Object).GetType()), QDBIStruct)
 

@@ -340,7 +340,7 @@ Partial Public Class PERPAY
                     size = Marshal.SizeOf(Me)
 
                     'Allocate some global heap memory so we can manipulate the structure
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     'Convert the pointer data held in ptr into our local variable
                     myBuffer = Marshal.PtrToStructure(ptr, Me.GetType())

@@ -103,7 +103,7 @@ Partial Public Class PERPAY
                     ' The copy is ANSI, one byte per character plus a terminating null.
                     ' PtrToStructure then reads SizeOf bytes from it, so str must be at least a
                     ' full record long.
-                    Retptr = Marshal.StringToHGlobalAnsi(str)
+                    Retptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     data = Marshal.PtrToStructure(Retptr, Me.GetType)
                     tmp = CType(data, QDBIStruct)
                     Marshal.FreeHGlobal(Retptr)
@@ -244,7 +244,7 @@ Partial Public Class PERPAY
 
                 Try
                     iSize = Marshal.SizeOf(Me)
-                    Retptr = Marshal.StringToHGlobalAnsi(str)
+                    Retptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     data = Marshal.PtrToStructure(Retptr, Me.GetType)
                     tmp = CType(data, HPStruct)
                     Marshal.FreeHGlobal(Retptr)

@@ -61,7 +61,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim mySize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim MyIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim MyIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                     Dim r As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(MyIntPtr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(MyIntPtr)
                     FromString = r

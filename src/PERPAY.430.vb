@@ -137,7 +137,7 @@ Partial Public Class PERPAY
           ' reads SizeOf(Me) bytes from that buffer, 68 for this layout. The input must be at
           ' least that long, and extra characters are ignored. A character with no ANSI mapping
           ' is replaced, which changes the decoded value of its field.
-          Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
           Dim tmpRecord As HPStruct = CType(Marshal.PtrToStructure(pointer, Me.GetType), HPStruct)
           Marshal.FreeHGlobal(pointer)
           Return (tmpRecord)
@@ -226,7 +226,7 @@ Partial Public Class PERPAY
           Dim size As Integer = Marshal.SizeOf(Me)
           ' The same rule applies to the QDBI layout, which is 104 bytes: the input must hold at
           ' least 104 characters, and anything after them is ignored.
-          Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
           Dim tmpRecord As QDBIStruct = CType(Marshal.PtrToStructure(pointer, Me.GetType), QDBIStruct)
           Marshal.FreeHGlobal(pointer)
           Return (tmpRecord)

@@ -111,7 +111,7 @@ Partial Public Class PERPAY
                     ' character. Then PtrToStructure reads the full record width from that memory,
                     ' so str should hold at least a whole 142-character record. A character
                     ' outside the current ANSI code page does not keep its original byte.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' Me supplies only the type and size here. The record comes entirely from str,
                     ' and a new structure is returned rather than filling this one.
                     Dim structObj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
@@ -331,7 +331,7 @@ Partial Public Class PERPAY
 
                     Dim iSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim result As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
 

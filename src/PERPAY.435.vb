@@ -86,7 +86,7 @@ Partial Public Class PERPAY
                     ' the full HPStruct width from that buffer, so str must hold at least the
                     ' whole 110-character record. Each character must fit one byte of the code
                     ' page.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     Dim myPS As HPStruct = CType(Marshal.PtrToStructure(ptr, GetType(HPStruct)), HPStruct)
 
@@ -209,7 +209,7 @@ Partial Public Class PERPAY
                     ' Same rule as the HP layout. str must hold at least the whole 144-character
                     ' QDBI record, because PtrToStructure reads that many bytes from the copied
                     ' buffer.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     Dim myPS As QDBIStruct = CType(Marshal.PtrToStructure(ptr, GetType(QDBIStruct)), QDBIStruct)
 

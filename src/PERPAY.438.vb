@@ -187,7 +187,7 @@ Partial Public Class PERPAY
                     ' one-byte-per-Char layout of this structure. str is expected to hold at least
                     ' the full 122-character record, because PtrToStructure reads that many bytes
                     ' from the buffer.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim aStructure As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     ' The buffer is freed only after PtrToStructure has copied its bytes into the
                     ' arrays of aStructure.
@@ -297,7 +297,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim aStructure As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return aStructure

@@ -59,7 +59,7 @@ Partial Public Class PERPAY
                     ' The string is copied as ANSI, one byte per character, and PtrToStructure
                     ' then reads the whole record length from it, so the input must be at least as
                     ' long as the record.
-                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim Temp As Object = Marshal.PtrToStructure(Ptr, Me.GetType)
                     Dim retval As HPStruct
                     If Temp Is Nothing Then
@@ -152,7 +152,7 @@ Partial Public Class PERPAY
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     ' Same positional read as HPStruct.FromString, so the input must cover all 86
                     ' bytes.
-                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim Temp As Object = Marshal.PtrToStructure(Ptr, Me.GetType)
                     Dim retval As QDBIStruct
                     If Temp Is Nothing Then

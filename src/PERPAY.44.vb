@@ -47,7 +47,7 @@ Partial Public Class PERPAY
                 Try
                     Dim Size As Integer = Marshal.SizeOf(Me)
 
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 
                     ' Reads the record back byte for byte from the ANSI copy of the string. This
                     ' matches AsString, which wrote one character per byte, and both go through

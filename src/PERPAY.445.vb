@@ -46,7 +46,7 @@ Partial Public Class PERPAY
 
                     ' The string is converted with the system ANSI code page, and PtrToStructure
                     ' then reads size bytes from it, so str must yield at least size bytes.
-                    p = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    p = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     o = Runtime.InteropServices.Marshal.PtrToStructure(p, Me.GetType())
                     Dim t As HPStruct = DirectCast(o, HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(p)

@@ -59,7 +59,7 @@ Partial Public Class PERPAY
 				Try
 
 					Dim objSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-					Dim iPointer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim iPointer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
 					Dim ret As QDBIStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(iPointer, Me.GetType), QDBIStruct)
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(iPointer)
 

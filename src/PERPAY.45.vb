@@ -289,7 +289,7 @@ Partial Public Class PERPAY
                     ' unmanaged buffer, so field widths count bytes of that encoding, not .NET
                     ' characters. PtrToStructure below reads Marshal.SizeOf(HPStruct) bytes, which
                     ' is 408, so str is expected to hold one full record.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intLen)))
                     tmpStruct = Marshal.PtrToStructure(ptr, Me.GetType)
                     FromString = If(tmpStruct Is Nothing, New HPStruct, DirectCast(tmpStruct, HPStruct))
                     ' The buffer is freed only after PtrToStructure, which copies each field into

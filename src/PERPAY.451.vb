@@ -23,7 +23,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim str_size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim pStr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pStr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(str_size)))
                     Dim res As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(pStr, Me.GetType)
                     ' The result is a new structure and Me is left unchanged, so callers must use
                     ' the return value. A Nothing result falls back to a default structure.
@@ -218,7 +218,7 @@ Partial Public Class PERPAY
                     ' zero. PtrToStructure then reads SizeOf(Me) bytes, 366 for this layout, so
                     ' str should hold the full 366-character record. Characters 0 to 7 fill
                     ' Txcit36EffDate, 8 to 15 fill Txcit36AuditDate, and so on in field order.
-                    Dim pStr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pStr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(str_size)))
                     Dim res As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(pStr, Me.GetType)
                     ' The result is a new structure and Me is left unchanged, so callers must use
                     ' the return value. A Nothing result falls back to a default structure whose

@@ -88,7 +88,7 @@ Partial Public Class PERPAY
                     Dim returnStruct As QDBIStruct
 
                     'pointer to allocated mem from unmanaged heap
-                    Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 
                     'copy allocated unmanaged memory to the structure
                     returnStruct = DirectCast(Marshal.PtrToStructure(pointer, Me.GetType()), QDBIStruct)

@@ -51,7 +51,7 @@ Partial Public Class PERPAY
                     Dim dataLength As Integer = Marshal.SizeOf(Me)
                     ' The ANSI conversion gives one byte per character, the inverse of the
                     ' byte-per-character mapping in ByteArrayToString.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(dataLength)))
                     Dim qdbi As QDBIStruct = Marshal.PtrToStructure(ptr, Me.GetType)
                     Marshal.FreeHGlobal(ptr)
                     Return qdbi

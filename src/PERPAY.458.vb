@@ -127,7 +127,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi converts the text through the system ANSI code page.
                     ' PtrToStructure then reads a full record from that buffer, so str must be at
                     ' least as long as the record.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure copies the fields into new managed arrays, which is why the
                     ' unmanaged buffer can be freed straight after.
                     Dim res As TXGLI21.HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), TXGLI21.HPStruct)

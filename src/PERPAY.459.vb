@@ -87,7 +87,7 @@ Partial Public Class PERPAY
                     ' The text is converted to ANSI bytes in unmanaged memory. It should be at
                     ' least a full record long, because PtrToStructure reads a full record's width
                     ' from this buffer.
-                    Dim pBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' A new structure is returned and Me is left unchanged, so callers must use
                     ' the return value.
                     Dim result = CType(Marshal.PtrToStructure(pBuffer, Me.GetType), QDBIStruct)

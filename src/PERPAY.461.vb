@@ -236,7 +236,7 @@ Partial Public Class PERPAY
                     ' The string is copied to unmanaged memory as ANSI text, one byte per
                     ' character. PtrToStructure then reads the full record length from it, so str
                     ' should be at least 58 characters long (80 for QDBI).
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim ret As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return ret
@@ -322,7 +322,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = CType(Marshal.SizeOf(Me), Integer)
                     ' As in HPStruct, str should be at least 80 characters long, because 80 bytes
                     ' are read from the copy.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim ret As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return ret

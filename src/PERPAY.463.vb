@@ -79,7 +79,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' Converts str to single-byte ANSI text, so each character maps to one byte of
                     ' the stored layout.
-                    Dim ptr2 As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr2 As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' Fields are filled in declaration order from consecutive bytes, so the text
                     ' must follow the same field order and widths as the structure.
@@ -178,7 +178,7 @@ Partial Public Class PERPAY
                 Try
 
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim ptr2 As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr2 As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     Dim NewRecord As QDBIStruct = CType(Marshal.PtrToStructure(ptr2, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr2)

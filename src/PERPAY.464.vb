@@ -324,7 +324,7 @@ Partial Public Class PERPAY
 
                     Dim retval As TXI_D_W2_NOPRT_AUTH.HPStruct
                     Dim i As IntPtr
-                    i = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    i = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads SizeOf(HPStruct) bytes from the converted buffer,
                     ' splitting them into fields by declared size.
                     Dim obj As Object = (System.Runtime.InteropServices.Marshal.PtrToStructure(i, Me.GetType))

@@ -74,7 +74,7 @@ Partial Public Structure TXI_D_W2_NOPRT_AUTH
 				' PtrToStructure reads Marshal.SizeOf(Me) bytes from this buffer, so str must hold
 				' at least the full record width (148 for this layout). Any characters past that
 				' width are ignored.
-				Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+				Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 				Dim temp As QDBIStruct = CType(Marshal.PtrToStructure(buffer, Me.GetType), QDBIStruct)
 				Marshal.FreeHGlobal(buffer)
 				Return temp

@@ -98,7 +98,7 @@ Partial Public Class PERPAY
                     ' then reads the full layout width. The input should therefore be at least as
                     ' long as the record (1082 characters) and laid out field by field in declared
                     ' order.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(a)))
                     Dim [structure] As Object = Marshal.PtrToStructure(ptr, Me.[GetType]())
                     ' If nothing is produced, a default record is returned, and its arrays are
                     ' Nothing.
@@ -219,7 +219,7 @@ Partial Public Class PERPAY
 
                     ' As in the other layout, the input should be at least 1064 characters in
                     ' declared field order, because PtrToStructure reads the whole layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(a)))
                     Dim [structure] As Object = Marshal.PtrToStructure(ptr, Me.[GetType]())
                     Dim stuff As QDBIStruct = If([structure] Is Nothing, New QDBIStruct(), CType([structure], QDBIStruct))
                     Marshal.FreeHGlobal(ptr)

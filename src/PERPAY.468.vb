@@ -58,7 +58,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
 
                     'Next, get bytes into the structure and back into the string.
-                    Dim hglobal As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim hglobal As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads a whole record's worth of bytes from the buffer, so the
                     ' string must hold at least the record's length in characters. The result is
                     ' built from the string alone, and of Me only its type is used.
@@ -201,7 +201,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
 
                     'Next, get bytes into the structure and back into the string.
-                    Dim hglobal As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim hglobal As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads the full record size, 79 bytes by the offset notes, so
                     ' the string must supply at least 79 characters. Only the type of Me is used,
                     ' not its field values.

@@ -89,7 +89,7 @@ Partial Public Class PERPAY
 
                     ' StringToHGlobalAnsi writes one byte per character, matching the
                     ' one-byte-per-character record that AsString produces.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nsize)))
 
                     ' PtrToStructure reads the full layout size from ptr, so str needs at least
                     ' the record length in characters to fill every field.
@@ -214,7 +214,7 @@ Partial Public Class PERPAY
                 Try
                     Dim nsize As Integer = Marshal.SizeOf(Me)
 
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nsize)))
 
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim dwn As QDBIStruct = If(obj Is Nothing, New QDBIStruct(), CType(obj, QDBIStruct))

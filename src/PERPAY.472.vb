@@ -75,7 +75,7 @@ Partial Public Class PERPAY
                     ' This is an ANSI copy with a terminating zero. PtrToStructure then reads
                     ' SizeOf(Me) bytes from it, so str is expected to hold at least one full
                     ' record of characters.
-                    pStrData = Marshal.StringToHGlobalAnsi(str)
+                    pStrData = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' PtrToStructure copies the bytes into new Char arrays, so the record returned
                     ' does not depend on the unmanaged buffer that is freed next.
@@ -144,7 +144,7 @@ Partial Public Class PERPAY
                     ' The string is converted through the system ANSI code page, the same one Chr
                     ' uses in ByteArrayToString. Characters outside that page do not come back
                     ' unchanged.
-                    pStrData = Marshal.StringToHGlobalAnsi(str)
+                    pStrData = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     Dim temp As Object = Marshal.PtrToStructure(pStrData, Me.GetType())
 

@@ -15,7 +15,7 @@ Partial Public Class PERPAY
 			Friend Function FromString(str As String) As TXLAERS.HPStruct
 				Try
 					Dim size As Integer = Marshal.SizeOf(Me)
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim obj As Object
 					Dim newTxlaers As New HPStruct
 					obj = Marshal.PtrToStructure(ptr, Me.GetType)
@@ -98,7 +98,7 @@ Partial Public Class PERPAY
 			Friend Function FromString(str As String) As TXLAERS.QDBIStruct
 				Try
 					Dim size As Integer = Marshal.SizeOf(Me)
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim obj As Object
 					Dim newTxlaers As New QDBIStruct
 					obj = Marshal.PtrToStructure(ptr, Me.GetType)
@@ -355,7 +355,7 @@ Partial Public Class PERPAY
 			Friend Function FromString(str As String) As TXLALNC.HPStruct
 				Try
 					Dim size As Integer = Marshal.SizeOf(Me)
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim obj As Object
 					Dim newTxlalnc As New HPStruct
 					obj = Marshal.PtrToStructure(ptr, Me.GetType)

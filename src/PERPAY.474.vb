@@ -289,7 +289,7 @@ Partial Public Class PERPAY
                 Try
 
                     Dim intSize As Int32 = Marshal.SizeOf(Me)
-                    Dim ptrStr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrStr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     Dim x As Object = Marshal.PtrToStructure(ptrStr, Me.GetType())
                     ' The result is copied out before the unmanaged buffer is freed on the
                     ' next line, so it does not depend on that memory.
@@ -407,7 +407,7 @@ Partial Public Class PERPAY
                 Try
 
                     Dim intSize As Int32 = Marshal.SizeOf(Me)
-                    Dim ptrStr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrStr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     Dim x As Object = Marshal.PtrToStructure(ptrStr, Me.GetType())
                     ' This is the same one-byte-per-character mapping as the MPE FromString,
                     ' applied to 62 positions.

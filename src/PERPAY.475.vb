@@ -193,7 +193,7 @@ Partial Public Class PERPAY
 
                     ' PtrToStructure reads SizeOf(Me) bytes from this ANSI copy, which is 46 bytes
                     ' for this layout, so str must hold at least a full record.
-                    RecordPntr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    RecordPntr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     RtnRec = CType(Runtime.InteropServices.Marshal.PtrToStructure(RecordPntr, Me.GetType), TXLASTRS.HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(RecordPntr)
 
@@ -282,7 +282,7 @@ Partial Public Class PERPAY
                     Size = Runtime.interopservices.marshal.SizeOf(Me)
 
                     ' PtrToStructure reads 62 bytes here, so str must hold a full QDBI record.
-                    RecordPntr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    RecordPntr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     RtnRec = CType(Runtime.InteropServices.Marshal.PtrToStructure(RecordPntr, Me.GetType), TXLASTRS.QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(RecordPntr)
 

@@ -182,7 +182,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes the string as ANSI bytes followed by a
                     ' terminating zero, and PtrToStructure then reads SizeOf bytes from that
                     ' buffer. str therefore needs at least 46 characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     Dim sHP As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return sHP
@@ -266,7 +266,7 @@ Partial Public Class PERPAY
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     ' str needs at least 62 characters for this layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     Dim sQDBI As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return sQDBI

@@ -17,7 +17,7 @@ Partial Public Class PERPAY
                     Dim tSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character in the system ANSI code
                     ' page and adds a terminating zero byte.
-                    Dim tIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim tIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tSize)))
                     ' PtrToStructure reads SizeOf(Me) bytes starting at the copied string, so the
                     ' string must hold at least one full record.
                     Dim tStruct As TXLOC36.HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(tIntPtr, Me.GetType), TXLOC36.HPStruct)
@@ -161,7 +161,7 @@ Partial Public Class PERPAY
                     Dim tSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes. Characters outside the system code
                     ' page do not survive the round trip.
-                    Dim tIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim tIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tSize)))
                     ' At least SizeOf(Me) characters of input are needed, because that many bytes
                     ' are read from the copied string.
                     Dim tStruct As TXLOC36.QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(tIntPtr, Me.GetType), TXLOC36.QDBIStruct)

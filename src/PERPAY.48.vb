@@ -97,7 +97,7 @@ Partial Public Class PERPAY
                     ' PtrToStructure then reads SizeOf(Me) bytes. The input must therefore hold at
                     ' least the full record length, 64 characters for this layout, for every field
                     ' to come from its own text.
-                    Dim mPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim mPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strlen)))
                     ' Me only supplies the type here. The result is a new struct that the caller
                     ' must assign back, as the public FromString does.
                     hpstr = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(mPtr, Me.GetType), HPStruct)

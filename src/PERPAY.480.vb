@@ -76,7 +76,7 @@ Partial Public Class PERPAY
                     ' The string is converted to ANSI bytes. PtrToStructure then reads
                     ' Marshal.SizeOf bytes from the start of that block, so the string is
                     ' expected to hold at least the full record width.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bytes)))
                     ' Me is used only for its type. The result is a new value, and the fields
                     ' of Me are left unchanged.
                     retVal = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
@@ -178,7 +178,7 @@ Partial Public Class PERPAY
 
                 Try
                     Dim bytes As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bytes)))
                     retVal = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                 Catch ex As Exception

@@ -25,7 +25,7 @@ Partial Public Class PERPAY
 					Dim structSize As Integer = Marshal.SizeOf(Me)
 					' The string is copied into newly allocated unmanaged memory as ANSI text, one
 					' byte per character.
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 					' PtrToStructure copies the bytes into a new managed value, so the unmanaged
 					' buffer can be freed before the result is returned.
 					Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, [GetType]()), QDBIStruct)

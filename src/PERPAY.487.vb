@@ -244,7 +244,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The ANSI copy holds one byte per character plus a terminating zero, matching
                     ' the one-byte-per-Char layout that PtrToStructure reads back.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads Marshal.SizeOf(HPStruct) bytes from ptr, starting each
                     ' field at its fixed offset.
                     Dim strct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)

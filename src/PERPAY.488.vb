@@ -124,7 +124,7 @@ Partial Public Class PERPAY
                     Dim SizeOfQDBIInt As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads Marshal.SizeOf(Me) bytes (252) from this ANSI copy, so
                     ' str is expected to carry a full record's worth of characters.
-                    Dim QDBIIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim QDBIIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(SizeOfQDBIInt)))
 
                     ' The result is a new value and Me is not changed, so callers must assign it,
                     ' as TXORRET.FromString does with its shared buffer.

@@ -84,7 +84,7 @@ Partial Public Class PERPAY
 
                     ' Byte values 0 to 127 map to the same characters here and in Chr; higher
                     ' bytes depend on the ANSI code page in use.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim hps = CType(Marshal.PtrToStructure(ptr, [GetType]()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return hps
@@ -195,7 +195,7 @@ Partial Public Class PERPAY
 
                     Dim size As Integer = Marshal.SizeOf(Me)
 
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim hps = CType(Marshal.PtrToStructure(ptr, [GetType]()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return hps
@@ -480,7 +480,7 @@ Partial Public Class PERPAY
 
                     Dim size As Integer = Marshal.SizeOf(Me)
 
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim hps = CType(Marshal.PtrToStructure(ptr, [GetType]()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return hps

@@ -122,7 +122,7 @@ Partial Public Class PERPAY
                 Try
                     Dim SIZE As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminator.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(SIZE)))
                     ' PtrToStructure reads the full structure width from the buffer, so str should
                     ' be at least that many characters long.
                     Dim x = DirectCast(Marshal.PtrToStructure(ptr, [GetType]()), QDBIStruct)

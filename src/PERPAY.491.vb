@@ -89,7 +89,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim factory As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(factory)))
                     ' PtrToStructure reads Marshal.SizeOf bytes from the start of the ANSI copy,
                     ' so str must hold at least a full record: 84 characters for this layout.
                     ' Characters past that are ignored.
@@ -210,7 +210,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim factory As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(factory)))
                     ' The QDBI record is 8+8+8+30+5 plus ten rates of 6, so str must hold at least
                     ' 119 characters. Characters past that are ignored.
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)

@@ -59,7 +59,7 @@ Partial Public Class PERPAY
                     Dim arrSize As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads this struct's full marshalled size from the buffer, so
                     ' str is expected to hold a complete record.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arrSize)))
                     Dim data As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     ret = If(data Is Nothing, New TXSIT05.QDBIStruct, CType(data, TXSIT05.QDBIStruct))
                     ' Freed after PtrToStructure has copied the bytes into the returned struct.
@@ -370,7 +370,7 @@ Partial Public Class PERPAY
                         ' StringToHGlobalAnsi writes one byte per character plus a terminating
                         ' zero. PtrToStructure then reads SizeOf bytes, so str is expected to hold
                         ' a full 50-character record.
-                        Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                        Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arrSize)))
                         Dim data As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                         ret = If(data Is Nothing, New TXSIT14.HPStruct, CType(data, TXSIT14.HPStruct))
                         ' Freed only after PtrToStructure has copied the bytes into managed
@@ -489,7 +489,7 @@ Partial Public Class PERPAY
                         Dim arrSize As Integer = Marshal.SizeOf(Me)
                         ' The input is expected to hold a full 70-character QDBI record, since
                         ' PtrToStructure reads that many bytes from the buffer.
-                        Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                        Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arrSize)))
                         Dim data As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                         ret = If(data Is Nothing, New TXSIT14.QDBIStruct, CType(data, TXSIT14.QDBIStruct))
                         Marshal.FreeHGlobal(ptr)

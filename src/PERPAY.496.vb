@@ -289,7 +289,7 @@ Partial Public Class PERPAY
                     ' page, plus a terminating null. This matches the one-byte-per-character Chr
                     ' conversion used when writing. PtrToStructure then reads Marshal.SizeOf(Me)
                     ' bytes, so str must be at least that long: 66 characters for this layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     Dim hpClass As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     ' PtrToStructure has already copied the bytes into managed arrays, so the
                     ' buffer is no longer needed.

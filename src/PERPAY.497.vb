@@ -17,7 +17,7 @@ Partial Public Class PERPAY
                     Dim t As QDBIStruct, structSize As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string must give at least the marshalled size of QDBIStruct in ANSI
                     ' bytes, because the layout is read straight from this unmanaged copy.
-                    Dim pMem As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pMem As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     t = System.Runtime.InteropServices.Marshal.PtrToStructure(pMem, Me.GetType())
                     ' PtrToStructure has already copied the fields into t, so the unmanaged copy
                     ' can be freed here.

@@ -191,7 +191,7 @@ Partial Public Class PERPAY
                     ' so str must be at least a full record. StringToHGlobalAnsi allocates one
                     ' byte per character plus a trailing zero under a single-byte code page, so a
                     ' 1024-character record gives 1025 bytes and the terminator is never read.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim QDBI As New QDBIStruct
                     QDBI = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     ' Freed only after PtrToStructure, because the returned structure holds

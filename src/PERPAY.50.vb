@@ -251,7 +251,7 @@ Partial Public Class PERPAY
                     ' bytes as the structure is long, so str must hold at least a full HP record
                     ' of 146 characters. Each character passes through the system Ansi code page
                     ' on the way.
-                    Dim temp2Ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim temp2Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intsize)))
                     Dim s As HPStruct = CType(Marshal.PtrToStructure(temp2Ptr, Me.GetType), HPStruct)
                     ' This free must follow PtrToStructure, which has by then copied the bytes
                     ' into the managed Char arrays of s.

@@ -157,7 +157,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string is written as one ANSI byte per character plus a terminating
                     ' null, matching the one-byte fields of the layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi([str])
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If([str] Is Nothing, [str], [str].PadRight(size)))
                     ' The returned structure holds its own arrays, so the unmanaged buffer can be
                     ' freed once it has been read.
                     Dim retval As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
@@ -344,7 +344,7 @@ Partial Public Class PERPAY
 
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi([str])
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If([str] Is Nothing, [str], [str].PadRight(size)))
                     Dim retval As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return retval

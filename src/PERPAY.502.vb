@@ -45,7 +45,7 @@ Partial Public Class PERPAY
                     ' PtrToStructure reads the full structure size from this buffer, so str should
                     ' hold at least that many characters. StringToHGlobalAnsi writes only the
                     ' string's own characters and a terminator.
-                    Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     Dim tmpobj As Object
                     tmpobj = System.Runtime.InteropServices.Marshal.PtrToStructure(strPtr, Me.GetType())
                     ' A Nothing result falls back to a structure with every field at its default,
@@ -282,7 +282,7 @@ Partial Public Class PERPAY
                     Dim nSize As Integer = Marshal.SizeOf(Me)
                     ' Same rule as the HP layout: str should be at least as long as the QDBI
                     ' record, because the whole structure size is read from the ANSI copy.
-                    Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     Dim tmpobj As Object
                     ' Me.GetType() is QDBIStruct, so the returned value is a new copy. The
                     ' instance this is called on is left unchanged.

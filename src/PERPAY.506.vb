@@ -12,7 +12,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim structSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim InPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim InPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     ' Builds a new boxed HPStruct from the ANSI bytes and leaves Me unchanged,
                     ' so callers must use the returned value.
                     Dim Result As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(InPtr, Me.GetType())

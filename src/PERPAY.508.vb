@@ -26,7 +26,7 @@ Partial Public Class PERPAY
                     ' per character in the system ANSI code page, so the marshaller reads the
                     ' fixed-width master file text byte for byte. This buffer must be released
                     ' with FreeHGlobal.
-                    Dim strptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(stringsize)))
                     Dim tempObject As Object
                     tempObject = Marshal.PtrToStructure(strptr, Me.GetType)
                     Dim tempStructure As QDBIStruct = If(tempObject Is Nothing, New QDBIStruct, DirectCast(tempObject, QDBIStruct))

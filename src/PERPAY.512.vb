@@ -68,7 +68,7 @@ Partial Public Class PERPAY
                     ' code page plus a terminating zero, so the string is read back as the raw
                     ' layout. It should hold one character per layout byte, as AsString
                     ' produces.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' Me only supplies the type. The current instance is left unchanged and a
                     ' new copy is built from the unmanaged block.

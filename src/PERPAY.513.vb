@@ -40,7 +40,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
-                    Dim tempPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim tempPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     Dim strstruct As QDBIStruct = CType(Marshal.PtrToStructure(tempPtr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(tempPtr)
                     Return strstruct

@@ -44,7 +44,7 @@ Partial Public Class PERPAY
 
                     Dim ptr As IntPtr
 
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
                     rtrn = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return rtrn
@@ -344,7 +344,7 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr
                     ' Text passes through the current ANSI code page here and through Chr when
                     ' writing, so only characters that page can represent come back unchanged.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
                     rtrn = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return rtrn
@@ -453,7 +453,7 @@ Partial Public Class PERPAY
 
                     Dim ptr As IntPtr
 
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
                     rtrn = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return rtrn

@@ -290,7 +290,7 @@ Partial Public Class PERPAY
                     ' The string is copied as one byte per character in the ANSI code page. This
                     ' matches the one-byte-per-Char layout that ByteArrayToString produces on the
                     ' way out.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' PtrToStructure always reads the full marshaled size of the record. The
                     ' string must therefore hold at least that many characters. A shorter string
                     ' leaves the tail of the read outside the text it came from.

@@ -56,7 +56,7 @@ Partial Public Class PERPAY
                     Dim size As Int32 = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts to the system ANSI code page, matching the
                     ' one-byte-per-char layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return obj

@@ -449,7 +449,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character in the system ANSI code
                     ' page, and adds a terminating null. This keeps the field offsets the same as
                     ' in the text.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
 
                     ' PtrToStructure copies the bytes into new managed arrays, so nothing in the
                     ' result points into ptr.

@@ -88,7 +88,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi turns each character into one ANSI byte. PtrToStructure
                     ' then reads the full structure size from that copy, so the string passed in
                     ' is expected to be at least one record long.
-                    struct_ptr = StringToHGlobalAnsi(str)               'get a pointer to the string
+                    struct_ptr = StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(struct_size)))               'get a pointer to the string
                     ct = PtrToStructure(struct_ptr, Me.GetType)         'copy pointer contents to correct structure type
                     ' If PtrToStructure returns Nothing, an empty HPStruct is returned whose
                     ' arrays are Nothing.

@@ -191,7 +191,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character in the system ANSI code
                     ' page plus a terminating null. Characters outside that code page do not keep
                     ' their value.
-                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(str) 'copy to hglobal
+                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize))) 'copy to hglobal
                     ' PtrToStructure reads a full record of SizeOf(Me) bytes from the buffer, so
                     ' str should carry at least 566 characters.
                     Obj = Marshal.PtrToStructure(pStr, Me.GetType) 'marshall pointer to object

@@ -121,7 +121,7 @@ Partial Public Class PERPAY
                     ' ANSI code page. PtrToStructure then reads one full block from the start
                     ' of the buffer, so str must begin at this record's lead and be at least
                     ' 108 characters long.
-                    Dim ptrdest As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrdest As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(buflen)))
                     Dim stcTemp = CType(Marshal.PtrToStructure(ptrdest, Me.GetType), HPStruct)
                     ' PtrToStructure copies the data into new managed Char arrays, so the
                     ' unmanaged buffer can be freed before the struct is returned.
@@ -273,7 +273,7 @@ Partial Public Class PERPAY
                     Dim buflen = Marshal.SizeOf(Me)
                     ' str must begin at this record's lead and hold at least 168 characters,
                     ' because a full block is read from its start.
-                    Dim ptrdest As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrdest As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(buflen)))
                     Dim stcTemp = CType(Marshal.PtrToStructure(ptrdest, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptrdest)
                     Return stcTemp

@@ -198,7 +198,7 @@ Partial Public Class PERPAY
                     Dim Size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes str as ANSI bytes plus a terminating null. A
                     ' character that maps to more than one byte shifts every field after it.
-                    Dim Ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim Ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     ' PtrToStructure reads the layout's full size from Ptr, whatever the length of
                     ' str. So str is expected to hold the whole 160-character record, one ANSI
                     ' byte per character, or later fields are read from the wrong place.

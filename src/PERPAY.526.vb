@@ -20,7 +20,7 @@ Partial Private Structure QDBIStruct
   Friend Function FromString(ByVal str As String) As VOLDED_FREQ.QDBIStruct
     Try
       Dim structSize As Integer = Marshal.SizeOf(Me)
-      Dim allocStrPtr = Marshal.StringToHGlobalAnsi(str)
+      Dim allocStrPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
       Dim result = CType(Marshal.PtrToStructure(allocStrPtr, Me.GetType), VOLDED_FREQ.QDBIStruct)
       Marshal.FreeHGlobal(allocStrPtr)
       Return result

@@ -173,7 +173,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = MARSHAL.SizeOf(Me)
                     ' Characters that have no ANSI form are replaced during the copy, so what is
                     ' parsed may differ from str.
-                    Dim Ptr As IntPtr = MARSHAL.StringToHGlobalAnsi(str)
+                    Dim Ptr As IntPtr = MARSHAL.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tmp As HPStruct = CType(Marshal.PtrToStructure(Ptr, Me.GetType), HPStruct)
                     MARSHAL.FreeHGlobal(Ptr)
                     FromString = tmp
@@ -282,7 +282,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = MARSHAL.SizeOf(Me)
-                    Dim Ptr As IntPtr = MARSHAL.StringToHGlobalAnsi(str)
+                    Dim Ptr As IntPtr = MARSHAL.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tmp As QDBIStruct = CType(Marshal.PtrToStructure(Ptr, Me.GetType), QDBIStruct)
                     MARSHAL.FreeHGlobal(Ptr)
                     FromString = tmp

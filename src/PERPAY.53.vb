@@ -161,7 +161,7 @@ Partial Public Class PERPAY
                     ' The ANSI copy is only as long as str plus a terminating null, while
                     ' PtrToStructure reads SizeOf(Me) bytes from it, so str should be at least
                     ' the full record width.
-                    QDBIIntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    QDBIIntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(QDBINum)))
                     Dim tmp1 As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(QDBIIntPtr, Me.GetType()), QDBIStruct)
 
                     ' PtrToStructure has already copied the fields into managed arrays, so the
@@ -631,7 +631,7 @@ Partial Public Class PERPAY
 
                     ' str should be at least the HP record width, since PtrToStructure reads
                     ' SizeOf(Me) bytes from this null-terminated ANSI copy.
-                    COMPIntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    COMPIntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(COMPNum)))
                     Dim tmp1 As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(COMPIntPtr, Me.GetType()), HPStruct)
 
                     ' Freed only after PtrToStructure has copied every field out.

@@ -177,7 +177,7 @@ Partial Public Class PERPAY
                     ' The string is converted to ANSI bytes with a terminating null.
                     ' PtrToStructure then reads the full marshaled size from this buffer, so str
                     ' is expected to hold at least that many characters.
-                    Dim ptr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BytesRequired)))
                     Dim aStructure As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     ' PtrToStructure copies each field into new managed Char arrays, so the buffer
                     ' can be freed before the structure is returned.

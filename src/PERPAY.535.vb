@@ -316,7 +316,7 @@ Partial Public Class PERPAY
                     ' single-byte code page, plus a terminating zero. PtrToStructure then
                     ' reads the layout's size in bytes from that block. A string made by
                     ' AsString has exactly that length, so AsString and FromString round-trip.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' This returns a new QDBIStruct and leaves the instance FromString is
                     ' called on unchanged, so callers must use the return value.
                     Dim sPacket As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)

@@ -195,7 +195,7 @@ Partial Public Class PERPAY
                     ' a terminating null. PtrToStructure then reads a full layout's worth of bytes
                     ' from this block, so the input should be at least as long as the layout. The
                     ' block is released with FreeHGlobal once the structure has been copied out.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
                     ' Me.GetType is HPStruct, so the boxed result always casts back to HPStruct
                     ' below.

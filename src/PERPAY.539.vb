@@ -185,7 +185,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero.
                     ' PtrToStructure then reads a full record's worth of bytes, so str is expected
                     ' to be at least as long as the record.
-                    Dim newptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim newptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(typesize)))
                     Dim newbyte As QDBIStruct
                     newbyte = CType(Marshal.PtrToStructure(newptr, Me.GetType()), QDBIStruct)
                     ' The buffer can be released here because PtrToStructure has already copied

@@ -51,7 +51,7 @@ Partial Public Class PERPAY
                     Dim sz As Integer = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI into unmanaged memory so PtrToStructure can
                     ' read the record from it.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim dte As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     ' A Nothing result yields a default record instead of a null.
                     Dim retval As QDBIStruct = If(dte Is Nothing, New QDBIStruct(), DirectCast(dte, QDBIStruct))

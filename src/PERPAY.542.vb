@@ -324,7 +324,7 @@ Partial Public Class PERPAY
                     ' The string is converted to the system ANSI code page and
                     ' null-terminated. Characters outside that code page do not come back
                     ' unchanged.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     ' Builds a new HPStruct from the buffer. Me is not modified; the parsed
                     ' fields are only in the returned value.
                     Dim y As Object = Marshal.PtrToStructure(ptr, Me.GetType)

@@ -405,7 +405,7 @@ Partial Public Class PERPAY
                     ' offsets: characters 0-2 fill DiNo and 3-11 fill Ssn. str is expected to hold
                     ' the full fixed-width block.
                     Dim size As Integer = SizeOf(Me),
-                        memPtr As IntPtr = StringToHGlobalAnsi(str),
+                        memPtr As IntPtr = StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(SizeOf(Me)))),
                         retVal As Object = PtrToStructure(memPtr, [GetType]()),
                         ret As QDBIStruct = If(retVal IsNot Nothing, CType(retVal, QDBIStruct), New QDBIStruct)
 

@@ -198,7 +198,7 @@ Partial Public Class PERPAY
                     ' appends a terminating zero. PtrToStructure then reads Marshal.SizeOf
                     ' bytes from this buffer, so str is expected to be at least the full
                     ' 1024-character width.
-                    Dim ptrData As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrData As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
                     Dim strstr As Object = Marshal.PtrToStructure(ptrData, Me.GetType())
                     ' If PtrToStructure gives Nothing, an empty structure with all arrays
                     ' unset is returned.

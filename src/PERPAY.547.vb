@@ -284,7 +284,7 @@ Partial Public Class PERPAY
                     ' terminating zero byte. PtrToStructure then reads the full layout width (1024
                     ' bytes) from that buffer, so str is expected to be a whole record as AsString
                     ' produces it, one character per byte.
-                    Dim NewStructurePointer As IntPtr = StringToHGlobalAnsi(str)
+                    Dim NewStructurePointer As IntPtr = StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(SizeOfStruct)))
                     Dim NewStructure As QDBIStruct = CType(PtrToStructure(NewStructurePointer, Me.GetType), QDBIStruct)
                     ' The buffer is released right after the copy; the returned structure holds
                     ' its own managed arrays.

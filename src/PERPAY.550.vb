@@ -209,7 +209,7 @@ Partial Public Class PERPAY
                     Hsize = Marshal.SizeOf(Me)
                     ' Converts the line to single-byte ANSI characters in unmanaged memory,
                     ' with a terminating null. A Nothing line gives a zero pointer.
-                    Dim HPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim HPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Hsize)))
                     Dim o As Object
                     ' Me.GetType() is HPStruct, so the bytes are split using the same
                     ' MarshalAs widths that AsString writes.

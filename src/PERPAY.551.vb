@@ -224,7 +224,7 @@ Partial Public Class PERPAY
                     Dim iSize As Int32 = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero,
                     ' which matches the one-byte-per-character layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' PtrToStructure reads a full record's worth of bytes from the buffer, so str
                     ' should be at least as long as the record (1024 characters). Characters past
                     ' that length are ignored.

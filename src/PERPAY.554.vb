@@ -186,7 +186,7 @@ Partial Public Class PERPAY
                     Marshal.SizeOf(Me)
                     ' Converts the string to ANSI, one byte per character plus a terminating zero
                     ' byte, to match the one-byte-per-Char layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     ' The buffer can be released here because PtrToStructure has already built
                     ' managed Char arrays for the result.

@@ -309,7 +309,7 @@ Partial Public Class PERPAY
                     Dim ptrString As IntPtr
                     ' Each character becomes one byte in the system ANSI code page, which matches
                     ' the one-byte-per-character layout. A Nothing string gives IntPtr.Zero.
-                    ptrString = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptrString = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(il)))
                     Dim ob As Object
                     ' Each field takes its slice of the buffer in declaration order, for example
                     ' characters 4-12 go to Ssn and 32-51 to LastName.

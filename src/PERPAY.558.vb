@@ -186,7 +186,7 @@ Partial Public Class PERPAY
                     ' Converts the string to ANSI bytes with a terminating null. PtrToStructure
                     ' reads the full record size from this buffer, so str must hold at least one
                     ' full record of characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     ' Freed only after PtrToStructure has copied the bytes into the managed arrays
                     ' of result.

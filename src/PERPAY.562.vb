@@ -191,7 +191,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi converts with the system ANSI code page and appends
                     ' a terminating zero byte. Characters that code page cannot represent are
                     ' not stored unchanged.
-                    Dim stringpointer As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim stringpointer As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tempStructure As New QDBIStruct
                     ' PtrToStructure reads a full Marshal.SizeOf(QDBIStruct) bytes from the
                     ' start of the buffer, 1024 for this layout, and fills the fields in

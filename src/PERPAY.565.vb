@@ -180,7 +180,7 @@ Partial Public Class PERPAY
                     intSizeOfStruct = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Each character becomes one ANSI byte, which keeps string positions aligned
                     ' with the byte offsets of the layout.
-                    Dim ptrToStruct As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrToStruct As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSizeOfStruct)))
                     ' PtrToStructure reads SizeOf(Me) bytes from the start of the buffer, so str
                     ' should be at least one full record long; field boundaries come only from
                     ' position, never from separators.

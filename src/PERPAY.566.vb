@@ -189,7 +189,7 @@ Partial Public Class PERPAY
                     ' The string is converted with the system ANSI code page, one byte per
                     ' character for single-byte code pages, which matches the bytes
                     ' ByteArrayToString read.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arrSize)))
                     ' PtrToStructure reads a fixed 1024 bytes from ptr whatever the string length,
                     ' so callers pass a full-length record such as one produced by AsString.
                     Dim p As Object = Marshal.PtrToStructure(ptr, Me.GetType()) ' gets structure from ptr

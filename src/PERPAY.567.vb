@@ -66,7 +66,7 @@ Partial Public Class PERPAY
                     ' The text is converted to ANSI and the structure is read from its start. str
                     ' must be at least as long as the record (44 characters) for every field to
                     ' come from the input.
-                    Dim p As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(HPSize)))
                     Dim HpStruct As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(p, Me.GetType()), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(p)
                     Return HpStruct
@@ -142,7 +142,7 @@ Partial Public Class PERPAY
                 Try
                     Dim HPSize = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Same rule as the packed layout, but with the 66-character record.
-                    Dim p As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(HPSize)))
                     Dim HpStruct As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(p, Me.GetType()), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(p)
                     Return HpStruct

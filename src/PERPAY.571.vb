@@ -239,7 +239,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi allocates a null-terminated ANSI copy of the string in
                     ' unmanaged memory. It has to be released with FreeHGlobal, which happens only
                     ' after the structure has been read from it.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
                     ' PtrToStructure copies the bytes into new managed Char arrays, so the
                     ' unmanaged copy is no longer needed once this returns.

@@ -214,7 +214,7 @@ Partial Public Class PERPAY
                     Marshal.SizeOf(Me)
                     ' The ANSI copy has one byte per character plus a terminating zero, so a
                     ' 544-character string gives a 545-byte block.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' PtrToStructure reads exactly Marshal.SizeOf bytes from the start of the
                     ' block and splits them at the fixed field offsets.
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)

@@ -165,7 +165,7 @@ Partial Public Class PERPAY
                     ' then fills the fields in declared order from that buffer, so character n of
                     ' the string lands at byte n of the layout. For example, characters 1-2 go to
                     ' PieiDiSsn, character 3 to PieiSsn0, and characters 4-12 to PieiSsn.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Len)))
                     ' The caller gets a new HPStruct back. The instance FromString is called on is
                     ' left unchanged, so the return value must be kept.
                     Dim data As HPStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)

@@ -11,7 +11,7 @@ Partial Public Class PERPAY
                 'This function will create a structure from a string
                 Try
                     Dim ByteLen As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ByteLen)))
                     Dim intermediateStruct As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim newStruct As QDBIStruct = CType(intermediateStruct, QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -148,7 +148,7 @@ Partial Public Class PERPAY
                     ' Each character becomes one ANSI byte, so character n of str lands at
                     ' byte n of the record. PtrToStructure reads a full record's worth of
                     ' bytes from this copy, so str is expected to hold the whole record.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ByteLen)))
                     Dim intermediateStruct As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim newStruct As HPStruct = CType(intermediateStruct, HPStruct)
                     Dim tempStruct As HPStruct = newStruct

@@ -58,7 +58,7 @@ Partial Public Class PERPAY
                     Dim intStructSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi allocates unmanaged memory that must be released with
                     ' FreeHGlobal once the structure has been read.
-                    Dim ptrStruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructSize)))
                     ' PtrToStructure copies the data into a new managed value, so the returned
                     ' structure does not depend on the buffer freed on the next line.
                     FromString = CType(System.Runtime.InteropServices.Marshal.PtrToStructure _

@@ -212,7 +212,7 @@ Partial Public Class PERPAY
 
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads only the marshaled size of HPStruct, so characters
                     ' beyond one record are ignored.
                     retObj = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), XPI_D_BELRERA_RET_B.HPStruct)
@@ -302,7 +302,7 @@ Partial Public Class PERPAY
 
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     retObj = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), XPI_D_BELRERA_RET_B.QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
 

@@ -253,7 +253,7 @@ Partial Public Class PERPAY
                     ' at least 162 characters. StringToHGlobalAnsi converts through the system
                     ' ANSI code page, one byte per character, the same width ByteArrayToString
                     ' produces.
-                    Dim pointer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pointer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arraySize)))
                     Dim workStruct As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(pointer, Me.GetType), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(pointer)
                     Return workStruct
@@ -320,7 +320,7 @@ Partial Public Class PERPAY
                 Try
                     Dim arraySize As Integer
                     arraySize = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim pointer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pointer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arraySize)))
                     Dim workStruct As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(pointer, Me.GetType), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(pointer)
                     Return workStruct

@@ -222,7 +222,7 @@ Partial Public Class PERPAY
                     ' The string goes through the ANSI code page and PtrToStructure reads the full
                     ' record width from it. The string must carry at least that many characters,
                     ' one per record byte, as AsString produces them.
-                    Dim bytePtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim bytePtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                     ' Me serves only for its type here, so any HPStruct value gives the same
                     ' result.
                     Dim RetVal = CType(Marshal.PtrToStructure(bytePtr, Me.GetType), XPI_D_BELRERA_RET_D.HPStruct)

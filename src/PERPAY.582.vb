@@ -24,7 +24,7 @@ Partial Public Class PERPAY
             Dim MyDataSize As UInt32 = Marshal.SizeOf(Me)
             ' The text is copied to unmanaged memory as ANSI, one byte per character plus a
             ' terminating zero. This lets the fields be read back at their byte offsets.
-            Dim myDataHptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+            Dim myDataHptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
             Dim MyData As QDBIStruct = CType(Marshal.PtrToStructure(myDataHptr, Me.GetType()), QDBIStruct)
             ' PtrToStructure has already copied every field into MyData, so the buffer can be
             ' released before returning.

@@ -56,7 +56,7 @@ Partial Public Class PERPAY
 
                 Try
                     Dim i As Integer = Marshal.SizeOf(Me)
-                    Dim pstr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pstr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
                     ' Me supplies only the target type, and it is left unchanged; the parsed
                     ' record is the return value.
                     objT = CType(Marshal.PtrToStructure(pstr, Me.GetType), HPStruct)
@@ -173,7 +173,7 @@ Partial Public Class PERPAY
 
                 Try
                     Dim i As Integer = Marshal.SizeOf(Me)
-                    Dim pstr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pstr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
                     objT = CType(Marshal.PtrToStructure(pstr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(pstr)
                     FromString = objT

@@ -218,7 +218,7 @@ Partial Public Class PERPAY
                     Dim strucSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Each character becomes one byte in the current ANSI code page, plus a
                     ' trailing null.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strucSize)))
                     ' Marshaling creates new managed arrays for every ByValArray field, so the
                     ' record does not depend on ptr once this returns.
                     Dim obj As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)

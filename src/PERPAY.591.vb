@@ -12,7 +12,7 @@ Partial Public Class PERPAY
                ' The string is copied to unmanaged memory as ANSI, one byte per character.
                ' PtrToStructure then reads the record's full marshaled size from that memory, so
                ' the string is expected to be at least that long.
-               Dim myObjectIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim myObjectIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                Dim retval As Object = Marshal.PtrToStructure(myObjectIntPtr, Me.GetType())
                ' A Nothing result gives an empty default record instead of a failed cast.
                Dim ret As HPStruct = If(retval Is Nothing, New HPStruct, CType(retval, HPStruct))
@@ -89,7 +89,7 @@ Partial Public Class PERPAY
          Friend Function FromString(ByVal str As String) As QDBIStruct
             Try
                Dim size As Integer = Marshal.SizeOf(Me)
-               Dim myObjectIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim myObjectIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                Dim retval As Object = Marshal.PtrToStructure(myObjectIntPtr, Me.GetType())
                Dim ret As QDBIStruct = If(retval Is Nothing, New QDBIStruct, CType(retval, QDBIStruct))
                Marshal.FreeHGlobal(myObjectIntPtr)

@@ -219,7 +219,7 @@ Partial Public Class PERPAY
                     ' and PtrToStructure then reads SizeOf(Me) bytes from it. The input is
                     ' expected to hold at least one full record, which is 60 characters for this
                     ' layout.
-                    nextOne = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    nextOne = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(TheSize)))
                     Dim lTmp As Object
                     lTmp = System.Runtime.InteropServices.Marshal.PtrToStructure(nextOne, Me.GetType)
                     Dim ObjectOut As New PERPAY.XPI_D_PAYROLL_DEF.HPStruct

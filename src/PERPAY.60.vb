@@ -43,7 +43,7 @@ Partial Public Class PERPAY
                     Dim sizeOfStruct As Integer = Marshal.SizeOf(GetType(QDBIStruct))
                     ' The string is converted through the ANSI code page, one byte per ordinary
                     ' character, to mirror the per-byte Chr mapping in ByteArrayToString.
-                    Dim hGlobal = Marshal.StringToHGlobalAnsi(str)
+                    Dim hGlobal = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizeOfStruct)))
                     ' The bytes are read in the layout of this structure. The result is a new
                     ' value, and Me is left unchanged. The input needs at least as many ANSI bytes
                     ' as the layout size.

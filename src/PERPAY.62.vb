@@ -177,7 +177,7 @@ Partial Public Class PERPAY
                     ' layout. StringToHGlobalAnsi stores one byte per character, and
                     ' PtrToStructure then reads exactly SizeOf(Me) bytes from that buffer.
                     ' Characters outside the ANSI code page do not keep their value.
-                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim temp As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(i, Me.GetType)
                     ' A Nothing str gives IntPtr.Zero, and PtrToStructure returns Nothing for a
                     ' zero pointer. That case lands here and yields a default HPStruct whose char
@@ -290,7 +290,7 @@ Partial Public Class PERPAY
                     ' The record must hold at least 137 characters, the QDBI SizeOf(Me).
                     ' StringToHGlobalAnsi stores one byte per character, and PtrToStructure reads
                     ' exactly that many bytes from the buffer.
-                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim temp As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(i, Me.GetType)
                     ' A Nothing str reaches this branch through a zero pointer, giving a default
                     ' QDBIStruct with Nothing char arrays. The caller then converts empty strings.

@@ -66,7 +66,7 @@ Partial Public Class PERPAY
 					' StringToHGlobalAnsi writes the string as ANSI bytes plus a terminating null.
 					' PtrToStructure then reads the full record width from that block, so the
 					' string is expected to hold at least that many characters.
-					Dim InMemIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim InMemIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lngStructSize)))
 					Dim obj As Object = Marshal.PtrToStructure(InMemIntPtr, Me.[GetType]())
 					' PtrToStructure returns a boxed copy. A default structure is substituted only
 					' if it returns Nothing.
@@ -145,7 +145,7 @@ Partial Public Class PERPAY
 				Try
 					'- Calculate the size of this structure
 					Dim lngStructSize As Integer = Marshal.SizeOf(Me)
-					Dim InMemIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim InMemIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lngStructSize)))
 					Dim obj As Object = Marshal.PtrToStructure(InMemIntPtr, Me.[GetType]())
 					Dim str1 As HPStruct = If(Not obj Is Nothing, CType(obj, HPStruct), New HPStruct())
 					Marshal.FreeHGlobal(InMemIntPtr)

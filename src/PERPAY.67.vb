@@ -193,7 +193,7 @@ Partial Public Class PERPAY
                     ' The string is converted to single-byte ANSI in the system code page, which
                     ' matches the one-byte-per-character layout. Characters outside that code page
                     ' do not come back unchanged.
-                    Dim ip As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ip As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
 
                     ' PtrToStructure copies every field into managed arrays, which is why the
                     ' unmanaged block can be freed on the next line without affecting retval.

@@ -86,7 +86,7 @@ Partial Public Class PERPAY
                ' The input must be at least as long as the layout (136 characters for this one,
                ' 179 for QDBIStruct), because PtrToStructure reads that many bytes from a buffer
                ' of only the string's length plus one.
-               ptr = Marshal.StringToHGlobalAnsi(str)
+               ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                Dim obj As Object
                ' The ANSI bytes are split into the fixed-width Char arrays in declaration order.
                obj = Marshal.PtrToStructure(ptr, Me.GetType) ' obj has this classes structure inside it
@@ -199,7 +199,7 @@ Partial Public Class PERPAY
                Dim size As Integer
                Dim ptr As IntPtr
                size = Marshal.SizeOf(Me)
-               ptr = Marshal.StringToHGlobalAnsi(str)
+               ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                Dim obj As Object
                obj = Marshal.PtrToStructure(ptr, Me.GetType) ' obj has this classes structure inside it
                FromString = DirectCast(obj, QDBIStruct)           ' call it what it really is, a QSSQDBIType

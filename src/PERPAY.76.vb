@@ -39,7 +39,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one ANSI byte per character plus a trailing null.
                     ' PtrToStructure then reads SizeOf bytes, so str should hold at least that
                     ' many characters, as AsString produces.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim st As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
 

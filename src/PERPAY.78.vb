@@ -51,7 +51,7 @@ Partial Public Class PERPAY
                     ' The ANSI conversion uses the system code page, so the round trip with
                     ' AsString holds only where that page maps each character back to the byte Chr
                     ' produced from it.
-                    bufferStr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    bufferStr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' PtrToStructure reads SizeOf(Me) bytes from the buffer, so the string should
                     ' be at least that many characters long, as AsString output is.
                     Dim result As QDBIStruct = _

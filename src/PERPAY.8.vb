@@ -337,7 +337,7 @@ Partial Public Class PERPAY
                     Dim bSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The ANSI copy is one byte per character plus a trailing NUL, and it must be
                     ' released after the read.
-                    Dim pTemp As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pTemp As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bSize)))
 
 
                     ' PtrToStructure returns a boxed copy. Reading the layout does not change Me.

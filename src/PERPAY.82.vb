@@ -40,7 +40,7 @@ Partial Public Class PERPAY
                     Dim pwcsBuffer As IntPtr
                     ' The string is written as ANSI bytes and the record is read back from them,
                     ' so it should carry at least the structure's size, as AsString produces.
-                    pwcsBuffer = Marshal.StringToHGlobalAnsi(str)
+                    pwcsBuffer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(int32StructSize)))
                     Dim oHP = Marshal.PtrToStructure(pwcsBuffer, Me.GetType())
                     ' If nothing is returned, the result is a default HPStruct.
                     Dim retVal As HPStruct = If(oHP Is Nothing, Nothing, CType(oHP, HPStruct))

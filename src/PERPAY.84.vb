@@ -58,7 +58,7 @@ Partial Public Class PERPAY
                 Try
                     Dim intSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     'string to IntPtr
-                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     'string converted to structure
                     Dim q As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(i, Me.GetType), QDBIStruct)
                     ' The unmanaged copy is freed only after PtrToStructure has copied its data

@@ -216,7 +216,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi converts with the system ANSI code page. Characters
                     ' above 127, including those in binary COMP fields, depend on that code
                     ' page.
-                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads exactly SizeOf(Me) bytes, so characters beyond the
                     ' record length are ignored.
                     Dim obj As Object = Marshal.PtrToStructure(strPtr, Me.GetType())
@@ -338,7 +338,7 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' Same ANSI code page dependence as the HP FromString. Only the first 116
                     ' bytes are read into the layout.
-                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = Marshal.PtrToStructure(strPtr, Me.GetType())
                     Dim tmp As QDBIStruct = If(obj Is Nothing, New QDBIStruct(), DirectCast(obj, QDBIStruct))
                     Marshal.FreeHGlobal(strPtr)

@@ -213,7 +213,7 @@ Partial Public Class PERPAY
                     ' The conversion uses the system ANSI code page and appends a terminating
                     ' null. A string of exactly 146 characters therefore covers the whole
                     ' structure.
-                    Dim pStr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pStr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Me only supplies the type here; its own field values are not read.
                     Dim obj As D_DEDUCT_HISTORY.HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(pStr, Me.GetType()), D_DEDUCT_HISTORY.HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(pStr)
@@ -327,7 +327,7 @@ Partial Public Class PERPAY
                 '---------------------------------------------
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim p As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(p, Me.GetType()), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(p)
                     Return obj

@@ -232,7 +232,7 @@ Partial Public Class PERPAY
                     ' terminating zero. PtrToStructure then reads the full marshaled size from
                     ' that buffer, so str must be at least the record width long for every field
                     ' to come from the string.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim retStruct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     ' Freed only after PtrToStructure has copied the fields into retStruct, whose
                     ' arrays are managed and do not point into this buffer.

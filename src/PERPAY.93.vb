@@ -157,7 +157,7 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer
                     size = Marshal.SizeOf(Me)
-                    Dim i As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(i, Me.GetType), QDBIStruct)
                     Dim dataRtnClass As QDBIStruct = result
                     ' PtrToStructure has already copied the Char arrays into managed arrays, so

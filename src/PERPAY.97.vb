@@ -19,7 +19,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi copies the string into unmanaged memory as one ANSI byte
                     ' per character plus a terminator. PtrToStructure then reads the QDBI layout
                     ' from that copy, so character N lands at byte offset N.
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(buffer, Me.GetType()), QDBIStruct)
                     ' PtrToStructure has already copied the fields into result, so the unmanaged
                     ' buffer can be released before returning.

@@ -165,7 +165,7 @@ Partial Public Class PERPAY
                     'declare an instance of the structure to store the data
                     Dim retStruct As New QDBIStruct
                     ' Allocate some unmanaged memory to put our structure in.
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structureSize)))
                     'copy the string data to the structure data
                     retStruct = Marshal.PtrToStructure(i, Me.GetType)
 

@@ -153,7 +153,7 @@ Partial Public Class PERPAY
                     ' single byte for the packed fields to keep their values.
                     ' ByteArrayToString builds its strings the same way, one byte per
                     ' character.
-                    Dim intPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim intPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     ' PtrToStructure reads SizeOf bytes, 106 here, from the copied buffer
                     ' whatever the string's length, so callers must pass a full record. It
                     ' copies the fields into new arrays, which is why the buffer can be freed
@@ -247,7 +247,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim structSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim intPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim intPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     ' This reads 154 bytes from the buffer, so the record must hold at least
                     ' 154 characters.
                     Dim rv As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(intPtr, Me.GetType), QDBIStruct)

@@ -59,7 +59,7 @@ Partial Public Structure D_EMP_COMMENT
             ' those are ignored.
             Try
                 Dim tStructSize As Integer = Marshal.SizeOf(Me)
-                Dim pTELTANORBuff As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                Dim pTELTANORBuff As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tStructSize)))
                 Dim QSSHPStruct As HPStruct
                 ' PtrToStructure returns a separate structure, so the unmanaged buffer can be
                 ' freed right after.
@@ -143,7 +143,7 @@ Partial Public Structure D_EMP_COMMENT
             ' copy are read.
             Try
                 Dim tStructSize As Integer = Marshal.SizeOf(Me)
-                Dim pTELTANORBuff As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                Dim pTELTANORBuff As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tStructSize)))
                 Dim QSSQDBIStruct As QDBIStruct
                 QSSQDBIStruct = Marshal.PtrToStructure(pTELTANORBuff, Me.GetType())
                 Marshal.FreeHGlobal(pTELTANORBuff)

@@ -249,7 +249,7 @@ Partial Public Class PERPAY
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi allocates length plus one bytes, but PtrToStructure
                     ' reads 61, so str should carry the full record.
-                    Dim tempPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim tempPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     Dim strstruct As HPStruct = CType(Marshal.PtrToStructure(tempPtr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(tempPtr)
                     Return strstruct

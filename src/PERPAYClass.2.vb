@@ -110,7 +110,7 @@ Partial Public Class PERPAY
 					' null-terminated unmanaged copy. str must hold at least SizeOf(Me)
 					' characters, here 210, because PtrToStructure reads a full record from that
 					' buffer.
-					Dim myIntPtr As IntPtr = StringToHGlobalAnsi(str)
+					Dim myIntPtr As IntPtr = StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
 					' Only the type of this instance is used, so the result does not depend on its
 					' field values.
 					Dim myOBJ As Object = PtrToStructure(myIntPtr, Me.GetType)
@@ -250,7 +250,7 @@ Partial Public Class PERPAY
                     Dim mySize As Integer = SizeOf(Me)
                     ' str must hold at least 311 characters for this layout, or PtrToStructure
                     ' reads beyond the converted buffer.
-                    Dim myIntPtr As IntPtr = StringToHGlobalAnsi(str)
+                    Dim myIntPtr As IntPtr = StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                     Dim myOBJ As Object = PtrToStructure(myIntPtr, Me.GetType)
                     Dim myInt As QDBIStruct = If(myOBJ Is Nothing, Nothing, CType(myOBJ, QDBIStruct))
                     FreeHGlobal(myIntPtr)

@@ -90,7 +90,7 @@ Partial Public Class PERPAY
                 Try
                     Dim Size As Integer
                     Size = Marshal.SizeOf(Me)
-                    Dim x As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim x As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     ' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI copy, so str
                     ' must hold at least the whole record, 52 characters for this layout. The
                     ' result holds its own copy of the bytes, which is why the buffer can be freed
@@ -243,7 +243,7 @@ Partial Public Class PERPAY
                 Try
                     Dim Size As Integer
                     Size = Marshal.SizeOf(Me)
-                    Dim x As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim x As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     ' Same rule as the HP layout: str must hold at least the 64 characters of the
                     ' QDBI record.
                     Dim y As QDBIStruct = CType(Marshal.PtrToStructure(x, Me.GetType), QDBIStruct)

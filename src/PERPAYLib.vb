@@ -335,7 +335,7 @@ Partial Public Class PERPAY
                     ' The string is converted to ANSI bytes with a terminating zero byte. Under a
                     ' single-byte code page, a 421-character string becomes 422 bytes, of which
                     ' the first 421 are read.
-                    Dim p As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' PtrToStructure reads the record's full layout size starting at p and splits
                     ' it into the fixed-width fields.

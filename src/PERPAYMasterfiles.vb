@@ -138,7 +138,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim StrPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim StrPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim strct As HPStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(StrPtr, Me.GetType()), HPStruct)
                     ' PtrToStructure copies the arrays into managed memory, so the native buffer
                     ' can be released before strct is returned.
@@ -246,7 +246,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim StrPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim StrPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim strct As QDBIStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(StrPtr, Me.GetType()), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(StrPtr)
                     Return strct

@@ -176,7 +176,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi converts to the system ANSI code page and adds a null
                     ' terminator. PtrToStructure then reads a full record's worth of bytes, so str
                     ' is expected to be a full-width record such as AsString returns.
-                    ptrNew = Marshal.StringToHGlobalAnsi(str)
+                    ptrNew = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(siStruct)))
                     ' PtrToStructure copies the data into a managed structure, which is why the
                     ' unmanaged buffer can be freed on the next line.
                     Dim tmpq As QDBIStruct = Marshal.PtrToStructure(ptrNew, Me.GetType())

@@ -91,7 +91,7 @@ Partial Public Class PERPAY
                     Dim asize As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads a full record from this block, so str must hold at
                     ' least a record's length of characters (67 for this layout).
-                    Dim I As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim I As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(asize)))
                     Dim retStruct As QDBIStruct = CType(Marshal.PtrToStructure(I, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(I)
                     Return CType(retStruct, QDBIStruct)
@@ -375,7 +375,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi converts with the system ANSI code page, and
                     ' PtrToStructure then reads a full record from that block, so str must hold at
                     ' least a record's length of characters (56 for this layout).
-                    Dim I As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim I As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(asize)))
                     Dim retStruct As HPStruct = CType(Marshal.PtrToStructure(I, Me.GetType), HPStruct)
                     ' PtrToStructure has already copied the fields into managed arrays, so the
                     ' block can be freed before the result is returned.

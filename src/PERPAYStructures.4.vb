@@ -65,7 +65,7 @@ Partial Public Class PERPAY
                 Try
                     Dim iSize As Integer
                     iSize = Marshal.SizeOf(Me)
-                    pStruct = Marshal.StringToHGlobalAnsi(str)
+                    pStruct = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     tmpStruct = Marshal.PtrToStructure(pStruct, Me.GetType)
                     If tmpStruct Is Nothing Then
                         retStruct = New QDBIStruct
@@ -194,7 +194,7 @@ Partial Public Class PERPAY
                 Try
                     Dim iSize As Integer
                     iSize = Marshal.SizeOf(Me)
-                    pStruct = Marshal.StringToHGlobalAnsi(str)
+                    pStruct = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     tmpStruct = Marshal.PtrToStructure(pStruct, Me.GetType)
                     If tmpStruct Is Nothing Then
                         retStruct = New HPStruct
@@ -295,7 +295,7 @@ Partial Public Class PERPAY
                 Try
                     Dim iSize As Integer
                     iSize = Marshal.SizeOf(Me)
-                    pStruct = Marshal.StringToHGlobalAnsi(str)
+                    pStruct = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     tmpStruct = Marshal.PtrToStructure(pStruct, Me.GetType)
                     If tmpStruct Is Nothing Then
                         retStruct = New QDBIStruct

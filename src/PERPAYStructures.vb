@@ -100,7 +100,7 @@ Partial Public Class PERPAY
                 Dim QDBI As QDBIStruct
                 Try
                     Dim bufferSize As Integer = Marshal.SizeOf(Me)
-                    Dim varPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim varPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bufferSize)))
                     Dim tmp As Object
                     tmp = Marshal.PtrToStructure(varPtr, Me.GetType)
                     ' If the marshaler returns Nothing, an empty structure is returned instead, so

@@ -133,7 +133,7 @@ Partial Public Class PERPAY
 					iStructLength = Marshal.SizeOf(Me)
 
 					' Allocate a GlobalHTnterop
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructLength)))
 
 					' Move the unmanaged memory over to the managed struct
 					Dim tempStruct As Object = Marshal.PtrToStructure(ptr, Me.GetType())
@@ -390,7 +390,7 @@ Partial Public Class PERPAY
 					iStructLength = Marshal.SizeOf(Me)
 
 					' Allocate a GlobalHTnterop
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructLength)))
 
 					' Move the unmanaged memory over to the managed struct
 					Dim tempStruct As Object = Marshal.PtrToStructure(ptr, Me.GetType())

@@ -13,7 +13,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As PERPAY.M_COMMENT_TYPE.HPStruct
                 Try
                     Dim StrSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StrSize)))
                     Dim result As PERPAY.M_COMMENT_TYPE.HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), PERPAY.M_COMMENT_TYPE.HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return result
@@ -109,7 +109,7 @@ Partial Public Class PERPAY
                     ' Same rule as the HP parse: str must span the whole QDBI record, 67
                     ' characters across the fields, because PtrToStructure reads SizeOf(Me) bytes
                     ' from the converted buffer.
-                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StrSize)))
                     Dim result As PERPAY.M_COMMENT_TYPE.QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), PERPAY.M_COMMENT_TYPE.QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return result
@@ -399,7 +399,7 @@ Partial Public Class PERPAY
                     ' zero terminator. PtrToStructure then reads SizeOf(Me) bytes from that
                     ' buffer, so str must hold at least the full HP record width: 54 characters
                     ' across the fields.
-                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StrSize)))
                     Dim result As PERPAY.M_CONTRACT_TYPE.HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), PERPAY.M_CONTRACT_TYPE.HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return result

@@ -188,7 +188,7 @@ Partial Public Class PERPAY
                     ' therefore holds str.Length + 1 bytes. PtrToStructure on the next line reads
                     ' the full structure size from it, so str must be at least that long, 230
                     ' chars for this layout.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' Me only supplies the target type here; none of this instance's field values
                     ' reach the result.
                     Result = CType(Marshal.PtrToStructure(ptr, Me.GetType), D_PC_POS_REQ.HPStruct)

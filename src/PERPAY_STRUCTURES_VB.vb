@@ -181,7 +181,7 @@ Partial Public Class PERPAY
                     Dim size As Integer
                     size = Marshal.SizeOf(Me)
                     Dim ptr As IntPtr
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tempMPE As QDBIStruct
                     ' The result is a new structure built from the buffer. The instance this is
                     ' called on is only used for its type and size and is left unchanged.

@@ -217,7 +217,7 @@ Partial Public Class PERPAY
 					Dim iTotalBytes As Integer = Marshal.SizeOf(Me)
 					' Converts str to one byte per character with a terminating null, in unmanaged
 					' memory that must be released below.
-					Dim rawreturnData As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim rawreturnData As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iTotalBytes)))
 					' PtrToStructure always reads Marshal.SizeOf bytes from the copied string, so
 					' str must supply at least that many single-byte characters; anything past
 					' that length is ignored. A shorter string leaves the tail of the record

@@ -412,7 +412,7 @@ Partial Public Class PERPAY
                     ' The string is converted with the system ANSI code page into unmanaged
                     ' memory. This is the inverse of the one-byte-per-char layout that AsString
                     ' produces.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structsize)))
                     ' PtrToStructure reads the full structure size from the buffer, whatever the
                     ' length of str. Callers must pass at least 422 ANSI characters laid out in
                     ' the field order above. Characters beyond byte 421 are ignored.

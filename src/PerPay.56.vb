@@ -267,7 +267,7 @@ Partial Public Class PERPAY
                     ' The string becomes ANSI bytes, and the field sizes below are laid over
                     ' those bytes in declaration order. The input should therefore be at least
                     ' the structure's size (136 characters) to fill every field.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim o As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     ' If PtrToStructure returns Nothing, the result is a default HPStruct
                     ' whose char arrays are all Nothing. Converting those fields later would

@@ -246,7 +246,7 @@ Partial Public Class PERPAY
                     Dim sz = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi allocates an unmanaged copy that must be released with
                     ' FreeHGlobal once the structure has been read.
-                    Dim strPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim obj = Marshal.PtrToStructure(strPtr, Me.GetType())
                     ' A Nothing result from PtrToStructure becomes an empty QDBIStruct, so callers
                     ' always receive a value.

@@ -95,7 +95,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character plus a terminator.
                     ' PtrToStructure then reads the full 44-byte HP record, so str must hold at
                     ' least 44 characters for every field to come from the input.
-                    Dim pDest As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pDest As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DataSize)))
                     Dim sysEmailTemp As Object = Marshal.PtrToStructure(pDest, Me.GetType())
                     ' If PtrToStructure returns Nothing, an empty record is returned instead of a
                     ' null.
@@ -165,7 +165,7 @@ Partial Public Class PERPAY
                     Dim DataSize As Integer = Marshal.SizeOf(Me)
                     ' This follows the same rule for the 58-byte QDBI record, so str needs at
                     ' least 58 characters to fill every field.
-                    Dim pDest As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pDest As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DataSize)))
                     Dim sysEmailTemp As Object = Marshal.PtrToStructure(pDest, Me.GetType())
                     Dim sysEmail As QDBIStruct = If(sysEmailTemp Is Nothing, New QDBIStruct, CType(sysEmailTemp, QDBIStruct))
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(pDest)

@@ -97,7 +97,7 @@ Partial Public Class PERPAY
                     ' The string becomes one ANSI byte per character. The structure is then read
                     ' at its full record size from the start of this buffer, so the string is
                     ' expected to hold at least one whole record.
-                    strBufferPtr = Marshal.StringToHGlobalAnsi(str) 'Copy record into buffer
+                    strBufferPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me)))) 'Copy record into buffer
                     'Move buffer into structure
                     Dim recQDBIStruct As QDBIStruct = CType(Marshal.PtrToStructure(strBufferPtr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(strBufferPtr)

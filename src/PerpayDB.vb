@@ -43,7 +43,7 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character plus a trailing zero.
                     ' PtrToStructure then reads SizeOf(Me) bytes from that buffer, so str must
                     ' hold at least one full record's length of characters.
-                    Dim src As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim src As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
                     Dim obj = Marshal.PtrToStructure(src, Me.GetType)
                     ' If PtrToStructure returns Nothing, a default QDBIStruct is returned instead.
                     Dim data = If(obj Is Nothing, New QDBIStruct(), DirectCast(obj, QDBIStruct))

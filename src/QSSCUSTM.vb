@@ -252,7 +252,7 @@ Public Class QSSCUSTM
                     ' PtrToStructure then reads SizeOf(Me) bytes from that copy, 80 for this
                     ' layout, so str needs to hold at least a full record for the read to stay
                     ' inside the block.
-                    l_StructPtr = Marshal.StringToHGlobalAnsi(str)
+                    l_StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_StructPtr, Me.GetType)
                     ' Each Char array in the result has exactly its SizeConst length. For example,
                     ' Description holds 30 characters including any trailing padding.
@@ -353,7 +353,7 @@ Public Class QSSCUSTM
                 Dim temp As Object
                 Try
                     l_Size = Marshal.SizeOf(Me)
-                    l_QDBIPtr = Marshal.StringToHGlobalAnsi(str)
+                    l_QDBIPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_QDBIPtr, Me.GetType)
                     l_Struct = CType(temp, QDBIStruct)
                     Marshal.FreeHGlobal(l_QDBIPtr)
@@ -502,7 +502,7 @@ Public Class QSSCUSTM
                 Dim l_StructPtr As IntPtr
                 Dim temp As Object
                 l_Size = Marshal.SizeOf(Me)
-                l_StructPtr = Marshal.StringToHGlobalAnsi(str)
+                l_StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                 temp = Marshal.PtrToStructure(l_StructPtr, Me.GetType)
                 l_Struct = CType(temp, HPStruct)
                 Marshal.FreeHGlobal(l_StructPtr)
@@ -681,7 +681,7 @@ Public Class QSSCUSTM
                 Try
                     l_Size = Marshal.SizeOf(Me)
                     ' str should carry at least 1024 ANSI characters for this read.
-                    l_StructPtr = Marshal.StringToHGlobalAnsi(str)
+                    l_StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_StructPtr, Me.GetType)
                     l_Struct = CType(temp, HPStruct)
                     Marshal.FreeHGlobal(l_StructPtr)
@@ -754,7 +754,7 @@ Public Class QSSCUSTM
                 Dim temp As Object
                 Try
                     l_Size = Marshal.SizeOf(Me)
-                    l_QDBIPtr = Marshal.StringToHGlobalAnsi(str)
+                    l_QDBIPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_QDBIPtr, Me.GetType)
                     l_Struct = CType(temp, QDBIStruct)
                     Marshal.FreeHGlobal(l_QDBIPtr)
@@ -952,7 +952,7 @@ Public Class QSSCUSTM
                 Try
                     l_Size = Marshal.SizeOf(Me)
                     ' str should carry at least 2048 ANSI characters for this read.
-                    l_StructPtr = Marshal.StringToHGlobalAnsi(str)
+                    l_StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_StructPtr, Me.GetType)
                     l_Struct = CType(temp, HPStruct)
                     Marshal.FreeHGlobal(l_StructPtr)
@@ -1029,7 +1029,7 @@ Public Class QSSCUSTM
                 Dim temp As Object
                 Try
                     l_Size = Marshal.SizeOf(Me)
-                    l_QDBIPtr = Marshal.StringToHGlobalAnsi(str)
+                    l_QDBIPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_QDBIPtr, Me.GetType)
                     l_Struct = CType(temp, QDBIStruct)
                     Marshal.FreeHGlobal(l_QDBIPtr)
@@ -1226,7 +1226,7 @@ Public Class QSSCUSTM
                 Try
                     l_Size = Marshal.SizeOf(Me)
                     ' str should carry at least 256 ANSI characters for this read.
-                    l_StructPtr = Marshal.StringToHGlobalAnsi(str)
+                    l_StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_StructPtr, Me.GetType)
                     l_Struct = CType(temp, HPStruct)
                     Marshal.FreeHGlobal(l_StructPtr)
@@ -1300,7 +1300,7 @@ Public Class QSSCUSTM
                 Dim temp As Object
                 Try
                     l_Size = Marshal.SizeOf(Me)
-                    l_QDBIPtr = Marshal.StringToHGlobalAnsi(str)
+                    l_QDBIPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_QDBIPtr, Me.GetType)
                     l_Struct = CType(temp, QDBIStruct)
                     Marshal.FreeHGlobal(l_QDBIPtr)
@@ -1496,7 +1496,7 @@ Public Class QSSCUSTM
                 Dim temp As Object
                 Try
                     l_Size = Marshal.SizeOf(Me)
-                    l_StructPtr = Marshal.StringToHGlobalAnsi(str)
+                    l_StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_StructPtr, Me.GetType)
                     l_Struct = CType(temp, HPStruct)
                     Marshal.FreeHGlobal(l_StructPtr)
@@ -1573,7 +1573,7 @@ Public Class QSSCUSTM
                 Dim temp As Object
                 Try
                     l_Size = Marshal.SizeOf(Me)
-                    l_QDBIPtr = Marshal.StringToHGlobalAnsi(str)
+                    l_QDBIPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_QDBIPtr, Me.GetType)
                     l_Struct = CType(temp, QDBIStruct)
                     Marshal.FreeHGlobal(l_QDBIPtr)

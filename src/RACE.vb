@@ -55,7 +55,7 @@ Partial Public Class PERPAY
                     Dim sizeOfStruct As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts to the ANSI code page, one byte per character,
                     ' and adds a terminating zero.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizeOfStruct)))
                     Dim result As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     ' The buffer is freed only after PtrToStructure has copied the fields out.
                     Marshal.FreeHGlobal(ptr)
@@ -143,7 +143,7 @@ Partial Public Class PERPAY
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim sizeOfStruct As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizeOfStruct)))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return result

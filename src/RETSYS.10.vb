@@ -234,7 +234,7 @@ Partial Public Class RETSYS
          Friend Function FromString(str As String) As HPStruct
             Try
                Dim size As Integer = Marshal.SizeOf(Me)
-               Dim s As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim s As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                Dim obj As Object = Marshal.PtrToStructure(s, Me.GetType)
                Dim strct As HPStruct
                ' If no object comes back, an empty HPStruct is returned instead, so callers never

@@ -134,7 +134,7 @@ Partial Public Class RETSYS
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     ' The copy is in the system ANSI code page, one byte per char for single-byte
                     ' pages, plus a null terminator, and must be freed by hand.
-                    Dim bArrayPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim bArrayPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     ' PtrToStructure reads a full record width from the copy, so str must hold at
                     ' least one whole record (126 chars for this layout) or the read runs past the
                     ' copied text.

@@ -117,7 +117,7 @@ Partial Public Class RETSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim totalBytes As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim newStruct As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim newStruct As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(totalBytes)))
                     ' PtrToStructure copies the field data into new managed arrays, which is why
                     ' the unmanaged copy can be freed right after.
                     Dim structContainer = System.Runtime.InteropServices.Marshal.PtrToStructure(newStruct, Me.GetType())
@@ -249,7 +249,7 @@ Partial Public Class RETSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim totalBytes As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim newStruct As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim newStruct As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(totalBytes)))
                     Dim structContainer = System.Runtime.InteropServices.Marshal.PtrToStructure(newStruct, Me.GetType())
                     Dim retVal As QDBIStruct = If(structContainer Is Nothing, New QDBIStruct(), DirectCast(structContainer, QDBIStruct))
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(newStruct)

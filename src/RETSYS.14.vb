@@ -239,7 +239,7 @@ Partial Public Class RETSYS
                         ' The string is copied as ANSI bytes, one per character, plus a
                         ' terminating null. It must hold at least the full layout (43 characters),
                         ' because PtrToStructure below reads that many bytes from this buffer.
-                        ptrBuff = Marshal.StringToHGlobalAnsi(str)
+                        ptrBuff = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                         Dim retVal As QDBIStruct = CType(Marshal.PtrToStructure(ptrBuff, Me.GetType), QDBIStruct)
                         Marshal.FreeHGlobal(ptrBuff)
                         Return retVal
@@ -375,7 +375,7 @@ Partial Public Class RETSYS
                         lSize = Marshal.SizeOf(Of HPStruct)(Me)
                         ' The input must hold at least the 32 characters of the HP layout, because
                         ' PtrToStructure reads that many bytes from the copied buffer.
-                        ptrBuff = Marshal.StringToHGlobalAnsi(str)
+                        ptrBuff = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                         Dim retVal As HPStruct = CType(Marshal.PtrToStructure(ptrBuff, Me.GetType), HPStruct)
                         Marshal.FreeHGlobal(ptrBuff)
                         Return retVal

@@ -241,7 +241,7 @@ Partial Public Class RETSYS
                     ' StringToHGlobalAnsi converts through the system ANSI code page.
                     ' PtrToStructure then reads the whole HPStruct layout from that buffer, so str
                     ' must supply at least one character per record byte.
-                    iPtr = Marshal.StringToHGlobalAnsi(str)
+                    iPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(n)))
                     tStruct = Marshal.PtrToStructure(iPtr, Me.GetType)
                     ' If PtrToStructure gives Nothing, an empty HPStruct is returned instead of
                     ' failing the cast.

@@ -153,7 +153,7 @@ Partial Public Structure D_PERS_RATES
         ' The string is written out as ANSI bytes, one per character, and PtrToStructure then
         ' reads 259 bytes from that buffer. The string should hold at least one full record of 259
         ' characters.
-        Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi([str])
+        Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If([str] Is Nothing, [str], [str].PadRight(size)))
         '
         Dim DummyValue As Object = Marshal.PtrToStructure(ptr, Me.GetType())
         Dim [data] As QDBIStruct = If(DummyValue Is Nothing, New QDBIStruct(), CType(DummyValue, QDBIStruct))

@@ -251,7 +251,7 @@ Partial Public Class RETSYS
 					' supply at least that many single-byte characters. Characters outside the
 					' system ANSI code page are replaced, so values only come back unchanged when
 					' they were written with the same code page.
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 					' Reading through Me.GetType maps the bytes onto this layout in field order.
 					Dim obj As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType),
 												HPStruct)

@@ -77,7 +77,7 @@ Partial Public Class RETSYS
                     ' The text is converted back to ANSI bytes, one per character, and
                     ' PtrToStructure reads Marshal.SizeOf(Me) bytes from it, so str is expected to
                     ' be at least as wide as this layout.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     Dim ss As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     FromString = ss

@@ -165,7 +165,7 @@ Partial Public Class RETSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The copy is a null-terminated ANSI string. PtrToStructure reads 106
                     ' bytes from it, so str must hold at least 106 characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     '    '//Copy the unmanaged memory to the struct.
                     Dim ret As QDBIStruct = Marshal.PtrToStructure(ptr, Me.GetType())
                     ' StringToHGlobalAnsi allocates with AllocHGlobal, so FreeHGlobal is the
@@ -462,7 +462,7 @@ Partial Public Class RETSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads 145 bytes from this null-terminated ANSI copy, so
                     ' str must hold at least 145 characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     '    '//Copy the unmanaged memory to the struct.
                     Dim ret As QDBIStruct = Marshal.PtrToStructure(ptr, Me.GetType())
                     ' StringToHGlobalAnsi allocates with AllocHGlobal, so FreeHGlobal is the

@@ -98,7 +98,7 @@ Partial Public Class RETSYS
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero.
                     ' PtrToStructure then reads Marshal.SizeOf(Me) bytes from that buffer, so str
                     ' is expected to hold at least 38 characters laid out in field order.
-                    Dim bufferPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim bufferPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim structObj As Object = Marshal.PtrToStructure(bufferPtr, Me.GetType)
                     ' If the marshaler returns Nothing, a default structure with every array left
                     ' as Nothing is returned instead of an error.
@@ -267,7 +267,7 @@ Partial Public Class RETSYS
                     ' The same rule applies to the wider layout. StringToHGlobalAnsi writes one
                     ' byte per character, and PtrToStructure reads 43 bytes, so str is expected to
                     ' hold at least 43 characters in field order.
-                    Dim bufferPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim bufferPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim structObj As Object = Marshal.PtrToStructure(bufferPtr, Me.GetType)
                     Dim mystr As QDBIStruct = If((structObj IsNot Nothing), CType(structObj, QDBIStruct), New QDBIStruct)
                     Marshal.FreeHGlobal(bufferPtr)

@@ -81,7 +81,7 @@ Partial Public Class RETSYS
                     ' StringToHGlobalAnsi encodes with the system ANSI code page, one byte per
                     ' character, and adds a terminating null. The buffer is unmanaged and has to
                     ' be released with FreeHGlobal.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     ' PtrToStructure reads Marshal.SizeOf(Me) bytes from ptr no matter how long
                     ' str is, so str must supply at least that many characters for every field to
                     ' come from the input. Me is left unchanged; callers must use the returned
@@ -248,7 +248,7 @@ Partial Public Class RETSYS
                     'convert the passed string to a byte array
                     'copy and convert the byte array to the Structure
                     Dim len As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     ' The same length rule as the HP FromString applies. At least
                     ' Marshal.SizeOf(Me) characters are needed, and the result is returned rather
                     ' than written into Me.

@@ -257,7 +257,7 @@ Partial Public Class RETSYS
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' Create a new intptr and allocate the necessary memory.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' Convert the Ptr to the structure.
                     Dim tmp As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     ' Free that memory!

@@ -35,7 +35,7 @@ Partial Public Class RETSYS
 					Dim sz As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' The ANSI conversion gives one byte per character, matching
 					' ByteArrayToString, which maps each byte back to one character.
-					Dim strPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim strPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
 					' PtrToStructure reads the full record size from the ANSI buffer, so str is
 					' expected to hold at least that many single-byte characters.
 					Dim retVal As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(strPtr, Me.GetType()), QDBIStruct)

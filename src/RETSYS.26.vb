@@ -21,7 +21,7 @@ Partial Public Class RETSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim BufferSize = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BufferSize)))
                     Dim tStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     ' PtrToStructure has already copied the bytes into managed fields, so the
                     ' buffer can be freed here. Freeing it before that call would marshal from
@@ -152,7 +152,7 @@ Partial Public Class RETSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim BufferSize = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BufferSize)))
                     Dim tStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     FromString = tStruct

@@ -77,7 +77,7 @@ Partial Public Class RETSYS
 				Try
 					Dim BuffLen As Integer
 					BuffLen = Marshal.SizeOf(Me)
-					Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BuffLen)))
 					Dim tmpinst As Object = Marshal.PtrToStructure(pnt, Me.GetType)
 					Dim newinst As HPStruct = CType(tmpinst, HPStruct)
 					Marshal.FreeHGlobal(pnt)

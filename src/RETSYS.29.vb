@@ -120,7 +120,7 @@ Partial Public Class RETSYS
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim ptr As IntPtr
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim _Return As QDBIStruct
                     _Return = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

@@ -94,7 +94,7 @@ Partial Public Class RETSYS
                     ' PtrToStructure reads the full record size from that buffer, so str is
                     ' expected to hold at least 66 characters. Packed bytes above 127 come through
                     ' only where the code page maps them back unchanged.
-                    Dim strptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim strptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim retstruct As HPStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(strptr, Me.GetType()), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(strptr)
                     Return retstruct
@@ -189,7 +189,7 @@ Partial Public Class RETSYS
                 Try
                     Dim sz As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Same rule as the packed layout, with at least 72 characters expected.
-                    Dim strptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim strptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim retstruct As QDBIStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(strptr, Me.GetType()), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(strptr)
                     Return retstruct

@@ -73,7 +73,7 @@ Partial Public Class RETSYS
                     ' The string is copied out through the system ANSI code page with a trailing
                     ' null, one byte per character, matching the one-character-per-byte output of
                     ' ByteArrayToString.
-                    Dim intPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim intPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads SizeOf bytes (46 here) from the buffer, so str must be
                     ' at least the full record length.
                     Dim retStruct As HPStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(intPtr, [GetType]()), HPStruct)
@@ -171,7 +171,7 @@ Partial Public Class RETSYS
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is copied out through the system ANSI code page with a trailing
                     ' null, one byte per character.
-                    Dim intPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim intPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads SizeOf bytes (58 here) from the buffer, so str must be
                     ' at least the full record length.
                     Dim retStruct As QDBIStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(intPtr, [GetType]()), QDBIStruct)

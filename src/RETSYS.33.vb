@@ -209,7 +209,7 @@ Partial Public Class RETSYS
                     ' The input must hold at least 144 characters, the size of this layout. It is
                     ' converted to ANSI bytes, one byte per character, so characters outside the
                     ' ANSI code page do not survive the round trip.
-                    Dim handle As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim handle As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim tmp As HPStruct = CType(Marshal.PtrToStructure(handle, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(handle)
                     Return tmp

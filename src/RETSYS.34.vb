@@ -16,7 +16,7 @@ Partial Public Class RETSYS
 					Dim tRet As Object
 
 					Dim sz As Integer = Marshal.SizeOf(Me)
-					Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
 					' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy, so str should hold
 					' at least that many characters. Each character becomes one byte plus a
 					' trailing null.

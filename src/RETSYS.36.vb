@@ -136,7 +136,7 @@ Partial Public Class RETSYS
                 ' width, because PtrToStructure reads that many bytes from the ANSI copy.
                 Try
                     Dim DataSize As Integer = Marshal.SizeOf(Me)
-                    Dim pThis As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pThis As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DataSize)))
                     Dim hps As HPStruct = CType(Marshal.PtrToStructure(pThis, [GetType]), HPStruct)
                     ' PtrToStructure has already copied the fields out, so the unmanaged copy
                     ' can be freed here.

@@ -24,7 +24,7 @@ Partial Public Class RETSYS
                     ' This copies the text as one byte per character in the system ANSI code
                     ' page, so character positions in the record line up with byte offsets in
                     ' the structure.
-                    Dim tempstr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim tempstr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(rtnSize)))
                     ' The text should be at least the marshaled size of QDBIStruct, because
                     ' PtrToStructure reads that many bytes from the copy.
                     Dim p As QDBIStruct = CType(Marshal.PtrToStructure(tempstr, Me.GetType()), QDBIStruct)

@@ -74,7 +74,7 @@ Partial Public Class RETSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim StrLen As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StrLen)))
                     ' PtrToStructure reads Marshal.SizeOf(Me) bytes, 104, from the ANSI copy of
                     ' str, so str is expected to hold the whole record.
                     FromString = Marshal.PtrToStructure(ptr, Me.GetType)

@@ -24,7 +24,7 @@ Partial Public Class RETSYS
                     ' As in the HP layout, str is copied as ANSI bytes and PtrToStructure reads
                     ' SizeOf(Me) bytes from it, so str must be at least that long and the rest is
                     ' ignored.
-                    Dim QDBIMemory As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str) ' copy str into unmanaged memory
+                    Dim QDBIMemory As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizeOf))) ' copy str into unmanaged memory
                     Dim QDBIObject As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(QDBIMemory, Me.GetType()) ' Make object from unmanaged memory
 
                     Dim result As QDBIStruct = CType(QDBIObject, QDBIStruct)   ' Cast it to this type of structure.
@@ -528,7 +528,7 @@ Partial Public Class RETSYS
                     ' The string is copied as ANSI bytes, one per character plus a terminating
                     ' null. PtrToStructure then reads SizeOf bytes, so str needs at least 58
                     ' characters for this layout, and characters past that are ignored.
-                    Dim HPMemory As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str) ' copy str into unmanaged memory
+                    Dim HPMemory As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizeOf))) ' copy str into unmanaged memory
                     Dim HPObject As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(HPMemory, Me.GetType()) ' Make object from unmanaged memory
 
                     Dim result As HPStruct = CType(HPObject, HPStruct)   ' Cast it to this type of structure.

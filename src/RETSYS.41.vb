@@ -66,7 +66,7 @@ Partial Public Class RETSYS
                     size = Marshal.SizeOf(Me)
 
                     ' Copy to a pointer.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' Convert to a structure.
                     tmp = Marshal.PtrToStructure(ptr, Me.GetType)

@@ -217,7 +217,7 @@ Partial Public Class RETSYS
                     ' The Ansi conversion uses the system code page. Binary bytes in the COMP
                     ' fields come back intact only when each character maps back to its original
                     ' byte, as the strings built by ByteArrayToString do.
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim s As HPStruct = DirectCast(Marshal.PtrToStructure(i, Me.GetType()), HPStruct)
                     ' PtrToStructure has already copied every field into new managed arrays, so
                     ' freeing the block leaves the returned value intact.
@@ -353,7 +353,7 @@ Partial Public Class RETSYS
             Friend Function FromString(ByVal str As String) As D_WRH_HISTORY.QDBIStruct
                 Try
                     Dim Size As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim s As QDBIStruct = DirectCast(Marshal.PtrToStructure(i, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(i)
                     Return s

@@ -263,7 +263,7 @@ Partial Public Class RETSYS
                     Dim iSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Each character becomes one byte through the system ANSI code page, the
                     ' reverse of Chr in ByteArrayToString.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' PtrToStructure reads SizeOf(Me) bytes from the start of the ANSI copy of
                     ' str. So str is expected to hold at least the full layout length, 92 or 104
                     ' characters, and anything past that is ignored.
@@ -338,7 +338,7 @@ Partial Public Class RETSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim iSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim newObj As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return newObj

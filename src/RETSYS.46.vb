@@ -154,7 +154,7 @@ Partial Public Class RETSYS
                     ' produces, because PtrToStructure below reads the full layout size from this
                     ' buffer. StringToHGlobalAnsi encodes with the system ANSI code page, so each
                     ' character must map back to the byte it came from.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
 
                     ' Me supplies only the type here; the decoded record comes back as a new value
                     ' and Me is left unchanged, so callers must use the return value.
@@ -358,7 +358,7 @@ Partial Public Class RETSYS
 
                 Try
                     Dim iSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
 
                     Dim obj As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
 

@@ -253,7 +253,7 @@ Partial Public Class RETSYS
                     ' system ANSI code page. That is the same mapping Chr uses in
                     ' ByteArrayToString, so packed bytes above 127 come back unchanged only when
                     ' both ends run with the same code page.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructSize)))
                     retval = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
 
                     ' PtrToStructure copies the data into new managed char arrays, so retval stays

@@ -21,7 +21,7 @@ Partial Public Class RETSYS
                     ' Each character becomes one byte in the system ANSI code page, so a
                     ' fixed-width text record lines up byte for byte with the structure's field
                     ' layout.
-                    Dim strPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(strPtr, Me.GetType())
                     Dim value As M_RCA_DISTRICT.QDBIStruct = CType(obj, M_RCA_DISTRICT.QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(strPtr)

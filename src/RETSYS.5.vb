@@ -220,7 +220,7 @@ Partial Public Class RETSYS
                     ' one byte per character plus a terminator, so str must be at least
                     ' ByteLen characters long. Characters outside the ANSI code page do not
                     ' arrive unchanged.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ByteLen)))
                     Dim HPInt As D_MASTER_PERS.HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), D_MASTER_PERS.HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return HPInt

@@ -110,7 +110,7 @@ Partial Public Class RETSYS
                     ' StringToHGlobalAnsi writes one byte per character in the system ANSI code
                     ' page plus a terminating zero, which puts character N of the record at byte
                     ' offset N.
-                    myStr = Marshal.StringToHGlobalAnsi(str)
+                    myStr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' PtrToStructure reads SizeOf(HPStruct) bytes, which is 116, from the start of
                     ' the buffer, so str must hold at least 116 characters for every field to come

@@ -20,7 +20,7 @@ Partial Public Class RETSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     ' PtrToStructure copies Marshal.SizeOf(QDBIStruct) bytes from the ANSI copy of
                     ' str, which has one byte per character plus a terminating zero, so the text
                     ' is read as the raw record layout.

@@ -130,7 +130,7 @@ Partial Public Class RETSYS
                     Marshal.SizeOf(Me)
                     ' Converts to the ANSI code page and adds a trailing null, giving one byte per
                     ' character on single-byte code pages.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     ' PtrToStructure has already copied the fields into result, so the buffer can
                     ' be released here.

@@ -202,7 +202,7 @@ Partial Public Class RETSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me) '    get size of object
-                    Dim Ptr As System.IntPtr = Marshal.StringToHGlobalAnsi(str) '    allocate pointer
+                    Dim Ptr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize))) '    allocate pointer
                     Dim tmp = Marshal.PtrToStructure(Ptr, Me.GetType)
                     ' If marshalling yields no object, an empty HPStruct with unset arrays is
                     ' returned instead of Nothing.

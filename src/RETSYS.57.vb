@@ -314,7 +314,7 @@ Partial Public Class RETSYS
 
                     ' Copies str as one ANSI byte per character with a null terminator. This is
                     ' the inverse of the one-byte-per-character mapping in AsString.
-                    Dim mPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim mPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim bStruct As RETSYS.M_RCA_GLOB_GROUP.QDBIStruct? = DirectCast(Marshal.PtrToStructure(mPtr, Me.GetType()), RETSYS.M_RCA_GLOB_GROUP.QDBIStruct?)
                     ' An empty structure takes the place of a cast that yields Nothing.
                     FromString = If(bStruct, New RETSYS.M_RCA_GLOB_GROUP.QDBIStruct())

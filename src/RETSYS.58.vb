@@ -255,7 +255,7 @@ Partial Public Class RETSYS
 			Friend Function FromString(ByVal str As String) As M_RCA_LIMIT.HPStruct
 				Try
 					Dim Size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-					Dim tempStr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim tempStr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 					' PtrToStructure reads the full record size from the ANSI copy of str, so str
 					' must hold at least the 36 characters of this layout.
 					Dim Answer As M_RCA_LIMIT.HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(tempStr, Me.GetType), M_RCA_LIMIT.HPStruct)

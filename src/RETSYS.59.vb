@@ -23,7 +23,7 @@ Partial Public Class RETSYS
                     Dim strSize As Integer = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI, one byte per character, so each character
                     ' fills one byte of the record.
-                    Dim strMemPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strMemPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strSize)))
                     Dim NewStruct As QDBIStruct = CType(Marshal.PtrToStructure(strMemPtr, Me.GetType), QDBIStruct)
 
                     ' PtrToStructure has already copied the data into NewStruct, so the buffer can

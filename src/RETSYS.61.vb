@@ -46,7 +46,7 @@ Partial Public Class RETSYS
                     ' PtrToStructure reads the full layout length from this copy, so str must be
                     ' at least that many characters long. Each char is converted to one byte in
                     ' the system ANSI code page.
-                    NextChunk = Marshal.StringToHGlobalAnsi(str)
+                    NextChunk = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sLen)))
                     objInst = Marshal.PtrToStructure(NextChunk, [GetType]())
                     qdbiOut = If((objInst Is Nothing), New QDBIStruct(), CType(objInst, QDBIStruct))
                     ' StringToHGlobalAnsi allocates with AllocHGlobal, so FreeHGlobal is the
@@ -384,7 +384,7 @@ Partial Public Class RETSYS
                     ' PtrToStructure reads the full layout length from this copy, so str must be
                     ' at least that many characters long. Each char is converted to one byte in
                     ' the system ANSI code page.
-                    NextChunk = Marshal.StringToHGlobalAnsi(str)
+                    NextChunk = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sLen)))
                     objInst = Marshal.PtrToStructure(NextChunk, [GetType]())
                     ' If PtrToStructure yields Nothing, a default layout whose char arrays are
                     ' Nothing is returned instead.

@@ -162,7 +162,7 @@ Partial Public Class RETSYS
                     ' PtrToStructure then reads Marshal.SizeOf bytes from that buffer, whatever
                     ' the string's length. The input is therefore expected to hold at least the
                     ' full 104 characters, and anything past that width is ignored.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim o As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim q As HPStruct = If(o Is Nothing, Nothing, CType(o, HPStruct))
                     ' The buffer is freed only after PtrToStructure has copied its bytes into q.
@@ -284,7 +284,7 @@ Partial Public Class RETSYS
                     ' PtrToStructure reads Marshal.SizeOf bytes (131 for this layout) from the
                     ' converted string, so the input is expected to be at least that long.
                     ' Characters beyond it are ignored.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim o As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim q As QDBIStruct = If(o Is Nothing, Nothing, CType(o, QDBIStruct))
                     Marshal.FreeHGlobal(ptr)

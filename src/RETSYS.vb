@@ -134,7 +134,7 @@ Partial Public Class RETSYS
                     ' StringToHGlobalAnsi writes the text as ANSI bytes plus a terminator, and
                     ' PtrToStructure reads the full record size from it, so str is expected to
                     ' hold at least 142 characters.
-                    Dim Pntr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim Pntr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim sint As QDBIStruct = CType(Marshal.PtrToStructure(Pntr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(Pntr)
                     Return sint

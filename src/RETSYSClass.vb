@@ -149,7 +149,7 @@ Partial Public Class RETSYS
                     ' The text is converted to ANSI, one byte per character, and PtrToStructure
                     ' then reads the full structure size from that buffer, so the string should be
                     ' at least as long as the record.
-                    pStr = Marshal.StringToHGlobalAnsi(str)
+                    pStr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 
                     ' Characters fill the fields in declared order: the first 9 go to RmpSsn, the
                     ' next 3 to RmpDiNo, and so on.

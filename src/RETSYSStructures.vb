@@ -105,7 +105,7 @@ Partial Public Class RETSYS
                     ' layout. PtrToStructure then reads only Marshal.SizeOf(Me) bytes, 114
                     ' here, so str should be at least that long and anything past that width
                     ' is ignored.
-                    Dim SourcePtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim SourcePtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(datasize)))
                     Dim Source As Object = Marshal.PtrToStructure(SourcePtr, Me.GetType)
                     MyData = If(Source Is Nothing, New HPStruct, CType(Source, HPStruct))
                     ' PtrToStructure has already copied the bytes into MyData, so the
@@ -240,7 +240,7 @@ Partial Public Class RETSYS
                     ' As in HP, each character becomes one ANSI byte. Only the first 120 bytes
                     ' are read, so str should be at least that long and anything longer is
                     ' ignored.
-                    Dim SourcePtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim SourcePtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(datasize)))
                     Dim Source As Object = Marshal.PtrToStructure(SourcePtr, Me.GetType)
                     MyData = If(Source Is Nothing, New QDBIStruct, CType(Source, QDBIStruct))
                     Marshal.FreeHGlobal(SourcePtr)

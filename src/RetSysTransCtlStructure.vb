@@ -311,7 +311,7 @@ Partial Public Class RETSYS
                     ' StringToHGlobalAnsi converts str to ANSI bytes, and PtrToStructure then
                     ' reads one full record width from that buffer, so str is expected to be at
                     ' least that long.
-                    Dim iBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim iBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = _
                                   Marshal.PtrToStructure(iBuffer, Me.GetType())
                     Dim box As HPStruct = If(obj Is Nothing, Nothing, _

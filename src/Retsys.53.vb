@@ -100,7 +100,7 @@ Partial Public Class RETSYS
                             ByVal str As String) As HPStruct
                 Try
                     Dim iStructSize As Integer = Marshal.SizeOf(Me)
-                    Dim pstrg As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pstrg As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructSize)))
                     ' PtrToStructure reads Marshal.SizeOf bytes (160) from the buffer, so str is
                     ' expected to hold at least one full record. The result is a new structure and
                     ' Me is not changed, so callers must assign it, as the public FromString does.

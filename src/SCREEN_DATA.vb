@@ -91,7 +91,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retVal As SCREEN_DATA.HPStruct = CType(Marshal.PtrToStructure(i, Me.GetType), SCREEN_DATA.HPStruct)
                     Marshal.FreeHGlobal(i)
                     Return retVal
@@ -172,7 +172,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retVal As SCREEN_DATA.QDBIStruct = CType(Marshal.PtrToStructure(i, Me.GetType), SCREEN_DATA.QDBIStruct)
                     Marshal.FreeHGlobal(i)
                     Return retVal

@@ -59,7 +59,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retVal As SCREEN_MASTER.HPStruct = CType(Marshal.PtrToStructure(i, Me.GetType), SCREEN_MASTER.HPStruct)
                     Marshal.FreeHGlobal(i)
                     Return retVal
@@ -141,7 +141,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retVal As SCREEN_MASTER.QDBIStruct = CType(Marshal.PtrToStructure(i, Me.GetType), SCREEN_MASTER.QDBIStruct)
                     Marshal.FreeHGlobal(i)
                     Return retVal

@@ -254,7 +254,7 @@ Partial Public Class STRSYS
                 Try
                     arraySize = Marshal.SizeOf(Me)
 
-                    StructPtr = Marshal.StringToHGlobalAnsi(str)
+                    StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arraySize)))
 
                     ' PtrToStructure reads exactly the 358-character HP layout from the start of
                     ' the buffer. The string must therefore hold at least 358 characters, and
@@ -392,7 +392,7 @@ Partial Public Class STRSYS
                 Try
                     arraySize = Marshal.SizeOf(Me)
 
-                    StructPtr = Marshal.StringToHGlobalAnsi(str)
+                    StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arraySize)))
 
                     ' The same rule applies to the QDBI layout: the string must hold at least 341
                     ' characters, and anything past them is ignored.

@@ -204,7 +204,7 @@ Partial Public Class STRSYS
                     Dim structsize As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to the system ANSI code page and terminated with a
                     ' zero byte. Characters with no ANSI equivalent are replaced during this step.
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structsize)))
                     ' PtrToStructure reads SizeOf(HPStruct) bytes from p, so str is expected to
                     ' carry the whole 196-character record. Each character fills the next byte of
                     ' the fields in declaration order.

@@ -208,7 +208,7 @@ Partial Public Class STRSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to a null-terminated ANSI copy in unmanaged memory,
                     ' one byte per character for single-byte code pages.
-                    Dim intptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim intptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim mystr As Object = Marshal.PtrToStructure(intptr, Me.[GetType]())
 
                     ' The structure is copied out of the buffer before the buffer is freed on the

@@ -226,7 +226,7 @@ Partial Public Class STRSYS
         'Get the size of an HP structure
         HPStructSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
         'Create an unmanaged memory block holding the string.
-        ptrToHPStruct = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+        ptrToHPStruct = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(HPStructSize)))
         'Copy the unmanaged memory block into a managed HP structure.
         HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptrToHPStruct, Me.GetType), HPStruct)
 
@@ -426,7 +426,7 @@ Partial Public Class STRSYS
         'Get the size of a QDBI structure
         QDBIStructSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
         'Create an unmanaged memory block holding the string.
-        ptrToStruct = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+        ptrToStruct = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(QDBIStructSize)))
         'Copy the unmanaged memory block into a managed QDBI structure.
         QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptrToStruct, Me.GetType), QDBIStruct)
 

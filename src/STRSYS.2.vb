@@ -84,7 +84,7 @@ Partial Public Class STRSYS
 				Try
 					Dim iStructureLength As Integer = Marshal.SizeOf(Me)
 
-					Dim intptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim intptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructureLength)))
 					Dim o As Object = Marshal.PtrToStructure(intptr, Me.GetType)
 					' Me only supplies the type; the parsed record comes back as a new value and
 					' Me is left unchanged.
@@ -190,7 +190,7 @@ Partial Public Class STRSYS
 				Try
 					Dim iStructureLength As Integer = Marshal.SizeOf(Me)
 
-					Dim intptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim intptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructureLength)))
 					Dim o As Object = Marshal.PtrToStructure(intptr, Me.GetType)
 					Dim retval As QDBIStruct = CType(o, QDBIStruct)
 					Marshal.FreeHGlobal(intptr)

@@ -85,7 +85,7 @@ Partial Public Class STRSYS
                     ' The input must hold at least the record size in characters (16 for this
                     ' structure), because PtrToStructure reads the full record from this buffer.
                     ' Characters past the record are ignored.
-                    Dim XdBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim XdBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
                     Dim tHolder As Object
                     ' Me is used only for its type and size. The result is a new value, so callers
                     ' must assign it, as the public FromString does.
@@ -190,7 +190,7 @@ Partial Public Class STRSYS
                     Dim Myself As New QDBIStruct
                     Dim MySize As Integer
                     MySize = Marshal.SizeOf(Me)
-                    Dim XdBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim XdBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
                     Dim tHolder As Object
                     tHolder = Marshal.PtrToStructure(XdBuffer, Me.GetType)
                     If tHolder Is Nothing Then
@@ -426,7 +426,7 @@ Partial Public Class STRSYS
                     Dim Myself As New QDBIStruct
                     Dim MySize As Integer
                     MySize = Marshal.SizeOf(Me)
-                    Dim XdBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim XdBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
                     Dim tHolder As Object
                     tHolder = Marshal.PtrToStructure(XdBuffer, Me.GetType)
                     If tHolder Is Nothing Then

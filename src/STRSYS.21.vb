@@ -54,7 +54,7 @@ Partial Public Class STRSYS
                     ' The input must be at least as long as the record, 12 characters here,
                     ' because PtrToStructure reads the full structure width from this ANSI copy of
                     ' the string.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructSize)))
                     Dim temp As HPStruct = If(Marshal.PtrToStructure(ptr, Me.GetType()), New HPStruct())
                     Marshal.FreeHGlobal(ptr)
 
@@ -144,7 +144,7 @@ Partial Public Class STRSYS
                     ' The input must be at least as long as the record, 15 characters here,
                     ' because PtrToStructure reads the full structure width from this ANSI copy of
                     ' the string.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructSize)))
                     Dim temp As QDBIStruct = If(Marshal.PtrToStructure(ptr, Me.GetType()), New QDBIStruct())
                     Marshal.FreeHGlobal(ptr)
 

@@ -100,7 +100,7 @@ Partial Public Class STRSYS
                     Dim strPtr As IntPtr
                     ' Each character becomes one byte in the current ANSI code page. A character
                     ' outside that code page does not come back unchanged.
-                    strPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    strPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StructSize)))
                     Dim ts As New SITE.HPStruct
                     ts = CType(Runtime.InteropServices.Marshal.PtrToStructure(strPtr, Me.GetType), SITE.HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(strPtr)
@@ -208,7 +208,7 @@ Partial Public Class STRSYS
                     Dim StructSize As Integer
                     StructSize = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim strPtr As IntPtr
-                    strPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    strPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StructSize)))
                     Dim ts As New SITE.QDBIStruct
                     ts = CType(Runtime.InteropServices.Marshal.PtrToStructure(strPtr, Me.GetType), SITE.QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(strPtr)

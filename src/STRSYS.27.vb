@@ -249,7 +249,7 @@ Partial Public Class STRSYS
                     ' This size is not used to bound the read below.
                     Dim objSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is copied as one ANSI byte per character plus a trailing zero.
-                    Dim objPointer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim objPointer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
                     Dim objStr As New HPStruct
                     ' PtrToStructure reads one full record width from the start of the buffer. The
                     ' string must therefore hold at least that many characters; any characters

@@ -129,7 +129,7 @@ Partial Public Class STRSYS
                     Dim structSize = Marshal.SizeOf(Me)
                     ' Each character becomes one byte in the system ANSI code page, with a null
                     ' added at the end. This matches the one-byte-per-Char layout.
-                    Dim tmpPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim tmpPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     ' The read always takes the full record size from the block. The string
                     ' therefore needs at least as many characters as the record has bytes, and
                     ' characters past that are ignored.

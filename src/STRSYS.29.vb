@@ -418,7 +418,7 @@ Partial Public Class STRSYS
                     ' The string is copied as ANSI, one byte per character plus a terminating
                     ' null. PtrToStructure then reads SizeOf(HPStruct) bytes from that copy
                     ' whatever the string's length, so callers must pass a full-length record.
-                    Dim pMem As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim pMem As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strLngth)))
                     ' PtrToStructure builds a fresh HPStruct and allocates each Char array at its
                     ' SizeConst length from the unmanaged bytes.
                     Y = CType(Runtime.InteropServices.Marshal.PtrToStructure(pMem, Me.GetType), HPStruct)

@@ -91,7 +91,7 @@ Partial Public Class STRSYS
                     ' characters of this layout.
                     Dim len As Integer = Marshal.SizeOf(Me)
                     ' We need some memory
-                    Dim buff As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buff As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     ' Use PtrToStructure to create a struct whose members
                     ' point into that memory.
                     Dim retStruct As QDBIStruct = DirectCast(Marshal.PtrToStructure(buff, Me.[GetType]()), QDBIStruct)
@@ -369,7 +369,7 @@ Partial Public Class STRSYS
                     ' round-trips.
                     Dim len As Integer = Marshal.SizeOf(Me)
                     ' We need some memory
-                    Dim buff As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buff As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     ' Use PtrToStructure to create a struct whose members
                     ' point into that memory.
                     Dim retStruct As HPStruct = DirectCast(Marshal.PtrToStructure(buff, Me.[GetType]()), HPStruct)

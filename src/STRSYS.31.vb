@@ -51,7 +51,7 @@ Partial Public Class STRSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim structsize As Int32 = Marshal.SizeOf(Me)
-                    Dim structPointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim structPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structsize)))
 
                     FromString = CType(Marshal.PtrToStructure(structPointer, Me.GetType), QDBIStruct)
 

@@ -245,7 +245,7 @@ Partial Public Class STRSYS
                     ' Each character is converted to one byte in the ANSI code page, plus a
                     ' terminating zero. PtrToStructure then reads 306 bytes, so str must hold
                     ' at least 306 characters.
-                    Dim ptrBuf As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptrBuf As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nStructSize)))
                     ' PtrToStructure copies the bytes into new managed Char arrays, so the
                     ' result no longer refers to ptrBuf.
                     HPReturnValue = CType(Marshal.PtrToStructure(ptrBuf, Me.GetType), HPStruct)

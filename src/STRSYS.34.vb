@@ -112,7 +112,7 @@ Partial Public Class STRSYS
                Dim ASize As Integer = Marshal.SizeOf(Me)
                ' str should be at least 283 characters, each mapping to one ANSI byte, because
                ' PtrToStructure reads the full record length from this buffer.
-               Dim HoldBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim HoldBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ASize)))
                Dim r As Object = Marshal.PtrToStructure(HoldBuffer, Me.GetType)
                ' If no object comes back, a default struct with unset arrays is returned
                ' instead of failing the cast.

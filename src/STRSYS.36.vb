@@ -138,7 +138,7 @@ Partial Public Class STRSYS
                     size = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts through the system ANSI code page, so
                     ' characters outside that page do not come back unchanged.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     o = Marshal.PtrToStructure(ptr, Me.GetType)
                     ' If PtrToStructure returns Nothing, the result is a blank record whose arrays
                     ' are all Nothing.
@@ -300,7 +300,7 @@ Partial Public Class STRSYS
 
                 Try
                     size = Marshal.SizeOf(Me)
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     o = Marshal.PtrToStructure(ptr, Me.GetType)
                     result = If(o Is Nothing, New STOCK_SITE.QDBIStruct, CType(o, STOCK_SITE.QDBIStruct))
                     Marshal.FreeHGlobal(ptr)

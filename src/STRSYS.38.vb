@@ -94,7 +94,7 @@ Partial Public Class STRSYS
                     sZ = Marshal.SizeOf(Me)
 
                     'Populate structure with string
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sZ)))
                     ' PtrToStructure reads a full record from the ANSI copy of str, one byte
                     ' per char, so str is expected to be at least the record length with each
                     ' field at its offset.
@@ -236,7 +236,7 @@ Partial Public Class STRSYS
                     sZ = Marshal.SizeOf(Me)
 
                     'Populate structure with string
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sZ)))
                     obj = Marshal.PtrToStructure(ptr, Me.GetType)
                     ret = If(obj Is Nothing, New QDBIStruct, CType(obj, QDBIStruct))
                     Marshal.FreeHGlobal(ptr)

@@ -251,7 +251,7 @@ Partial Public Class STRSYS
                     ' StringToHGlobalAnsi writes one ANSI byte per character plus a terminator.
                     ' PtrToStructure then reads 242 bytes from that buffer, so str must hold at
                     ' least 242 characters or the read runs past the end.
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     ' If PtrToStructure returns Nothing, the result falls back to an all-default
                     ' structure rather than raising.

@@ -87,7 +87,7 @@ Partial Public Class STRSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim size_Renamed As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size_Renamed)))
                     Dim retval As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return retval
@@ -183,7 +183,7 @@ Partial Public Class STRSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size_Renamed As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size_Renamed)))
                     Dim retval As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return retval

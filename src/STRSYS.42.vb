@@ -196,7 +196,7 @@ Partial Public Class STRSYS
 					' StringToHGlobalAnsi writes str as ANSI followed by a null, and
 					' PtrToStructure reads the full layout width from that block, so str should
 					' hold at least the 136 characters of this layout.
-					pHP = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					pHP = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
 					tmpHP = System.Runtime.InteropServices.Marshal.PtrToStructure(pHP, Me.GetType)
 					Result = If(tmpHP Is Nothing, Nothing, CType(tmpHP, STORES_RECEIPT.HPStruct))
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(pHP)
@@ -299,7 +299,7 @@ Partial Public Class STRSYS
 					iLen = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' As in the HP layout, str should hold at least the 123 characters this layout
 					' reads.
-					pHP = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					pHP = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
 					tmpHP = System.Runtime.InteropServices.Marshal.PtrToStructure(pHP, Me.GetType)
 					Result = If(tmpHP Is Nothing, Nothing, CType(tmpHP, STORES_RECEIPT.QDBIStruct))
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(pHP)

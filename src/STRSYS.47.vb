@@ -327,7 +327,7 @@ Partial Public Class STRSYS
                     iStringSize = Marshal.SizeOf(Me)
                     ' str is converted to ANSI and the structure is read from the start of that
                     ' buffer. str is expected to hold at least the full 88-character layout.
-                    iPtr = Marshal.StringToHGlobalAnsi(str)
+                    iPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStringSize)))
                     obj = Marshal.PtrToStructure(iPtr, Me.GetType())
                     FromString = CType(obj, HPStruct)
                     Marshal.FreeHGlobal(iPtr)

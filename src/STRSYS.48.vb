@@ -58,7 +58,7 @@ Partial Public Class STRSYS
                     ' Each character becomes one ANSI byte and a terminating zero is added.
                     ' PtrToStructure then reads Marshal.SizeOf(Me) bytes from this buffer, so
                     ' str should be at least that many characters long.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
 
                     Dim tmp = Marshal.PtrToStructure(ptr, Me.GetType)
                     ' PtrToStructure returns a boxed value, so a Nothing result falls back to
@@ -507,7 +507,7 @@ Partial Public Class STRSYS
 
                     ' PtrToStructure reads 104 bytes from this buffer, so str should be at
                     ' least 104 characters long, the length produced by AsString.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
 
                     Dim tmp = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim ret As HPStruct = If(tmp Is Nothing, New HPStruct, CType(tmp, HPStruct))

@@ -83,7 +83,7 @@ Partial Public Class STRSYS
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim aStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     FromString = aStruct

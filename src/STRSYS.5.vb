@@ -18,7 +18,7 @@ Partial Public Class STRSYS
                     ' one full record of this size.
                     Dim StructSize As Integer = Marshal.SizeOf(Me)
                     'String to Globally Allocated Native Memory at ptr
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StructSize)))
                     ' PtrToStructure copies the fields into a managed value, so the native buffer
                     ' can be freed right after this call.
                     Dim TempRecord As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)

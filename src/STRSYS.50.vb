@@ -16,7 +16,7 @@ Partial Public Class STRSYS
                ' only the string's length plus a terminator, but PtrToStructure reads a full
                ' record's size from that buffer.
                Dim NewSize As Integer = Marshal.SizeOf(Me)
-               Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NewSize)))
                ' PtrToStructure copies the bytes into new managed arrays, so the buffer can be
                ' freed once this returns.
                Dim temp As HPStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
@@ -112,7 +112,7 @@ Partial Public Class STRSYS
                Dim NewSize As Integer = Marshal.SizeOf(Me)
                ' The same length rule as HPStruct.FromString applies here: a string shorter than
                ' the record is read past its end.
-               Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NewSize)))
                Dim temp As QDBIStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                Marshal.FreeHGlobal(ptr)
                Return temp

@@ -156,7 +156,7 @@ Partial Public Class STRSYS
                     ' PtrToStructure reads a fixed 156 bytes from this buffer, one byte per field
                     ' character in declaration order. The input should be at least that long; a
                     ' short record leaves the later fields without their own text.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DbgTestSize)))
                     t = Me.GetType()
                     Dim o As Object = Marshal.PtrToStructure(ptr, t)
                     rslt = CType(o, HPStruct)
@@ -308,7 +308,7 @@ Partial Public Class STRSYS
                     Dim DbgTestSize As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads a fixed 133 bytes from this buffer, one byte per field
                     ' character. The input should be at least that long.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DbgTestSize)))
                     t = Me.GetType()
                     Dim o As Object = Marshal.PtrToStructure(ptr, t)
                     rslt = CType(o, QDBIStruct)

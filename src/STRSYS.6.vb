@@ -195,7 +195,7 @@ Partial Public Class STRSYS
 					' str must hold at least Marshal.SizeOf(Me) characters, 158 here.
 					' PtrToStructure reads that many bytes, but the ANSI copy is only Len(str) + 1
 					' bytes long.
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myStructSize)))
 					Dim myStruct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
 					Marshal.FreeHGlobal(ptr)
 					Return myStruct
@@ -295,7 +295,7 @@ Partial Public Class STRSYS
 				Try
 					Dim myStructSize As Integer = Marshal.SizeOf(Me)
 					' Same rule for the QDBI layout: str needs at least 129 characters.
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myStructSize)))
 					Dim myStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
 					Marshal.FreeHGlobal(ptr)
 					Return myStruct

@@ -96,7 +96,7 @@ Partial Public Class STRSYS
 					' StringToHGlobalAnsi writes one byte per character, and PtrToStructure
 					' then reads the full record size from that buffer, so str must hold at
 					' least a whole HP record of characters.
-					Dim bytes As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim bytes As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lStructSize)))
 					Dim struc As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(bytes, Me.GetType), HPStruct)
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(bytes)
 					Return struc
@@ -196,7 +196,7 @@ Partial Public Class STRSYS
 					' StringToHGlobalAnsi writes one byte per character, and PtrToStructure
 					' then reads the full record size from that buffer, so str must hold at
 					' least a whole QDBI record of characters.
-					Dim bytes As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim bytes As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lStructSize)))
 					Dim struc As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(bytes, Me.GetType), QDBIStruct)
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(bytes)
 					Return struc

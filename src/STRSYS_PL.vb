@@ -78,7 +78,7 @@ Partial Public Class STRSYS
                     Dim BufferLen As Integer
                     BufferLen = Marshal.SizeOf(Me)
                     Dim uptr As IntPtr
-                    uptr = Marshal.StringToHGlobalAnsi(str)
+                    uptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BufferLen)))
                     Dim retValObj As Object
                     retValObj = Marshal.PtrToStructure(uptr, Me.GetType())
                     ' PtrToStructure returns a boxed managed copy with its own arrays, so the

@@ -63,7 +63,7 @@ Partial Public Class STRSYS
                     Dim BufferLen As Integer
                     BufferLen = Marshal.SizeOf(Me)
                     Dim uptr As IntPtr
-                    uptr = Marshal.StringToHGlobalAnsi(str)
+                    uptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BufferLen)))
                     Dim retValObj As Object
                     retValObj = Marshal.PtrToStructure(uptr, Me.GetType())
                     ' The boxed result owns its own arrays, so freeing the unmanaged copy
@@ -142,7 +142,7 @@ Partial Public Class STRSYS
                     Dim BufferLen As Integer
                     BufferLen = Marshal.SizeOf(Me)
                     Dim uptr As IntPtr
-                    uptr = Marshal.StringToHGlobalAnsi(str)
+                    uptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BufferLen)))
                     Dim retValObj As Object
                     retValObj = Marshal.PtrToStructure(uptr, Me.GetType())
                     Dim retValSt As PROGRAM_OPTION.QDBIStruct = If(retValObj Is Nothing, New PROGRAM_OPTION.QDBIStruct(), CType(retValObj, PROGRAM_OPTION.QDBIStruct)) : Marshal.FreeHGlobal(uptr)

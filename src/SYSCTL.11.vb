@@ -327,7 +327,7 @@ Partial Public Class SYSCTL
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim DataSize As Integer = Marshal.SizeOf(Me)
-                    Dim tempPointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim tempPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DataSize)))
                     Dim AData As Object = Marshal.PtrToStructure(tempPointer, Me.GetType)
                     ' PtrToStructure returns a boxed HPStruct. An empty HPStruct stands in if it
                     ' returns Nothing.

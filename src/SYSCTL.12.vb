@@ -23,7 +23,7 @@ Partial Public Class SYSCTL
 
                     Dim strRecSize As Integer = Marshal.SizeOf(Me)
 
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strRecSize)))
                     'Type of structure
                     Dim SystemRestoreEventInfo As SYSCTL.D_CTL_OPTION.QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
 

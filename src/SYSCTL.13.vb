@@ -187,7 +187,7 @@ Partial Public Class SYSCTL
 
                     Dim bufferSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim buffer As IntPtr
-                    buffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    buffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bufferSize)))
 
                     Dim retvalAsObject As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType)
                     ' A Nothing result yields a default structure whose arrays are all Nothing,
@@ -312,7 +312,7 @@ Partial Public Class SYSCTL
 
                     Dim bufferSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim buffer As IntPtr
-                    buffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    buffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bufferSize)))
 
                     ' As with MPE, str has to cover the full record, because the structure is read
                     ' from the start of the ANSI buffer at its full size.

@@ -59,7 +59,7 @@ Partial Public Class SYSCTL
                 Try
 
                     Dim size As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' This builds a new structure from the buffer and leaves Me unchanged. Callers
                     ' must use the return value.
                     Dim tmpHPInt As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(i, Me.GetType()), HPStruct)
@@ -157,7 +157,7 @@ Partial Public Class SYSCTL
                 Try
 
                     Dim size As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tmpQDBIInt As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(i, Me.GetType()), QDBIStruct)
 
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(i)

@@ -200,7 +200,7 @@ Partial Public Class SYSCTL
                     Dim size As Integer
                     size = Marshal.SizeOf(Me)
 
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' PtrToStructure reads Marshal.SizeOf bytes, 138 here, from a buffer that
                     ' holds only the ANSI bytes of str plus a terminator. So str must be at least
@@ -324,7 +324,7 @@ Partial Public Class SYSCTL
                     Dim size As Integer
                     size = Marshal.SizeOf(Me)
 
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' Reads 90 bytes, so str must be at least 90 characters long. Characters past
                     ' that are ignored.

@@ -86,7 +86,7 @@ Partial Public Class SYSCTL
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
                     ' allocate unmanaged memory to hold stru
-                    Dim hn As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim hn As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' copy the unmanaged memory to the structure
                     Dim oneHP As HPStruct
@@ -226,7 +226,7 @@ Partial Public Class SYSCTL
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
                     ' allocate unmanaged memory to hold stru
-                    Dim hn As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim hn As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' copy the unmanaged memory to the structure
                     Dim oneHP As QDBIStruct

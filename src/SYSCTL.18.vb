@@ -211,7 +211,7 @@ Partial Public Class SYSCTL
                     ' StringToHGlobalAnsi copies str into unmanaged memory as ANSI bytes plus a
                     ' terminator. PtrToStructure then reads SizeOf(Me) bytes from it, so str must
                     ' be at least the full record length, which is 252 characters for this layout.
-                    Dim ptr As IntPtr = StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arrSize)))
                     Dim oResult As HPStruct = PtrToStructure(ptr, Me.GetType())
                     FreeHGlobal(ptr)
                     Return oResult
@@ -317,7 +317,7 @@ Partial Public Class SYSCTL
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim arrSize As Integer = SizeOf(Me)
-                    Dim ptr As IntPtr = StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arrSize)))
                     Dim oResult As QDBIStruct = PtrToStructure(ptr, Me.GetType())
                     FreeHGlobal(ptr)
                     Return oResult

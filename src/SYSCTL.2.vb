@@ -72,7 +72,7 @@ Partial Public Class SYSCTL
 					' StringToHGlobalAnsi copies the text as ANSI with a terminating null. str
 					' must hold at least as many characters as the structure size, or
 					' PtrToStructure reads past the copied text.
-					pnt = Marshal.StringToHGlobalAnsi(str)
+					pnt = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
 					FromString = CType(Marshal.PtrToStructure(pnt, Me.GetType), D_ACC_MODULE.QDBIStruct)
 

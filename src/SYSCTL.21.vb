@@ -111,7 +111,7 @@ Partial Public Class SYSCTL
                     Dim lngLen As Integer = Marshal.SizeOf(Me)
                     ' Characters are converted to the system ANSI code page. Characters outside
                     ' that code page do not survive unchanged.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lngLen)))
                     Dim locStruct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     FromString = locStruct

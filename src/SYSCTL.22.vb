@@ -41,7 +41,7 @@ Partial Public Class SYSCTL
                     Dim tempHandle As IntPtr
                     ' PtrToStructure reads Marshal.SizeOf bytes from this buffer, so the string
                     ' should supply at least that many characters.
-                    tempHandle = Marshal.StringToHGlobalAnsi(str)
+                    tempHandle = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structsize)))
                     Dim obj_of_struct_type As Object
                     obj_of_struct_type = Marshal.PtrToStructure(tempHandle, Me.GetType())
                     Dim lHold As QDBIStruct

@@ -226,7 +226,7 @@ Partial Public Class SYSCTL
                     ' str must hold at least 182 characters, because PtrToStructure reads the full
                     ' marshaled size from this ANSI copy. Each character becomes one byte in the
                     ' system ANSI code page.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(stlen)))
                     Dim ret As HPStruct
                     ret = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -366,7 +366,7 @@ Partial Public Class SYSCTL
                     Dim stlen As Integer = Marshal.SizeOf(Me)
                     ' str must hold at least 194 characters, because PtrToStructure reads the full
                     ' marshaled size from this ANSI copy.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(stlen)))
                     Dim ret As QDBIStruct
                     ret = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

@@ -357,7 +357,7 @@ Partial Public Class SYSCTL
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Encoding is changed for Arabic language support 5.9.2011 9:00PM
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' The layout is read from the start of the buffer. Any chars beyond the
                     ' record size are ignored.
                     Dim localObj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.[GetType]())

@@ -77,7 +77,7 @@ Partial Public Class SYSCTL
                 Dim temp As New QDBIStruct
                 Try
                     n = Marshal.SizeOf(Me)
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(n)))
                     temp = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     FromString = temp

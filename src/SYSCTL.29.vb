@@ -48,7 +48,7 @@ Partial Public Class SYSCTL
 
                     '************************************************************************
                     '* Convert String to IntPtr 
-                    thPtr = Marshal.StringToHGlobalAnsi(str)
+                    thPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     '************************************************************************
                     '* Pointer converted to structure (what we return) 
@@ -244,7 +244,7 @@ Partial Public Class SYSCTL
 
                     '************************************************************************
                     '* Convert String to IntPtr 
-                    thPtr = Marshal.StringToHGlobalAnsi(str)
+                    thPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     '************************************************************************
                     '* Pointer converted to structure (what we return) 

@@ -67,7 +67,7 @@ Partial Public Class SYSCTL
 					Dim MySize As Integer = Marshal.SizeOf(Me)
 					' The ANSI copy gives one byte per character. PtrToStructure reads MySize
 					' bytes from it, so str is expected to hold at least that many characters.
-					Dim native As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim native As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
 					Dim retVal As HPStruct = CType(Marshal.PtrToStructure(native, Me.GetType()), HPStruct)
 					Marshal.FreeHGlobal(native)
 					Return retVal
@@ -155,7 +155,7 @@ Partial Public Class SYSCTL
 					Dim MySize As Integer = Marshal.SizeOf(Me)
 					' Same precondition as the HP version: str must cover the full record length
 					' read by PtrToStructure.
-					Dim native As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim native As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
 					Dim retVal As QDBIStruct = CType(Marshal.PtrToStructure(native, Me.GetType()), QDBIStruct)
 					Marshal.FreeHGlobal(native)
 					Return retVal

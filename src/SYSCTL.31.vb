@@ -160,7 +160,7 @@ Partial Public Class SYSCTL
 
                     ' Each character becomes one byte in the current ANSI code page. This matches
                     ' the one-byte-per-character fields and the Chr conversion used when writing.
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Only the type and size of Me are used. The fields of the instance this is
                     ' called on do not affect the result.
                     Dim s As HPStruct = DirectCast(Marshal.PtrToStructure(buffer, Me.GetType), HPStruct)
@@ -329,7 +329,7 @@ Partial Public Class SYSCTL
 
                     ' The string should hold at least 244 characters, the full width of this
                     ' layout, because PtrToStructure reads that many bytes from the copied buffer.
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim s As QDBIStruct = DirectCast(Marshal.PtrToStructure(buffer, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(buffer)
 

@@ -19,7 +19,7 @@ Partial Public Class SYSCTL
                     ' PtrToStructure then reads the full structure size from that block. The
                     ' string needs at least that many characters, 202 for QDBI, for every field to
                     ' come from the input.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim result As HPStruct = CType(obj, HPStruct)
                     ' PtrToStructure has already copied each field into new managed arrays, so the
@@ -236,7 +236,7 @@ Partial Public Class SYSCTL
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim result As QDBIStruct = CType(obj, QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

@@ -59,7 +59,7 @@ Partial Public Class SYSCTL
                     Dim tempInt As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts each character to one byte, which matches the
                     ' one-byte-per-character layout of the fields.
-                    Dim byteArray As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim byteArray As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tempInt)))
                     Dim RtnValue As QDBIStruct = Marshal.PtrToStructure(byteArray, Me.GetType)
                     Marshal.FreeHGlobal(byteArray)
                     Return RtnValue
@@ -114,7 +114,7 @@ Partial Public Class SYSCTL
             Friend Function FromString(str As String) As HPStruct
                 Try
                     Dim tempInt As Integer = Marshal.SizeOf(Me)
-                    Dim byteArray As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim byteArray As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tempInt)))
                     Dim RtnValue As HPStruct = Marshal.PtrToStructure(byteArray, Me.GetType)
                     Marshal.FreeHGlobal(byteArray)
                     Return RtnValue

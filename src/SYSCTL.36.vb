@@ -233,7 +233,7 @@ Partial Public Class SYSCTL
                     ' StringToHGlobalAnsi converts to the system ANSI code page and appends a
                     ' terminating zero. The buffer is freed right after the copy into tmp, which
                     ' holds its own managed arrays.
-                    structPtr = Marshal.StringToHGlobalAnsi(str)
+                    structPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads the full structure width from the buffer, so str must
                     ' be at least that wide, 656 characters for this layout.
                     Dim tmp As HPStruct = CType(Marshal.PtrToStructure(structPtr, Me.GetType()), HPStruct)

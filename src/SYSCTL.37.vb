@@ -91,7 +91,7 @@ Partial Public Class SYSCTL
                     ' HP passed it as a file so it's all characters
                     ' some structures were defined as bytes instead of char
                     ' allocate unmanaged memory to hold byte array
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
 
                     ' Copy the unmanaged memory to the HPIntrinsic Structure
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
@@ -233,7 +233,7 @@ Partial Public Class SYSCTL
                     ' HP passed it as a file so it's all characters
                     ' some structures were defined as bytes instead of char
                     ' allocate unmanaged memory to hold byte array
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
 
                     ' Copy the unmanaged memory to the HPIntrinsic Structure
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)

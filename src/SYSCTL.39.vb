@@ -157,7 +157,7 @@ Partial Public Class SYSCTL
                     Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts the text to the system ANSI code page. This
                     ' mirrors the byte-per-character form that AsString produces.
-                    Dim structPointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim structPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     s = CType(Marshal.PtrToStructure(structPointer, Me.GetType), HPStruct)
                     ' The buffer can be released now because PtrToStructure has already copied
                     ' each field into new managed arrays.
@@ -339,7 +339,7 @@ Partial Public Class SYSCTL
                 Dim s As QDBIStruct
                 Try
                     Marshal.SizeOf(Me)
-                    Dim structPointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim structPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     s = CType(Marshal.PtrToStructure(structPointer, Me.GetType), QDBIStruct)
                     ' PtrToStructure has already copied the fields into managed arrays, so the
                     ' buffer can be released.

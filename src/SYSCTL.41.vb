@@ -96,7 +96,7 @@ Partial Public Class SYSCTL
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' str must hold one whole record. PtrToStructure reads Marshal.SizeOf
                     ' bytes from this ANSI copy (186 for HP), one byte per character.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, (Me.GetType))
                     Dim rtn0 As HPStruct
                     ' The Nothing branch yields a default record whose Char arrays are all
@@ -244,7 +244,7 @@ Partial Public Class SYSCTL
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' Same precondition as the HP version: str must supply the full 142 bytes
                     ' of a QDBI record.
-                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, (Me.GetType))
                     Dim rtn0 As QDBIStruct
                     If obj Is Nothing Then

@@ -64,7 +64,7 @@ Partial Public Class SYSCTL
 					Dim iBufferLength As Integer = Marshal.SizeOf(Me)
 
 					'Create Pointer to block of memory
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iBufferLength)))
 
 					'Point Structure to Pointer block of memory
 					Dim result As D_USER_PRT_CLASS.HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), D_USER_PRT_CLASS.HPStruct)
@@ -172,7 +172,7 @@ Partial Public Class SYSCTL
 					Dim iBufferLength As Integer = Marshal.SizeOf(Me)
 
 					'Create Pointer to block of memory
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iBufferLength)))
 
 					'Point Structure to Pointer block of memory
 					Dim result As D_USER_PRT_CLASS.QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), D_USER_PRT_CLASS.QDBIStruct)

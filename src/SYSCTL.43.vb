@@ -84,7 +84,7 @@ Partial Public Class SYSCTL
           ' get record length
           Dim len As Integer = Marshal.SizeOf(Me)
           ' convert the string to a pointer
-          Dim pstruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim pstruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
           ' create a structure
           Dim Sin As HPStruct = CType(Marshal.PtrToStructure(pstruct, Me.GetType), HPStruct)
           ' free the pointer
@@ -196,7 +196,7 @@ Partial Public Class SYSCTL
           ' get record length
           Dim len As Integer = Marshal.SizeOf(Me)
           ' convert the string to a pointer
-          Dim pstruct As IntPtr = Marshal.StringToHGlobalAnsi(str)
+          Dim pstruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
           ' create a structure
           Dim Sin As QDBIStruct = CType(Marshal.PtrToStructure(pstruct, Me.GetType), QDBIStruct)
           ' free the pointer

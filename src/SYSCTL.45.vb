@@ -188,7 +188,7 @@ Partial Public Class SYSCTL
                ' Each character is narrowed to one byte and a terminating zero is added.
                ' PtrToStructure then reads the full structure size from this block, so str needs
                ' at least as many characters as the record: 162 here, 176 for QDBIStruct.
-               Dim ptrMem As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim ptrMem As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                Dim temp As HPStruct = Marshal.PtrToStructure(ptrMem, Me.GetType())
                ' The structure returned by PtrToStructure holds its own managed arrays, so the
                ' block can be freed once that call has returned.
@@ -306,7 +306,7 @@ Partial Public Class SYSCTL
          Friend Function FromString(ByVal str As String) As QDBIStruct
             Try
                Dim len As Integer = Marshal.SizeOf(Me)
-               Dim ptrMem As IntPtr = Marshal.StringToHGlobalAnsi(str)
+               Dim ptrMem As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                Dim temp As QDBIStruct = Marshal.PtrToStructure(ptrMem, Me.GetType())
                Marshal.FreeHGlobal(ptrMem)
                Return temp

@@ -122,7 +122,7 @@ Partial Public Class SYSCTL
                     Dim mysize As Integer = Marshal.SizeOf(Me)
                     ' Characters go through the system ANSI code page, one byte each on
                     ' single-byte pages, which matches the one-byte-per-char layout.
-                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mysize)))
                     Dim ReturnValue As HPStruct = Marshal.PtrToStructure(strPtr, Me.GetType)
                     Marshal.FreeHGlobal(strPtr)
                     Return ReturnValue
@@ -271,7 +271,7 @@ Partial Public Class SYSCTL
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim mysize As Integer = Marshal.SizeOf(Me)
-                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mysize)))
                     Dim ReturnValue As QDBIStruct = Marshal.PtrToStructure(strPtr, Me.GetType)
                     Marshal.FreeHGlobal(strPtr)
                     Return ReturnValue

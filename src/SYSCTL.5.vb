@@ -20,7 +20,7 @@ Partial Public Class SYSCTL
 					' The string is copied to unmanaged memory as ANSI, one byte per
 					' character, so str should hold one record of the layout's marshalled
 					' size.
-					Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim retStruct As D_ACC_USER_MOD.QDBIStruct = CType(Marshal.PtrToStructure(strPtr, Me.GetType()), D_ACC_USER_MOD.QDBIStruct)
 					Marshal.FreeHGlobal(strPtr)
 					Return retStruct

@@ -255,7 +255,7 @@ Partial Public Class SYSCTL
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is copied to unmanaged memory as ANSI, one byte per char plus a
                     ' terminating zero. str is expected to carry the full record width.
-                    Dim ip As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ip As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim nstruct As HPStruct
 
                     ' PtrToStructure copies the bytes into new managed arrays, so the buffer can
@@ -342,7 +342,7 @@ Partial Public Class SYSCTL
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim ip As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim ip As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim nstruct As QDBIStruct
 
                     nstruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ip, Me.GetType), QDBIStruct)

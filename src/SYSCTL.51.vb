@@ -50,7 +50,7 @@ Partial Public Class SYSCTL
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
-                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     ' PtrToStructure reads a full record width from the copied text, so str should
                     ' hold at least 52 characters.
                     Dim iStruct As HPStruct = CType(Marshal.PtrToStructure(pStr, Me.GetType), HPStruct)
@@ -134,7 +134,7 @@ Partial Public Class SYSCTL
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
-                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     ' PtrToStructure reads a full record width from the copied text, so str should
                     ' hold at least 116 characters.
                     Dim iStruct As QDBIStruct = CType(Marshal.PtrToStructure(pStr, Me.GetType), QDBIStruct)

@@ -225,7 +225,7 @@ Partial Public Class SYSCTL
                     ' The string is converted to the system ANSI code page and null-terminated.
                     ' The memory is freed once PtrToStructure has copied the fields into the new
                     ' result.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.[GetType]()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
 
@@ -369,7 +369,7 @@ Partial Public Class SYSCTL
                 Try
 
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.[GetType]()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
 

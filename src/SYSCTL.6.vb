@@ -43,7 +43,7 @@ Partial Public Class SYSCTL
                     ' The string should hold at least a full record's worth of characters, because
                     ' PtrToStructure reads a full record from this buffer. The buffer is freed
                     ' only after PtrToStructure has copied the fields into managed arrays.
-                    Dim p As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizer)))
                     Dim o As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(p, Me.GetType)
                     ' If PtrToStructure returns Nothing, this gives a default HPStruct.
                     Dim ss As HPStruct = If((o Is Nothing), Nothing, CType(o, HPStruct))
@@ -150,7 +150,7 @@ Partial Public Class SYSCTL
                     ' The string should hold at least a full record's worth of characters, because
                     ' PtrToStructure reads a full record from this buffer. The buffer is freed
                     ' only after PtrToStructure has copied the fields into managed arrays.
-                    Dim p As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim p As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizer)))
                     Dim o As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(p, Me.GetType)
                     ' If PtrToStructure returns Nothing, this gives a default QDBIStruct whose
                     ' array fields are all Nothing.

@@ -115,7 +115,7 @@ Partial Public Class SYSCTL
 				Try
 					Dim lSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' in the hope that this speeds things up some, use Ansi as the translation type here
-					Dim pStructure As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim pStructure As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lSize)))
 					' PtrToStructure returns Object. Option Strict Off is what lets this unbox to
 					' HPStruct without an explicit cast.
 					Dim S As HPStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(pStructure, Me.GetType())
@@ -260,7 +260,7 @@ Partial Public Class SYSCTL
 				Try
 					Dim lSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' in the hope that this speeds things up some, use Ansi as the translation type here
-					Dim pStructure As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim pStructure As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lSize)))
 					Dim S As QDBIStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(pStructure, Me.GetType())
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(pStructure)
 					Return S

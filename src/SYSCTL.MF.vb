@@ -53,7 +53,7 @@ Partial Public Class SYSCTL
                     Dim S As Integer
                     S = Marshal.SizeOf(Me)
                     Dim PTR As IntPtr
-                    PTR = Marshal.StringToHGlobalAnsi(str)
+                    PTR = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(S)))
                     Dim temp As QDBIStruct = CType(Marshal.PtrToStructure(PTR, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(PTR)
 

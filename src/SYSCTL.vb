@@ -402,7 +402,7 @@ Partial Public Class SYSCTL
                     Dim buff As IntPtr
                     ' str must hold at least the full layout width, because PtrToStructure reads
                     ' that many bytes from the copied buffer.
-                    buff = Marshal.StringToHGlobalAnsi(str)
+                    buff = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
 
                     Dim result As HPStruct = DirectCast(Marshal.PtrToStructure(buff, Me.GetType), HPStruct)
 

@@ -15,7 +15,7 @@ Partial Public Class SYSCTL
                     Dim sSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts through the system ANSI code page and adds a
                     ' terminating zero, so each char of str becomes one byte of the record.
-                    Dim stPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str) 'This is a Char*
+                    Dim stPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sSize))) 'This is a Char*
                     ' PtrToStructure copies the bytes into new managed arrays, which is why the
                     ' unmanaged copy can be freed on the next line.
                     Dim stNew As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(stPtr, Me.GetType), HPStruct)
@@ -137,7 +137,7 @@ Partial Public Class SYSCTL
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim sSize As Integer = Marshal.SizeOf(Me)
-                    Dim stPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str) 'This is a Char*
+                    Dim stPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sSize))) 'This is a Char*
                     Dim stNew As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(stPtr, Me.GetType), QDBIStruct)
                     ' Runs only after PtrToStructure has copied the data into managed arrays.
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(stPtr)

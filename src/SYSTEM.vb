@@ -63,7 +63,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retVal As SYSTEM.HPStruct = CType(Marshal.PtrToStructure(i, Me.GetType), SYSTEM.HPStruct)
                     Marshal.FreeHGlobal(i)
                     Return retVal
@@ -144,7 +144,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retVal As SYSTEM.QDBIStruct = CType(Marshal.PtrToStructure(i, Me.GetType), SYSTEM.QDBIStruct)
                     Marshal.FreeHGlobal(i)
                     Return retVal

@@ -54,7 +54,7 @@ Partial Public Class STRSYS
 
                     ' Each character becomes one ANSI byte. PtrToStructure then reads the full
                     ' HPStruct width from that buffer, so str should be at least that long.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     tempAssetMasterStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), STORES_SYSTEM.HPStruct)
                     Marshal.FreeHGlobal(ptr)
 
@@ -289,7 +289,7 @@ Partial Public Class STRSYS
 
                     ' Each character becomes one ANSI byte, which matches the
                     ' one-byte-per-character text that ByteArrayToString produces.
-                    ptr = Marshal.StringToHGlobalAnsi(str)
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     tempAssetMasterStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), STORES_SYSTEM.QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
 

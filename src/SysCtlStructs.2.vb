@@ -87,7 +87,7 @@ Partial Public Class SYSCTL
                     Dim ilen As Integer = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI, one byte per character, so the byte positions
                     ' match the field offsets above.
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ilen)))
                     ' Reads exactly Marshal.SizeOf bytes. Characters past the layout width are
                     ' ignored.
                     Dim u = Marshal.PtrToStructure(buffer, Me.GetType())
@@ -187,7 +187,7 @@ Partial Public Class SYSCTL
                 Try
                     Dim stemp As QDBIStruct
                     Dim ilen As Integer = Marshal.SizeOf(Me)
-                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ilen)))
                     Dim u = Marshal.PtrToStructure(buffer, Me.GetType())
                     Dim stemp1 As QDBIStruct = If(u Is Nothing, stemp, CType(u, QDBIStruct))
                     Marshal.FreeHGlobal(buffer)

@@ -104,7 +104,7 @@ Partial Public Class PERPAY
                     ' The string must hold at least SizeOf(Me) characters, because PtrToStructure
                     ' reads that many bytes from the ANSI copy. Characters outside the system code
                     ' page are replaced during that conversion.
-                    structPtr = Marshal.StringToHGlobalAnsi(str)
+                    structPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(leng)))
                     thestruct = CType(Marshal.PtrToStructure(structPtr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(structPtr)
                     Return thestruct
@@ -175,7 +175,7 @@ Partial Public Class PERPAY
                     Dim leng As Integer = Marshal.SizeOf(Me)
                     ' The string must hold at least SizeOf(Me) characters, 84 for this layout,
                     ' because PtrToStructure reads that many bytes from the ANSI copy.
-                    structPtr = Marshal.StringToHGlobalAnsi(str)
+                    structPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(leng)))
                     thestruct = CType(Marshal.PtrToStructure(structPtr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(structPtr)
                     Return thestruct

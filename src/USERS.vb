@@ -196,7 +196,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     ' Me supplies only the type. The decoded record is a new value, and Me itself
                     ' is not changed.
                     Dim retVal As USERS.HPStruct = CType(Marshal.PtrToStructure(i, Me.GetType), USERS.HPStruct)
@@ -379,7 +379,7 @@ Partial Public Class MENU
                 Try
 
                     Dim iLen As Integer = Marshal.SizeOf(Me)
-                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retVal As USERS.QDBIStruct = CType(Marshal.PtrToStructure(i, Me.GetType), USERS.QDBIStruct)
                     Marshal.FreeHGlobal(i)
                     Return retVal

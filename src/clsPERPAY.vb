@@ -408,7 +408,7 @@ Partial Public Structure W2REC15
                 ' The ANSI copy gives one byte per character on a single-byte code page and adds a
                 ' terminating zero byte. That matches the one-byte Chars the layout reads.
                 ' Characters 0 to 127 come back unchanged through AsString followed by FromString.
-                Dim ptrBuf As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                Dim ptrBuf As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                 ' Fills each Char array to its SizeConst length from consecutive bytes, in the
                 ' same order AsString wrote them.
                 rtn = System.Runtime.InteropServices.Marshal.PtrToStructure(ptrBuf, Me.GetType())

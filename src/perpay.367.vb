@@ -99,7 +99,7 @@ Partial Public Class PERPAY
 
                     ' The string is copied as ANSI bytes, and the QDBI layout is read from the
                     ' start of that copy.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' Copy from the unmanaged memory into the struct.
                     Dim [structure] As QDBIStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
@@ -235,7 +235,7 @@ Partial Public Class PERPAY
 
                     Dim size As Integer = Marshal.SizeOf(Me)
 
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' Copy from the unmanaged memory into the struct.
                     Dim [structure] As HPStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
