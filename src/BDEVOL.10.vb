@@ -335,7 +335,7 @@ Partial Public Class BDEVOL
         ''' layout; any other value, including Nothing, selects the HPStruct layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf measures the marshaled layout, which is the length that AsString
                     ' produces and that FromString reads.

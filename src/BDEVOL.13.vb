@@ -283,7 +283,7 @@ Partial Public Class BDEVOL
         ''' legacy layout size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -217,7 +217,7 @@ Partial Public Class BDEVOL
         ''' other value, including Nothing or an empty string, gives the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

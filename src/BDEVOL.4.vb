@@ -219,7 +219,7 @@ Partial Public Class BDEVOL
             ' The format is matched exactly here, while AsString and FromString trim and
             ' upper-case it first. A value such as "qdbi" gets the HP size here but the QDBI
             ' layout there. Any value other than "QDBI" selects the HP layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     returnValue = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

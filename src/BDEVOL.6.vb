@@ -195,7 +195,7 @@ Partial Public Class BDEVOL
        Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
            ' Only the exact text "QDBI" selects that layout; any other value, including Nothing
            ' or an empty string, gets the HP size.
-           If DataFormatString = "QDBI" Then
+           If Trim(UCase(DataFormatString)) = "QDBI" Then
                Try
                    Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                Catch e As Exception

@@ -226,7 +226,7 @@ Partial Public Class BENMGT
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact string "QDBI" selects this layout; any other value, including Nothing
             ' or an empty string, returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

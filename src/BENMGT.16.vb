@@ -238,7 +238,7 @@ Partial Public Class BENMGT
         ''' including Nothing or an empty string, returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' The size is the marshaled byte count, not the managed size. It is the width
                     ' that one raw record must have.

@@ -136,7 +136,7 @@ Partial Public Class BENMGT
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only an exact, case-sensitive "QDBI" selects that layout. Any other value, including
             ' Nothing, returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

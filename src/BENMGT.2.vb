@@ -173,7 +173,7 @@ Partial Public Class BENMGT
         ''' FromString; "qdbi" here returns the HP size while they would use the QDBI layout.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

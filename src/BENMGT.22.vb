@@ -465,7 +465,7 @@ Partial Public Class BENMGT
             Dim mInt As Integer
             ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
             ' Nothing or an empty string, selects the HP layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf reports the unmanaged marshaled size, which is the record
                     ' width. It is not the managed memory size of the instance.

@@ -420,7 +420,7 @@ Partial Public Class BENMGT
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Unlike M_BEN_STATUS, this compares the name exactly, with no trim or case change.
             ' "qdbi" or " QDBI" therefore returns the HP size.
-            If DataFormatString = "QDBI" Then ' QDBI String
+            If Trim(UCase(DataFormatString)) = "QDBI" Then ' QDBI String
                 Try
                     ' This is the byte length of one QDBI-format record, matching the length of
                     ' the string AsString produces for that layout.

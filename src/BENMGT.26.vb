@@ -94,7 +94,7 @@ Partial Public Class BENMGT
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Any other value, including Nothing, falls through to the HPStruct size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -166,7 +166,7 @@ Partial Public Class BENMGT
             ' Unlike AsString and FromString, this compares the format without trimming or
             ' upper-casing. So "qdbi" or " QDBI" gets the HP size here, while those methods
             ' would use the QDBI layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -330,7 +330,7 @@ Partial Public Class BENMGT
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact string "QDBI" selects the database layout. Every other value,
             ' including an empty string or Nothing, returns the host layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf gives the unmanaged size of the layout, which counts one
                     ' byte per character field here.

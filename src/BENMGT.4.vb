@@ -195,7 +195,7 @@ Partial Public Class BENMGT
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact text "QDBI" selects the QDBI layout. Any other value, including
             ' Nothing or an empty string, returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -25,7 +25,7 @@ Partial Public Class BENMGT
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
             '                       Do not change the following code.  
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' The size is that of the marshalled layout, not of this structure, whose
                     ' String fields have no fixed width.

@@ -7,7 +7,7 @@ Partial Public Class BENMGT
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Any other value, including Nothing or an empty string, falls through to the MPE/iX
             ' size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -27,7 +27,7 @@ Partial Public Class BENMGT
             ' Unlike the conversions, which trim and upper-case the format name, this compares the
             ' text as given. Only an exact "QDBI" selects the QDBI size, so "qdbi" returns the HP
             ' size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch Ex As System.Exception

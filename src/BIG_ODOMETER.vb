@@ -36,7 +36,7 @@ Partial Public Class GLDSYS
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			' This is an exact, case-sensitive match; any other value, including "qdbi", returns
 			' the HP size.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
 				Catch Excp As Exception

@@ -47,7 +47,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' The match is exact and case-sensitive. "qdbi", an empty string or Nothing all fall
             ' through to the HP layout size.
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         ' A failure is shown and rethrown, so a caller never gets a silent zero

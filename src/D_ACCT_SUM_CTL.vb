@@ -31,7 +31,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Exact, case-sensitive match. Any other value, including Nothing or an empty string,
             ' falls through to the HP3000 size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch exc As Exception

@@ -185,7 +185,7 @@ Partial Public Class PERPAY
         ''' FromString trim and uppercase before comparing.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

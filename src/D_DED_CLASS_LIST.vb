@@ -65,7 +65,7 @@ Partial Public Class BENMGT
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 
 				Try
 					'Return the size of this structure

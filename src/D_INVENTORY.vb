@@ -85,7 +85,7 @@ Partial Public Class FASSET
         ''' value other than "QDBI", Nothing included, gets the HPStruct width.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

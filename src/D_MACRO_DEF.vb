@@ -224,7 +224,7 @@ Partial Public Class MENU
         ''' 84-char HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

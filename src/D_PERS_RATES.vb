@@ -50,7 +50,7 @@ Partial Public Structure D_PERS_RATES
 	''' The test is exact and case-sensitive: "qdbi", " QDBI" and Nothing all return the HP size.
 	''' </summary>
 	Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-		If DataFormatString = "QDBI" Then
+		If Trim(UCase(DataFormatString)) = "QDBI" Then
 
 			Try
 				' Marshal.SizeOf depends only on the structure's layout, so the values held in the

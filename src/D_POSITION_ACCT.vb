@@ -49,7 +49,7 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
 

@@ -33,7 +33,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Unlike AsString, this match is case- and space-sensitive. "qdbi", " QDBI" and
             ' Nothing all return the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(GLDSYS.D_PO_RECEIPT.sQDBIInt)
                 Catch e As Exception

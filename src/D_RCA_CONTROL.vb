@@ -40,7 +40,7 @@ Partial Public Class RETSYS
 
             ' Compared as given, without the Trim and UCase used in D_RCA_COMMENT.FromString, so a
             ' padded name such as "QDBI " gets the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -30,7 +30,7 @@ Partial Public Class SYSCTL
         ''' size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -177,7 +177,7 @@ Partial Public Structure D_ABSENCE_LOG
 
     Public Shared Function GetSize(DataFormatString As String) As Integer
         ' Any other value, including Nothing, returns the HP record size.
-        If DataFormatString = "QDBI" Then
+        If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                 Return Marshal.SizeOf(sQDBIInt)
             Catch ex As Exception

@@ -318,7 +318,7 @@ Partial Public Class ECOMRC
 		''' Any value other than "QDBI", including Nothing, returns the HP layout size.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Marshal.SizeOf(sQDBIInt)
 				Catch ex As Exception

@@ -495,7 +495,7 @@ Partial Public Class ECOMRC
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
             'Make the correct determination based on the data format string
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 'HP Basic
                 Try
                     ' Here DataFormatString must equal "QDBI" exactly. Unlike FromString there is

@@ -70,7 +70,7 @@ Partial Public Class ECOMRC
         ''' including Nothing or "", sizes HPStruct.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                 Catch ex As Exception

@@ -79,7 +79,7 @@ Partial Public Class GLDSYS
         ''' other value, " qdbi" included, gives the native size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

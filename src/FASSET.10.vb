@@ -59,7 +59,7 @@ Partial Public Class FASSET
     ''' and upper-case. Passing "qdbi" or " QDBI" returns the HP size.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-      If DataFormatString = "QDBI" Then
+      If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           ' With Ansi char marshalling each Char is one byte, so the QDBI size is 3+2+30+8+8+8+8 =
           ' 67.
@@ -549,7 +549,7 @@ Partial Public Class FASSET
     ''' HP size.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-      If DataFormatString = "QDBI" Then
+      If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
             ' GetSize is assigned rather than returned; the function-name variable carries the
             ' value out at End Function.

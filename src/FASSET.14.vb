@@ -420,7 +420,7 @@ Partial Public Class FASSET
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Unlike D_ASSET_ACCT.FromString, this comparison is exact. Only "QDBI" with that case
             ' and no spaces returns the QDBI size; anything else gets the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 'Q-DBI format
                 Try
                     ' The size depends only on the marshaling attributes of the struct type, not

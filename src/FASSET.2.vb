@@ -351,7 +351,7 @@ Partial Public Class FASSET
         ''' here, so "qdbi" returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -121,7 +121,7 @@ Partial Public Class FASSET
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim ans As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ans = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -272,7 +272,7 @@ Partial Public Class FASSET
         Public Overloads Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact value "QDBI" selects the QDBI layout. Any other value, including
             ' Nothing, returns the HP width.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

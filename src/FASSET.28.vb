@@ -191,7 +191,7 @@ Partial Public Class FASSET
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim length As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     length = Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

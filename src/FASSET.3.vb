@@ -403,7 +403,7 @@ Partial Public Class FASSET
 
       ' Unlike AsString and FromString, this compares the value as given. Only the exact "QDBI"
       ' selects that size, so "qdbi" or " QDBI" returns the HP size.
-      Select Case DataFormatString
+      Select Case Trim(UCase(DataFormatString))
         Case "QDBI"
           Try
             Return Marshal.SizeOf(sQDBIInt)

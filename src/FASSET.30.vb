@@ -194,7 +194,7 @@ Partial Public Class FASSET
 
             ' Unlike AsString and FromString, this match is exact and case-sensitive. "qdbi"
             ' or "QDBI " gets the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' 3+4+30+8+8+8+8 = 69 bytes.
                     GetSize = Marshal.SizeOf(sQDBIInt)

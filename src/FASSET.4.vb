@@ -378,7 +378,7 @@ Partial Public Class FASSET
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
                 ' This comparison is exact and case-sensitive, unlike ACQ_REASON. " qdbi" or
                 ' "qdbi" returns the HP size.
-                If DataFormatString = "QDBI" Then
+                If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         ' SizeOf depends only on the layout attributes, not on the contents of the
                         ' shared instance.

@@ -57,7 +57,7 @@ Partial Public Class FASSET
             ' so " qdbi" here returns the QDBI size. Char is marshaled as one ANSI byte, so MPE is
             ' 44 bytes (2 + 10 + 30 + 2) and QDBI is 71 (3 + 10 + 30 + 4 + 8 + 8 + 8).
             DataFormatString = Trim(UCase(DataFormatString))
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
@@ -547,7 +547,7 @@ Partial Public Class FASSET
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' The comparison is exact and case-sensitive with no Trim.
             ' Any other value gives the MPE size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

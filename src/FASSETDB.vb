@@ -113,7 +113,7 @@ Partial Public Class FASSET
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' The match is case-sensitive under the default Option Compare Binary, so "qdbi", an
             ' empty string or Nothing all fall through to the HP layout.
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         GetSize = Marshal.SizeOf(sQDBIInt)

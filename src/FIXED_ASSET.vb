@@ -34,7 +34,7 @@ Partial Public Class FASSET
             Dim retval As Integer
             ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
             ' Nothing or an empty string, returns the MPE size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     retval = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -52,7 +52,7 @@ Partial Public Class GLDSYS
         ''' and surrounding spaces are not ignored here, so "qdbi" returns the HPStruct size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -348,7 +348,7 @@ Partial Public Structure D_REQ_ROUTE_PATH
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
         ' This test is exact and case-sensitive, unlike FromString, which trims and upper-cases.
         ' Here " qdbi" gets the HP size.
-        If DataFormatString = "QDBI" Then
+        If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                 GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
             Catch ex As Exception

@@ -353,7 +353,7 @@ Partial Public Class GLDSYS
             Dim lITotalLen As Integer
             ' This comparison is exact and case-sensitive, unlike FromString. Here "qdbi" or
             ' "QDBI " returns the native layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf works from the struct's layout attributes, so the shared field
                     ' never needs to hold a parsed record for this to return the right width.

@@ -188,7 +188,7 @@ Partial Public Class GLDSYS
             Dim retVal As Integer
             ' Only the exact text QDBI selects that layout; any other value, including Nothing
             ' or an empty string, gets the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     retVal = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -250,7 +250,7 @@ Partial Public Class GLDSYS
             Dim RetVal As Integer
             ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
             ' Nothing or an empty string, gets the HPStruct size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     RetVal = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -148,7 +148,7 @@ Partial Public Class GLDSYS
             ' This is an exact comparison, unlike AsString and FromString, which trim and
             ' uppercase first. Only "QDBI" in exactly this form returns the QDBI size; anything
             ' else returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -52,7 +52,7 @@ Partial Public Class GLDSYS
             '/ </summary>
             '/ <para>Size of structure is Data length, plus two bytes for every variable length field.</para>
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Every field is a fixed ByValArray of Char marshalled one byte each, so the
                     ' size is the sum of the SizeConst values: 3+4+2+8+8+8+8 = 41.
@@ -524,7 +524,7 @@ Partial Public Class GLDSYS
             '/ </summary>
             '/ <para>Size of structure is Data length, plus two bytes for every variable length field.</para>
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

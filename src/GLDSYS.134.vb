@@ -95,7 +95,7 @@ Partial Public Class GLDSYS
 
 
             ' Any other value, including Nothing, gets the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     lengthOfByteArray = Marshal.SizeOf(sQDBIInt)
 

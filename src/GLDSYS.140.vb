@@ -573,7 +573,7 @@ Partial Public Class GLDSYS
 
          ' Unlike AsString and FromString, this comparison is exact. "qdbi" or " QDBI" returns the
          ' HP size.
-         If DataFormatString = "QDBI" Then
+         If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                lAns = Marshal.SizeOf(sQDBIInt)
             Catch e As Exception

@@ -336,7 +336,7 @@ Partial Public Class GLDSYS
 
             ' The comparison is exact and case-sensitive. Any other value, including Nothing or
             ' "qdbi", falls through to the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     'Get length of structure
                     retval = Marshal.SizeOf(sQDBIInt)

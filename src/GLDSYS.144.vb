@@ -237,7 +237,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact text "QDBI" selects the SQL layout width. Any other value, including
             ' Nothing or an empty string, returns the HP layout width.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
 

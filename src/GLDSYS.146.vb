@@ -265,7 +265,7 @@ Partial Public Class GLDSYS
             'DataFormatString: either "MPE_STRUCTURE", "HP_STRUCTURE", "QDBI", "XML", query in any format
             '  RETURNS: SIZE
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -159,7 +159,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact text "QDBI" selects the QDBI layout. Any other value, including
             ' Nothing, returns the HP layout size.
-            If (DataFormatString = "QDBI") Then
+            If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch Ex As Exception

@@ -60,7 +60,7 @@ Partial Public Class GLDSYS
         Public Overloads Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact, case-sensitive "QDBI" selects the interface size. The argument is
             ' not trimmed or upper-cased, and any other value gets the minicomputer size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
@@ -98,7 +98,7 @@ Partial Public Class GLDSYS
             ' Only the exact, case-sensitive "QDBI" selects the 37-position size. Unlike AsString
             ' and FromString, the argument is not trimmed or upper-cased here, so "qdbi" gets the
             ' 24-position size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

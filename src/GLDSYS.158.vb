@@ -362,7 +362,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This comparison is exact and case-sensitive, unlike PAY_DISTRIBUTION.FromString,
             ' which trims and upper-cases. Here "qdbi" or "QDBI " returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                 Catch ex As Exception

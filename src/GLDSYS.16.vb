@@ -78,7 +78,7 @@ Partial Public Class GLDSYS
 
             ' Only the exact string "QDBI" selects the QDBI size. Any other value, including an
             ' empty string or Nothing, falls through to the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

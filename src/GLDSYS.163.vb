@@ -254,7 +254,7 @@ Partial Public Class GLDSYS
             Dim retVal As Integer
             ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
             ' Nothing or an empty string, gets the HP record width.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     retVal = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -313,7 +313,7 @@ Partial Public Class GLDSYS
             ''' </summary>
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
                 Dim ReturnValue As Integer
-                If DataFormatString = "QDBI" Then
+                If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         ReturnValue = Marshal.SizeOf(sQDBIInt)
                     Catch objException As Exception

@@ -324,7 +324,7 @@ Partial Public Class GLDSYS
         ''' included, returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return (Marshal.SizeOf(sQDBIInt))
                 Catch e As Exception

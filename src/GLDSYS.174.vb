@@ -79,7 +79,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim TempSize As Integer
             'Used if a dataset format is passed in
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' The size comes from the structure's marshalled layout alone, so the field
                     ' values in the shared default instance never change the result.

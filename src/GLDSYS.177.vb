@@ -187,7 +187,7 @@ Partial Public Class GLDSYS
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					' This is the marshaled record size, not the managed size of this structure.
 					Return Marshal.SizeOf(sQDBIInt)

@@ -92,7 +92,7 @@ Partial Public Class GLDSYS
         ''' no trimming or upper-casing. " qdbi" gets the HP size here but the QDBI layout there.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf reports the unmanaged size of the declared layout. It does
                     ' not change with what the buffer currently holds.

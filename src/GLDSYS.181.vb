@@ -16,7 +16,7 @@ Partial Public Class GLDSYS
       ' Only the exact string "QDBI" selects the QDBI size. AsString and FromString trim and
       ' uppercase the format first, so " qdbi " picks the QDBI layout there but gets the HP size
       ' here.
-      If DataFormatString = "QDBI" Then
+      If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
         Catch ex As System.Exception
@@ -439,7 +439,7 @@ Partial Public Class GLDSYS
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
       ' Only the exact string "QDBI" selects the QDBI size. Lowercase or padded values fall
       ' through to the HP size.
-      If DataFormatString = "QDBI" Then
+      If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
         Catch ex As System.Exception

@@ -281,7 +281,7 @@ Partial Public Class GLDSYS
 
             ' Exact, case-sensitive match. Any other value, including Nothing or "", returns the
             ' HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

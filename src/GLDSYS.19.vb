@@ -258,7 +258,7 @@ Partial Public Class GLDSYS
         ''' value, including Nothing or an empty string, gets the 192-character HP layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -438,7 +438,7 @@ Partial Public Class GLDSYS
 			' This comparison is exact and case-sensitive, unlike the trimmed, uppercased
 			' check in VOL_DED_PAYMENT.FromString. Values such as "qdbi" or " QDBI" get the
 			' MPE size.
-			If DataFormatString = "QDBI" Then 
+			If Trim(UCase(DataFormatString)) = "QDBI" Then 
 				Try
 					' Marshal.SizeOf measures the marshalled layout of the shared structure,
 					' not the length of any string. The result depends only on the structure's

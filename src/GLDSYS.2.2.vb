@@ -47,7 +47,7 @@ Partial Public Class GLDSYS
         ''' "QDBI" selects the QDBI layout; any other value, Nothing included, gives the HP size.
         ''' </summary>
         Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                 Catch excep As Exception

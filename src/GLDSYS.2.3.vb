@@ -34,7 +34,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' No trimming or upper-casing is done here, unlike PO_REQ_ADDTL.FromString. Any value
             ' not equal to "QDBI" gets the HP size.
-            If (DataFormatString = "QDBI") Then
+            If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch err As Exception

@@ -419,7 +419,7 @@ Partial Public Class GLDSYS
 			Dim RetVal As Integer
 			' This is a case-sensitive exact match, so "qdbi", Nothing, an empty string and
 			' any other text all get the HP size.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					RetVal = System.Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
 				Catch e As Exception

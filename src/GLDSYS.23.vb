@@ -333,7 +333,7 @@ Partial Public Class GLDSYS
 
             ' Only an exact "QDBI" selects the 123-byte layout. Any other value, including Nothing
             ' or an empty string, falls through to the 96-byte layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Gives 123 for the QDBI layout.
                     RowSize = Marshal.SizeOf(sQDBIInt)

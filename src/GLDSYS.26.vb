@@ -194,7 +194,7 @@ Partial Public Class GLDSYS
             Dim size As Integer
             ' Unlike AsString and FromString, the format name is compared as given, without
             ' trimming or uppercasing, so " qdbi" returns the MPE size here.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     size = Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

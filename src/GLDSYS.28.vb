@@ -380,7 +380,7 @@ Partial Public Class GLDSYS
             ' This test is exact and case-sensitive, unlike the trimmed, upper-cased test in
             ' CA_FIELD_DEF.FromString. Only "QDBI" itself selects the QDBI size; any other value
             ' gets the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -274,7 +274,7 @@ Partial Public Class GLDSYS
         Private Shared sQDBIInt As New QDBIStruct
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'function to return the exact size in bytes of the structure for the current database.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

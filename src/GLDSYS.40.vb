@@ -276,7 +276,7 @@ Partial Public Class GLDSYS
             Dim rintSize As Integer
             ' Only "QDBI" selects the QDBI layout. Any other value, including an empty string or
             ' Nothing, gives the HP size.
-            If DataFormatString = "QDBI" Then
+            If Microsoft.VisualBasic.Trim(Microsoft.VisualBasic.UCase(DataFormatString)) = "QDBI" Then
                 Try
                     rintSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -36,7 +36,7 @@ Partial Public Class GLDSYS
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim ReturnValue As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ReturnValue = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -257,7 +257,7 @@ Partial Public Class GLDSYS
             ' Only the exact text "QDBI" selects the QDBI size. Any other value, including
             ' Nothing, which Visual Basic compares as an empty string, falls through to the MPE
             ' size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                 Catch ex As Exception

@@ -457,7 +457,7 @@ Private Structure QDBIStruct
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
                 ' Only the exact value "QDBI" selects the 215-byte layout. Any other value,
                 ' including Nothing, returns the 166-byte HP size.
-                If DataFormatString = "QDBI" Then
+                If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         Return Marshal.SizeOf(sQDBIInt)
                     Catch ex As Exception

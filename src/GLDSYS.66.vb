@@ -336,7 +336,7 @@ Partial Public Class GLDSYS
         ''' string, gets the HPStruct size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Dim DataSize As Integer = Marshal.SizeOf(sQDBIInt)
                     Return DataSize

@@ -370,7 +370,7 @@ Partial Public Class GLDSYS
             ' so you can size an array and pass it to Adabas
             '---------------------------------------------------------------------
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
 

@@ -373,7 +373,7 @@ Partial Public Class GLDSYS
     ''' HP size, which differs from how FromString picks its layout.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-      If DataFormatString = "QDBI" Then
+      If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           ' This measures the header's own QDBI layout, not the detail one.
           Return Marshal.SizeOf(sQDBIInt)

@@ -289,7 +289,7 @@ Partial Public Class GLDSYS
             ' This comparison is exact and case-sensitive. Only "QDBI" returns the QDBI size;
             ' "qdbi" or padded text returns the HP size, whereas FromString trims and upper-cases
             ' first.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     retval = Marshal.SizeOf(GLDSYS.D_MSG_LIBRARY.sQDBIInt)
                 Catch excep As Exception

@@ -284,7 +284,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Unlike D_NOTEPAD.FromString, this match is exact, so "qdbi" or "QDBI " returns
             ' the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf reads the marshalling layout of the type, not the field contents.
                     ' The shared instance serves only to name the type.

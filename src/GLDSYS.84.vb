@@ -427,7 +427,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' This compare is exact and case-sensitive, unlike FromString, which trims and
             ' uppercases first. "qdbi" or " QDBI" returns the MPE size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch excpt As Exception

@@ -176,7 +176,7 @@ End Structure
 			' This test is exact, with no trimming or case folding, unlike AsString and
 			' FromString. A value such as "qdbi" or "QDBI " gets the HP size here but the QDBI
 			' layout there.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try : GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt) : Catch ex As Exception : MsgBox("Error in GetSizeQDBI.  Class>GLDSYS and structure>D_PO_REQ_XREF.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString()) : Throw New System.ApplicationException("Error in GetSizeQDBI.  Class>GLDSYS and structure>D_PO_REQ_XREF.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString()) : End Try
 			Else
 				Try : GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sHPInt) : Catch ex As Exception : MsgBox("Error in GetSizeMPE.  Class>GLDSYS and structure>D_PO_REQ_XREF.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString()) : Throw New System.ApplicationException("Error in GetSizeMPE.  Class>GLDSYS and structure>D_PO_REQ_XREF.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString()) : End Try

@@ -12,7 +12,7 @@ Partial Public Class GLDSYS
             'use GetLREC if the record is the same size as the sStruct size.  If this is not the case and
             'you try GetLREC it will fail, so be sure your GetSize returns a size that will work with GetLREC.
             'Typically this is used for fixed length fields, so you are unlikely to see this complexity.  
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -142,7 +142,7 @@ Partial Public Class GLDSYS
             ''' Any value other than "QDBI", including Nothing, returns the size of the HP layout.
             ''' </summary>
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-                If DataFormatString = "QDBI" Then
+                If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         Return Marshal.SizeOf(sQDBIInt)
                     Catch ex As Exception

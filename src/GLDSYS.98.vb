@@ -142,7 +142,7 @@ Partial Public Class GLDSYS
         ''' FromString, there is no trimming or upper-casing here.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return (Marshal.SizeOf(sQDBIInt))
                 Catch ex As Exception

@@ -184,7 +184,7 @@ Partial Public Class GLDSYS
         ''' trims and upper-cases its argument.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer   'returns the size of the structure as a number of bytes (for strings = # of chars in string
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -39,7 +39,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
             ' This match is exact and case-sensitive, with no trimming. "qdbi" or " QDBI" falls
             ' through to the HP size, while AsString and FromString would treat them as QDBI.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf depends only on the declared layout, so the shared buffer's contents
                     ' and its default Nothing arrays do not change the result.

@@ -141,7 +141,7 @@ Partial Public Class GLDSYS
         ''' string, Nothing included, gives the MPE size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then 'For QDBI calls
+            If Trim(UCase(DataFormatString)) = "QDBI" Then 'For QDBI calls
 
                 Try
                     Return Marshal.SizeOf(sQDBIInt) 'Return the size of the structure

@@ -27,7 +27,7 @@ Partial Public Class GLDSYS
 		''' Nothing or an empty string, returns the HP layout size.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As System.Exception

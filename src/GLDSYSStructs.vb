@@ -268,7 +268,7 @@ Partial Public Structure PO_REQ_DEF_SPLIT
         Dim size As Integer
         ' Unlike AsString and FromString, this comparison is exact and case-sensitive, so "qdbi"
         ' or " QDBI" gets the HP size.
-        If DataFormatString = "QDBI" Then
+        If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                 size = Marshal.SizeOf(sQDBIInt)
                 retval = size

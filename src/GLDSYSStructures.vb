@@ -11,7 +11,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' Only the exact text "QDBI" selects that size here. There is no trimming or case
             ' folding, so "qdbi" or " QDBI" return the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf measures the unmanaged layout of the staging structure. The
                     ' result follows that structure's marshaling attributes, not the fields of

@@ -69,7 +69,7 @@ Partial Public Class GLDSYS
         ''' name is not trimmed or upper-cased here, so "qdbi" returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            If (DataFormatString = "QDBI") Then
+            If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

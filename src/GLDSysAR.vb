@@ -353,7 +353,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact string QDBI selects the QDBI size here. There is no trimming or
             ' upper-casing as in FromString, so " qdbi" returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch exThrown As Exception

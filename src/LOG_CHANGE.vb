@@ -44,7 +44,7 @@ Partial Public Class GLDSYS
             Dim tRet As Integer
             ' Any value other than "QDBI", including an empty string or Nothing, selects the HP
             ' layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     tRet = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -32,7 +32,7 @@ Partial Public Class PERPAY
 
             ' Only an exact "QDBI" picks that layout. Any other value, Nothing included, returns
             ' the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

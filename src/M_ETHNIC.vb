@@ -226,7 +226,7 @@ Partial Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' The format name is compared exactly as given, while AsString and FromString trim
             ' and upper-case it. So " qdbi" or "qdbi" gets the HP size of 52 here, not 64.
-            If DataFormatString = "QDBI" Then   'QDBI
+            If Trim(UCase(DataFormatString)) = "QDBI" Then   'QDBI
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

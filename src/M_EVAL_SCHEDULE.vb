@@ -65,7 +65,7 @@ Partial Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' The format name is compared exactly as given, so lowercase or padded "QDBI"
             ' returns the HP size.
-            If DataFormatString = "QDBI" Then   'QDBI
+            If Trim(UCase(DataFormatString)) = "QDBI" Then   'QDBI
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -39,7 +39,7 @@ Partial Public Class PERPAY
         ''' "qdbi" gets the HP size here while AsString would build a QDBI image.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -297,7 +297,7 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim i As Int32
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     i = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -32,7 +32,7 @@ Partial Public Class GLDSYS
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'Return size of structure + FILLER (if any)
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf depends only on the type's layout, not on the field values.
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -37,7 +37,7 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim ret As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ret = Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                 Catch ex As Exception

@@ -105,7 +105,7 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim iSize As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     iSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -51,7 +51,7 @@ Partial Public Structure XPI_D_BELRERA_RET_HDR : Implements LorroZo.TELTANORNetB
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
         'Size array for packed structure
-        If DataFormatString = "QDBI" Then
+        If Trim(UCase(DataFormatString)) = "QDBI" Then
             'Quick DBI.
             Try
                 ' QDBIStruct holds only a string field, which marshals as a pointer, so this

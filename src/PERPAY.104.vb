@@ -110,7 +110,7 @@ Partial Public Class PERPAY
             ' This is an exact, case-sensitive match, while AsString trims and uppercases. "qdbi"
             ' gets the NSK size here but the QDBI layout in AsString. Any other value, including
             ' Nothing, gives the NSK size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

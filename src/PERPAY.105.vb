@@ -342,7 +342,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
             ' Unlike FromString in D_EMP_ASSIGN, this test is exact and case-sensitive. "qdbi" or
             ' " QDBI" returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

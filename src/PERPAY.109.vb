@@ -161,7 +161,7 @@ Partial Public Class PERPAY
             ' This test is exact and case-sensitive, unlike AsString, which trims and upper-cases
             ' first. " qdbi" or Nothing returns the HP size here, yet AsString turns " qdbi" into
             ' the QDBI layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

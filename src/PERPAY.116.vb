@@ -77,7 +77,7 @@ Partial Public Class PERPAY
         ''' here.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                 Catch Ex As Exception

@@ -108,7 +108,7 @@ Partial Public Class PERPAY
             Dim rtnInteger As Integer
             ' This test is case-sensitive and untrimmed, unlike the one in AsString and
             ' FromString, so "qdbi" or " QDBI" return the MPE size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     rtnInteger = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -272,7 +272,7 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Unlike AsString, this comparison is exact. "qdbi" or " QDBI" reports the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -135,7 +135,7 @@ Partial Public Class PERPAY
     Public Shared Function GetSize(DataFormatString As String) As Integer
       ' Only the exact text "QDBI" selects the QDBI size here. Any other value, including
       ' lowercase or padded text, gives the HP size.
-      If DataFormatString = "QDBI" Then
+      If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           Return Marshal.SizeOf(sQDBIInt)
         Catch ex As Exception

@@ -342,7 +342,7 @@ Partial Public Structure D_EMP_POSITION
     ''' and lowercase "qdbi", because the comparison is case-sensitive.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-        If (DataFormatString = "QDBI") Then
+        If (Trim(UCase(DataFormatString)) = "QDBI") Then
             Try
                 Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
             Catch ex As Exception

@@ -239,7 +239,7 @@ Partial Public Class PERPAY
             Dim size As Int32
             ' The format name is compared exactly here, while AsString and FromString trim and
             ' uppercase it first. So "qdbi" or " QDBI" gets the HP size of 38 here instead of 54.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     size = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -198,7 +198,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'Returns the size in bytes of the structure in the the specified format.
             'MAKE SURE THAT THE COMPILER DIRECTIVES BELOW MATCH THOSE IN ASSOCIATED STRUCTURES TO PREVENT AN ERROR!!!
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -243,7 +243,7 @@ Public Partial Structure D_EMP_SUBJECT
         Dim DataSize As Integer
         ' Unlike AsString and FromString, this compares without trimming or upper-casing, so
         ' "qdbi" or " QDBI" returns the HP size here while those methods treat it as QDBI.
-        If DataFormatString = "QDBI" Then
+        If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
 
                 DataSize = Marshal.SizeOf(sQDBIInt)

@@ -297,7 +297,7 @@ Partial Public Class PERPAY
             ' RETURNS   : Integer
             '             Returns the size of the structure.
             ' --------------------------------------------------------------------
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 ' Unlike AsString, the format name is compared exactly here. Only "QDBI" in
                 ' upper case with no padding selects the QDBI size; every other value, "qdbi"
                 ' included, gets the HP size.

@@ -397,7 +397,7 @@ Partial Public Class PERPAY
 
             ' The format is compared exactly, without the trimming and case folding that
             ' FromString applies, so "qdbi" returns the other layout's size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try
 

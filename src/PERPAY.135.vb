@@ -96,7 +96,7 @@ Partial Public Class PERPAY
         ''' FromString. Any other text, including "qdbi", returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' With the default ANSI marshalling each Char is one byte. The QDBI record is
                     ' 3+9+4+8+4+8+8+8 = 52 bytes, and the HP record is 2+1+9+2+4+4+2+4+4+4 = 36

@@ -166,7 +166,7 @@ Partial Public Class PERPAY
             Dim recordSize As Integer
             ' Exact, case-sensitive match: "qdbi", " QDBI" or Nothing all return the HP size,
             ' whereas AsString trims and upper-cases before comparing.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf reports the unmanaged size of the declared layout, so the
                     ' result does not depend on any record's field values.

@@ -14,7 +14,7 @@ Partial Public Class PERPAY
 		''' case or padded text, returns the HP record size.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
 				Catch ex As Exception

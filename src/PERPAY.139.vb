@@ -91,7 +91,7 @@ Partial Public Class PERPAY
             ' Unlike AsString and FromString, this comparison is exact and case-sensitive. Any
             ' other value, including lower case or padded text, returns the HP layout size. At one
             ' byte per Char, that size is 2+1+9+2+2+4+40+6+6+6+4+4+4 = 90.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

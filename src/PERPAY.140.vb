@@ -211,7 +211,7 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim intSize As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     intSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -15,7 +15,7 @@ Partial Public Class PERPAY
             ' Only the exact text "QDBI" selects the QDBI size. AsString trims and uppercases its
             ' argument, so " qdbi " gives the HP size here but the QDBI text there. Callers that
             ' need the two to match must pass exactly "QDBI".
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf returns the unmanaged size of the structure's declared
                     ' layout, which is the record length for this format.

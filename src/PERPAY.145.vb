@@ -20,7 +20,7 @@ Partial Public Class PERPAY
             ' This comparison is exact, unlike the one in AsString. Passing "qdbi" or " QDBI"
             ' here returns the packed-layout size even though AsString would build the QDBI
             ' record.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     vRetval = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

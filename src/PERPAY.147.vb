@@ -200,7 +200,7 @@ Partial Public Class PERPAY
             ' The match is exact and case-sensitive, while AsString trims and upper-cases its
             ' argument, so "qdbi" gets the HP size here but the QDBI layout in AsString. Any
             ' value other than "QDBI", Nothing included, returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf measures the marshalled layout of the shared buffer, not
                     ' the length of any field value it currently holds.

@@ -120,7 +120,7 @@ Partial Public Class PERPAY
 			Dim iSize As Integer
 			' The format is compared as given, so it is case-sensitive and not trimmed. Any
 			' other value, including Nothing, gives the HP layout size.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					iSize = Marshal.SizeOf(sQDBIInt)
 				Catch ex As Exception

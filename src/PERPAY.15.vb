@@ -395,7 +395,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
             ' Nothing or a different casing, falls through to the HPStruct size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

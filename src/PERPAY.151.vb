@@ -125,7 +125,7 @@ Partial Public Class PERPAY
             ' Unlike AsString, the name is not trimmed or upper-cased here. Only the exact text
             ' "QDBI" selects the QDBI size; anything else, including "qdbi", returns the HP layout
             ' size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -23,7 +23,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Comparison is exact and case-sensitive; any other value, including Nothing or a
             ' lower-case "qdbi", selects the HP layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Returns the unmanaged marshalled size, which can differ from the managed
                     ' size. It throws if the structure cannot be marshalled.

@@ -346,7 +346,7 @@ Partial Public Class PERPAY
         ''' value, including Nothing or an empty string, returns the 160-size HP layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch Ex As Exception

@@ -379,7 +379,7 @@ Partial Public Class PERPAY
             dim Result as integer 
                 ' This check matches "QDBI" exactly, with no trimming or case folding, unlike
                 ' AsString and FromString. " qdbi" therefore returns the HP size here.
-                If DataFormatString = "QDBI" Then
+                If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Result = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

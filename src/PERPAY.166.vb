@@ -325,7 +325,7 @@ Partial Public Class PERPAY
 
             ' Only the exact text "QDBI" selects the QDBI width. Any other value, including
             ' Nothing or an empty string, returns the sHPInt size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
 
                     Return Marshal.SizeOf(sQDBIInt)

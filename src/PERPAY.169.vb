@@ -529,7 +529,7 @@ Partial Public Class PERPAY
         ''' Compare Binary. "qdbi", an empty string and Nothing all return the HP layout's size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf depends only on the layout, not on field contents, so the
                     ' unfilled shared instance still gives the record width.

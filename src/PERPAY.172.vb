@@ -360,7 +360,7 @@ Partial Public Class PERPAY
 
             ' Exact, case-sensitive match. Any other value, including Nothing, an empty string or
             ' "qdbi", returns the HP layout size instead.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try
                     ' This is the QDBIStruct of D_PC_ASN_BONUS. It is a different type from the

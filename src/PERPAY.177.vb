@@ -299,7 +299,7 @@ Partial Public Class PERPAY
 
             ' The comparison is exact and case-sensitive. Every other value, including Nothing and
             ' lower-case "qdbi", returns the HP record size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -272,7 +272,7 @@ Partial Public Class PERPAY
       Public Shared Function GetSize(DataFormatString As String) As Integer
          ' Under the default Option Compare Binary this test is case-sensitive, so "qdbi" falls
          ' through to the HP size.
-         If DataFormatString = "QDBI" Then
+         If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                GetSize = Marshal.SizeOf(sQDBIInt)
             Catch ex As Exception

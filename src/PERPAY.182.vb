@@ -117,7 +117,7 @@ Partial Public Class PERPAY
 #Region "Structure Size Functions"
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' Any other value, including Nothing, falls through to the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch Ex As Exception

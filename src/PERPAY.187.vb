@@ -13,7 +13,7 @@ Partial Public Class PERPAY
 
             ' get the size of the HP or QDBI file based on the database copy
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As System.Exception

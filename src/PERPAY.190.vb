@@ -182,7 +182,7 @@ Partial Public Class PERPAY
 		''' Nothing, returns the HP layout size.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					GetSize = Marshal.SizeOf(sQDBIInt)
 				Catch ex As System.Exception

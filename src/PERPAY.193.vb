@@ -175,7 +175,7 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Any other value, including Nothing, falls through to the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -235,7 +235,7 @@ Partial Public Class PERPAY
             ' Unlike AsString and FromString, this check does not trim or uppercase the name. Only
             ' exactly "QDBI" returns the QDBI size (78); "qdbi", Nothing or any other value
             ' returns the HP size (68).
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

@@ -46,7 +46,7 @@ Partial Public Class PERPAY
 		''' without the Trim and UCase that AsString applies.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
 				Catch ex As Exception

@@ -48,7 +48,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This comparison is exact. Nothing, "qdbi" or " QDBI" all give the host size, while
             ' AsString trims and upper-cases the same string first.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -55,7 +55,7 @@ Partial Public Class PERPAY
             ' The format name is matched exactly as given, without the trimming and upper-casing
             ' that AsString and FromString apply. Any other value, including lower-case qdbi,
             ' gives the HP record size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -74,7 +74,7 @@ Partial Public Class PERPAY
         ''' text, including "qdbi" or Nothing, gives the HP width.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         ' SizeOf returns the marshalled record width of the layout, which is the

@@ -80,7 +80,7 @@ Partial Public Class PERPAY
             ' This comparison is exact, unlike AsString and FromString, which trim and upper-case
             ' first. " qdbi" or "Qdbi" therefore gets the HP size here but the QDBI layout there.
             ' Any value other than "QDBI", empty included, returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -413,7 +413,7 @@ Partial Public Class PERPAY
             ' Exact comparison, unlike FromString in D_POSITION_ACCT, which trims and upper-cases.
             ' Only "QDBI" returns the QDBI size, and any other value, such as "qdbi" or " QDBI",
             ' returns the HP size.
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

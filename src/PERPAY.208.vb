@@ -116,7 +116,7 @@ Partial Public Class PERPAY
         ''' check does no trimming or upper-casing, so "qdbi " returns the other layout's size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

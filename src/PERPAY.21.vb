@@ -246,7 +246,7 @@ Partial Public Class PERPAY
         ''' trimmed or upper-cased, so "qdbi" returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt) 'total length in bytes
                 Catch ex As Exception

@@ -369,7 +369,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Unlike D_RULE_HEADER.FromString, this comparison is exact and case-sensitive. Only
             ' "QDBI" returns the QDBI size; "qdbi", " QDBI" or Nothing return the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -246,7 +246,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact string "QDBI" selects the sQDBIInt width; any other value, including
             ' Nothing, returns the sHPInt width.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(PERPAY.D_SCHED_MATRIX.sQDBIInt)
                 Catch ex As Exception

@@ -297,7 +297,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This match is case-sensitive and untrimmed, unlike D_BFTE_CTL_TRANS.FromString. A
             ' value such as "qdbi" returns the HP size.
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         Return Marshal.SizeOf(sQDBIInt)

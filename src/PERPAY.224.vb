@@ -96,7 +96,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This compare is exact and case-sensitive, unlike AsString and FromString, which trim
             ' and upper-case first. Here "qdbi" or " QDBI" returns the legacy size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Only the layout size is read here, so the buffer's current contents do not
                     ' matter.

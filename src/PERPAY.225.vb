@@ -235,7 +235,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' Only "QDBI" selects the QDBI layout size. Any other value, including Nothing, falls
             ' through to the HP layout size.
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         GetSize = Marshal.SizeOf(sQDBIInt)

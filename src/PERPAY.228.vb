@@ -235,7 +235,7 @@ Partial Public Class PERPAY
             Dim length As Integer
             ' Only the exact string "QDBI" measures sQDBIInt; any other value, including Nothing,
             ' measures sHPInt.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     length = Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

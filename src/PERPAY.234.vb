@@ -159,7 +159,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' The check is against the exact text "QDBI"; any other value, including Nothing,
             ' returns the HPStruct size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -228,7 +228,7 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Any other value, including an empty string, gets the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                Try
                   Return Marshal.SizeOf(sQDBIInt)
                Catch e As Exception

@@ -20,7 +20,7 @@ Partial Public Class PERPAY
             Dim size As Integer
             ' Any value other than exactly "QDBI", including Nothing or an empty string, measures
             ' the raw file layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     size = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

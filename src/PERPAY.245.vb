@@ -16,7 +16,7 @@ Partial Public Class PERPAY
          ' The format name is compared exactly here, while AsString and FromString trim and
          ' uppercase it. So "qdbi" gives the HP size here but the QDBI layout there, and any value
          ' other than exactly QDBI returns the HP size.
-         If DataFormatString = "QDBI" Then
+         If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                lintSize = Marshal.SizeOf(sQDBIInt)
             Catch ex As Exception

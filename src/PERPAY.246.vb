@@ -14,7 +14,7 @@ Partial Public Class PERPAY
 
             ' The format name is compared exactly here, while AsString and FromString trim and
             ' uppercase it. So "qdbi" returns the HP size here but selects the QDBI layout there.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -176,7 +176,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			' Only the exact text "QDBI" selects the QDBI size here. Unlike AsString and
 			' FromString there is no Trim or UCase, so "qdbi" or " QDBI" returns the HP size.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					GetSize = Marshal.SizeOf(sQDBIInt)
 				Catch exc As Exception
@@ -376,7 +376,7 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch exc As Exception

@@ -498,7 +498,7 @@ Partial Public Class PERPAY
         ''' including Nothing or an empty string, returns the HPStruct size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return (Marshal.SizeOf(sQDBIInt))
                 Catch ex As Exception

@@ -320,7 +320,7 @@ Partial Public Class PERPAY
             ' The layout name is compared exactly as given, without trimming or case folding.
             ' Only the exact text "QDBI" selects the 64-character size, while AsString and
             ' FromString also accept " qdbi ".
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)

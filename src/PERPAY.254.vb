@@ -195,7 +195,7 @@ Partial Public Structure M_COUNTRY_STATE
             ' This compares against "QDBI" exactly, while AsString and FromString trim and
             ' uppercase first. So "qdbi" or " QDBI" gets the HP size of 54 here but the 66-char
             ' QDBI layout there.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                 Catch ex As Exception

@@ -119,7 +119,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Unlike AsString and FromString, this compares the exact text. Only "QDBI" in upper
             ' case and without spaces returns the QDBI size; anything else returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Measures the marshaled size of the QDBI layout, which is the record length
                     ' AsString produces for "QDBI".

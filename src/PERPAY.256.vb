@@ -111,7 +111,7 @@ Partial Public Class PERPAY
         'Declare Get size Function
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'Default format is Hp data format
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Dim structSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                     Return structSize

@@ -129,7 +129,7 @@ Partial Public Class PERPAY
             'This way I can always call the function without worrying wether or not the structure was
             'already instansiated.
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -265,7 +265,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
             ' Nothing, returns the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf gives the marshaled width of the layout type, and the field
                     ' values do not affect it.

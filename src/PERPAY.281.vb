@@ -217,7 +217,7 @@ Partial Public Class PERPAY
             ' This test is exact and case-sensitive, unlike AsString, which trims and upper-cases
             ' its format. " qdbi" therefore gives the other layout's size here but selects QDBI in
             ' AsString.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

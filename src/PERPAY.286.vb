@@ -110,7 +110,7 @@ Partial Public Class PERPAY
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			' This is an exact, case-sensitive match. "qdbi" or " QDBI" falls to the MPE size of
 			' 56, although AsString and FromString trim and upper-case the same argument.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
 				Catch ex As System.Exception

@@ -133,7 +133,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim I As Integer
             ' Any other value, including Nothing, returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     I = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -123,7 +123,7 @@ Partial Public Class PERPAY
 
             ' This comparison is exact and case-sensitive, unlike AsString and FromString, which
             ' trim and upper-case. So "qdbi" or " QDBI" returns the HP size, 56, instead of 69.
-            If DataFormatString = "QDBI" Then  ' We want the QDBI size
+            If Trim(UCase(DataFormatString)) = "QDBI" Then  ' We want the QDBI size
                 Try
                     ' This is 69 for this layout.
                     Ret = Marshal.SizeOf(sQDBIInt)

@@ -112,7 +112,7 @@ Partial Public Class PERPAY
                 ' Only the exact text "QDBI" selects the QDBI size here. AsString and FromString
                 ' trim and upper-case the format first, but this method does not, so "qdbi" or "
                 ' QDBI" returns the MPE size.
-                If DataFormatString = "QDBI" Then
+                If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         ' Marshal.SizeOf gives the unmanaged size of the structure, which is the
                         ' byte length of its fixed layout.

@@ -235,7 +235,7 @@ Partial Public Class PERPAY
       Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
         ' This is an exact, case-sensitive match. Only "QDBI" selects the 211-byte layout;
         ' anything else, including Nothing or "qdbi", gives the 198-byte HP size.
-        Select Case DataFormatString
+        Select Case Trim(UCase(DataFormatString))
           Case "QDBI"
             Try
               GetSize = System.Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)

@@ -269,7 +269,7 @@ Partial Public Class PERPAY
         ''' the shared record, not its field values.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return SizeOf(sQDBIInt)    'Except Database
                 Catch ex As System.Exception

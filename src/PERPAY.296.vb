@@ -302,7 +302,7 @@ Partial Public Class PERPAY
 
             ' This is an exact, case-sensitive match, unlike AsString, which trims and
             ' upper-cases. "qdbi" gets the HP size here but the QDBI layout from AsString.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
 
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

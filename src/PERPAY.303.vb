@@ -411,7 +411,7 @@ Partial Public Structure M_LOCATION_EXT : Implements IMasterfileRetriever
   ''' size.
   ''' </summary>
   Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-    If DataFormatString = "QDBI" Then
+    If Trim(UCase(DataFormatString)) = "QDBI" Then
       Try
 
         GetSize = Marshal.SizeOf(sQDBIInt)

@@ -338,7 +338,7 @@ Partial Public Structure M_MEDICAL
         ' The format is compared exactly here, without the Trim and UCase used by AsString and
         ' FromString. So "qdbi" or " QDBI" returns the HP size here but selects the QDBI layout
         ' there.
-        If DataFormatString = "QDBI" Then
+        If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                 GetSize = Marshal.SizeOf(sQDBIInt)
             Catch ex As Exception

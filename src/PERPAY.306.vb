@@ -276,7 +276,7 @@ Partial Public Class PERPAY
             ' Only the exact text "QDBI" selects the QDBI size here, while AsString and FromString
             ' also accept any case and surrounding spaces. Anything else, including Nothing,
             ' returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch x As Exception

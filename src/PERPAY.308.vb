@@ -165,7 +165,7 @@ Partial Public Class PERPAY
             ' This comparison is exact and case-sensitive, unlike AsString, which trims and
             ' upper-cases. So "qdbi" returns the HP size here but selects the QDBI layout
             ' there.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -284,7 +284,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This comparison is exact and case-sensitive. FromString trims and uppercases the
             ' format name, so " qdbi" selects the database layout there but the legacy size here.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                 Catch ex As Exception

@@ -85,7 +85,7 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Begin Execution
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Each ByValArray of Char marshals as one byte per character under the default
                     ' Ansi character set, so the QDBI layout is 4+3+9+20+8+8+8 = 60 and the HP

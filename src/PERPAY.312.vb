@@ -244,7 +244,7 @@ Partial Public Class PERPAY
 
             ' The match is exact and case-sensitive. "qdbi", Nothing, an empty string or any other
             ' value falls through to the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -34,7 +34,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim sizeReturn As Integer
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     sizeReturn = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -103,7 +103,7 @@ Partial Public Class PERPAY
         ''' the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' With one ANSI byte per char, QDBI is 2+30+8+8+8+8 = 64 bytes.
                     Return Marshal.SizeOf(sQDBIInt)

@@ -10,7 +10,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' Only the exact text "QDBI" picks the 67-character size. No trimming or case folding
             ' is done here, so any other value, Nothing included, gives the 54-character HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

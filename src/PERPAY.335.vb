@@ -537,7 +537,7 @@ Partial Public Class PERPAY
 		Public Shared Function GetSize(DataFormatString As String) As Integer
 			' Only the exact string "QDBI" selects that layout. Any other value, including Nothing
 			' or an empty string, falls through to the HP layout size.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Marshal.SizeOf(sQDBIInt)
 				Catch ex As Exception

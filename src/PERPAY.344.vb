@@ -435,7 +435,7 @@ Partial Public Class PERPAY
             Dim iSize As Integer
             ' Unlike AsString and FromString, the name is compared exactly as passed. Only the
             ' exact text "QDBI" selects the QDBI size.
-            Dim qdbiFormatName As String = DataFormatString
+            Dim qdbiFormatName As String = Trim(UCase(DataFormatString))
             If qdbiFormatName = "QDBI" Then
                 Try
                     iSize = Marshal.SizeOf(sQDBIInt)

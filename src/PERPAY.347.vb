@@ -340,7 +340,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' The comparison is exact. Unlike M_PI_TABLE.FromString, a lower-case or padded "QDBI"
             ' falls through to the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Dim temp As Integer
                     temp = Marshal.SizeOf(sQDBIInt)

@@ -383,7 +383,7 @@ Partial Public Class PERPAY
 
             ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
             ' Nothing or an empty string, falls through to the HPStruct size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     intValue = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch excep As Exception

@@ -37,7 +37,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' The comparison is exact and case-sensitive, unlike M_PROGRAM_GRAD, which trims
             ' and uppercases. So "qdbi", " QDBI" or Nothing return the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

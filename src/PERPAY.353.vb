@@ -407,7 +407,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact text "QDBI" selects the database size. Unlike AsString here, other
             ' casing or surrounding spaces fall through to the host size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Sized from the structure's own field layout, independent of any field
                     ' values.

@@ -385,7 +385,7 @@ Partial Public Class PERPAY
             Dim size As Integer
             ' Unlike the format check in M_REFUSAL_REASON, the name is matched exactly here, so
             ' "qdbi" or " QDBI" returns the HP size.
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         ' SizeOf depends only on the layout attributes, not on field contents, so

@@ -373,7 +373,7 @@ Partial Public Class PERPAY
 
             ' This is an exact, case-sensitive match, unlike the trimmed, upper-cased test in
             ' M_RET_SYSTEM. Here "qdbi" or " QDBI" gets the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -631,7 +631,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Unlike AsString and FromString, this test is exact. "qdbi" or " QDBI" returns the
             ' MPE size, although those methods would treat either as QDBI.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 'Q
                 Try
                     ' SizeOf gives the byte length of the packed layout, whatever the shared

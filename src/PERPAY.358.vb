@@ -425,7 +425,7 @@ Partial Public Class PERPAY
         ''' AsString and FromString of M_SKILL_CODE, "qdbi" or " QDBI" selects the HP layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As System.Exception

@@ -407,7 +407,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' This test is an exact, case-sensitive match with no trimming, unlike AsString and
             ' FromString. "qdbi" or " QDBI" therefore returns the MPE size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

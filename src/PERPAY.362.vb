@@ -281,7 +281,7 @@ Partial Public Class PERPAY
          'the structure for the associated method.
          'To find this information for structures to be returned, add up the lengths
          'provided in the comments
-         If DataFormatString = "QDBI" Then
+         If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                Return Marshal.SizeOf(sQDBIInt)
             Catch e As Exception

@@ -285,7 +285,7 @@ Partial Public Class PERPAY
             'Pass the DataFormatSting appropriate to the target system.
             'Options are QDBI for the AOSVS and HP3000 file systems.
             'HP3000 will be the default.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -265,7 +265,7 @@ Partial Public Class PERPAY
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
       ' This match is exact and case-sensitive, unlike AsString and FromString, which trim and
       ' uppercase first. Any other value, including "qdbi" or " QDBI", returns the HP size.
-      If DataFormatString = "QDBI" Then
+      If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
         Catch ex As Exception

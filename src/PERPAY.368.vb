@@ -302,7 +302,7 @@ Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
         'Get Record Size
-        If DataFormatString = "QDBI" Then
+        If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                 GetSize = Marshal.SizeOf(sQDBIInt)
             Catch ex As Exception

@@ -313,7 +313,7 @@ Partial Public Class PERPAY
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
       ' The comparison is an exact string match, so "qdbi" selects the other layout.
-      If DataFormatString = "QDBI" Then
+      If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
         Catch ex As Exception

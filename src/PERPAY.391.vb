@@ -236,7 +236,7 @@ Partial Public Class PERPAY
             Dim x As Integer
             ' Only the exact, case-sensitive "QDBI" selects the QDBI layout. Any other value,
             ' including an empty string or Nothing, returns the HPStruct size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     x = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

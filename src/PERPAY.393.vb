@@ -328,7 +328,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             'uses only to construct key objects. So only returns the SortKey length
             Dim iSize As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     iSize = Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

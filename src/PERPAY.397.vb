@@ -510,7 +510,7 @@ Partial Public Class PERPAY
 
             ' Unlike the comment record's AsString and FromString, this check neither trims nor
             ' upper-cases, so " qdbi" returns the MPE size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try
                     ' The size comes from the marshaled layout of the QDBI structure, not from any

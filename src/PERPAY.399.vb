@@ -200,7 +200,7 @@ Partial Public Class PERPAY
 
             ' The match is exact. Any other value, including Nothing or an empty string, falls
             ' through to the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     RSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

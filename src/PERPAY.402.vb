@@ -1079,7 +1079,7 @@ Partial Public Class PERPAY
             ' a caller sizing a buffer from it gets no usable length.
             Return 0
 #Else
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Assigning to the function name sets the return value, and execution then
                     ' falls out of the If to the end of the function.

@@ -401,7 +401,7 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            Dim InDataFormatString As String = DataFormatString
+            Dim InDataFormatString As String = Trim(UCase(DataFormatString))
             ' Unlike PROG_OPTION.AsString, the name is compared as given, without trimming or
             ' upper-casing, so " QDBI" selects the HP size.
             If InDataFormatString = "QDBI" Then

@@ -295,7 +295,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This test needs the exact text "QDBI". Lower case or padded text falls through
             ' to the MPE/XL size, whereas AsString trims and uppercases the format first.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

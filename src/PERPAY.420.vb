@@ -174,7 +174,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This match is exact and case-sensitive, unlike the trimmed, upper-cased match in
             ' AsString and FromString. "qdbi" or " QDBI" here returns the standard size of 1044.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -99,7 +99,7 @@ Partial Public Class PERPAY
             ' Only the exact text "QDBI" selects the wide size here. Unlike AsString and
             ' FromString there is no trimming or upper-casing, so any other spelling returns the
             ' short layout's size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -97,7 +97,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Unlike AsString and FromString, the name is matched exactly here, so only "QDBI"
             ' returns the QDBI size of 238 bytes. Anything else returns the HP size of 106.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

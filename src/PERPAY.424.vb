@@ -10,7 +10,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' Exact, case-sensitive match; any other value, including Nothing, uses the HP
             ' layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Gives the marshaled unmanaged size, which can differ from the managed
                     ' size.

@@ -308,7 +308,7 @@ Partial Public Class PERPAY
         ''' the HP size here while AsString and FromString treat it as QDBI.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch Exp As Exception

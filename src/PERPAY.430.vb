@@ -310,7 +310,7 @@ Partial Public Class PERPAY
     Public Shared Function GetSize(DataFormatString As String) As Integer
       ' Unlike STRS.FromString, this comparison is exact, so "qdbi" or " QDBI" returns the HP
       ' size.
-      If DataFormatString = "QDBI" Then
+      If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           Return Marshal.SizeOf(sQDBIInt)
         Catch exception As Exception

@@ -44,7 +44,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' This match is exact and case-sensitive, unlike AsString. Any other value, including
             ' "qdbi", " QDBI" or an empty string, gets the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
 

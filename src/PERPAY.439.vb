@@ -207,7 +207,7 @@ Partial Public Class PERPAY
 
             ' Unlike AsString and FromString, this test neither trims nor uppercases, so "qdbi" or
             ' " QDBI" returns the HP size while those methods would use the QDBI layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

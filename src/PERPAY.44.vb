@@ -195,7 +195,7 @@ Partial Public Class PERPAY
             Dim result As Integer
             ' The comparison is exact and case-sensitive. Any other value, including Nothing or
             ' "qdbi", returns the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     result = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

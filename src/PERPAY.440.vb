@@ -22,7 +22,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' Only an exact QDBI match selects the QDBI layout; any other value, Nothing included,
             ' gets the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Gives the unmanaged size from the structure's layout, which can differ from
                     ' its managed size, and throws if the type cannot be marshaled.

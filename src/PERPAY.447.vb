@@ -184,7 +184,7 @@ Partial Public Class PERPAY
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 
 				Try
 

@@ -6,7 +6,7 @@ Partial Public Class PERPAY
 
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			' Anything other than exactly "QDBI", including Nothing, gets the master file size.
-			If (DataFormatString = "QDBI") Then
+			If (Trim(UCase(DataFormatString)) = "QDBI") Then
 				Try
 					'Size QDBI
 					Return Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)

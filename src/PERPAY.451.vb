@@ -323,7 +323,7 @@ Partial Public Class PERPAY
         ''' <remarks></remarks>    
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Normal Get Size.. Just returns the size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 ' Any DataFormatString other than "QDBI", including Nothing, takes the HP size
                 ' below.
                 Try

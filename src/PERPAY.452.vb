@@ -199,7 +199,7 @@ Partial Public Class PERPAY
             Dim returnValue As Integer
             'size will vary depending on the format string passed in.
             'Create the size for each one of the diffent types of data we save (QDBI or MPE, for example)
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     returnValue = Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                 Catch ex As Exception

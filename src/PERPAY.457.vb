@@ -163,7 +163,7 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim piSize As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     piSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

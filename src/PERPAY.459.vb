@@ -190,7 +190,7 @@ Partial Public Class PERPAY
         ''' including Nothing or an empty string, returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     'can do anything with one of these to get method (nothing is passed by reference)... use my own
                     GetSize = Marshal.SizeOf(sQDBIInt)

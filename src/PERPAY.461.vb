@@ -31,7 +31,7 @@ Partial Public Class PERPAY
             ' Unlike AsString and FromString, this test does not trim or upper-case its input.
             ' Only the exact text "QDBI" selects the QDBI size; "qdbi" or " QDBI" returns the HP
             ' size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

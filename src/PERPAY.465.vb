@@ -175,7 +175,7 @@ Partial Public Structure TXI_D_W2_Record
 		' This test is exact and case-sensitive, unlike AsString and FromString, which trim and
 		' upper-case the format. " qdbi" therefore returns the MPE size here, and any value other
 		' than "QDBI" falls to the MPE branch.
-		If DataFormatString = "QDBI" Then
+		If Trim(UCase(DataFormatString)) = "QDBI" Then
 			Try
 				Return Marshal.SizeOf(sQDBIInt)
 			Catch e As Exception

@@ -341,7 +341,7 @@ Partial Public Class PERPAY
             '   Routine:    GetSize
             '
             ' ************************************************************************************************
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Size = Marshal.SizeOf(TXI_M_ACA_CLASS_CODE.sQDBIInt)
                 Catch ex As Exception

@@ -305,7 +305,7 @@ Partial Public Class PERPAY
         ''' other value returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf measures the marshaled layout from the type, so the unset shared
                     ' instance still gives the full record length.

@@ -230,7 +230,7 @@ Partial Public Class PERPAY
         ''' gives the HP size here but the QDBI layout there.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' The size comes from the layout declaration, not from the values currently
                     ' held.

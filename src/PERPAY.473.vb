@@ -191,7 +191,7 @@ Partial Public Class PERPAY
 		''' characters. Any other value gives the HP width of 4+4+4+30+2+2 = 46.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					GetSize = Marshal.SizeOf(sQDBIInt)
 				Catch ex As Exception

@@ -78,7 +78,7 @@ Partial Public Class PERPAY
             ' Unlike AsString and FromString, this check does not trim or upper-case the
             ' format name. Only the exact text "QDBI" gives the QDBI size (62); any other
             ' text, including "qdbi", gives the MPE size (46).
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
@@ -506,7 +506,7 @@ Partial Public Class PERPAY
 
             ' As in TXLASTAT, only the exact, case-sensitive text "QDBI" selects the QDBI
             ' size. Everything else returns the MPE size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

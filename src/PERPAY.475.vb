@@ -367,7 +367,7 @@ Partial Public Class PERPAY
 
             ' Unlike AsString and FromString, this compares without Trim or UCase. Only the exact
             ' text "QDBI" returns the QDBI size, and any other spelling returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     RtnSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

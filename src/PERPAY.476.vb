@@ -353,7 +353,7 @@ Partial Public Class PERPAY
         ''' "qdbi" here reports the compact size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         Return Marshal.SizeOf(sQDBIInt)

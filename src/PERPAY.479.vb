@@ -260,7 +260,7 @@ Partial Public Class PERPAY
         ''' returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -124,7 +124,7 @@ Partial Public Class PERPAY
 		''' <returns>Byte size of the QDBI and MPE formats</returns>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			' Any other string, including Nothing, gets the MPE size.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					' Marshal.SizeOf gives the unmanaged, marshaled size of the layout, not its
 					' managed size.

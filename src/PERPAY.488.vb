@@ -338,7 +338,7 @@ Partial Public Class PERPAY
             ' This is an exact, case-sensitive match with no trimming, unlike AsString and
             ' FromString, which trim and upper-case first. "qdbi" or " QDBI" gets the HP size
             ' here, as does any other value, including Nothing.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try
 

@@ -286,7 +286,7 @@ Partial Public Class PERPAY
         ''' size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Dim sSize As Integer = Marshal.SizeOf(sQDBIInt)
                     Return sSize

@@ -226,7 +226,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' This is an exact, case-sensitive match. Any other value, including "qdbi" or "
             ' QDBI", returns the HP size, while AsString trims and upper-cases before choosing.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex2 As Exception

@@ -158,7 +158,7 @@ Partial Public Class PERPAY
                 ' The format is compared exactly as given, while AsString and FromString trim and
                 ' uppercase it. So "qdbi" or " QDBI" here returns the HP size of 50 rather than
                 ' 70.
-                If DataFormatString = "QDBI" Then
+                If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         ret = Marshal.SizeOf(sQDBIInt)
                     Catch ex As Exception

@@ -88,7 +88,7 @@ Partial Public Class PERPAY
             ' The format is compared exactly as passed, unlike AsString and FromString, which trim
             ' and upper-case it first. Only "QDBI" itself gives 102; any other value, including
             ' "qdbi", gives the HP size of 66.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -106,7 +106,7 @@ Partial Public Class PERPAY
             Const formatQDBI As String = "QDBI"
             ' The match is exact and case-sensitive; any other format string gets the HP layout
             ' size.
-            If DataFormatString = formatQDBI Then
+            If Trim(UCase(DataFormatString)) = formatQDBI Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -412,7 +412,7 @@ End Class 'PERPAY
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
                 ' Only this exact string selects the QDBI size. Any other value, including
                 ' Nothing, returns the HP layout size.
-                If DataFormatString = "QDBI" Then
+                If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         ' Marshal.SizeOf gives the unmanaged size of the layout, not the managed
                         ' size of the structure.

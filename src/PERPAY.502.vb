@@ -386,7 +386,7 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
             Dim Value As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Value = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

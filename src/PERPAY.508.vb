@@ -146,7 +146,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim sz As Integer
             ' Any value other than "QDBI", including Nothing, returns the HPStruct size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     sz = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

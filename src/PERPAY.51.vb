@@ -288,7 +288,7 @@ Partial Public Class PERPAY
             Dim RetVar As Integer
             ' Only the exact string "QDBI" selects the QDBI layout. Any other value, Nothing
             ' included, returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     RetVar = Marshal.SizeOf([sQDBIInt])
                 Catch ex As Exception

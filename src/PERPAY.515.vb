@@ -86,7 +86,7 @@ Partial Public Class PERPAY
             ' The format is compared exactly as given here, while AsString and FromString trim and
             ' upper-case it first. " qdbi" therefore gets the HP size from GetSize but is written
             ' in the QDBI layout by AsString.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ue As Exception

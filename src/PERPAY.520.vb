@@ -297,7 +297,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' The comparison is exact and case-sensitive. Any other value, including Nothing or an
             ' empty string, falls through to the HPStruct size.
-            If (DataFormatString = "QDBI") Then
+            If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch anExcept As Exception

@@ -117,7 +117,7 @@ End Sub
 Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
   ' The match is exact and case-sensitive, unlike AsString. "qdbi", Nothing or any other value
   ' gives the MPE size.
-  If DataFormatString = "QDBI" Then
+  If Trim(UCase(DataFormatString)) = "QDBI" Then
     Try
       GetSize = Marshal.SizeOf(sQDBIInt)
     Catch e As Exception

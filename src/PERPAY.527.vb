@@ -449,7 +449,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' Only the exact text "QDBI" selects the QDBI size. Unlike VOL_DEDS.FromString, there
             ' is no trimming or case folding here, so "qdbi" or "QDBI " returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -313,7 +313,7 @@ Partial Public Class PERPAY
             ' This comparison is exact and case-sensitive, but AsString and FromString trim
             ' and upper-case the format first, so " qdbi" selects QDBI there and the other
             ' size here.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As System.Exception

@@ -949,7 +949,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' Only the exact text "QDBI" selects the QDBI layout. Any other value, including
             ' Nothing or an empty string, falls through to the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf on the boxed instance measures the marshaled layout of its type,
                     ' so the field values of the shared instance play no part in the result.

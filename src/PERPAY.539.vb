@@ -376,7 +376,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
             ' Nothing, falls through to the HPStruct size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' For the QDBIStruct layout this is 1024.
                     GetSize = Marshal.SizeOf(sQDBIInt)

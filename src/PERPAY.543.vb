@@ -487,7 +487,7 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
 
-            If (DataFormatString = "QDBI") Then
+            If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -485,7 +485,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' Any other value, including Nothing or an empty string, falls through to the HPStruct
             ' size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
 
                     GetSize = Marshal.SizeOf(sQDBIInt)

@@ -790,7 +790,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact text "QDBI" selects the QDBI layout. Any other value, Nothing
             ' included, returns the size of the HP layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(W2REC16.sQDBIInt)
                 Catch ex As Exception

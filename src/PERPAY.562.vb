@@ -401,7 +401,7 @@ Partial Public Class PERPAY
         ''' GetSizeMPE.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' The size comes from the type's marshaling layout; the contents of the
                     ' shared instance are not read for it.

@@ -282,7 +282,7 @@ Partial Public Class PERPAY
         Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact string "QDBI" selects the QDBI size. Any other value, including
             ' Nothing or an empty string, returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt) 'MPIO size
                 Catch ex As Exception

@@ -9,7 +9,7 @@ Partial Public Class PERPAY
             Dim RetVal As Integer
             ' Unlike AsString and FromString, the format name is compared exactly here, without
             ' Trim or UCase. Any other spelling, such as lowercase "qdbi", gets the MPE size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     RetVal = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -108,7 +108,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' The match is exact and case-sensitive. Any other value, including Nothing or "",
             ' falls through to the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Only the layout of the shared instance matters here. Its field values do not
                     ' affect the size.

@@ -131,7 +131,7 @@ Partial Public Class PERPAY
 
             ' Only the exact text QDBI selects the QDBI size here. AsString and FromString trim
             ' and upper-case the format, but this does not, so "qdbi" returns the MPE/iX size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -238,7 +238,7 @@ Partial Public Class PERPAY
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
 			'- QDBI
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					'- Calculate the size of this structure
 					GetSize = Marshal.SizeOf(sQDBIInt)

@@ -26,7 +26,7 @@ Partial Public Class PERPAY
 
             ' Only a value equal to "QDBI" selects the QDBI layout; any other value, including an
             ' empty or Nothing string, measures the HP layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf gives the unmanaged, marshaled byte size, which can differ
                     ' from the managed size.

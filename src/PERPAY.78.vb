@@ -145,7 +145,7 @@ Partial Public Class PERPAY
         End Sub
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' Only an exact match picks the QDBI size; any other value reports the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return SizeOf(sQDBIInt)
                 Catch ex As Exception

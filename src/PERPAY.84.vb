@@ -167,7 +167,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' This test is exact and case-sensitive, while AsString trims and upper-cases. So
             ' "qdbi" or " QDBI" gets the HP size here but the QDBI layout there.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -97,7 +97,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim Size As Integer
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf returns the unmanaged size of the structure, which is the
                     ' fixed record length for that layout.

@@ -138,7 +138,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact, case-sensitive "QDBI" selects the QDBI size. Any other value,
             ' including Nothing, returns the HP size.
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)

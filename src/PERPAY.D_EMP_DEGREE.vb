@@ -57,7 +57,7 @@ Partial Public Class PERPAY
     ''' returns the HP size.
     ''' </summary>
     Public Shared Function GetSize(DataFormatString As String) As Integer
-        If DataFormatString = "QDBI" Then
+        If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                 GetSize = Marshal.SizeOf(sQDBIInt)
             Catch Ex As Exception

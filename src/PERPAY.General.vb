@@ -169,7 +169,7 @@ Partial Public Class PERPAY
         ''' string, returns the HPStruct size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf on an instance gives its marshaled size, not the size of the
                     ' managed object.

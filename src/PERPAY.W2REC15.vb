@@ -144,7 +144,7 @@ Partial Public Class PERPAY
         ''' every other value, Nothing included, is answered with the HPStruct size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
-            If DataFormatString = "QDBI" Then  'the program is asking for the size of the QDatabase structure.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then  'the program is asking for the size of the QDatabase structure.
                 Try
                     ' Marshal.SizeOf counts the unmanaged layout, so the result is the raw record
                     ' length rather than any managed size.

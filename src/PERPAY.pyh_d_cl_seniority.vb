@@ -244,7 +244,7 @@ Partial Public Class PERPAY
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
       ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including Nothing,
       ' falls through to the HP layout.
-      If DataFormatString = "QDBI" Then
+      If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           Return Marshal.SizeOf(sQDBIInt)
         Catch ex As Exception

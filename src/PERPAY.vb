@@ -152,7 +152,7 @@ Partial Public Class PERPAY
 		''' selects HPStruct.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			If (DataFormatString = "QDBI") Then
+			If (Trim(UCase(DataFormatString)) = "QDBI") Then
 				Try
 					Return Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
 				Catch ex As System.Exception

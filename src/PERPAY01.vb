@@ -443,7 +443,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim iret As Integer
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' If the layout cannot be marshaled, the error is shown and then thrown. A
                     ' caller therefore never receives a default zero size in place of a real one.

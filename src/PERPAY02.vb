@@ -41,7 +41,7 @@ Partial Public Class PERPAY
         ''' per character the sizes are 85 for QDBI and 61 for HP.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(sQDBIInt)
                     Return structSize

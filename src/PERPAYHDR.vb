@@ -108,7 +108,7 @@ Partial Public Class PERPAY
    ''' the HP structure size.
    ''' </summary>
    Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-      If DataFormatString = "QDBI" Then
+      If Trim(UCase(DataFormatString)) = "QDBI" Then
          Try
             GetSize = Marshal.SizeOf(sQDBIInt)
          Catch ex As Exception

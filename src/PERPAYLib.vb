@@ -448,7 +448,7 @@ Partial Public Class PERPAY
         ''' returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' The size comes from the field SizeConst values and their order, so any
                     ' change to the QDBI layout changes the value returned here.

@@ -41,7 +41,7 @@ Partial Public Class PERPAY
          ' Define the Data format either MPE or QDBI first before calling this function. 
          ' DataFormatString is either MPE or QDBI
          ' This function returns the size according to the DataFormat defined.
-         If DataFormatString = "QDBI" Then
+         If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                GetSize = Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
             Catch ex As Exception

@@ -39,7 +39,7 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'Get the sizes of appropriate layout structure.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 ' The test here is exact and case-sensitive, unlike AsString, which trims and
                 ' uppercases first. So " qdbi" gets the HP size here even though AsString would
                 ' write a QDBI record for it.

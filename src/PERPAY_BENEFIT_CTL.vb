@@ -49,7 +49,7 @@ Partial Public Class PERPAY
          Dim iSize As Integer
 
          ' Any value other than "QDBI", including Nothing or an empty string, returns the HP size.
-         If DataFormatString = "QDBI" Then
+         If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                iSize = Marshal.SizeOf(sQDBIInt)
             Catch ex As Exception

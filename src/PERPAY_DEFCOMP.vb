@@ -33,7 +33,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' The name is compared exactly as given, unlike FromString, which trims and uppercases
             ' it. "qdbi" or " QDBI" therefore return the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf on the shared instance returns the unmanaged size of this structure's
                     ' own QDBI layout, not the credential record's layout.

@@ -81,7 +81,7 @@ Partial Public Class PERPAY
 
 			' The match is exact and case-sensitive, so "MPE", "qdbi", an unknown name and
 			' Nothing all return the HP size.
-			Select Case DataFormatString
+			Select Case Trim(UCase(DataFormatString))
 
 				Case "QDBI"
 

@@ -82,7 +82,7 @@ Partial Public Structure D_DED_HISTORY
 
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
         ' Any value other than "QDBI", Nothing included, returns the HP layout size.
-        If DataFormatString = "QDBI" Then
+        If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                 Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
             Catch ex As Exception

@@ -33,7 +33,7 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim lSize As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     lSize = Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

@@ -13,7 +13,7 @@ Partial Public Class PERPAY
 			' Compared exactly as given, without the trimming and upper-casing that AsString
 			' applies, so "qdbi" or " QDBI" returns the HP size here while AsString builds the
 			' QDBI layout.
-			Select Case DataFormatString
+			Select Case Trim(UCase(DataFormatString))
 				Case "QDBI"
 					Try
 

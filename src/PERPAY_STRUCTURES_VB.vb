@@ -414,7 +414,7 @@ Partial Public Class PERPAY
         ''' Nothing, returns the HP layout size. For QDBI the result is 1024.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            If (DataFormatString = "QDBI") Then
+            If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -27,7 +27,7 @@ Partial Public Class PERPAY
         ''' trimming or case folding, so "qdbi" returns the legacy size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
 
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

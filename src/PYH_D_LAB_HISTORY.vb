@@ -39,7 +39,7 @@ Partial Public Class PERPAY
     ''' the QDBI layout; any other value, including Nothing, returns the HP size.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-        If DataFormatString = "QDBI" Then           ' do this one for ToQDBI (called from QDBIDB) strings
+        If Trim(UCase(DataFormatString)) = "QDBI" Then           ' do this one for ToQDBI (called from QDBIDB) strings
             Try
                 GetSize = Marshal.SizeOf(sQDBIInt)
             Catch ex As System.Exception

@@ -49,7 +49,7 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim oRetVal As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     oRetVal = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

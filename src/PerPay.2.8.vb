@@ -41,7 +41,7 @@ Partial Public Class PERPAY
         Public Shared Shadows Function GetSize(ByVal DataFormatString As String) As Integer
             Dim i As Integer
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try
 

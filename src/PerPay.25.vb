@@ -154,7 +154,7 @@ Partial Public Class PERPAY
         ''' without trimming or upper-casing. For example, "qdbi" or "QDBI " returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -262,7 +262,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Unlike M_JOB_CAT.FromString, this comparison is exact and case-sensitive. Only
             ' "QDBI" verbatim returns the QDBI size; "qdbi" or "QDBI " returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

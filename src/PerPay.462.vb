@@ -25,7 +25,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This test is exact and case sensitive, unlike AsString and FromString, which trim
             ' and uppercase first. Here "qdbi" or " QDBI" gets the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

@@ -205,7 +205,7 @@ Partial Public Class PERPAY
 
         Shared Function GetSize(DataFormatString As String) As Integer
             ' Any value other than "QDBI", including Nothing, falls through to the HPStruct size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf throws if the layout cannot be marshaled. That error is shown in a
                     ' message box and then rethrown as an ApplicationException.

@@ -53,7 +53,7 @@ Public Class QSSCUSTM
             ' The comparison is exact. A value such as "qdbi" or " QDBI" gets the HP size here,
             ' while AsString and FromString trim and upper-case the same value and would use the
             ' QDBI layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     l_GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch exp As Exception
@@ -562,7 +562,7 @@ Public Class QSSCUSTM
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim l_GetSize As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     l_GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch exp As Exception
@@ -821,7 +821,7 @@ Public Class QSSCUSTM
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim l_GetSize As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     l_GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch exp As Exception
@@ -1095,7 +1095,7 @@ Public Class QSSCUSTM
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim l_GetSize As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     l_GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch exp As Exception
@@ -1373,7 +1373,7 @@ Public Class QSSCUSTM
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim l_GetSize As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     l_GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch exp As Exception

@@ -235,7 +235,7 @@ Partial Public Class PERPAY
             ' This test is exact and case-sensitive, while AsString and FromString trim and
             ' uppercase the format first. Here, "qdbi" gets the HP size, which is the same 66
             ' bytes.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ReturnValue = Marshal.SizeOf(sQDBIInt)
                 Catch ex As System.Exception

@@ -242,7 +242,7 @@ Partial Public Class RETSYS
             Dim iBuffLen As Integer
             ' Only the exact text "QDBI" selects the QDBI size; any other value, empty included,
             ' gives the HP size.
-            If DataFormatString = "QDBI" Then GoTo getSizeQDBI
+            If Trim(UCase(DataFormatString)) = "QDBI" Then GoTo getSizeQDBI
             Try
                 iBuffLen = Marshal.SizeOf(sHPInt)
             Catch ex As Exception

@@ -33,7 +33,7 @@ Partial Public Class RETSYS
             ''' QDBI", returns the HP size.
             ''' </summary>
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-                If DataFormatString = "QDBI" Then
+                If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                     Catch ex As Exception
@@ -564,7 +564,7 @@ Partial Public Class RETSYS
             ''' Every other value measures sHPInt.
             ''' </summary>
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-                If DataFormatString = "QDBI" Then
+                If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                     Catch ex As Exception

@@ -298,7 +298,7 @@ Partial Public Structure D_PERS_RATES_GRP
 
     ' Only the exact string "QDBI" selects the QDB layout, which is 259 bytes. Any other value,
     ' including Nothing, returns the HP layout size.
-    If DataFormatString = "QDBI" Then
+    If Microsoft.VisualBasic.Trim(Microsoft.VisualBasic.UCase(DataFormatString)) = "QDBI" Then
       Try
         Return Marshal.SizeOf(sQDBIInt)
       Catch ex As Exception

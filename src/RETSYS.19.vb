@@ -168,7 +168,7 @@ Partial Public Class RETSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This test is exact and case-sensitive, unlike AsString and FromString, so "qdbi" or
             ' " QDBI" returns the HP size here.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

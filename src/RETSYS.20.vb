@@ -434,7 +434,7 @@ Partial Public Class RETSYS
             '                    04Jan2011   Expand to QDBI (64b)
             '**************************************************************************
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

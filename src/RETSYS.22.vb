@@ -388,7 +388,7 @@ Partial Public Class RETSYS
 
             ' Only the exact, case-sensitive string "QDBI" selects the QDBI layout. Any other
             ' value, including Nothing or an empty string, returns the HP (MPE) size.
-            If DataFormatString = "QDBI" Then   '3000
+            If Trim(UCase(DataFormatString)) = "QDBI" Then   '3000
                 Try
                     ' The value returned is the marshaled byte width of one record, which can
                     ' differ from the managed size of the structure.

@@ -133,7 +133,7 @@ Partial Public Class RETSYS
 
 			' Unlike AsString and FromString, this test neither trims nor uppercases, so only the
 			' exact text "QDBI" selects that size and anything else returns the HP size.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
 

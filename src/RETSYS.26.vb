@@ -252,7 +252,7 @@ Partial Public Class RETSYS
             ' This comparison is exact and case-sensitive, unlike AsString, which trims and
             ' upper-cases. "qdbi" therefore gets the HP size here but the QDBI string there. Every
             ' other value, including an empty string, gets the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

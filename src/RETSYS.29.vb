@@ -246,7 +246,7 @@ Partial Public Class RETSYS
         ''' applies. "qdbi" or " QDBI" therefore returns the HP size here.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch _Exception As Exception

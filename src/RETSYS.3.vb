@@ -56,7 +56,7 @@ Partial Public Class RETSYS
         ''' other than exactly "QDBI" (case-sensitive, Nothing included) selects the HP layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

@@ -346,7 +346,7 @@ Partial Public Class RETSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact value "QDBI" matches here. "qdbi" or " QDBI" gets the packed size,
             ' although FromString would parse it as text.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -134,7 +134,7 @@ Partial Public Class RETSYS
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			' The match is exact, so any other value, including Nothing or "qdbi", returns the HP
 			' size.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Marshal.SizeOf(sQDBIInt)
 				Catch ex As Exception

@@ -140,7 +140,7 @@ Partial Public Class RETSYS
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' This is a case-sensitive match on "QDBI". Any other value, including Nothing,
             ' returns the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

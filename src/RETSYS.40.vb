@@ -177,7 +177,7 @@ Partial Public Class RETSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This comparison is exact. Only "QDBI" gives the 70-byte size, and any other string,
             ' "qdbi" or " QDBI" included, gives the 58-byte MPE size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -150,7 +150,7 @@ Partial Public Class RETSYS
 
             ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
             ' Nothing, returns the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(D_WRH_HISTORY.sQDBIInt)
                 Catch Ex As Exception

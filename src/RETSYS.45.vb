@@ -13,7 +13,7 @@ Partial Public Class RETSYS
             ' This test is exact. AsString and FromString trim and upper-case the format
             ' first, but here only the text "QDBI" gives the QDBI size. Values such as "qdbi"
             ' or " QDBI" get the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf measures the declared layout of the buffer type, so the
                     ' result does not depend on what the shared buffer currently holds.

@@ -513,7 +513,7 @@ Partial Public Class RETSYS
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'Used by PQBMemMap.  Don't mess with this!
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf reads only the type's layout, so the shared instance's unset
                     ' arrays do not affect the result.

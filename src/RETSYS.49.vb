@@ -130,7 +130,7 @@ Partial Public Class RETSYS
 
             ' Only the exact, case-sensitive "QDBI" picks that layout; any other value, including
             ' Nothing or "", returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -129,7 +129,7 @@ Partial Public Class RETSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' The match is exact and case-sensitive; every other value, including Nothing, returns
             ' the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -94,7 +94,7 @@ Partial Public Class RETSYS
 
             ' Only the exact text "QDBI" picks that layout. Any other value, including Nothing,
             ' returns the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -132,7 +132,7 @@ Partial Public Class RETSYS
         ''' the QDBI layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Nothing assigned to a structure is its default value, so SizeOf has an
                     ' instance to measure even before any conversion has run.

@@ -26,7 +26,7 @@ Partial Public Class RETSYS
             Dim size As Integer
             ' Only the exact string "QDBI" selects the QDBI layout; any other value, including
             ' Nothing or empty, sizes the HP/MPE layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf gives the unmanaged size of the structure layout, not of any
                     ' data held.

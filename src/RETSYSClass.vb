@@ -287,7 +287,7 @@ Partial Public Class RETSYS
 
             ' Any value other than exactly "QDBI", including Nothing or an empty string, gets the
             ' MPE size from HPStruct.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     retVal = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -39,7 +39,7 @@ Partial Public Class RETSYS
         ''' 2-char strings plus six 4-char fields, 8 + 24 = 32 chars in all.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -80,7 +80,7 @@ Partial Public Class STRSYS
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Any other value, including Nothing, returns the HP layout size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(FY_CONTROL.sQDBIInt)
                 Catch ex As Exception

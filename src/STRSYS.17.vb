@@ -157,7 +157,7 @@ Partial Public Class STRSYS
         ''' through to the HP layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         Return Marshal.SizeOf(sQDBIInt)

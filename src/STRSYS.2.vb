@@ -318,7 +318,7 @@ Partial Public Class STRSYS
 		''' <param name="DataFormatString">"QDBI" for the QDBI layout; any other value for the HP layout</param>
 		Public Shared Function GetSize(DataFormatString As String) As Integer
 			' Any other value, including Nothing or an empty string, selects the HP length.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					' 256 bytes for the QDBI layout.
 					Return Marshal.SizeOf(sQDBIInt)

@@ -280,7 +280,7 @@ Partial Public Class STRSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Unlike AsString and FromString, this test is case-sensitive and does not trim. Any
             ' other text, including "qdbi" or " QDBI", gets the HP record size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception
@@ -530,7 +530,7 @@ Partial Public Class STRSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This is the same case-sensitive, untrimmed test as ISSUE_MASTER.GetSize. Anything
             ' other than exactly "QDBI" gets the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

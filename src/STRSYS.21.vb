@@ -384,7 +384,7 @@ Partial Public Class STRSYS
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' The comparison is exact, without Trim or UCase, so "qdbi" or " QDBI" returns the
             ' other layout's size. ODOMETER's format selection behaves differently.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf depends only on the structure layout, so the shared copy's content,
                     ' even its default, does not affect the result.

@@ -195,7 +195,7 @@ Partial Public Class STRSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only "QDBI" selects the QDBI layout. Every other value, including Nothing, returns
             ' the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf throws if the structure cannot be marshalled. That failure is
                     ' shown and then rethrown.

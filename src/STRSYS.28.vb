@@ -234,7 +234,7 @@ Partial Public Class STRSYS
         ''' including an empty string or Nothing, gets the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(STRSYS.STOCK_CLASS.sQDBIInt)
                 Catch ex As System.Exception

@@ -163,7 +163,7 @@ Partial Public Class STRSYS
             ' Only the exact string "QDBI" selects the QDBI size. Unlike AsString and FromString,
             ' there is no Trim or UCase here, so " qdbi" gets the HP size. Every other value falls
             ' through to the HP layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                 Catch ex As Exception

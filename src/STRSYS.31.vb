@@ -162,7 +162,7 @@ Partial Public Class STRSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' The comparison is exact and case-sensitive. Any other value returns the HP layout
             ' size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

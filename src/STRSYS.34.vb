@@ -250,7 +250,7 @@ Partial Public Class STRSYS
 
          ' The match is exact and case-sensitive. Any other value, including Nothing or an
          ' empty string, returns the HP size.
-         If DataFormatString = "QDBI" Then
+         If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                Return Marshal.SizeOf(sQDBIInt)
             Catch except As Exception

@@ -381,7 +381,7 @@ Partial Public Class STRSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim result As Integer
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     result = Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

@@ -19,7 +19,7 @@ Partial Public Class STRSYS
         Public Shared Function GetSize(DataFormatString As String) As Integer
 
             ' Any other value, including Nothing, is measured with the HP layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

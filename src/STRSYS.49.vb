@@ -188,7 +188,7 @@ Partial Public Class STRSYS
             ' Unlike AsString and FromString, the format is matched exactly here, without trimming
             ' or case folding. Any other value, including "qdbi", returns the HP layout size of
             ' 112 bytes.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -127,7 +127,7 @@ Partial Public Class STRSYS
         ''' size, not the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf gives the unmanaged size of the layout, which is the length
                     ' of one packed record, not the managed size.

@@ -210,7 +210,7 @@ Partial Public Class STRSYS
       Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
          ' Only the exact string "QDBI" selects the QDBI size. Any other value, including Nothing,
          ' returns the HP size.
-         If DataFormatString = "QDBI" Then
+         If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                Return Marshal.SizeOf(sQDBIInt)
             Catch ex As System.Exception

@@ -202,7 +202,7 @@ Partial Public Class STRSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This match is exact and case-sensitive. AsString and FromString trim and upper-case
             ' first, so "qdbi" gets the QDBI layout there but the 58-byte HP size here.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

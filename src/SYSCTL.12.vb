@@ -137,7 +137,7 @@ Partial Public Class SYSCTL
             ' This is an exact, case-sensitive match, while AsString trims and uppercases its
             ' argument. "qdbi" therefore gets the HP size here but the QDBI layout from AsString.
             ' Any other value, including Nothing, gives the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch e As System.Exception

@@ -403,7 +403,7 @@ Partial Public Class SYSCTL
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This test is exact and case-sensitive, without trimming. "qdbi" or " QDBI" returns
             ' the MPE size, whereas D_MENU.FromString would accept them as QDBI.
-            If (DataFormatString = "QDBI") Then
+            If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As System.Exception

@@ -345,7 +345,7 @@ Partial Public Class SYSCTL
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Unlike D_MESSAGE_DET, this comparison is exact. "qdbi" or " QDBI" returns the HP
             ' size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

@@ -215,7 +215,7 @@ Partial Public Class SYSCTL
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
             ' The format name is compared exactly here, without Trim or UCase.
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try
                         GetSize = Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)

@@ -443,7 +443,7 @@ Partial Public Class SYSCTL
 
             ' Unlike FromString, this match is exact. It is not trimmed or upper-cased, so "qdbi"
             ' or "QDBI " reports the HP width.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -22,7 +22,7 @@ Partial Public Class SYSCTL
 		Public Shared Function GetSize(DataFormatString As String) As Integer
 			Dim iSize As Integer
 			' Any other value, including Nothing or an empty string, selects the HP layout.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					' This is the unmanaged marshaled size, which can differ from the managed
 					' size.

@@ -184,7 +184,7 @@ Partial Public Class SYSCTL
 			' Only the exact text "QDBI" picks the QDBI size here, whereas AsString and FromString
 			' trim and uppercase the format first. So " qdbi" gives the HP size here but the QDBI
 			' record there.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					'get size of structure to create byte array to return from function
 					GetSize = Marshal.SizeOf(sQDBIInt)

@@ -133,7 +133,7 @@ Partial Public Class SYSCTL
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' The comparison is exact; any other value, including Nothing, returns the HP layout
             ' size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

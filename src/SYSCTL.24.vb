@@ -25,7 +25,7 @@ Partial Public Class SYSCTL
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only an exact "QDBI" selects the QDBI size; any other value, including Nothing,
             ' falls through to the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -134,7 +134,7 @@ Partial Public Class SYSCTL
 
 			' This is an exact, case-sensitive comparison with no trim, unlike AsString and
 			' FromString. Any other value, including "qdbi" or " QDBI", returns the HP size.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Marshal.SizeOf(sQDBIInt)
 				Catch ex As Exception

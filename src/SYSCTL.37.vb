@@ -389,7 +389,7 @@ Partial Public Class SYSCTL
             ' or an empty string, returns the HP size. For example, "QDBI" gives 220 and anything
             ' else gives 306.
             Dim Size As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Size = Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

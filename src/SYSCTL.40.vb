@@ -174,7 +174,7 @@ Partial Public Class SYSCTL
             ' This is an exact, case-sensitive match, unlike AsString, so "qdbi" or " QDBI" here
             ' selects the other layout. Any other value, including Nothing, returns the sHPInt
             ' size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     value = Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception

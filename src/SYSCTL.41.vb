@@ -436,7 +436,7 @@ Partial Public Class SYSCTL
         Public Shared Function GetSize(DataFormatString As String) As Integer
             ' This test is exact and case-sensitive, unlike D_USER_CLASS.FromString, so "qdbi"
             ' or " QDBI" returns the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
                     Exit Function

@@ -396,7 +396,7 @@ Partial Public Class SYSCTL
 
 			' The format is compared as given, with no Trim or UCase. So "qdbi" or " QDBI"
 			' returns the HP size here, while AsString would treat the same value as QDBI.
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					GetSize = Marshal.SizeOf(sQDBIInt)
 				Catch Excp As Exception

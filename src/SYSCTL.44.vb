@@ -17,7 +17,7 @@ Partial Public Class SYSCTL
             ' This test is exact and case-sensitive, unlike AsString, which trims and uppercases
             ' first. "qdbi" or " QDBI" here returns the HP size, while AsString would build the
             ' QDBI layout for the same string.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

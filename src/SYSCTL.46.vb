@@ -15,7 +15,7 @@ Partial Public Structure M_MASTERFILES
 	''' </summary>
 	Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 		'patterned after GetSize of SYSCTL.Prim_Rptg.HOME_PROGRAM
-		If DataFormatString = "QDBI" Then
+		If Trim(UCase(DataFormatString)) = "QDBI" Then
 			Dim HPL As Integer
 			Try
 				' SizeOf reports the unmanaged marshaled size, which follows the structure's

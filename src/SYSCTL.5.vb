@@ -153,7 +153,7 @@ Partial Public Class SYSCTL
 		''' and FromString, "qdbi" or " QDBI" returns the HP size.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Marshal.SizeOf(sQDBIInt)
 				Catch e As Exception

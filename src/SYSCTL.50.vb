@@ -95,7 +95,7 @@ Partial Public Class SYSCTL
             ' This compares against "QDBI" exactly, with no trimming or case folding, unlike
             ' AsString and FromString. So " qdbi" returns the HP size here but selects the QDBI
             ' layout there.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
@@ -436,7 +436,7 @@ Partial Public Class SYSCTL
         ''' As with M_ODOMETER, only the exact string "QDBI" selects the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

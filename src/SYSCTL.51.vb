@@ -303,7 +303,7 @@ Partial Public Class SYSCTL
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' This comparison is exact, unlike the one in AsString and FromString, so "qdbi" or "
             ' QDBI" gets the size of the other layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(sQDBIInt)
                     Return structSize

@@ -47,7 +47,7 @@ Partial Public Class SYSCTL
             Dim intReturn As Integer
             ' Only an exact "QDBI" match takes this branch; any other value, including Nothing, is
             ' sized as HP.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' The shared instance is never assigned, so the size comes from the structure
                     ' type's layout.

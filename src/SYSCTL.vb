@@ -58,7 +58,7 @@ Partial Public Class SYSCTL
 
             ' Unlike AsString and FromString, this match is exact and case-sensitive, so "qdbi" or
             ' " QDBI" returns the HP size while those methods would use the QDBI layout.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 'QDBI format default
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -396,7 +396,7 @@ Partial Public Class STRSYS
 
             ' Any value other than "QDBI", including Nothing or an empty string, falls through to
             ' the HPStruct size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' 737 bytes for the QDBIStruct layout.
                     Return Marshal.SizeOf(sQDBIInt)

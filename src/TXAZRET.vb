@@ -224,7 +224,7 @@ Partial Public Class PERPAY
             'Both 'QDBI' and MPE are handled.  
             'DataFormatString is used to determine if the string is QDBI Long ascii or MPE. 
 
-            If DataFormatString = "QDBI" Then 
+            If Trim(UCase(DataFormatString)) = "QDBI" Then 
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

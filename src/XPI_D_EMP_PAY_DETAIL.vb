@@ -111,7 +111,7 @@ Partial Public Class PERPAY
         ''' returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf gives the unmanaged, marshalled byte count, which can differ
                     ' from the managed size; that count is the length of one raw record.

@@ -291,7 +291,7 @@ Partial Public Class PERPAY
         ''' trimming or upper-casing is done here, so "qdbi" or " QDBI" returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
 
                     Dim size As Integer = Marshal.SizeOf(sQDBIInt)

@@ -116,7 +116,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' Only the exact text "QDBI" picks the QDBI layout. Nothing, an empty string or any
             ' other value gets the HP size.
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf measures the marshalled layout of the shared sample instance.
                     ' Because the layout is fixed, every call returns the same number.
