@@ -56,7 +56,7 @@ Partial Public Class BENMGT
                     ' PtrToStructure reads the full record size from this ANSI copy, so a shorter
                     ' str is first padded with spaces to that many characters, one byte each.
                     If str IsNot Nothing AndAlso str.Length < hpsSize Then str = str.PadRight(hpsSize)
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(hpsSize)))
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
                     Dim retValue As HPStruct = CType(Marshal.PtrToStructure(p, Me.GetType), HPStruct)
                     ' The returned structure was already copied out of unmanaged memory, so
                     ' freeing here leaves retValue intact.
@@ -141,7 +141,7 @@ Partial Public Class BENMGT
                     Dim sqlSize As Integer
                     sqlSize = Marshal.SizeOf(Me)
                     If str IsNot Nothing AndAlso str.Length < sqlSize Then str = str.PadRight(sqlSize)
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sqlSize)))
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
                     Dim retValue As QDBIStruct = CType(Marshal.PtrToStructure(p, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(p)
                     Return retValue

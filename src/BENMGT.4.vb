@@ -91,7 +91,7 @@ Partial Public Class BENMGT
                 Try
                     Dim strLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     If str IsNot Nothing AndAlso str.Length < strLen Then str = str.PadRight(strLen)
-                    Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strLen)))
+                    Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
                     ' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy, so a shorter str is
                     ' padded with spaces to the record length. Each Char array is filled from its own fixed
                     ' slice, in declaration order.

@@ -209,7 +209,7 @@ Partial Public Structure M_EMP_PP_EX
                     ' returned structure gets its own managed arrays, which is why the buffer can
                     ' be freed right after the copy.
                     If str IsNot Nothing AndAlso str.Length < sl Then str = str.PadRight(sl)
-                    ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sl)))
+                    ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
                     Dim aStructure As New HPStruct
                     ' PtrToStructure fills the fields in declaration order, one byte per Char
                     ' under the default ANSI marshalling, so the input is cut into columns only by

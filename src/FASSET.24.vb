@@ -61,7 +61,7 @@ Partial Public Class FASSET
                 Try
                     Dim SizeOf As Integer = Marshal.SizeOf(Me)
                     If str IsNot Nothing AndAlso str.Length < SizeOf Then str = str.PadRight(SizeOf)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(SizeOf)))
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
                     ' PtrToStructure reads exactly one record length from the ANSI copy of str,
                     ' regardless of how long str is.
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)

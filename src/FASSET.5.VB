@@ -36,9 +36,12 @@ Partial Public Class FASSET
 					Dim iLen As Integer = Marshal.SizeOf(Me)
 					Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
 					Dim pMem As IntPtr = Marshal.AllocHGlobal(iLen)
-					Marshal.StructureToPtr(Me, pMem, True)
-					Marshal.Copy(pMem, byteArray, 0, iLen)
-					Marshal.FreeHGlobal(pMem)
+					Try
+						Marshal.StructureToPtr(Me, pMem, True)
+						Marshal.Copy(pMem, byteArray, 0, iLen)
+					Finally
+						Marshal.FreeHGlobal(pMem)
+					End Try
 					Return ByteArrayToString(byteArray)
 				Catch ex As Exception
 					MsgBox("Error in Internal AsString.  Class>FASSET and structure>ASSET_TYPE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -48,7 +51,7 @@ Partial Public Class FASSET
 			Friend Function FromString(ByVal str As String) As HPStruct
 				Try
 					Dim iLen As Integer = Marshal.SizeOf(Me)
-					Dim pMem As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim pMem As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
 					Dim obj As Object = Marshal.PtrToStructure(pMem, Me.GetType)
 					Dim cst As HPStruct = If(obj Is Nothing, CType(Nothing, HPStruct), CType(obj, HPStruct))
 					Marshal.FreeHGlobal(pMem)
@@ -106,9 +109,12 @@ Partial Public Class FASSET
 					Dim iLen As Integer = Marshal.SizeOf(Me)
 					Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
 					Dim pMem As IntPtr = Marshal.AllocHGlobal(iLen)
-					Marshal.StructureToPtr(Me, pMem, True)
-					Marshal.Copy(pMem, byteArray, 0, iLen)
-					Marshal.FreeHGlobal(pMem)
+					Try
+						Marshal.StructureToPtr(Me, pMem, True)
+						Marshal.Copy(pMem, byteArray, 0, iLen)
+					Finally
+						Marshal.FreeHGlobal(pMem)
+					End Try
 					Return ByteArrayToString(byteArray)
 				Catch ex As Exception
 					MsgBox("Error in Internal AsString.  Class>FASSET and structure>ASSET_TYPE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -118,7 +124,7 @@ Partial Public Class FASSET
 			Friend Function FromString(ByVal str As String) As QDBIStruct
 				Try
 					Dim iLen As Integer = Marshal.SizeOf(Me)
-					Dim pMem As IntPtr = Marshal.StringToHGlobalAnsi(str)
+					Dim pMem As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
 					Dim obj As Object = Marshal.PtrToStructure(pMem, Me.GetType)
 					Dim cst As QDBIStruct = If(obj Is Nothing, CType(Nothing, QDBIStruct), CType(obj, QDBIStruct))
 					Marshal.FreeHGlobal(pMem)
@@ -324,7 +330,7 @@ Partial Public Class FASSET
 		End Sub
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			Dim iHold As Integer
-			If DataFormatString = "QDBI" Then
+			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					iHold = Marshal.SizeOf(sQDBIInt)
 				Catch ex As Exception

@@ -17,7 +17,7 @@ Partial Public Structure TEN99_MISC_ADDTL : Implements IMasterfileRetriever
 		Friend Function FromString(ByVal str As String) As HPStruct
 			Try
 				Marshal.SizeOf(Me)
-				Dim myptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+				Dim myptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 				Dim retStruct As HPStruct = CType(Marshal.PtrToStructure(myptr, Me.GetType()), HPStruct)
 				Marshal.FreeHGlobal(myptr)
 				Return retstruct
@@ -116,9 +116,12 @@ Partial Public Structure TEN99_MISC_ADDTL : Implements IMasterfileRetriever
 				mystructsize = Marshal.SizeOf(Me)
 				Dim mybytearray(Marshal.SizeOf(Me) - 1) As Byte
 				Dim myptr As IntPtr = Marshal.AllocHGlobal(mystructsize)
-				Marshal.StructureToPtr(Me, myptr, True)
-				Marshal.Copy(myptr, mybytearray, 0, mystructsize)
-				Marshal.FreeHGlobal(myptr)
+				Try
+					Marshal.StructureToPtr(Me, myptr, True)
+					Marshal.Copy(myptr, mybytearray, 0, mystructsize)
+				Finally
+					Marshal.FreeHGlobal(myptr)
+				End Try
 			    
 				Return ByteArrayToString(mybytearray)
 			Catch ex As Exception
@@ -131,7 +134,7 @@ Partial Public Structure TEN99_MISC_ADDTL : Implements IMasterfileRetriever
 		Friend Function FromString(ByVal str As String) As QDBIStruct
 			Try
 				Marshal.SizeOf(Me)
-				Dim myptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+				Dim myptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 				Dim retStruct As QDBIStruct = CType(Marshal.PtrToStructure(myptr, Me.GetType()), QDBIStruct)
 				Marshal.FreeHGlobal(myptr)
 				Return retstruct
@@ -196,7 +199,7 @@ Partial Public Structure VP_DETAIL : Implements IMasterfileRetriever
 	End Sub
     
 	Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-		If DataFormatString = "QDBI" Then
+		If Trim(UCase(DataFormatString)) = "QDBI" Then
 			Try
 				Return Marshal.SizeOf(sQDBIInt)
 			Catch ex As Exception

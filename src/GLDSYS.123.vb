@@ -243,7 +243,7 @@ Partial Public Class GLDSYS
                         If str IsNot Nothing AndAlso str.Length < myLen Then
                             str = str.PadRight(myLen)
                         End If
-                        Dim myBuff As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
+                        Dim myBuff As IntPtr = Marshal.StringToHGlobalAnsi(str)
                         Dim newHPStruct As HPStruct
                         newHPStruct = CType(Marshal.PtrToStructure(myBuff, Me.GetType()), HPStruct)
                         Marshal.FreeHGlobal(myBuff)

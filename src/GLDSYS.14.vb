@@ -239,7 +239,7 @@ Partial Public Class GLDSYS
                     ' and PtrToStructure then reads the full layout from that buffer. So a shorter
                     ' str is first padded with spaces to 196 characters, and anything past that is ignored.
                     If str IsNot Nothing AndAlso str.Length < size Then str = str.PadRight(size)
-                    Dim TmpIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
+                    Dim TmpIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(str)
                     Dim tempHPStruct As HPStruct = CType(Marshal.PtrToStructure(TmpIntPtr, Me.GetType), HPStruct)
                     ' PtrToStructure has already copied the bytes into new managed arrays, so the
                     ' buffer can be freed before returning.

@@ -51,7 +51,7 @@ Partial Public Class GLDSYS
                     ' The ANSI conversion uses the system code page, one byte per character,
                     ' matching the byte-to-char mapping in ByteArrayToString. Characters beyond
                     ' the layout size are copied but never read.
-                    Dim pointer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
+                    Dim pointer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
                     Dim structObject As Object = Runtime.InteropServices.Marshal.PtrToStructure(pointer, Me.GetType)
                     Dim structInstance As GLDSYS.M_REQ_RULE.QDBIStruct = CType(structObject, GLDSYS.M_REQ_RULE.QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(pointer)

@@ -41,7 +41,7 @@ Partial Public Class GLDSYS
 					If str IsNot Nothing AndAlso str.Length < numbytes Then str = str.PadRight(numbytes)
 					' The text is turned back into bytes through the ANSI code page, which pairs
 					' with the per-byte Chr used in ByteArrayToString.
-					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(numbytes)))
+					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(str)
 					Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
 					Dim rtn As QDBIStruct = CType(obj, QDBIStruct)
 					Marshal.FreeHGlobal(ptr)

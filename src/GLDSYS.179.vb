@@ -62,7 +62,7 @@ Partial Public Class GLDSYS
                     ' shorter str is first padded with spaces to the full record length so every
                     ' field is read from it.
                     If str IsNot Nothing AndAlso str.Length < s Then str = str.PadRight(s)
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(s)))
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
                     ' Fields are filled by position from the start of the buffer: RefDist takes
                     ' characters 0 to 2, RefYear 3 to 6, PrNo 7 to 12, and so on through
                     ' DiscountAmt.
@@ -166,7 +166,7 @@ Partial Public Class GLDSYS
                 Try
                     Dim s As Integer = Marshal.SizeOf(Me)
                     If str IsNot Nothing AndAlso str.Length < s Then str = str.PadRight(s)
-                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(s)))
+                    Dim p As IntPtr = Marshal.StringToHGlobalAnsi(str)
                     ' Same positional read with the narrower widths: RefDist takes characters 0 to
                     ' 1, RefYear 2 to 3, PrNo 4 to 9.
                     Dim ret As HPStruct = CType(Marshal.PtrToStructure(p, Me.GetType), HPStruct)

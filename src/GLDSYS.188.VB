@@ -15,7 +15,7 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As TRAVEL_CLAIM.QDBIStruct
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
-                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim PRet As QDBIStruct = _
                         CType( _
                                 Marshal.PtrToStructure(pStr, Me.GetType), _
@@ -132,7 +132,7 @@ Partial Public Class GLDSYS
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -137,9 +137,12 @@ Partial Public Class GLDSYS
 					Dim Armored(0 To (Marshal.SizeOf(Me) - 1)) As Byte
 
 					Dim arr As IntPtr = Marshal.AllocHGlobal(n)
-					Marshal.StructureToPtr(Me, arr, True)
-					Marshal.Copy(arr, Armored, 0, n)
-					Marshal.FreeHGlobal(arr)
+					Try
+						Marshal.StructureToPtr(Me, arr, True)
+						Marshal.Copy(arr, Armored, 0, n)
+					Finally
+						Marshal.FreeHGlobal(arr)
+					End Try
 
 					Return ByteArrayToString(Armored)
 
@@ -166,7 +169,7 @@ Partial Public Class GLDSYS
 
 					Dim n As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
 
-					Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(n)))
 
 					Dim tmpObject As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
 					myTemp = If(tmpObject Is Nothing, New QDBIStruct(), DirectCast(tmpObject, QDBIStruct))
@@ -337,7 +340,7 @@ Partial Public Class GLDSYS
 
 		Dim myLenght As Integer
 
-		If DataFormatString = "QDBI" Then
+		If Trim(UCase(DataFormatString)) = "QDBI" Then
 			Try
 
 				myLenght = Marshal.SizeOf(sQDBIInt)

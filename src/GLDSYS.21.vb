@@ -151,7 +151,7 @@ Partial Public Class GLDSYS
 					' copy that is only the string length plus a terminator. Characters outside the
 					' ANSI code page do not survive the conversion.
 					If str IsNot Nothing AndAlso str.Length < size Then str = str.PadRight(size)
-					i = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
+					i = Marshal.StringToHGlobalAnsi(str)
 					' This returns a new value and leaves Me unchanged, so callers must keep
 					' the result.
 					Dim MyStruct1 As HPStruct = CType(Marshal.PtrToStructure(i, Me.GetType), HPStruct)
@@ -325,7 +325,7 @@ Partial Public Class GLDSYS
 					Dim size As Integer = Marshal.SizeOf(Me)
 					Dim i As System.IntPtr
 					If str IsNot Nothing AndAlso str.Length < size Then str = str.PadRight(size)
-					i = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
+					i = Marshal.StringToHGlobalAnsi(str)
 					Dim MyStruct1 As QDBIStruct = CType(Marshal.PtrToStructure(i, Me.GetType), QDBIStruct)
 					Marshal.FreeHGlobal(i)
 					Return MyStruct1

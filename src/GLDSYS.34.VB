@@ -22,7 +22,7 @@ Partial Public Class GLDSYS
                     'Get the size of this structure
                     Dim intSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     'create an unmanaged array from the passed string
-                    Dim structAddr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim structAddr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     'now create an instance of the struct and pcopy the data into it
                     Dim obj As Object = Marshal.PtrToStructure(structAddr, Me.GetType())
                     'and return it back as a QDBIStruct
@@ -261,7 +261,7 @@ Partial Public Class GLDSYS
 
             ' 2/7/2013  Always pass QDBI or HP to this function...   WinIsis3000 should not be used.
 
-            Select Case DataFormatString
+            Select Case Trim(UCase(DataFormatString))
 
                 Case "QDBI"
 

@@ -140,7 +140,7 @@ Partial Public Class GLDSYS
                     ' then reads the full record length from that buffer, so a shorter str is
                     ' padded with spaces to the record length first.
                     str = str.PadRight(passedSize)
-                    Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(passedSize)))
+                    Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(str)
                     ' Fields are filled in declaration order from consecutive bytes, so the line
                     ' must follow the same layout that AsString produces.
                     Dim [structure] = CType(Marshal.PtrToStructure(pointer, Me.GetType), QDBIStruct)

@@ -213,7 +213,7 @@ Partial Public Class GLDSYS
                     ' PtrToStructure reads a full record's width from that buffer, so a shorter
                     ' input is first padded with spaces to 186 characters.
                     If str IsNot Nothing Then str = str.PadRight(FixedSize)
-                    Dim pd As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(FixedSize)))
+                    Dim pd As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
                     ' Me supplies only the target type here; its own field values are not read.
                     Dim tramp As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(pd, Me.GetType)
                     Dim RetVal As HPStruct

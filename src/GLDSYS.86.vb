@@ -30,7 +30,7 @@ Partial Public Class GLDSYS
                     If str IsNot Nothing Then str = str.PadRight(RecSize)
                     ' The string is converted to ANSI bytes in unmanaged memory that only
                     ' FreeHGlobal releases.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(RecSize)))
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
                     Dim aStruct As HPStruct
                     ' Only the type of Me matters here; the returned structure is built entirely
                     ' from the buffer contents.
@@ -165,7 +165,7 @@ Partial Public Class GLDSYS
                     ' StringToHGlobalAnsi converts through the system ANSI code page, the same one
                     ' Chr uses in ByteArrayToString, so bytes above 127 return to their original
                     ' value.
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(RecSize)))
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
                     Dim aStruct As QDBIStruct
                     ' PtrToStructure copies the bytes into a new managed structure, which is why
                     ' the unmanaged buffer can be freed on the next line. Me is used only for its

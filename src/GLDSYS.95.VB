@@ -130,9 +130,12 @@ Partial Public Class GLDSYS
                     sz = Marshal.SizeOf(Me)
                     ReDim byteArray(Marshal.SizeOf(Me) - 1)
                     intPtr = Marshal.AllocHGlobal(sz)
-                    Marshal.StructureToPtr(Me, intPtr, True)
-                    Marshal.Copy(intPtr, byteArray, 0, sz)
-                    Marshal.FreeHGlobal(intPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, intPtr, True)
+                        Marshal.Copy(intPtr, byteArray, 0, sz)
+                    Finally
+                        Marshal.FreeHGlobal(intPtr)
+                    End Try
 
                     Return GLDSYS.D_REQ_CHG_LOG.HPStruct.ByteArrayToString(byteArray)
 
@@ -154,7 +157,7 @@ Partial Public Class GLDSYS
                 Try
 
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim p = Marshal.StringToHGlobalAnsi(str)
+                    Dim p = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim o = Marshal.PtrToStructure(p, Me.GetType())
                     Dim structObj = If(o Is Nothing, New HPStruct(), DirectCast(o, HPStruct))
                     Marshal.FreeHGlobal(p)
@@ -270,9 +273,12 @@ Partial Public Class GLDSYS
                     sz = Marshal.SizeOf(Me)
                     ReDim byteArray(Marshal.SizeOf(Me) - 1)
                     intPtr = Marshal.AllocHGlobal(sz)
-                    Marshal.StructureToPtr(Me, intPtr, True)
-                    Marshal.Copy(intPtr, byteArray, 0, sz)
-                    Marshal.FreeHGlobal(intPtr)
+                    Try
+                        Marshal.StructureToPtr(Me, intPtr, True)
+                        Marshal.Copy(intPtr, byteArray, 0, sz)
+                    Finally
+                        Marshal.FreeHGlobal(intPtr)
+                    End Try
 
                     Return GLDSYS.D_REQ_CHG_LOG.QDBIStruct.ByteArrayToString(byteArray)
 
@@ -294,7 +300,7 @@ Partial Public Class GLDSYS
                 Try
 
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim p = Marshal.StringToHGlobalAnsi(str)
+                    Dim p = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim o = Marshal.PtrToStructure(p, Me.GetType())
                     Dim structObj = If(o Is Nothing, New QDBIStruct(), DirectCast(o, QDBIStruct))
                     Marshal.FreeHGlobal(p)
@@ -390,7 +396,7 @@ Partial Public Class GLDSYS
         End Sub
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception

@@ -50,9 +50,12 @@ Partial Public Class PERPAY
                     size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim arr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    End Try
                     ReturnString = ByteArrayToString(arr)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_AUDIT_LOG.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
@@ -65,7 +68,7 @@ Partial Public Class PERPAY
                 Dim ReturnStruct As D_AUDIT_LOG.QDBIStruct
                 Try
                     Dim BSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim b As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim b As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BSize)))
                     Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(b, Me.GetType())
                     Dim retval As D_AUDIT_LOG.QDBIStruct = CType(obj, D_AUDIT_LOG.QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(b)
@@ -143,7 +146,7 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim ReturnSize As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ReturnSize = System.Runtime.InteropServices.Marshal.SizeOf(LorroZo.Databases.PERPAY.D_BFTE_CTL_SCHED.sQDBIInt)
                 Catch ex As Exception

@@ -252,9 +252,12 @@ Partial Public Class PERPAY
                     Dim byteArray() As Byte = New Byte(Marshal.SizeOf(Me) - 1) {}
 
                     Dim pstr As IntPtr = Marshal.AllocHGlobal(structSize)
-                    Marshal.StructureToPtr(Me, pstr, True)
-                    Marshal.Copy(pstr, byteArray, 0, structSize)
-                    Marshal.FreeHGlobal(pstr)
+                    Try
+                        Marshal.StructureToPtr(Me, pstr, True)
+                        Marshal.Copy(pstr, byteArray, 0, structSize)
+                    Finally
+                        Marshal.FreeHGlobal(pstr)
+                    End Try
                     outstr = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_ABT_INDICES.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -267,7 +270,7 @@ Partial Public Class PERPAY
                 Dim retrec As QDBIStruct
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
-                    Dim pstr As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pstr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     retrec = CType(Marshal.PtrToStructure(pstr, [GetType]()), QDBIStruct)
                     Marshal.FreeHGlobal(pstr)
                 Catch ex As Exception

@@ -333,9 +333,9 @@ Partial Public Class PERPAY
         ''' <param name="DataFormatString">Identified for which property to get the size. Either "MPE" or "QDBI" can be used.</param>
         ''' <returns>Returns size in bytes of structure that matches the format data structure.</returns>
         Public shared Shadows Function GetSize(byval DataFormatString As string) As Integer
-            ' The comparison is exact and case-sensitive. "qdbi", "", Nothing and any other
-            ' text all fall through to the MPE size.
-            If DataFormatString = "QDBI" Then
+            ' The name is trimmed and upper-cased first, as in AsString. "", Nothing and any
+            ' other text all fall through to the MPE size.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' This measures the layout of the shared instance; its field values do not
                     ' affect the size.

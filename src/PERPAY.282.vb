@@ -81,9 +81,9 @@ Partial Public Class PERPAY
         Public Shared Function [GetSize](DataFormatString As String) As Integer
             Dim result As Integer
 
-            ' This match is exact and case-sensitive, unlike FromString, which trims and
-            ' upper-cases; "qdbi" or " QDBI" here yields the HP layout size.
-            If DataFormatString = "QDBI" Then
+            ' As in FromString, the name is trimmed and upper-cased first; "qdbi" or " QDBI"
+            ' here yields the QDBI layout size.
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf reports the unmanaged byte size from the type's marshalling
                     ' attributes, not the managed size of the value.

@@ -18,9 +18,12 @@ Partial Public Class PERPAY
                     Dim myLen As Integer = Marshal.SizeOf(Me)
                     Dim myByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim myBuffer As IntPtr = Marshal.AllocHGlobal(myLen)
-                    Marshal.StructureToPtr(Me, myBuffer, True)
-                    Marshal.Copy(myBuffer, myByteArray, 0, myLen)
-                    Marshal.FreeHGlobal(myBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, myBuffer, True)
+                        Marshal.Copy(myBuffer, myByteArray, 0, myLen)
+                    Finally
+                        Marshal.FreeHGlobal(myBuffer)
+                    End Try
                     AsString = ByteArrayToString(myByteArray)
                 Catch myException As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>PCDREC.  message>" & myException.Message.ToString & "<stacktrace>" & myException.StackTrace.ToString)
@@ -30,7 +33,7 @@ Partial Public Class PERPAY
             Friend Function FromString(str As String) As PcdRec.HPStruct
                 Try
                     Dim myLen As Integer = Marshal.SizeOf(Me)
-                    Dim myBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim myBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
                     Dim myData As HPStruct = Marshal.PtrToStructure(myBuffer, Me.GetType())
                     Marshal.FreeHGlobal(myBuffer)
                     FromString = myData

@@ -31,11 +31,14 @@ Partial Public Class PERPAY
                     ReDim byteArray(Marshal.SizeOf(Me) - 1)
                     theStructPointer = Marshal.AllocHGlobal(buffSize)
                     ' structure --> Pointer
-                    Marshal.StructureToPtr(Me, theStructPointer, True)
-                    ' Pointer --> byte()
-                    Marshal.Copy(theStructPointer, byteArray, 0, buffSize)
-                    ' free memory
-                    Marshal.FreeHGlobal(theStructPointer)
+                    Try
+                        Marshal.StructureToPtr(Me, theStructPointer, True)
+                        ' Pointer --> byte()
+                        Marshal.Copy(theStructPointer, byteArray, 0, buffSize)
+                        ' free memory
+                    Finally
+                        Marshal.FreeHGlobal(theStructPointer)
+                    End Try
                     returnMe = ByteArrayToString(byteArray)
                 Catch er As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>PYH_D_WARRANT_CHG_PB.  message>" & er.Message.ToString & "<stacktrace>" & er.StackTrace.ToString)
@@ -53,7 +56,7 @@ Partial Public Class PERPAY
                     'Get the size of the structure
                     buffSize = Marshal.SizeOf(Me)
                     'Memory allocation
-                    pNativeData = Marshal.StringToHGlobalAnsi(str)
+                    pNativeData = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(buffSize)))
                     'Convert
                     structObj = Marshal.PtrToStructure(pNativeData, Me.GetType())
                     If structObj Is Nothing Then
@@ -135,7 +138,7 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim theTotalSize As Integer
-            If DataFormatString = "QDBI" Then
+            If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     theTotalSize = Marshal.SizeOf(sQDBIInt)
                 Catch er As Exception

@@ -193,13 +193,16 @@ Partial Public Class PERPAY
                     Dim pres As IntPtr = Marshal.AllocHGlobal(iSize)
 
                     ' Copy the struct to unmanaged memory.
-                    Marshal.StructureToPtr(Me, pres, True)
+                    Try
+                        Marshal.StructureToPtr(Me, pres, True)
 
-                    ' then copy to the byte array.
-                    Marshal.Copy(pres, res, 0, iSize)
+                        ' then copy to the byte array.
+                        Marshal.Copy(pres, res, 0, iSize)
 
-                    ' Free the unmanaged memory.
-                    Marshal.FreeHGlobal(pres)
+                        ' Free the unmanaged memory.
+                    Finally
+                        Marshal.FreeHGlobal(pres)
+                    End Try
 
                     Return ByteArrayToString(res)
                 Catch ex As Exception

@@ -16,9 +16,12 @@ Partial Public Class PERPAY
                     Dim myLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim myArr(0 To System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim myPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(myLen)
-                    System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myPtr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(myPtr, myArr, 0, myLen)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(myPtr)
+                    Try
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myPtr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(myPtr, myArr, 0, myLen)
+                    Finally
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(myPtr)
+                    End Try
                     Return ByteArrayToString(myArr)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>" & mstrModQsnType & " and structure>" & "TXSIT05" & ".  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
@@ -29,7 +32,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim myLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim myPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+                    Dim myPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
                     Dim myObj = System.Runtime.InteropServices.Marshal.PtrToStructure(myPtr, Me.GetType)
                     Dim myReturn As HPStruct = CType(myObj, HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(myPtr)

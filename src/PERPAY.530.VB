@@ -198,9 +198,12 @@ Partial Public Class PERPAY
                     ' NOTE:  SizeOf func is FAR more efficient than using Len func for non-strings.
                     Dim ByteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pTeltaNorRecord As System.IntPtr = Marshal.AllocHGlobal(ArraySize)
-                    Marshal.StructureToPtr(Me, pTeltaNorRecord, True)
-                    Marshal.Copy(pTeltaNorRecord, ByteArray, 0, ArraySize)
-                    Marshal.FreeHGlobal(pTeltaNorRecord)
+                    Try
+                        Marshal.StructureToPtr(Me, pTeltaNorRecord, True)
+                        Marshal.Copy(pTeltaNorRecord, ByteArray, 0, ArraySize)
+                    Finally
+                        Marshal.FreeHGlobal(pTeltaNorRecord)
+                    End Try
                     Return ByteArrayToString(ByteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY" &
@@ -220,7 +223,7 @@ Partial Public Class PERPAY
                 ' finally copy this block of memory into a structure.
                 Try
                     Dim ArraySize As Integer = Marshal.SizeOf(Me)
-                    Dim pTeltaNorRecord As System.IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim pTeltaNorRecord As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ArraySize)))
                     Dim S As HPStruct = DirectCast(Marshal.PtrToStructure(pTeltaNorRecord, [GetType]()), HPStruct)
                     Marshal.FreeHGlobal(pTeltaNorRecord)
                     Return S

@@ -140,9 +140,12 @@ Partial Public Class PERPAY
 
                     Dim pHPInt As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(iStructSize)
 
-                    Runtime.InteropServices.Marshal.StructureToPtr(Me, pHPInt, True)
-                    Runtime.InteropServices.Marshal.Copy(pHPInt, aryHP, 0, iStructSize)
-                    Runtime.InteropServices.Marshal.FreeHGlobal(pHPInt)
+                    Try
+                        Runtime.InteropServices.Marshal.StructureToPtr(Me, pHPInt, True)
+                        Runtime.InteropServices.Marshal.Copy(pHPInt, aryHP, 0, iStructSize)
+                    Finally
+                        Runtime.InteropServices.Marshal.FreeHGlobal(pHPInt)
+                    End Try
 
                     Return ByteArrayToString(aryHP)
                 Catch ex As Exception
@@ -161,7 +164,7 @@ Partial Public Class PERPAY
                     If Str IsNot Nothing AndAlso Str.Length < iStructSize Then
                         Str = Str.PadRight(iStructSize)
                     End If
-                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(Str)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(Str Is Nothing, Str, Str.PadRight(iStructSize)))
                     Dim tmpHP As W2REC10.HPStruct = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return tmpHP

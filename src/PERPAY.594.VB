@@ -23,13 +23,16 @@ Partial Public Class PERPAY
 					oMemPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
 
 					'copy structure to memory
-					System.Runtime.InteropServices.Marshal.StructureToPtr(Me, oMemPtr, True)
+					Try
+						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, oMemPtr, True)
 
-					'copy memory to array
-					System.Runtime.InteropServices.Marshal.Copy(oMemPtr, aryStuff, 0, iSize)
+						'copy memory to array
+						System.Runtime.InteropServices.Marshal.Copy(oMemPtr, aryStuff, 0, iSize)
 
-					'free memory
-					System.Runtime.InteropServices.Marshal.FreeHGlobal(oMemPtr)
+						'free memory
+					Finally
+						System.Runtime.InteropServices.Marshal.FreeHGlobal(oMemPtr)
+					End Try
 
 					'convert the array as a string
 					Return ByteArrayToString(aryStuff)
@@ -55,7 +58,7 @@ Partial Public Class PERPAY
 					iSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
 					'allocate memory
-					oMemPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
+					oMemPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
 
 					'return structure from pointer
 					oResult = System.Runtime.InteropServices.Marshal.PtrToStructure(oMemPtr, Me.GetType())

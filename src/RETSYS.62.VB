@@ -29,9 +29,12 @@ Partial Public Class RETSYS
                     Dim size As Int32 = Marshal.SizeOf(Me)
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim iBuffer As IntPtr = Marshal.AllocHGlobal(size)
-                    Marshal.StructureToPtr(Me, iBuffer, True)
-                    Marshal.Copy(iBuffer, byteArray, 0, size)
-                    Marshal.FreeHGlobal(iBuffer)
+                    Try
+                        Marshal.StructureToPtr(Me, iBuffer, True)
+                        Marshal.Copy(iBuffer, byteArray, 0, size)
+                    Finally
+                        Marshal.FreeHGlobal(iBuffer)
+                    End Try
                     AsString = ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString." & _
@@ -49,7 +52,7 @@ Partial Public Class RETSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Int32 = Marshal.SizeOf(Me)
-                    Dim iBuffer As IntPtr = Marshal.StringToHGlobalAnsi(str)
+                    Dim iBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = _
                                   Marshal.PtrToStructure(iBuffer, Me.GetType())
                     Dim box As QDBIStruct = If(obj Is Nothing, Nothing, _

@@ -94,11 +94,14 @@ Partial Public Class STRSYS
                     Dim iLen As Integer = Marshal.SizeOf(Me)
                     Dim arrBy(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrMem As IntPtr = Marshal.AllocHGlobal(iLen)
-                    Marshal.StructureToPtr(Me, ptrMem, True)
+                    Try
+                        Marshal.StructureToPtr(Me, ptrMem, True)
 
-                    Marshal.Copy(ptrMem, arrBy, 0, iLen)
+                        Marshal.Copy(ptrMem, arrBy, 0, iLen)
 
-                    Marshal.FreeHGlobal(ptrMem)
+                    Finally
+                        Marshal.FreeHGlobal(ptrMem)
+                    End Try
                     Return ByteArrayToString(arrBy)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  " & _
@@ -117,7 +120,7 @@ Partial Public Class STRSYS
                 Try
                     Dim iLen As Integer = Marshal.SizeOf(Me)
                     Dim ptrMem As IntPtr = _
-                        Marshal.StringToHGlobalAnsi(str)
+                        Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
 
                     Dim result As Object = _
                         Marshal.PtrToStructure(ptrMem, Me.GetType)

@@ -19,7 +19,7 @@ Partial Public Class STRSYS
 		Public Function FromString(str As String, DataFormatString As String) As STORES_RECEIPT
 			Try
 				Dim rRecord As STORES_RECEIPT = New STORES_RECEIPT(Nothing)
-				Select Case UCase(DataFormatString) 
+				Select Case Trim(UCase(DataFormatString)) 
 					Case "QDBI"
 						' sQDBIInt is one buffer shared by every STORES_RECEIPT, so each parse
 						' overwrites it and its fields must be copied out before another parse
