@@ -234,8 +234,8 @@ Partial Public Class BDEVOL
             End Function
 
             ''' <summary>
-            ''' Expects str to hold one full record of at least 393 characters. PtrToStructure reads
-            ''' exactly that many bytes from the converted buffer.
+            ''' A str shorter than the 393-character record is first padded with spaces to that
+            ''' length. PtrToStructure reads exactly that many bytes from the converted buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -331,8 +331,9 @@ Partial Public Class BDEVOL
         End Sub
 
         ''' <summary>
-        ''' Returns the byte length of one record. Only the exact text "QDBI" selects the 393-byte
-        ''' layout; any other value, including Nothing, selects the HPStruct layout.
+        ''' Returns the byte length of one record. The name is trimmed and upper-cased first, so
+        ''' "QDBI" in any case selects the 393-byte layout; any other value, including Nothing,
+        ''' selects the HPStruct layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -53,9 +53,9 @@ Partial Public Class BDEVOL
       End Function
 
       ''' <summary>
-      ''' The ANSI copy of str is read for Marshal.SizeOf bytes, so str is expected to hold at
-      ''' least 54 characters, one per byte. The fields are filled in declaration order from the
-      ''' start of the string.
+      ''' The ANSI copy of str is read for Marshal.SizeOf bytes, so a str shorter than 54
+      ''' characters is first padded with spaces to that length, one byte per character. The
+      ''' fields are filled in declaration order from the start of the string.
       ''' </summary>
       Friend Function FromString(ByVal str As String) As HPStruct
         Try
@@ -140,8 +140,8 @@ Partial Public Class BDEVOL
       End Function
 
       ''' <summary>
-      ''' The ANSI copy of str is read for 65 bytes, so str is expected to hold at least 65
-      ''' characters laid out in QDBI field order.
+      ''' The ANSI copy of str is read for 65 bytes, so str is expected in QDBI field order, and a
+      ''' shorter str is first padded with spaces to 65 characters.
       ''' </summary>
       Friend Function FromString(ByVal str As String) As QDBIStruct
         Try

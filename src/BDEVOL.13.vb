@@ -69,9 +69,9 @@ Partial Public Class BDEVOL
             End Function
 
             ''' <summary>
-            ''' The text must hold the fields in declaration order, one character per byte, covering
-            ''' at least the full layout length. The structure is read straight from the converted
-            ''' buffer.
+            ''' The text must hold the fields in declaration order, one character per byte. A
+            ''' shorter text is first padded with spaces to the full layout length. The structure is
+            ''' read straight from the converted buffer.
             ''' </summary>
             Friend Function FromString(str As String) As HPStruct
                 Try
@@ -279,8 +279,8 @@ Partial Public Class BDEVOL
         End Sub
 
         ''' <summary>
-        ''' Any value other than exactly "QDBI", including Nothing or an empty string, reports the
-        ''' legacy layout size.
+        ''' The value is trimmed and upper-cased first, so "qdbi" also reports the QDBI size. Any
+        ''' other value, including Nothing or an empty string, reports the legacy layout size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

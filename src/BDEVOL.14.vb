@@ -328,8 +328,8 @@ Partial Public Class BDEVOL
                     Dim TempStruct As New HPStruct
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes in unmanaged memory.
-                    ' PtrToStructure then reads the whole layout from that buffer, so str must
-                    ' hold at least a full record.
+                    ' PtrToStructure then reads the whole layout from that buffer, so a shorter str
+                    ' is first padded with spaces to a full record.
                     Dim ptrTemp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     TempStruct = CType(Marshal.PtrToStructure(ptrTemp, Me.GetType), HPStruct)
                     ' The parsed structure is managed data, so the ANSI buffer can be freed

@@ -20,15 +20,15 @@ Partial Public Class BDEVOL
 				'''	what would be parsed by this structure.
 				''' </summary>
 				''' <param name="str">The string containing the fixed width data within.</param>
-				''' <remarks>This function assumes that string passed in will be at least as many characters as will be parsed out.  
+				''' <remarks>A string shorter than the structure is first padded with spaces to its full length.  
 				'''	If this string doesn't get parsed well, check the passed in string length.</remarks>
 				Friend Function FromString(ByVal str As String) As QDBIStruct
 					Try
                            Dim mySize As Integer = Marshal.SizeOf(Me)
                            ' StringToHGlobalAnsi copies the string into unmanaged memory as one
                            ' ANSI byte per character, so the structure is read from those bytes
-                           ' rather than from the managed string. The string must hold at least
-                           ' as many characters as the structure's marshaled size.
+                           ' rather than from the managed string. A shorter string is first
+                           ' padded with spaces to the structure's marshaled size.
                            Dim myPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                            Dim myObject As QDBIStruct = CType(Marshal.PtrToStructure(myPointer, Me.GetType), QDBIStruct)
                            ' The buffer is freed only after PtrToStructure has copied the fields

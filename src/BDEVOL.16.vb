@@ -196,7 +196,7 @@ Partial Public Class BDEVOL
                     Dim t As HPStruct
                     Dim iLen As Integer = Marshal.SizeOf(Me)
                     ' Each character becomes one ANSI code-page byte before the layout is read, so
-                    ' the input should hold one character per record byte.
+                    ' shorter input is first padded with spaces to one character per record byte.
                     Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim obj As Object
                     ' PtrToStructure reads Marshal.SizeOf bytes: 108 for HP, 123 for QDBI. Shorter

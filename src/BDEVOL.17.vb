@@ -415,7 +415,8 @@ Partial Public Class BDEVOL
                     intSize = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi makes an ANSI copy of str, one byte per character.
                     ' PtrToStructure then splits that copy into the fixed-width fields in
-                    ' declaration order, so str is expected to hold one whole record.
+                    ' declaration order, so a shorter str is first padded with spaces to one
+                    ' whole record.
                     intptrStruct = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     FromString = CType(Marshal.PtrToStructure(intptrStruct, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(intptrStruct)

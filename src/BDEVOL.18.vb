@@ -39,8 +39,8 @@ Partial Public Class BDEVOL
             End Function
 
             ''' <summary>
-            ''' Builds a new record from flat text and leaves this instance unchanged. The text must
-            ''' hold at least the layout size in characters, since PtrToStructure reads that many
+            ''' Builds a new record from flat text and leaves this instance unchanged. Shorter text
+            ''' is first padded with spaces to the layout size, since PtrToStructure reads that many
             ''' bytes from the buffer.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
@@ -213,8 +213,9 @@ Partial Public Class BDEVOL
         End Sub
 
         ''' <summary>
-        ''' The comparison is exact and case-sensitive: only "QDBI" selects that layout, and any
-        ''' other value, including Nothing or an empty string, gives the HP layout size.
+        ''' The name is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects that
+        ''' layout, and any other value, including Nothing or an empty string, gives the HP
+        ''' layout size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -105,7 +105,7 @@ Partial Public Class BDEVOL
                     Dim o As Object
                     ' PtrToStructure reads Marshal.SizeOf bytes from the ANSI copy. For this
                     ' layout that is 24: 8 + 4×4, one byte per Char under the default Ansi char
-                    ' set. So str must carry at least 24 characters, laid out in field order.
+                    ' set. A shorter str is first padded with spaces to 24 characters.
                     o = Marshal.PtrToStructure(StringIntPtr, Me.GetType)
 
                     FromString = CType(o, BDEVOL.M_ODOMETER.HPStruct)
@@ -191,8 +191,8 @@ Partial Public Class BDEVOL
                     Dim StringIntPtr As IntPtr 'This is actually a "C" type char* (ptr to array of c chars, i.e., a zero ending string)
                     StringIntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim o As Object
-                    ' The same read applies to this layout: five 8-byte fields make 40 bytes, so
-                    ' str must carry at least 40 characters in field order.
+                    ' The same read applies to this layout: five 8-byte fields make 40 bytes, so a
+                    ' shorter str is first padded with spaces to 40 characters.
                     o = Marshal.PtrToStructure(StringIntPtr, Me.GetType)
 
                     FromString = CType(o, BDEVOL.M_ODOMETER.QDBIStruct)

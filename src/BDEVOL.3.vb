@@ -86,8 +86,8 @@ Partial Public Class BDEVOL
       End Function
 
       ''' <summary>
-      ''' str is expected to hold at least one full record, because PtrToStructure reads a whole
-      ''' structure from the ANSI copy of the string.
+      ''' A str shorter than one full record is first padded with spaces to the record length,
+      ''' because PtrToStructure reads a whole structure from the ANSI copy of the string.
       ''' </summary>
       Friend Function FromString(ByVal str As String) As HPStruct
 

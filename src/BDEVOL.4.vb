@@ -216,9 +216,9 @@ Partial Public Class BDEVOL
 #Region "Fuctions"
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim returnValue As Integer
-            ' The format is matched exactly here, while AsString and FromString trim and
-            ' upper-case it first. A value such as "qdbi" gets the HP size here but the QDBI
-            ' layout there. Any value other than "QDBI" selects the HP layout.
+            ' The format is trimmed and upper-cased first, as AsString and FromString do, so
+            ' a value such as "qdbi" gets the QDBI size here as well as the QDBI layout
+            ' there. Any value other than "QDBI" selects the HP layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     returnValue = Marshal.SizeOf(sQDBIInt)

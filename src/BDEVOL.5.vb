@@ -40,8 +40,8 @@ Partial Public Class BDEVOL
                 Try
                     Marshal.SizeOf(Me)
                     ' The string is copied as ANSI text, one byte per char, and PtrToStructure
-                    ' then reads a full record from that buffer. The caller is expected to pass at
-                    ' least the record length.
+                    ' then reads a full record from that buffer. A shorter string is first padded
+                    ' with spaces to the record length.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     ' PtrToStructure returns a managed copy, so the unmanaged buffer can be

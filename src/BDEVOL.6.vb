@@ -37,8 +37,9 @@ Partial Public Class BDEVOL
                    ' Converted with the system ANSI code page, one byte per character, matching
                    ' how Chr maps bytes in ByteArrayToString.
                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
-                   ' Reads Marshal.SizeOf(Me) bytes from the start of the converted text, so str
-                   ' is expected to hold at least one full record.
+                   ' Reads Marshal.SizeOf(Me) bytes from the start of the converted text, which
+                   ' holds at least one full record because a shorter str was padded with spaces
+                   ' above.
                    Dim hpret As HPStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                    Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                    Return hpret
@@ -193,8 +194,8 @@ Partial Public Class BDEVOL
        ''' Returns the marshalled width of one record, which FromString expects its input to cover.
        ''' </summary>
        Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-           ' Only the exact text "QDBI" selects that layout; any other value, including Nothing
-           ' or an empty string, gets the HP size.
+           ' The name is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects that
+           ' layout; any other value, including Nothing or an empty string, gets the HP size.
            If Trim(UCase(DataFormatString)) = "QDBI" Then
                Try
                    Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

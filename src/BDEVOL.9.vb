@@ -155,9 +155,9 @@ Partial Public Class BDEVOL
             End Function
 
             ''' <summary>
-            ''' Returns a new record built from the string and leaves this instance unchanged. The
-            ''' string should hold the full record length, because PtrToStructure always reads the
-            ''' whole marshalled size from the buffer.
+            ''' Returns a new record built from the string and leaves this instance unchanged. A
+            ''' shorter string is first padded with spaces to the full record length, because
+            ''' PtrToStructure always reads the whole marshalled size from the buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

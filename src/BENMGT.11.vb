@@ -279,7 +279,8 @@ Partial Public Class BENMGT
             End Function
 
             ''' <summary>
-            ''' str must hold at least a full record, 160 ANSI characters, in field order.
+            ''' str holds the fields in order; a shorter str is first padded with spaces to a full
+            ''' record, 160 ANSI characters.
             ''' PtrToStructure reads that many bytes from the start of the converted string. Any
             ''' characters beyond that are ignored.
             ''' </summary>

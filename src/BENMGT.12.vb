@@ -121,8 +121,8 @@ Partial Public Class BENMGT
 
             ''' <summary>
             ''' Returns a new structure and leaves Me unchanged, so callers must assign the result.
-            ''' str should hold at least one full record, because PtrToStructure reads SizeOf bytes
-            ''' from the copy.
+            ''' A shorter str is first padded with spaces to one full record, because
+            ''' PtrToStructure reads SizeOf bytes from the copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

@@ -35,7 +35,8 @@ Partial Public Class BENMGT
                         Marshal.StructureToPtr(Me, p, True)
                         Marshal.Copy(p, databuffer, 0, hpsSize)
                     Finally
-                        ' Freed only after Marshal.Copy has taken the bytes into the managed buffer.
+                        ' Freed after Marshal.Copy has taken the bytes into the managed buffer, and
+                        ' also when StructureToPtr or Copy throws.
                         Marshal.FreeHGlobal(p)
                     End Try
                     Return ByteArrayToString(databuffer)
@@ -224,8 +225,8 @@ Partial Public Class BENMGT
         Private Shared sHPInt As New HPStruct
         Private Shared sQDBIInt As New QDBIStruct
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact string "QDBI" selects this layout; any other value, including Nothing
-            ' or an empty string, returns the HP size.
+            ' The name is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects this
+            ' layout; any other value, including Nothing or an empty string, returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

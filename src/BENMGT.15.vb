@@ -237,9 +237,9 @@ Partial Public Class BENMGT
                 Try
                     Dim MyBytesize As System.Int32 = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' PtrToStructure reads the full record size from this buffer whatever the
-                    ' length of str, so str must hold at least one whole record, 104 characters
-                    ' for this layout. Each character becomes one byte in the system ANSI code
-                    ' page.
+                    ' length of str, so a shorter str is first padded with spaces to one whole
+                    ' record, 104 characters for this layout. Each character becomes one byte in
+                    ' the system ANSI code page.
                     Dim strPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     Dim workstruct As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(strPtr, Me.GetType), HPStruct)
                     ' The char arrays in workstruct are managed copies made by PtrToStructure, so

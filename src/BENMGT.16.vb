@@ -234,8 +234,9 @@ Partial Public Class BENMGT
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Only the exact, case-sensitive value "QDBI" selects the QDBI layout. Every other value,
-        ''' including Nothing or an empty string, returns the HP layout size.
+        ''' The value is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the QDBI
+        ''' layout. Every other value, including Nothing or an empty string, returns the HP layout
+        ''' size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

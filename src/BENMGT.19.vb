@@ -41,8 +41,8 @@ Partial Public Class BENMGT
                     ' The result is discarded. The call only throws early if the type cannot be
                     ' marshaled.
                     Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the full structure size from this block, so the input
-                    ' must be at least that many ANSI characters.
+                    ' PtrToStructure reads the full structure size from this block, so a shorter
+                    ' input is first padded with spaces to that many ANSI characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -134,8 +134,8 @@ Partial Public Class BENMGT
         Private Shared sHPInt As HPStruct
         Private Shared sQDBIInt As QDBIStruct
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only an exact, case-sensitive "QDBI" selects that layout. Any other value, including
-            ' Nothing, returns the HP size.
+            ' The value is trimmed and upper-cased first, so "qdbi" also selects that layout. Any
+            ' other value, including Nothing, returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

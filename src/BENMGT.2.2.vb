@@ -43,9 +43,9 @@ Partial Public Class BENMGT
         Private Shared sQDBIInt As QDBIStruct
 
         ''' <summary>
-        ''' Compares DataFormatString exactly, unlike AsString and FromString, which trim and
-        ''' upper-case it. "qdbi" or " QDBI" returns the HP size here. Any other value, including
-        ''' Nothing, selects the HP size.
+        ''' Trims and upper-cases DataFormatString before comparing, as AsString and FromString do,
+        ''' so "qdbi" or " QDBI" returns the QDBI size here. Any other value, including Nothing,
+        ''' selects the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -37,7 +37,8 @@ Partial Public Class BENMGT
                     Dim structureByteSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character in the system ANSI
                     ' code page plus a terminating null; PtrToStructure then reads SizeOf(Me)
-                    ' bytes, so str must hold at least that many characters.
+                    ' bytes, so a shorter str is first padded with spaces to that many
+                    ' characters.
                     Dim buffer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structureByteSize)))
                     Dim retStruct As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
@@ -169,8 +170,8 @@ Partial Public Class BENMGT
 
         End Sub
         ''' <summary>
-        ''' Matches "QDBI" exactly, with no trimming or case folding, unlike AsString and
-        ''' FromString; "qdbi" here returns the HP size while they would use the QDBI layout.
+        ''' Trims and upper-cases the name before matching "QDBI", as AsString and FromString
+        ''' do, so "qdbi" here returns the QDBI size, matching the layout they use.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -317,8 +317,8 @@ Partial Public Class BENMGT
                         ' released before the string is built.
                         Marshal.Copy(buffer, byteArray, 0, tSize)
                     Finally
-                        ' The buffer is freed only after the copy, because byteArray is the only copy
-                        ' of the record bytes.
+                        ' The Finally frees the buffer after the copy, because byteArray is the only
+                        ' copy of the record bytes, and also when StructureToPtr or Copy throws.
                         Marshal.FreeHGlobal(buffer)
                     End Try
                     ' Each byte becomes one char through Chr, so the line length equals the
@@ -463,8 +463,9 @@ Partial Public Class BENMGT
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' mInt is set in whichever branch runs, and each branch throws on failure.
             Dim mInt As Integer
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing or an empty string, selects the HP layout.
+            ' The name is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the
+            ' QDBI layout. Any other value, including Nothing or an empty string, selects the
+            ' HP layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf reports the unmanaged marshaled size, which is the record

@@ -219,8 +219,8 @@ Partial Public Class BENMGT
                     Dim intStructLen As Integer
                     intStructLen = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI bytes with a terminating zero. PtrToStructure
-                    ' reads the full record length from that copy, so str should hold at least 54
-                    ' characters.
+                    ' reads the full record length from that copy, so a shorter str is first padded
+                    ' with spaces to 54 characters.
                     Dim structBlockPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructLen)))
                     FromString = CType(Marshal.PtrToStructure(structBlockPtr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(structBlockPtr)
@@ -321,8 +321,8 @@ Partial Public Class BENMGT
                 Try
                     Dim intStructLen As Integer
                     intStructLen = Marshal.SizeOf(Me)
-                    ' As in the HP layout, str should hold at least 67 characters, the QDBI record
-                    ' length.
+                    ' As in the HP layout, a shorter str is first padded with spaces to 67
+                    ' characters, the QDBI record length.
                     Dim structBlockPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructLen)))
                     FromString = CType(Marshal.PtrToStructure(structBlockPtr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(structBlockPtr)
@@ -418,8 +418,8 @@ Partial Public Class BENMGT
 #Region "Private type functions"
         'public MasterfileRetrieverInterface functions
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike M_BEN_STATUS, this compares the name exactly, with no trim or case change.
-            ' "qdbi" or " QDBI" therefore returns the HP size.
+            ' Like M_BEN_STATUS, this trims and upper-cases the name before comparing it.
+            ' "qdbi" or " QDBI" therefore returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then ' QDBI String
                 Try
                     ' This is the byte length of one QDBI-format record, matching the length of
@@ -431,8 +431,8 @@ Partial Public Class BENMGT
                 End Try
             Else ' If DataFormatString = "QDBI" Then ' QDBI String
                 Try
-                    ' Any name other than exactly "QDBI", including Nothing, returns the HP record
-                    ' length.
+                    ' Any name other than "QDBI" once trimmed and upper-cased, including Nothing,
+                    ' returns the HP record length.
                     Return Marshal.SizeOf(sHPInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeMPE.  Class>BENMGT and structure>M_DEPENDENT_CODE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -213,8 +213,8 @@ Partial Public Class BENMGT
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The input is converted to ANSI bytes and the struct is read from the start
-                    ' of that buffer. str must hold at least the 104 record characters, and any
-                    ' characters past the record size are not read.
+                    ' of that buffer. A shorter str is first padded with spaces to the 104
+                    ' record characters, and any characters past the record size are not read.
                     Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As HPStruct = CType(Marshal.PtrToStructure(buffer, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(buffer)

@@ -306,9 +306,9 @@ Partial Public Class BENMGT
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim stractualsize As Integer = Marshal.SizeOf(Me)
-                    ' The input must be at least as long as the layout (106 or 75 characters),
-                    ' since PtrToStructure reads the full layout size from this buffer; each
-                    ' character becomes one ANSI byte.
+                    ' Shorter input is first padded with spaces to the layout size (106 or 75
+                    ' characters), since PtrToStructure reads the full layout size from this
+                    ' buffer; each character becomes one ANSI byte.
                     Dim myIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(stractualsize)))
                     Dim returnstruct As HPStruct = CType(Marshal.PtrToStructure(myIntPtr, Me.GetType()), HPStruct)
                     ' PtrToStructure has already copied the arrays into managed memory, so the

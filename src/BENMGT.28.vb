@@ -125,8 +125,8 @@ Partial Public Class BENMGT
                 Try
                     Dim length As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The ANSI copy is one byte per character plus a trailing zero. PtrToStructure
-                    ' then reads exactly SizeOf(Me) bytes, so str must hold a full 234-character
-                    ' record. Anything past that length is ignored.
+                    ' then reads exactly SizeOf(Me) bytes, so a shorter str is first padded with
+                    ' spaces to the full 234-character record. Anything past that length is ignored.
                     Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
                     ' Me.GetType() only supplies the layout. Every field of the result comes from
                     ' the buffer, not from Me.

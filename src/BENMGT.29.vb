@@ -79,8 +79,8 @@ Partial Public Class BENMGT
                 Try
                     Dim iLen As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminator, and
-                    ' PtrToStructure then reads a full record from that memory. So str is
-                    ' expected to carry at least the full record length.
+                    ' PtrToStructure then reads a full record from that memory. So a shorter str
+                    ' is first padded with spaces to the full record length.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim retStruct As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
@@ -163,9 +163,9 @@ Partial Public Class BENMGT
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike AsString and FromString, this compares the format without trimming or
-            ' upper-casing. So "qdbi" or " QDBI" gets the HP size here, while those methods
-            ' would use the QDBI layout.
+            ' As in AsString and FromString, this trims and upper-cases the format before
+            ' comparing. So "qdbi" or " QDBI" gets the QDBI size here, matching the layout
+            ' those methods would use.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

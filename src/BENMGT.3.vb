@@ -80,9 +80,9 @@ Partial Public Class BENMGT
 
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 ' str is converted to ANSI bytes in the current code page, and PtrToStructure then
-                ' reads Marshal.SizeOf(Me) bytes from them, so the string is expected to hold a
-                ' full record of that length. The result is a new structure, and Me is left as it
-                ' was.
+                ' reads Marshal.SizeOf(Me) bytes from them, so a shorter string is first padded
+                ' with spaces to a full record of that length. The result is a new structure, and
+                ' Me is left as it was.
                 Try
                     'Obtain the size of this structure
                     Dim lSize As Integer = Marshal.SizeOf(Me)

@@ -28,9 +28,9 @@ Partial Public Class BENMGT
             ''' <returns></returns>
             ''' <remarks></remarks>
             Friend Function FromString(ByVal str As String) As HPStruct
-                ' Marshalling copies the string as single-byte ANSI text, and PtrToStructure
-                ' then reads a full record from that buffer, so the string must be at least
-                ' the record length.
+                ' Marshalling copies the string as single-byte ANSI text, and PtrToStructure then
+                ' reads a full record from that buffer, so a shorter string is first padded with
+                ' spaces to the record length.
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim i As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
@@ -328,8 +328,9 @@ Partial Public Class BENMGT
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact string "QDBI" selects the database layout. Every other value,
-            ' including an empty string or Nothing, returns the host layout size.
+            ' The name is trimmed and upper-cased first, as in AsString and FromString, so "qdbi"
+            ' also selects the database layout. Every other value, including an empty string or
+            ' Nothing, returns the host layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf gives the unmanaged size of the layout, which counts one

@@ -238,9 +238,9 @@ Partial Public Class BENMGT
                     Dim ptr As IntPtr
                     ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As New M_PLAN_CODE.HPStruct
-                    ' PtrToStructure reads the full layout width from the copied buffer, so str is
-                    ' expected to hold at least 304 characters. StringToHGlobalAnsi writes one
-                    ' byte per character plus a terminating zero.
+                    ' PtrToStructure reads the full layout width from the copied buffer, so a shorter
+                    ' str is first padded with spaces to 304 characters. StringToHGlobalAnsi
+                    ' writes one byte per character plus a terminating zero.
                     result = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return result
@@ -373,8 +373,8 @@ Partial Public Class BENMGT
                     Dim ptr As IntPtr
                     ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As New M_PLAN_CODE.QDBIStruct
-                    ' Same precondition as the HP layout: str is expected to hold at least 282
-                    ' characters. PtrToStructure reads that many bytes from a buffer sized by str.
+                    ' As in the HP layout, a shorter str is first padded with spaces to 282
+                    ' characters. PtrToStructure reads that many bytes from the padded buffer.
                     result = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return result

@@ -193,8 +193,9 @@ Partial Public Class BENMGT
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing or an empty string, returns the HP size.
+            ' The text is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects
+            ' the QDBI layout. Any other value, including Nothing or an empty string,
+            ' returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -155,8 +155,8 @@ Partial Public Structure D_DEPENDENTS : Implements IMasterfileRetriever
 
 				Dim strLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 				' StringToHGlobalAnsi copies only str's length plus a terminator, while
-				' PtrToStructure reads Marshal.SizeOf(Me) bytes, so str must hold at least the
-				' full record: 172 characters for this layout.
+				' PtrToStructure reads Marshal.SizeOf(Me) bytes, so a shorter str is first
+				' padded with spaces to the full record: 172 characters for this layout.
 				Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strLen)))
 
 				Dim sTemp As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
@@ -262,8 +262,8 @@ Partial Public Structure D_DEPENDENTS : Implements IMasterfileRetriever
 
 				Dim strLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 				' StringToHGlobalAnsi copies only str's length plus a terminator, while
-				' PtrToStructure reads Marshal.SizeOf(Me) bytes, so str must hold at least the
-				' full record: 145 characters for this layout.
+				' PtrToStructure reads Marshal.SizeOf(Me) bytes, so a shorter str is first
+				' padded with spaces to the full record: 145 characters for this layout.
 				Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strLen)))
 
 				Dim sTemp As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)

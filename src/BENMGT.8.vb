@@ -232,11 +232,11 @@ Partial Public Class BENMGT
 
                     iSize = Marshal.SizeOf([GetType]())
 
-                    ' The string must hold the full 112-byte HP layout. PtrToStructure copies
-                    ' Marshal.SizeOf bytes from this buffer, and StringToHGlobalAnsi allocates
-                    ' only the string length plus a terminator. Fields read with COMP3ToVar and
-                    ' COMPToVar arrive here as characters, so each character must map to one byte
-                    ' in the ANSI code page.
+                    ' A shorter string is first padded with spaces to the full 112-byte HP
+                    ' layout, because PtrToStructure copies Marshal.SizeOf bytes from this buffer
+                    ' and StringToHGlobalAnsi allocates only the string length plus a terminator.
+                    ' Fields read with COMP3ToVar and COMPToVar arrive here as characters, so
+                    ' each character must map to one byte in the ANSI code page.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 
                     Dim output As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
@@ -405,7 +405,8 @@ Partial Public Class BENMGT
 
                     iSize = Marshal.SizeOf([GetType]())
 
-                    ' Same rule as the HP layout, with at least 111 characters needed.
+                    ' Same rule as the HP layout: a shorter string is padded with spaces to 111
+                    ' characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 
                     Dim output As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)

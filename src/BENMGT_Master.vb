@@ -24,9 +24,8 @@ Partial Public Class BENMGT
         ''' size of the shared layout struct, which does not need to hold data.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike the conversions, which trim and upper-case the format name, this compares the
-            ' text as given. Only an exact "QDBI" selects the QDBI size, so "qdbi" returns the HP
-            ' size.
+            ' Like the conversions, this trims and upper-cases the format name before comparing,
+            ' so "qdbi" or " QDBI" also selects the QDBI size. Any other name returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

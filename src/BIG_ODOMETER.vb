@@ -34,8 +34,8 @@ Partial Public Class GLDSYS
 		End Sub
 		'New object required for mastefile dictionary in TELTANORDatabaseserver.
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			' This is an exact, case-sensitive match; any other value, including "qdbi", returns
-			' the HP size.
+			' The format is trimmed and upper-cased first, so "qdbi" also matches; any other value,
+			' including Nothing, returns the HP size.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -45,8 +45,8 @@ Partial Public Class GLDSYS
         End Sub
         '
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The match is exact and case-sensitive. "qdbi", an empty string or Nothing all fall
-            ' through to the HP layout size.
+            ' The name is trimmed and upper-cased first, so "qdbi" also matches. An empty string
+            ' or Nothing falls through to the HP layout size.
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

@@ -29,7 +29,7 @@ Partial Public Class GLDSYS
         ''' Returns the record width in bytes for the given database format.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Exact, case-sensitive match. Any other value, including Nothing or an empty string,
+            ' Trimmed, upper-cased match. Any other value, including Nothing or an empty string,
             ' falls through to the HP3000 size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

@@ -107,9 +107,9 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Returns a new HPStruct read from the first Marshal.SizeOf(Me) bytes of str after
-            ''' ANSI conversion, and Me is not changed. str should hold at least that many
-            ''' characters. Characters outside the system ANSI code page are replaced during
-            ''' conversion.
+            ''' ANSI conversion, and Me is not changed. A shorter str is first padded with spaces
+            ''' to that many characters. Characters outside the system ANSI code page are replaced
+            ''' during conversion.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -181,8 +181,8 @@ Partial Public Class PERPAY
         Private Shared sQDBIInt As New QDBIStruct
 
         ''' <summary>
-        ''' This test is exact. "qdbi" or " QDBI" falls to the MPE size, while AsString and
-        ''' FromString trim and uppercase before comparing.
+        ''' Like AsString and FromString, this test trims and uppercases before comparing, so
+        ''' "qdbi" or " QDBI" gets the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -96,7 +96,8 @@ Partial Public Class GLDSYS
             End Function
             ''' <summary>
             ''' Reads the first record-length bytes of the ANSI form of str into a new structure.
-            ''' str should hold at least a full record, for example 95 characters for this layout.
+            ''' A shorter str is first padded with spaces to a full record, for example 95
+            ''' characters for this layout.
             ''' Me is not changed; the parsed copy is returned.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct

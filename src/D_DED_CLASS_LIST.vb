@@ -60,8 +60,9 @@ Partial Public Class BENMGT
 #Region "D_DED_CLASS_LIST - Get the size of this structure (basically the len function in VB)"
 
 		''' <summary>
-		''' Returns the byte length of one record. Any value other than exactly "QDBI", including
-		''' Nothing, gives the HP size, which is 2+4+2+2+4+4+4 = 22 bytes at one byte per Char.
+		''' Returns the byte length of one record. The name is trimmed and upper-cased first; any
+		''' value other than "QDBI", including Nothing, gives the HP size, which is 2+4+2+2+4+4+4 =
+		''' 22 bytes at one byte per Char.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
@@ -329,8 +330,8 @@ Partial Public Class BENMGT
 			End Function
 
 			''' <summary>
-			''' str is read as ANSI bytes, and 22 bytes of it form the returned structure, so it is
-			''' expected to hold a full HP record.
+			''' str is read as ANSI bytes, and 22 bytes of it form the returned structure, so a
+			''' shorter str is first padded with spaces to a full HP record.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As HPStruct
 				Try

@@ -14,8 +14,9 @@ Partial Public Class ECOMRC
         Private Shared sQDBIInt As D_ECOM_SUP_XREF.QDBIStruct = New D_ECOM_SUP_XREF.QDBIStruct
 
         ''' <summary>
-        ''' Only the exact string "QDBI" selects the QDBI layout. Any other value, including Nothing
-        ''' or an empty string, returns the HPStruct size.
+        ''' The name is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the QDBI
+        ''' layout. Any other value, including Nothing or an empty string, returns the HPStruct
+        ''' size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -117,8 +117,9 @@ Partial Public Class FASSET
             End Function
             ''' <summary>
             ''' Parses one fixed-width record into a new QDBIStruct and leaves Me unchanged, so the
-            ''' caller must keep the return value. str must be at least one record long, because
-            ''' PtrToStructure reads a full record from the buffer whatever the string length.
+            ''' caller must keep the return value. A str shorter than one record is first padded
+            ''' with spaces to the record length, because PtrToStructure reads a full record from
+            ''' the buffer.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
                 Try

@@ -82,7 +82,8 @@ Partial Public Class FASSET
         ''' <summary>
         ''' Returns the byte width of one stored record in the named layout, taken from the
         ''' marshaling attributes of that layout, not from the string fields of this structure. Any
-        ''' value other than "QDBI", Nothing included, gets the HPStruct width.
+        ''' value that is not "QDBI" after trimming and upper-casing, Nothing included, gets the
+        ''' HPStruct width.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -157,9 +157,9 @@ Partial Public Structure D_PERS_ID_XREF
 		End Function
 
 		''' <summary>
-		''' Returns a new struct read from str and leaves Me unchanged. str is expected to hold at
-		''' least SizeOf(Me) characters, since PtrToStructure reads that many bytes from the ANSI
-		''' copy.
+		''' Returns a new struct read from str and leaves Me unchanged. A shorter str is first
+		''' padded with spaces to SizeOf(Me) characters, since PtrToStructure reads that many bytes
+		''' from the ANSI copy.
 		''' </summary>
 		Friend Function FromString(ByVal str As String) As D_PERS_ID_XREF.HPStruct
 			Try

@@ -47,7 +47,8 @@ Partial Public Structure D_PERS_RATES
 	End Sub
 
 	''' <summary>
-	''' The test is exact and case-sensitive: "qdbi", " QDBI" and Nothing all return the HP size.
+	''' The name is trimmed and upper-cased first, so "qdbi" and " QDBI" return the QDBI size;
+	''' Nothing returns the HP size.
 	''' </summary>
 	Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 		If Trim(UCase(DataFormatString)) = "QDBI" Then

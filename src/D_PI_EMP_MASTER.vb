@@ -73,8 +73,8 @@ Partial Public Class PERPAY
 
                 Dim tempStruct As HPStruct, TempPtr As IntPtr
 
-                ' PtrToStructure reads the full struct size from the block whatever the string
-                ' length, so str must supply at least that many ANSI bytes.
+                ' PtrToStructure reads the full struct size from the block, so a shorter str is
+                ' first padded with spaces to that many ANSI bytes.
                 Try
 
                     Marshal.SizeOf(Me)
@@ -239,8 +239,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Same as HPStruct.FromString. Here str must supply at least 78 ANSI bytes,
-            ''' because PtrToStructure reads 78 bytes from the block.
+            ''' Same as HPStruct.FromString. Here a shorter str is first padded with spaces to 78
+            ''' ANSI bytes, because PtrToStructure reads 78 bytes from the block.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
 

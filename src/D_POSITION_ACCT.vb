@@ -44,8 +44,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only "QDBI" exactly as given selects the QDBI size. Unlike AsString, this comparison
-        ''' does not trim, so " QDBI" returns the MPE size.
+        ''' The name is trimmed and upper-cased first, as in AsString, so " QDBI" or "qdbi" also
+        ''' selects the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 

@@ -31,8 +31,8 @@ Partial Public Class GLDSYS
 
         '------------------------------------------------------------------------------
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike AsString, this match is case- and space-sensitive. "qdbi", " QDBI" and
-            ' Nothing all return the HP layout size.
+            ' As in AsString, the name is trimmed and upper-cased before the match, so
+            ' "qdbi" and " QDBI" return the QDBI size. Nothing returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(GLDSYS.D_PO_RECEIPT.sQDBIInt)

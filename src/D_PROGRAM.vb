@@ -60,8 +60,8 @@ Partial Public Class SYSCTL
             End Function
             ''' <summary>
             ''' Me only supplies the type; it is not changed, and the parsed record is returned. str
-            ''' is converted to ANSI and should be at least the record length, because
-            ''' PtrToStructure reads the full structure size from that buffer.
+            ''' is converted to ANSI and, if shorter than the record length, first padded with
+            ''' spaces to it, because PtrToStructure reads the full structure size from that buffer.
             ''' </summary>
             Friend Function FromString(str As String) As HPStruct
                 Try
@@ -157,8 +157,8 @@ Partial Public Class SYSCTL
                 End Try
             End Function
             ''' <summary>
-            ''' str should hold at least 82 characters, since the whole QDBI structure is read from
-            ''' the ANSI buffer.
+            ''' A shorter str is first padded with spaces to 82 characters, since the whole QDBI
+            ''' structure is read from the ANSI buffer.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
                 Try

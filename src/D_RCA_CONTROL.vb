@@ -38,8 +38,8 @@ Partial Public Class RETSYS
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Compared as given, without the Trim and UCase used in D_RCA_COMMENT.FromString, so a
-            ' padded name such as "QDBI " gets the HP size.
+            ' Trimmed and upper-cased first, as in D_RCA_COMMENT.FromString, so a padded name
+            ' such as "QDBI " gets the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

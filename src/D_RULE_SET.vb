@@ -26,8 +26,8 @@ Partial Public Class SYSCTL
             Me.ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Only "QDBI" selects the QDBI size. Any other value, Nothing included, returns the HP
-        ''' size.
+        ''' After trimming and upper-casing, only "QDBI" selects the QDBI size. Any other value,
+        ''' Nothing included, returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

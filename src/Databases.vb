@@ -64,8 +64,8 @@ Implements IMasterfileRetriever
                 Dim size As Integer
                 size = Marshal.SizeOf(Me)
                 ' The string is copied as ANSI, one byte per character, and the structure is read
-                ' straight from that buffer, so the input should be at least the full record
-                ' length.
+                ' straight from that buffer, so shorter input is first padded with spaces to the
+                ' full record length.
                 Dim strptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                 Dim s As New QDBIStruct
                 ' Me supplies only the type; a new structure is returned and Me is left unchanged.

@@ -70,8 +70,8 @@ Partial Public Class ECOMRC
             End Function
             ''' <summary>
             ''' Builds a new record from str and leaves Me unchanged. The marshaler reads SizeOf
-            ''' bytes from the ANSI buffer, so str is expected to hold the full record width, one
-            ''' character per byte, as AsString produces it.
+            ''' bytes from the ANSI buffer, so a shorter str is first padded with spaces to the
+            ''' full record width. Each character is one byte, as AsString produces it.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

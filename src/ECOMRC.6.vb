@@ -95,8 +95,8 @@ Partial Public Class ECOMRC
 
 			''' <summary>
 			''' Me supplies only the layout type and is not changed; a new record is returned. The
-			''' string is converted to ANSI, one byte per char, and should hold a full 138-character
-			''' record.
+			''' string is converted to ANSI, one byte per char, and a shorter one is padded with
+			''' spaces to a full 138-character record.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As HPStruct
 				Try
@@ -212,7 +212,8 @@ Partial Public Class ECOMRC
 			End Function
 
 			''' <summary>
-			''' The string should hold a full 141-character record in this layout.
+			''' A shorter string is padded with spaces to a full 141-character record in this
+			''' layout.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As QDBIStruct
 				Try

@@ -244,8 +244,8 @@ Partial Public Class ECOMRC
                 Try
                     Dim strSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi copies str as ANSI bytes plus a terminating zero.
-                    ' PtrToStructure then reads SizeOf bytes from that copy, so str must hold at
-                    ' least a full record of 138 characters.
+                    ' PtrToStructure then reads SizeOf bytes from that copy, so a shorter str is
+                    ' first padded with spaces to the full record of 138 characters.
                     Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strSize)))
                     Dim s = Marshal.PtrToStructure(strPtr, Me.GetType())
                     Dim mfStruct As D_ECOM_USER_XREF.HPStruct = If(s Is Nothing, New D_ECOM_USER_XREF.HPStruct(), DirectCast(s, D_ECOM_USER_XREF.HPStruct))
@@ -404,8 +404,8 @@ Partial Public Class ECOMRC
             Friend Function FromString(ByVal str As String) As D_ECOM_USER_XREF.QDBIStruct
                 Try
                     Dim strSize As Integer = Marshal.SizeOf(Me)
-                    ' Same precondition as the HP reader: str must cover the full 145-byte QDBI
-                    ' record.
+                    ' As in the HP reader, a shorter str is first padded with spaces to the
+                    ' full 145-byte QDBI record.
                     Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strSize)))
                     Dim s = Marshal.PtrToStructure(strPtr, Me.GetType())
                     Dim mfStruct As D_ECOM_USER_XREF.QDBIStruct = If(s Is Nothing, New D_ECOM_USER_XREF.QDBIStruct(), DirectCast(s, D_ECOM_USER_XREF.QDBIStruct))
@@ -498,8 +498,8 @@ Partial Public Class ECOMRC
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 'HP Basic
                 Try
-                    ' Here DataFormatString must equal "QDBI" exactly. Unlike FromString there is
-                    ' no trimming or case folding, so "qdbi" reports the HP size.
+                    ' Here DataFormatString is trimmed and upper-cased before the match, as in
+                    ' FromString, so "qdbi" also reports the QDBI size.
                     Dim i As Integer = Marshal.SizeOf(sQDBIInt)
                     Return i
                 Catch e As Exception
@@ -509,8 +509,8 @@ Partial Public Class ECOMRC
             Else
                 'Classic MPE - Windows
                 Try
-                    ' Any value other than exactly "QDBI", including Nothing or an empty string,
-                    ' gets the HP record size.
+                    ' Any value other than "QDBI" after trimming and upper-casing, including
+                    ' Nothing or an empty string, gets the HP record size.
                     Dim i As Integer = Marshal.SizeOf(sHPInt)
                     Return i
                 Catch e As Exception

@@ -189,8 +189,8 @@ Partial Public Class ECOMRC
 
                 Try
                     Dim myMarshalSize As Integer = Marshal.SizeOf(Me)
-                    ' The string must hold the full 122-character QDBI record, as in
-                    ' HPStruct.FromString.
+                    ' A shorter string is first padded with spaces to the full 122-character QDBI
+                    ' record, as in HPStruct.FromString.
                     Dim myBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myMarshalSize)))
                     obj = CType(Marshal.PtrToStructure(myBuffer, Me.GetType), ECOMRC.M_ECOM_ID_MASTER.QDBIStruct)
                     Marshal.FreeHGlobal(myBuffer)

@@ -66,8 +66,8 @@ Partial Public Class ECOMRC
         End Sub
 
         ''' <summary>
-        ''' Only the exact, case-sensitive value "QDBI" selects QDBIStruct. Any other value,
-        ''' including Nothing or "", sizes HPStruct.
+        ''' The value is trimmed and upper-cased first, so "QDBI", "qdbi" or " QDBI" selects
+        ''' QDBIStruct. Any other value, including Nothing or "", sizes HPStruct.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -74,9 +74,9 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' Returns the marshaled record length. Unlike the trimmed, uppercased match in
-        ''' D_WARRANT_ADDR.FromString, only the exact text "QDBI" selects the relational layout; any
-        ''' other value, " qdbi" included, gives the native size.
+        ''' Returns the marshaled record length. As in the trimmed, uppercased match in
+        ''' D_WARRANT_ADDR.FromString, "QDBI" in any case, " qdbi" included, selects the relational
+        ''' layout; any other value gives the native size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

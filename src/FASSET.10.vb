@@ -55,8 +55,8 @@ Partial Public Class FASSET
     End Sub
 
     ''' <summary>
-    ''' The format test here is exact and case-sensitive, unlike AsString and FromString, which trim
-    ''' and upper-case. Passing "qdbi" or " QDBI" returns the HP size.
+    ''' The format name is trimmed and upper-cased first, as in AsString and FromString. Passing
+    ''' "qdbi" or " QDBI" returns the QDBI size.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
       If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -333,8 +333,8 @@ Partial Public Class FASSET
           ' Characters are converted to single ANSI bytes, and ByteArrayToString maps them back
           ' with Chr. Only characters representable in the ANSI code page survive a round trip.
           Dim buffer As System.IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
-          ' PtrToStructure reads SizeOf bytes from the copied buffer, so str must hold at least 42
-          ' characters.
+          ' PtrToStructure reads SizeOf bytes from the copied buffer, so a shorter str was padded
+          ' with spaces to 42 characters.
           Dim retStruct As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType), FASSET.DISP_REASON.HPStruct)
           Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
           Return retStruct
@@ -447,8 +447,8 @@ Partial Public Class FASSET
         Try
           Dim objSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
           Dim buffer As System.IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
-          ' PtrToStructure reads SizeOf bytes from the copied buffer, so str must hold at least 67
-          ' characters.
+          ' PtrToStructure reads SizeOf bytes from the copied buffer, so a shorter str was padded
+          ' with spaces to 67 characters.
           Dim retStruct As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType), FASSET.DISP_REASON.QDBIStruct)
           Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
           Return retStruct
@@ -545,8 +545,8 @@ Partial Public Class FASSET
     End Sub
 
     ''' <summary>
-    ''' The format test is exact and case-sensitive; any other text, including "qdbi", returns the
-    ''' HP size.
+    ''' The format name is trimmed and upper-cased first, so "qdbi" also selects QDBI; any other
+    ''' text returns the HP size.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
       If Trim(UCase(DataFormatString)) = "QDBI" Then

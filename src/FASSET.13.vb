@@ -153,7 +153,7 @@ Partial Public Class FASSET
 					Dim intSize As Integer = Marshal.SizeOf(Me)
 					' StringToHGlobalAnsi writes one byte per character plus a terminating zero.
 					' PtrToStructure then reads a full record's worth of bytes from that buffer,
-					' so str is expected to hold at least one whole record.
+					' so a shorter str is first padded with spaces to one whole record.
 					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
 					Dim buf As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
 

@@ -83,9 +83,10 @@ Partial Public Class FASSET
                     ByVal str As String
                     ) As HPStruct
                 Try
-                    ' PtrToStructure reads a full record's worth of bytes from the buffer. So str
-                    ' must hold at least a whole record (150 characters in this layout), because
-                    ' the read length comes from the structure and not from the string.
+                    ' PtrToStructure reads a full record's worth of bytes from the buffer. So a
+                    ' shorter str is first padded with spaces to a whole record (150 characters in
+                    ' this layout), because the read length comes from the structure and not from
+                    ' the string.
                     Dim lSize As Integer = Marshal.SizeOf(Me)
                     ' allocate some unmanaged space...
                     Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lSize)))
@@ -231,8 +232,8 @@ Partial Public Class FASSET
                     ByVal str As String
                     ) As QDBIStruct
                 Try
-                    ' As in the HP layout, str must hold at least 127 characters here. The read
-                    ' length comes from the structure.
+                    ' As in the HP layout, a shorter str is padded with spaces to 127 characters
+                    ' here. The read length comes from the structure.
                     Dim lSize As Integer = Marshal.SizeOf(Me)
                     ' allocate some unmanaged space...
                     Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lSize)))
@@ -418,8 +419,8 @@ Partial Public Class FASSET
         '  this MUST reflect the DataFormatString!!!!
         '  SIMILARLY  must reflect the string in the HPStruct
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike D_ASSET_ACCT.FromString, this comparison is exact. Only "QDBI" with that case
-            ' and no spaces returns the QDBI size; anything else gets the HP size.
+            ' As in D_ASSET_ACCT.FromString, the name is trimmed and upper-cased first, so "qdbi" or
+            ' " QDBI" also returns the QDBI size; anything else gets the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 'Q-DBI format
                 Try

@@ -54,8 +54,8 @@ Partial Public Class FASSET
 
             ''' <summary>
             ''' Builds a new structure from a record string and leaves Me untouched. PtrToStructure
-            ''' reads the full record width from the buffer, so the caller must pass a string at
-            ''' least that long.
+            ''' reads the full record width from the buffer, so a shorter string is first padded with
+            ''' spaces to that width.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

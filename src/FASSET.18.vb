@@ -140,8 +140,9 @@ Partial Public Class FASSET
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes and PtrToStructure reads
-                    ' Marshal.SizeOf(Me) bytes from the start. The string should therefore carry a
-                    ' full 616-character record in the field order above.
+                    ' Marshal.SizeOf(Me) bytes from the start. The string should carry the record
+                    ' in the field order above; a shorter one is first padded with spaces to 616
+                    ' characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Only Me.GetType is used here. The parsed record comes back as a new value
                     ' and Me is left unchanged, so the caller must keep the return value.

@@ -285,8 +285,8 @@ Partial Public Class FASSET
             Friend Function FromString(ByVal str As String) As CATEGORY.HPStruct
                 Try
                     Dim nSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' str must be at least 42 characters long, because PtrToStructure reads a full
-                    ' record from the start of the copied buffer.
+                    ' A shorter str is first padded with spaces to 42 characters, because
+                    ' PtrToStructure reads a full record from the start of the copied buffer.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     Dim returnValue As CATEGORY.HPStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), CATEGORY.HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)

@@ -176,9 +176,9 @@ Partial Public Class FASSET
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
-                    ' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy of str, so str must
-                    ' hold at least the layout width (48 for HP, 73 for QDBI). Characters past
-                    ' that width are ignored.
+                    ' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy of str, so a
+                    ' shorter str is first padded with spaces to the layout width (48 for HP, 73
+                    ' for QDBI). Characters past that width are ignored.
                     Dim u As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
                     ' Get a pointer to an object in the unmanaged heap.
@@ -347,8 +347,8 @@ Partial Public Class FASSET
         End Sub
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size. The text is not trimmed or upper-cased
-        ''' here, so "qdbi" returns the HP size.
+        ''' The text is trimmed and upper-cased before it is compared with "QDBI", so "qdbi" also
+        ''' returns the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

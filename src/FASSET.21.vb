@@ -14,8 +14,8 @@ Partial Public Class FASSET
 
             ''' <summary>
             ''' Copies the text as one byte per character into unmanaged memory, then reads the
-            ''' structure layout from that buffer. The string must hold at least one full QDBI
-            ''' record, or the layout reads past the copied text.
+            ''' structure layout from that buffer. A string shorter than one full QDBI record is
+            ''' first padded with spaces, so the layout never reads past the copied text.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim ans As QDBIStruct
@@ -116,7 +116,7 @@ Partial Public Class FASSET
         End Sub
 
         ''' <summary>
-        ''' The format name is compared as given, with no trim or case folding. Any value other than
+        ''' The format name is trimmed and upper-cased before it is compared. Any value other than
         ''' "QDBI", including Nothing, returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer

@@ -66,8 +66,8 @@ Partial Public Class FASSET
 
             ''' <summary>
             ''' Returns a new record and leaves this instance unchanged. The string is converted
-            ''' to ANSI, one byte per character, and read back field by field. It must hold at
-            ''' least as many characters as the layout is wide, or the later fields have no
+            ''' to ANSI, one byte per character, and read back field by field. A shorter string
+            ''' is first padded with spaces to the layout width, so the later fields always have
             ''' source bytes.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
@@ -270,8 +270,8 @@ Partial Public Class FASSET
         ''' it to slice fixed-width text into records before unpacking.
         ''' </summary>
         Public Overloads Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact value "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing, returns the HP width.
+            ' The value is trimmed and upper-cased first, so "qdbi" also selects the QDBI
+            ' layout. Any other value, including Nothing, returns the HP width.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -54,8 +54,9 @@ Partial Public Class FASSET
             End Function
 
             ''' <summary>
-            ''' Returns a new structure parsed from str and leaves this instance unchanged. str is
-            ''' expected to hold a full record image of Marshal.SizeOf characters.
+            ''' Returns a new structure parsed from str and leaves this instance unchanged. A
+            ''' shorter str is first padded with spaces to a full record image of Marshal.SizeOf
+            ''' characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

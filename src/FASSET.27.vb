@@ -273,8 +273,9 @@ Partial Public Class FASSET
             ''' unchanged. Me only supplies the type, so the caller must use the returned value.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
-                ' str should hold at least 604 characters, laid out field by field in
-                ' declaration order. A string from AsString has exactly that length.
+                ' str is laid out field by field in declaration order, and a shorter one is first
+                ' padded with spaces to 604 characters. A string from AsString has exactly that
+                ' length.
                 Try
                     'Both managed and unmanaged buffers are required.
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)

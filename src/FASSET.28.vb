@@ -45,8 +45,8 @@ Partial Public Class FASSET
             End Function
             ''' <summary>
             ''' The string is copied to unmanaged memory as ANSI, one byte per character, and the
-            ''' structure is read from the start of that buffer. The input is expected to hold at
-            ''' least one full record.
+            ''' structure is read from the start of that buffer. Shorter input is first padded
+            ''' with spaces to one full record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -186,8 +186,8 @@ Partial Public Class FASSET
         End Sub
 
         ''' <summary>
-        ''' Unlike AsString and FromString, this compares the format name exactly, without Trim or
-        ''' UCase. Any other value, including Nothing, returns the HP record size.
+        ''' As in AsString and FromString, the format name is trimmed and upper-cased before the
+        ''' compare. Any other value, including Nothing, returns the HP record size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim length As Integer

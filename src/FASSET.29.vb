@@ -38,9 +38,9 @@ Partial Public Class FASSET
             End Function
             ''' <summary>
             ''' The string is copied to unmanaged memory as ANSI with a terminating null, and
-            ''' PtrToStructure then reads Marshal.SizeOf bytes from it. The input must therefore
-            ''' hold at least one full record. Characters past the record length, such as a trailing
-            ''' linefeed, are not read.
+            ''' PtrToStructure then reads Marshal.SizeOf bytes from it. A shorter input is therefore
+            ''' first padded with spaces to one full record. Characters past the record length, such
+            ''' as a trailing linefeed, are not read.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -178,8 +178,8 @@ Partial Public Class FASSET
                 End Try
             End Function
             ''' <summary>
-            ''' As in the HP record, the input must hold at least the 135-character record, and
-            ''' anything after that length is not read.
+            ''' As in the HP record, a shorter input is first padded with spaces to the
+            ''' 135-character record, and anything after that length is not read.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

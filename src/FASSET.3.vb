@@ -58,7 +58,8 @@ Partial Public Class FASSET
 
           Dim mySize As Integer = Marshal.SizeOf(Me)
           ' StringToHGlobalAnsi copies str into a new unmanaged ANSI buffer. PtrToStructure then
-          ' reads the full record width from it, so str must be at least 48 characters long.
+          ' reads the full record width from it, so a shorter str is first padded with spaces to
+          ' 48 characters.
           Dim myPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
           '- New Definitions-- 2012-11-22
           Dim myRetVal As HPStruct = CType(Marshal.PtrToStructure(myPtr, Me.GetType), HPStruct)
@@ -160,7 +161,8 @@ Partial Public Class FASSET
         Try
 
           Dim mySize As Integer = Marshal.SizeOf(Me)
-          ' As in the HP layout, str must hold the full 73-character record.
+          ' As in the HP layout, a shorter str is first padded with spaces to the
+          ' full 73-character record.
           Dim myPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
           '- New Definitions-- 2012-11-22
           Dim myRetVal As QDBIStruct = CType(Marshal.PtrToStructure(myPtr, Me.GetType), QDBIStruct)
@@ -401,8 +403,8 @@ Partial Public Class FASSET
 
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-      ' Unlike AsString and FromString, this compares the value as given. Only the exact "QDBI"
-      ' selects that size, so "qdbi" or " QDBI" returns the HP size.
+      ' As in AsString and FromString, the value is trimmed and upper-cased first, so "qdbi" or
+      ' " QDBI" also selects that size.
       Select Case Trim(UCase(DataFormatString))
         Case "QDBI"
           Try

@@ -76,8 +76,9 @@ Partial Public Class FASSET
 
                     Dim newObj As QDBIStruct
 
-                    ' PtrToStructure reads SizeOf(Me) bytes from the buffer, so str must hold
-                    ' at least one full record. Any characters past that width are ignored.
+                    ' PtrToStructure reads SizeOf(Me) bytes from the buffer, so a shorter str is
+                    ' first padded with spaces to one full record. Any characters past that width
+                    ' are ignored.
                     Dim tempObj As Object = Marshal.PtrToStructure(buffer_Renamed, Me.GetType())
                     If tempObj Is Nothing Then
                         newObj = New QDBIStruct()
@@ -192,8 +193,8 @@ Partial Public Class FASSET
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Unlike AsString and FromString, this match is exact and case-sensitive. "qdbi"
-            ' or "QDBI " gets the HP size.
+            ' As in AsString and FromString, the name is trimmed and upper-cased first, so "qdbi" or
+            ' "QDBI " gets the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' 3+4+30+8+8+8+8 = 69 bytes.

@@ -55,9 +55,9 @@ Partial Public Class FASSET
                     Try
                         Dim NumBytes As Integer = Marshal.SizeOf(Me)
 
-                        ' The string must be at least as long as the record. PtrToStructure reads
-                        ' a record-sized block from the start of the ANSI copy, and characters
-                        ' past that block are ignored.
+                        ' A shorter string is first padded with spaces to the record length.
+                        ' PtrToStructure reads a record-sized block from the start of the ANSI copy,
+                        ' and characters past that block are ignored.
                         Dim nohp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NumBytes)))
                         Dim dummy As HPStruct = CType _
                             (Marshal.PtrToStructure(nohp, Me.GetType), HPStruct)
@@ -376,8 +376,8 @@ Partial Public Class FASSET
             Private Shared sHPInt As HPStruct = New HPStruct
             Private Shared sQDBIInt As QDBIStruct = New QDBIStruct
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-                ' This comparison is exact and case-sensitive, unlike ACQ_REASON. " qdbi" or
-                ' "qdbi" returns the HP size.
+                ' The name is trimmed and upper-cased first, as in ACQ_REASON, so " qdbi" or
+                ' "qdbi" returns the QDBI size.
                 If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         ' SizeOf depends only on the layout attributes, not on the contents of the

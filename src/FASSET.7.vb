@@ -41,9 +41,9 @@ Partial Public Class FASSET
         End Sub
 
         ''' <summary>
-        ''' Returns the record width for the chosen layout. The comparison is exact: only "QDBI"
-        ''' selects the QDBI layout, and any other value, including lowercase "qdbi", gives the MPE
-        ''' width.
+        ''' Returns the record width for the chosen layout. The name is trimmed and upper-cased
+        ''' first, so "QDBI" or lowercase "qdbi" selects the QDBI layout, and any other value gives
+        ''' the MPE width.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -263,7 +263,7 @@ Partial Public Class FASSET
             End Function
 
             ''' <summary>
-            ''' str is expected to hold at least the layout width (102 characters).
+            ''' A shorter str is first padded with spaces to the layout width (102 characters).
             ''' StringToHGlobalAnsi converts it to one byte per character, and PtrToStructure reads
             ''' that many bytes from the start.
             ''' </summary>
@@ -372,8 +372,8 @@ Partial Public Class FASSET
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Marshal.SizeOf(Me)
-                    ' This has the same precondition as the MPE layout, but str must hold at least
-                    ' 127 characters.
+                    ' As in the MPE layout, a shorter str is first padded with spaces, here to 127
+                    ' characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

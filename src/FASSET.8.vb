@@ -56,7 +56,7 @@ Partial Public Class FASSET
                     Dim nSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi copies str as single-byte characters plus a terminating
                     ' null, and PtrToStructure then reads Marshal.SizeOf bytes from its start, so
-                    ' str must hold at least one full record.
+                    ' a shorter str is first padded with spaces to one full record.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     ' Me only supplies the type here, so the result does not depend on the field
                     ' values of the instance this is called on.
@@ -193,8 +193,8 @@ Partial Public Class FASSET
             Friend Function FromString(ByVal str As String) As BC_XREF.QDBIStruct
                 Try
                     Dim nSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' The string must be at least 47 characters long; the audit fields are its
-                    ' last 24.
+                    ' A string shorter than 47 characters is first padded with spaces; the
+                    ' audit fields are its last 24.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     Dim returnValue As BC_XREF.QDBIStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), BC_XREF.QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)

@@ -55,9 +55,9 @@ Partial Public Class FASSET
             End Function
             ''' <summary>
             ''' The string is copied to unmanaged memory as ANSI, one byte per character plus a
-            ''' closing zero. PtrToStructure then reads Marshal.SizeOf bytes from that copy, so str
-            ''' must be at least the 67-character record length. Characters with no ANSI equivalent
-            ''' do not come through the copy unchanged.
+            ''' closing zero. PtrToStructure then reads Marshal.SizeOf bytes from that copy, so a
+            ''' shorter str is first padded with spaces to the 67-character record length.
+            ''' Characters with no ANSI equivalent do not come through the copy unchanged.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As CATEGORY.QDBIStruct
                 Try
@@ -168,8 +168,9 @@ Partial Public Class FASSET
                 End Try
             End Function
             ''' <summary>
-            ''' As with the QDBI FromString, str must hold at least the 42 characters of the HP
-            ''' record, because PtrToStructure reads that many bytes from the ANSI copy.
+            ''' As with the QDBI FromString, a shorter str is first padded with spaces to the
+            ''' 42 characters of the HP record, because PtrToStructure reads that many bytes
+            ''' from the ANSI copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As CONDITION.HPStruct
                 Try
@@ -258,8 +259,8 @@ Partial Public Class FASSET
                 End Try
             End Function
             ''' <summary>
-            ''' str must be at least 67 characters, because PtrToStructure reads the full record
-            ''' length from the ANSI copy of the string.
+            ''' A str shorter than 67 characters is first padded with spaces, because
+            ''' PtrToStructure reads the full record length from the ANSI copy of the string.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As CONDITION.QDBIStruct
                 Try

@@ -297,8 +297,8 @@ Partial Public Class FASSET
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
                     ' StringToHGlobalAnsi writes str in the ANSI code page, and PtrToStructure
-                    ' then reads SizeOf(Me) bytes from that buffer. So str should hold at least 44
-                    ' characters for this layout.
+                    ' then reads SizeOf(Me) bytes from that buffer. So a shorter str is first padded
+                    ' with spaces to 44 characters for this layout.
                     ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tempObj As Object
                     tempObj = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
@@ -434,8 +434,8 @@ Partial Public Class FASSET
                     ' Create a struct with the HP String
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
-                    ' PtrToStructure reads SizeOf(Me) bytes here, so str should hold at least 71
-                    ' characters for the QDBI layout.
+                    ' PtrToStructure reads SizeOf(Me) bytes here, so a shorter str is first padded
+                    ' with spaces to 71 characters for the QDBI layout.
                     ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tempObj As Object
                     tempObj = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
@@ -545,7 +545,7 @@ Partial Public Class FASSET
         ''' sizeof calls to match the argument needed for the compiler
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The comparison is exact and case-sensitive with no Trim.
+            ' The name is trimmed and upper-cased first, so "qdbi" also gives the QDBI size.
             ' Any other value gives the MPE size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

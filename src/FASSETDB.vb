@@ -111,8 +111,8 @@ Partial Public Class FASSET
         ''' Returns the byte size of the chosen storage layout, not of this managed structure.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The match is case-sensitive under the default Option Compare Binary, so "qdbi", an
-            ' empty string or Nothing all fall through to the HP layout.
+            ' The name is trimmed and upper-cased first, so "qdbi" also matches; an empty string
+            ' or Nothing falls through to the HP layout.
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

@@ -192,8 +192,8 @@ Partial Public Class FASSET
                 Try
 
                     Dim numOfChars As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' PtrToStructure copies the full record size from this buffer, so str must
-                    ' supply at least as many ANSI bytes as the layout, 22 here.
+                    ' PtrToStructure copies the full record size from this buffer, so a shorter str
+                    ' is first padded with spaces to the size of the layout, 22 here.
                     Dim pBuff As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(numOfChars)))
                     Dim returnStruct As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(pBuff, Me.GetType), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(pBuff)
@@ -282,8 +282,8 @@ Partial Public Class FASSET
                 Try
 
                     Dim numOfChars As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' PtrToStructure copies the full record size from this buffer, so str must
-                    ' supply at least 51 ANSI bytes for this layout.
+                    ' PtrToStructure copies the full record size from this buffer, so a shorter str
+                    ' is first padded with spaces to 51 characters for this layout.
                     Dim pBuff As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(numOfChars)))
                     Dim returnStruct As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(pBuff, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(pBuff)

@@ -32,7 +32,8 @@ Partial Public Class FASSET
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim retval As Integer
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
+            ' The name is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the QDBI
+            ' layout. Any other value, including
             ' Nothing or an empty string, returns the MPE size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

@@ -48,8 +48,8 @@ Partial Public Class GLDSYS
         Private Shared sQDBIInt As New QDBIStruct
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size. Unlike AsString and FromString, case
-        ''' and surrounding spaces are not ignored here, so "qdbi" returns the HPStruct size.
+        ''' The text is trimmed and upper-cased first, as in AsString and FromString, so "qdbi" or
+        ''' " QDBI" also selects the QDBI size. Any other value returns the HPStruct size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

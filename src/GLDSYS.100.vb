@@ -82,9 +82,9 @@ Partial Public Structure D_REQ_QUEUE_USER
                 Dim [structure] As HPStruct
 
                 size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                ' PtrToStructure reads exactly SizeOf bytes from this buffer. The string must
-                ' therefore hold at least that many characters, one per byte after ANSI
-                ' conversion, or the layout is filled from memory past the text.
+                ' PtrToStructure reads exactly SizeOf bytes from this buffer. A shorter string is
+                ' therefore first padded with spaces to that many characters, one per byte after
+                ' ANSI conversion, so the layout is never filled from memory past the text.
                 ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                 [structure] = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                 System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
@@ -346,8 +346,8 @@ Partial Public Structure D_REQ_ROUTE_PATH
     ''' The result is the marshaled byte length of the chosen layout, not its managed size.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-        ' This test is exact and case-sensitive, unlike FromString, which trims and upper-cases.
-        ' Here " qdbi" gets the HP size.
+        ' This test trims and upper-cases the name first, as FromString does. Here " qdbi"
+        ' gets the QDBI size.
         If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                 GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

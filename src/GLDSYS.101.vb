@@ -265,8 +265,8 @@ Partial Public Class GLDSYS
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads exactly the layout width, 94 bytes, from the start
-                    ' of the ANSI copy. Characters past that width are ignored, and str has to
-                    ' hold at least that many characters.
+                    ' of the ANSI copy. Characters past that width are ignored, and a shorter
+                    ' str has been padded with spaces to that many characters.
                     Dim i As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, [GetType]())
                     ' If marshaling yields Nothing, an empty structure with Nothing arrays is
                     ' returned instead.
@@ -362,8 +362,8 @@ Partial Public Class GLDSYS
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    ' The layout width here is 105 bytes. str has to hold at least 105
-                    ' characters, and anything beyond that is ignored.
+                    ' The layout width here is 105 bytes. A shorter str has been padded with
+                    ' spaces to 105 characters, and anything beyond that is ignored.
                     Dim i As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, [GetType]())
                     Dim temp As QDBIStruct = If((i Is Nothing), New QDBIStruct, DirectCast(i, QDBIStruct))
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)

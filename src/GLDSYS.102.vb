@@ -350,8 +350,8 @@ Partial Public Class GLDSYS
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    ' PtrToStructure reads the full layout size from the ANSI copy of str, so str
-                    ' must hold at least the whole QDBI layout of 91 characters.
+                    ' PtrToStructure reads the full layout size from the ANSI copy of str, so a
+                    ' shorter str is padded with spaces above to the whole 91-character QDBI layout.
                     Dim q As GLDSYS.D_REQ_RULE_ACCT.QDBIStruct = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return q

@@ -364,8 +364,8 @@ Partial Public Class GLDSYS
                         Marshal.StructureToPtr(Me, pointer, True)
                         Marshal.Copy(pointer, barray, 0, returnSize)
 
-                        ' The unmanaged block is freed only after its bytes are in the managed
-                        ' array.
+                        ' The Finally frees the unmanaged block after its bytes are in the
+                        ' managed array, or when StructureToPtr or Copy throws.
                     Finally
                         Marshal.FreeHGlobal(pointer)
                     End Try
@@ -396,8 +396,8 @@ Partial Public Class GLDSYS
                     returnSize = Marshal.SizeOf(Me)
 
                     ' The string is copied one byte per character, and PtrToStructure then
-                    ' reads the full record size from that copy, so str must be at least as
-                    ' long as the record.
+                    ' reads the full record size from that copy, so a shorter str is first
+                    ' padded with spaces to the record length.
                     Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(returnSize)))
 
                     readData = CType(Marshal.PtrToStructure(pointer, Me.GetType()), HPStruct)

@@ -70,8 +70,9 @@ Partial Public Class GLDSYS
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI bytes, and PtrToStructure then reads the
-                    ' full layout width from that buffer. So str is expected to hold at least
-                    ' one character per layout byte: 124 for the native layout, 133 for QDBI.
+                    ' full layout width from that buffer. So a shorter str is first padded
+                    ' with spaces to one character per layout byte: 124 for the native
+                    ' layout, 133 for QDBI.
                     ' Characters outside the current code page do not survive the conversion.
                     Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Me only supplies the target type. The result is built from str alone, so
@@ -351,8 +352,8 @@ Partial Public Class GLDSYS
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim lITotalLen As Integer
-            ' This comparison is exact and case-sensitive, unlike FromString. Here "qdbi" or
-            ' "QDBI " returns the native layout size.
+            ' This comparison trims and upper-cases, as FromString does. Here "qdbi" or
+            ' "QDBI " returns the QDBI layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf works from the struct's layout attributes, so the shared field

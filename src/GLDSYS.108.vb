@@ -60,7 +60,8 @@ Partial Public Class GLDSYS
                     Try
                         System.Runtime.InteropServices.Marshal.StructureToPtr(Me, IntPtr, True)
                         System.Runtime.InteropServices.Marshal.Copy(IntPtr, ByteString, 0, length)
-                        ' Freed only after Copy has moved the bytes into the managed array.
+                        ' Freed after Copy has moved the bytes into the managed array, or when
+                        ' StructureToPtr or Copy throws.
                     Finally
                         System.Runtime.InteropServices.Marshal.FreeHGlobal(IntPtr)
                     End Try
@@ -375,8 +376,8 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' Unlike FromString, this match is exact and case-sensitive, so "qdbi" or " QDBI" returns
-        ''' the MPE size.
+        ''' As in FromString, the name is trimmed and upper-cased first, so "qdbi" or
+        ''' " QDBI" returns the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

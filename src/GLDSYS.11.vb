@@ -349,8 +349,8 @@ Partial Public Class GLDSYS
 					Try
 						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
 						System.Runtime.InteropServices.Marshal.Copy(ptr, buffer, 0, thisLen)
-						' The unmanaged block is freed only on this path. If StructureToPtr or Copy
-						' throws, this line is skipped.
+						' The Finally frees the unmanaged block on this path, and also when StructureToPtr
+						' or Copy throws.
 					Finally
 						System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
 					End Try

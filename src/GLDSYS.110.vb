@@ -378,9 +378,9 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' Returns the record length for a storage format. Only the exact, case-sensitive
-        ''' string "QDBI" selects that layout. Every other value, including Nothing or "qdbi",
-        ''' falls through to the HP layout.
+        ''' Returns the record length for a storage format. The name is trimmed and
+        ''' upper-cased first, so "QDBI" in any case selects that layout. Every other value,
+        ''' including Nothing, falls through to the HP layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

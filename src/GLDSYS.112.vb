@@ -38,8 +38,9 @@ Partial Public Class GLDSYS
 				End Function
 				 
 				''' <summary>
-				''' str must be at least the record length, because PtrToStructure reads the full
-				''' structure size from the buffer. Me is not changed; the parsed copy is returned.
+				''' A shorter str is first padded with spaces to the record length, because
+				''' PtrToStructure reads the full structure size from the buffer. Me is not
+				''' changed; the parsed copy is returned.
 				''' </summary>
 				Friend Function FromString(ByVal str As String) As HPStruct
 				Try
@@ -138,8 +139,8 @@ Partial Public Class GLDSYS
 				End Function
 				 
 				''' <summary>
-				''' str must be at least the record length, because PtrToStructure reads the full
-				''' structure size from the buffer.
+				''' A shorter str is first padded with spaces to the record length, because
+				''' PtrToStructure reads the full structure size from the buffer.
 				''' </summary>
 				Friend Function FromString(ByVal str As String) As QDBIStruct
 				Try

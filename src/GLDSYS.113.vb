@@ -40,7 +40,7 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' Precondition: str must hold at least Marshal.SizeOf characters, because
+            ''' A str shorter than Marshal.SizeOf characters is first padded with spaces, because
             ''' PtrToStructure reads that many bytes from the ANSI copy made by StringToHGlobalAnsi.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
@@ -124,7 +124,7 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' Precondition: str must hold at least Marshal.SizeOf characters, because
+            ''' A str shorter than Marshal.SizeOf characters is first padded with spaces, because
             ''' PtrToStructure reads that many bytes from the ANSI copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct

@@ -186,8 +186,8 @@ Partial Public Class GLDSYS
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim retVal As Integer
-            ' Only the exact text QDBI selects that layout; any other value, including Nothing
-            ' or an empty string, gets the HP size.
+            ' The name is trimmed and upper-cased first, so "qdbi" also selects that layout; any
+            ' other value, including Nothing or an empty string, gets the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     retVal = Marshal.SizeOf(sQDBIInt)

@@ -145,9 +145,10 @@ Partial Public Class GLDSYS
                 End Try
             End Function
             ''' <summary>
-            ''' Builds a new HPStruct from a flat string and returns it. Me is not changed. The
-            ''' string should hold at least the record size (1154 characters), because
-            ''' PtrToStructure reads that many bytes from the converted copy.
+            ''' Builds a new HPStruct from a flat string and returns it. Me is not changed. A
+            ''' shorter string is first padded with spaces to the record size (1154
+            ''' characters), because PtrToStructure reads that many bytes from the converted
+            ''' copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -110,9 +110,9 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' Reads exactly SizeOf(Me) bytes from the ANSI copy of str, so str should hold at
-            ''' least one full record; characters past that are ignored. The result is a new
-            ''' structure and Me is not changed.
+            ''' Reads exactly SizeOf(Me) bytes from the ANSI copy of str, so a shorter str is first
+            ''' padded with spaces to one full record; characters past that are ignored. The result
+            ''' is a new structure and Me is not changed.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

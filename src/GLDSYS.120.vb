@@ -266,7 +266,8 @@ Partial Public Class GLDSYS
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, arr, 0, size)
-                        ' The memory is freed only after Marshal.Copy, which still reads from ptr.
+                        ' The memory is freed after Marshal.Copy, which still reads from ptr, or when
+                        ' StructureToPtr or Copy throws.
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
@@ -280,8 +281,8 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure below reads a full 216 bytes from this buffer, so str must
-                    ' carry the whole record at one character per byte. For bytes above 127, the
+                    ' PtrToStructure below reads a full 216 bytes from this buffer, so a shorter
+                    ' str is padded with spaces to the whole record first. For bytes above 127, the
                     ' ANSI conversion here and Chr in ByteArrayToString must map characters the
                     ' same way, or binary fields change on the round trip.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))

@@ -130,8 +130,8 @@ Partial Public Class GLDSYS
                     'create a structure and copy a combined string into it
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' The ANSI copy has one byte per character plus a terminating zero.
-                    ' PtrToStructure reads a full record from it, so str should hold at least a
-                    ' full record's worth of characters.
+                    ' PtrToStructure reads a full record from it, so a shorter str is first
+                    ' padded with spaces to a full record's worth of characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' Each field takes the next SizeConst characters of str in declaration order.
                     Dim rt As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
@@ -248,8 +248,9 @@ Partial Public Class GLDSYS
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim RetVal As Integer
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing or an empty string, gets the HPStruct size.
+            ' The string is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects
+            ' the QDBI layout. Any other value, including Nothing or an empty string, gets the
+            ' HPStruct size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     RetVal = Marshal.SizeOf(sQDBIInt)

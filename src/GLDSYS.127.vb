@@ -85,8 +85,8 @@ Partial Public Class GLDSYS
           Dim Size As Integer = Marshal.SizeOf(Me)
 
           Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
-          ' PtrToStructure reads Marshal.SizeOf bytes from the ANSI copy of str, so str must hold
-          ' at least the full 236-character record.
+          ' PtrToStructure reads Marshal.SizeOf bytes from the ANSI copy of str, so a shorter str
+          ' is first padded with spaces to the full 236-character record.
           Dim S As HPStruct = CType(Marshal.PtrToStructure(Ptr, Me.GetType), HPStruct)
           Marshal.FreeHGlobal(Ptr)
           Return S

@@ -43,7 +43,7 @@ Partial Public Class GLDSYS
                     ' Copy to allocated memory, padding if necessary
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads Marshal.SizeOf of this structure from the ANSI copy, so
-                    ' str must be at least that long.
+                    ' a shorter str is first padded with spaces to that length.
                     Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Copy from allocated memory
                     Dim res As Object = Marshal.PtrToStructure(p, Me.GetType)
@@ -145,9 +145,8 @@ Partial Public Class GLDSYS
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' This is an exact comparison, unlike AsString and FromString, which trim and
-            ' uppercase first. Only "QDBI" in exactly this form returns the QDBI size; anything
-            ' else returns the HP size.
+            ' As in AsString and FromString, the name is trimmed and uppercased first, so
+            ' "qdbi" or " QDBI" also returns the QDBI size; anything else returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
@@ -373,7 +372,8 @@ Partial Public Class GLDSYS
                     ' Copy to allocated memory, padding if necessary
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes, and PtrToStructure reads the
-                    ' structure's full size from them, so str must be at least 28 characters long.
+                    ' structure's full size from them, so a shorter str is first padded with
+                    ' spaces to 28 characters.
                     Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Copy from allocated memory
                     Dim res As Object = Marshal.PtrToStructure(p, Me.GetType)
@@ -478,8 +478,8 @@ Partial Public Class GLDSYS
                     '
                     ' Copy to allocated memory, padding if necessary
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the full structure size from the ANSI copy, so str must
-                    ' be at least 41 characters long.
+                    ' PtrToStructure reads the full structure size from the ANSI copy, so a
+                    ' shorter str is first padded with spaces to 41 characters.
                     Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Copy from allocated memory
                     Dim res As Object = Marshal.PtrToStructure(p, Me.GetType)

@@ -307,8 +307,8 @@ Partial Public Class GLDSYS
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating null.
-                    ' PtrToStructure then reads SizeOf(Me) bytes, so str must carry at least 78
-                    ' characters for this layout.
+                    ' PtrToStructure then reads SizeOf(Me) bytes, so a shorter str is first
+                    ' padded with spaces to 78 characters for this layout.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Fields are filled in declaration order, so each field takes the next
                     ' SizeConst bytes of str.
@@ -400,8 +400,8 @@ Partial Public Class GLDSYS
                 Dim AppMgmtInfoF As M_BUYER_MASTER.QDBIStruct
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' The same rule applies here with this layout's size: str must carry at least
-                    ' 93 characters.
+                    ' The same rule applies here with this layout's size: a shorter str is padded
+                    ' with spaces to 93 characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     AppMgmtInfoF = CType(Marshal.PtrToStructure(ptr, Me.GetType), M_BUYER_MASTER.QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

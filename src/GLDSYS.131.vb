@@ -42,9 +42,8 @@ Partial Public Class GLDSYS
         'MasterFile Methods
 #Region "MasterFile Methods"
         ''' <summary>
-        ''' Only the exact string "QDBI" selects the QDBI size. Any other value, including "qdbi" or
-        ''' " QDBI", gives the HP size, whereas AsString and FromString trim and upper-case before
-        ''' comparing.
+        ''' The name is trimmed and upper-cased first, as AsString and FromString do, so "qdbi" or
+        ''' " QDBI" also selects the QDBI size. Any other value gives the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             '/ <summary>
@@ -285,8 +284,8 @@ Partial Public Class GLDSYS
             End Function
             ''' <summary>
             ''' Reads Marshal.SizeOf(Me), 10 bytes, from the start of str at one ANSI byte per
-            ''' character. str must therefore hold at least 10 characters, and characters after the
-            ''' tenth are ignored.
+            ''' character. A shorter str is first padded with spaces to 10 characters, and
+            ''' characters after the tenth are ignored.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As hpstruct
                 Dim tmpStruct As M_CONTROL_DATE.HPStruct
@@ -404,8 +403,8 @@ Partial Public Class GLDSYS
 
             End Function
             ''' <summary>
-            ''' Same as HPStruct.FromString with a 41-byte read, so str must hold at least 41
-            ''' characters.
+            ''' Same as HPStruct.FromString with a 41-byte read, so a shorter str is padded with
+            ''' spaces to 41 characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As qdbistruct
                 Dim tmpStruct As M_CONTROL_DATE.QDBIStruct
@@ -515,8 +514,8 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' Uses the same exact, case-sensitive match on "QDBI" as M_CONTROL_DATE.GetSize, so any
-        ''' other spelling returns the HP size.
+        ''' Uses the same trimmed, upper-cased match on "QDBI" as M_CONTROL_DATE.GetSize, so any
+        ''' other name returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             '/ <summary>

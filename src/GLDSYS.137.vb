@@ -322,8 +322,8 @@ Partial Public Class GLDSYS
                     ' The string is converted with the system ANSI code page and a null terminator
                     ' is added, giving str.Length + 1 bytes.
                     Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
-                    ' PtrToStructure reads 182 bytes from the start of the block, so str must
-                    ' supply at least 182 characters; characters past 182 are not read.
+                    ' PtrToStructure reads 182 bytes from the start of the block, so a shorter str
+                    ' was padded with spaces to 182 characters; characters past 182 are not read.
                     Dim hp As HPStruct = CType(Marshal.PtrToStructure(Ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(Ptr)
                     Return hp

@@ -183,8 +183,8 @@ Partial Public Class GLDSYS
                     Dim iLength As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes str as one ANSI byte per character plus a
                     ' terminating null. PtrToStructure then reads a full record's worth of bytes
-                    ' from that buffer, so str is expected to hold at least as many characters as
-                    ' the record has bytes.
+                    ' from that buffer, so a shorter str is first padded with spaces to as many
+                    ' characters as the record has bytes.
                     Dim iPtr1 As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLength)))
                     ' Me.GetType is QDBIStruct, so the cast matches the type PtrToStructure
                     ' builds.

@@ -248,8 +248,8 @@ Partial Public Class GLDSYS
             End Function
             ''' <summary>
             ''' StringToHGlobalAnsi writes the text plus a terminating zero. PtrToStructure then
-            ''' reads the full marshalled size of HPStruct from that buffer, so str must be at least
-            ''' that long.
+            ''' reads the full marshalled size of HPStruct from that buffer, so a shorter str is
+            ''' first padded with spaces to that length.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -341,8 +341,8 @@ Partial Public Class GLDSYS
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' As in HPStruct, str must be at least 313 characters, and characters past
-                    ' that are ignored.
+                    ' As in HPStruct, a shorter str is padded with spaces to 313 characters, and
+                    ' characters past that are ignored.
                     Dim TmpIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tempQDBIStruct As QDBIStruct = CType(Marshal.PtrToStructure(TmpIntPtr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(TmpIntPtr)

@@ -104,8 +104,8 @@ Partial Public Class GLDSYS
             Try
                Dim Size As Integer = Marshal.SizeOf(Me)
                ' StringToHGlobalAnsi copies the string into unmanaged memory. PtrToStructure then
-               ' reads the full marshalled size (28 here) from that buffer, so the input must
-               ' supply at least that many characters.
+               ' reads the full marshalled size (28 here) from that buffer, so a shorter input is
+               ' first padded with spaces to that many characters.
                Dim mmstPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                Dim mmst As HPStruct = DirectCast(Marshal.PtrToStructure(mmstPtr, Me.GetType()), HPStruct)
                ' Freeing is only possible here because PtrToStructure has already copied the
@@ -571,8 +571,8 @@ Partial Public Class GLDSYS
       Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
          Dim lAns As Integer
 
-         ' Unlike AsString and FromString, this comparison is exact. "qdbi" or " QDBI" returns the
-         ' HP size.
+         ' As in AsString and FromString, this comparison trims and upper-cases. "qdbi" or " QDBI"
+         ' returns the QDBI size.
          If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                lAns = Marshal.SizeOf(sQDBIInt)

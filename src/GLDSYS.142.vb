@@ -144,8 +144,8 @@ Partial Public Class GLDSYS
 
             ''' <summary>
             ''' Only the type and size of this instance are used, not its field values. The string
-            ''' must supply at least SizeOf(Me) characters, because PtrToStructure reads that many
-            ''' bytes from the ANSI copy of the string.
+            ''' is first padded with spaces to SizeOf(Me) characters if shorter, because
+            ''' PtrToStructure reads that many bytes from the ANSI copy of the string.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim qDbiReturn As QDBIStruct
@@ -334,8 +334,8 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim retval As Integer
 
-            ' The comparison is exact and case-sensitive. Any other value, including Nothing or
-            ' "qdbi", falls through to the HP size.
+            ' The name is trimmed and upper-cased first, so "qdbi" also matches. Any other
+            ' value, including Nothing, falls through to the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     'Get length of structure

@@ -244,7 +244,8 @@ Partial Public Class GLDSYS
                     Dim arrbCallStack(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptrCallStack As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(lenCallStack)
                     ' The fields are marshalled into unmanaged memory and then copied back into a
-                    ' byte array. The buffer is freed only after Copy has read it.
+                    ' byte array. The buffer is freed in the Finally after Copy has read it, or
+                    ' when either call throws.
                     Try
                         System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrCallStack, True)
                         System.Runtime.InteropServices.Marshal.Copy(ptrCallStack, arrbCallStack, 0, lenCallStack)

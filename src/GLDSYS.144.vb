@@ -11,8 +11,8 @@ Partial Public Class GLDSYS
 
             ''' <summary>
             ''' Copies str into unmanaged memory as ANSI bytes and overlays the HP layout on them,
-            ''' so each character fills one column. str should be at least as long as the layout,
-            ''' because PtrToStructure reads the full layout width.
+            ''' so each character fills one column. A shorter str is first padded with spaces to the
+            ''' layout width, because PtrToStructure reads the full layout width.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct   'reads from fixed-length (column-aligned) 
                 Try
@@ -235,8 +235,9 @@ Partial Public Class GLDSYS
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects the SQL layout width. Any other value, including
-            ' Nothing or an empty string, returns the HP layout width.
+            ' The name is trimmed and upper-cased first, so "qdbi" also selects the SQL layout
+            ' width. Any other value, including Nothing or an empty string, returns the HP layout
+            ' width.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

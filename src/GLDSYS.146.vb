@@ -258,8 +258,8 @@ Partial Public Class GLDSYS
         Private Shared sHPInt As HPStruct
         Private Shared sQDBIInt As QDBIStruct
         ''' <summary>
-        ''' Only the exact text "QDBI" returns the PC record size. Every other value, including
-        ''' Nothing, "XML" and queries, returns the HP size.
+        ''' The name is trimmed and upper-cased first, so "qdbi" also returns the PC record
+        ''' size. Every other value, including Nothing, "XML" and queries, returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'DataFormatString: either "MPE_STRUCTURE", "HP_STRUCTURE", "QDBI", "XML", query in any format

@@ -157,8 +157,8 @@ Partial Public Class GLDSYS
         Private Shared sQDBIInt As New QDBIStruct
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing, returns the HP layout size.
+            ' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI layout. Any
+            ' other value, including Nothing, returns the HP layout size.
             If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -60,10 +60,10 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' str must hold at least the 110-character record, because PtrToStructure reads
-            ''' that many bytes from the ANSI copy of str. The result is a new structure and Me
-            ''' is left unchanged. The unmanaged copy is freed only after the fields have been
-            ''' copied out.
+            ''' A shorter str is padded with spaces to the 110-character record, because
+            ''' PtrToStructure reads that many bytes from the ANSI copy of str. The result is a new
+            ''' structure and Me is left unchanged. The unmanaged copy is freed only after the
+            ''' fields have been copied out.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -183,9 +183,9 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' str must hold at least the 159-character record, because PtrToStructure reads
-            ''' that many bytes from the ANSI copy of str. The result is a new structure and Me
-            ''' is left unchanged.
+            ''' A shorter str is padded with spaces to the 159-character record, because
+            ''' PtrToStructure reads that many bytes from the ANSI copy of str. The result is a new
+            ''' structure and Me is left unchanged.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

@@ -152,8 +152,9 @@ Partial Public Class GLDSYS
                         Marshal.StructureToPtr(Me, myBuffer, True)
                         Marshal.Copy(myBuffer, myBytes, 0, mySize)
                     Finally
-                        ' The buffer is freed only after its bytes are copied out; reading
-                        ' myBuffer after this line would touch released memory.
+                        ' The buffer is freed after its bytes are copied out, or when StructureToPtr
+                        ' or Copy throws; reading myBuffer after this line would touch released
+                        ' memory.
                         Marshal.FreeHGlobal(myBuffer)
                     End Try
                     Return ByteArrayToString(myBytes)
@@ -166,9 +167,9 @@ Partial Public Class GLDSYS
                 Try
                     Dim mySize As Integer = Marshal.SizeOf(Me)
                     ' The ANSI copy adds a terminating null, and PtrToStructure then reads
-                    ' Marshal.SizeOf bytes from it. The caller must pass at least 182
-                    ' characters, each within the ANSI code page, so the read stays within the
-                    ' copied text; shorter text is padded with spaces to the layout width.
+                    ' Marshal.SizeOf bytes from it. The caller must pass characters within the
+                    ' ANSI code page; shorter text is first padded with spaces to the 182-character
+                    ' layout width, so the read stays within the copied text.
                     Dim myBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                     Dim myTempObj As Object = Marshal.PtrToStructure(myBuffer, Me.GetType)
                     Dim myObj As HPStruct = CType(myTempObj, HPStruct)
@@ -274,8 +275,8 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim mySize As Integer = Marshal.SizeOf(Me)
-                    ' The same read applies to this layout, so the caller must pass at least
-                    ' 200 ANSI characters.
+                    ' The same read applies to this layout, so shorter text is first padded with
+                    ' spaces to 200 ANSI characters.
                     Dim myBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                     Dim myTempObj As Object = Marshal.PtrToStructure(myBuffer, Me.GetType)
                     Dim myObj As QDBIStruct = CType(myTempObj, QDBIStruct)

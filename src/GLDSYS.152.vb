@@ -58,8 +58,8 @@ Partial Public Class GLDSYS
         End Sub
 
         Public Overloads Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact, case-sensitive "QDBI" selects the interface size. The argument is
-            ' not trimmed or upper-cased, and any other value gets the minicomputer size.
+            ' The argument is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects
+            ' the interface size, and any other value gets the minicomputer size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
@@ -95,8 +95,8 @@ Partial Public Class GLDSYS
         End Sub
 
         Public Overloads Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact, case-sensitive "QDBI" selects the 37-position size. Unlike AsString
-            ' and FromString, the argument is not trimmed or upper-cased here, so "qdbi" gets the
+            ' As in AsString and FromString, the argument is trimmed and upper-cased here, so
+            ' "qdbi" or " QDBI" also selects the 37-position size. Any other value gets the
             ' 24-position size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
@@ -312,8 +312,8 @@ Partial Public Class GLDSYS
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi copies str as ANSI bytes plus a terminating zero.
-                    ' PtrToStructure then reads SizeOf(Me) bytes, 24 here, from that copy, so str
-                    ' is expected to hold a full record.
+                    ' PtrToStructure then reads SizeOf(Me) bytes, 24 here, from that copy, so a
+                    ' shorter str is first padded with spaces to a full record.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
@@ -394,7 +394,7 @@ Partial Public Class GLDSYS
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' PtrToStructure reads SizeOf(Me) bytes, 37 here, from the ANSI copy of str,
-                    ' so str is expected to hold a full interface record.
+                    ' so a shorter str is first padded with spaces to a full interface record.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)

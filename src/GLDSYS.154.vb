@@ -19,8 +19,8 @@ Partial Public Class GLDSYS
 					Try
 						Marshal.StructureToPtr(Me, ptr, True)
 						Marshal.Copy(ptr, bytearray, 0, numbytes)
-						' The unmanaged block is freed only after its bytes have been copied into the
-						' array.
+						' The unmanaged block is freed after its bytes have been copied into the
+						' array, or when either call throws.
 					Finally
 						Marshal.FreeHGlobal(ptr)
 					End Try

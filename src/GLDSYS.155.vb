@@ -60,8 +60,8 @@ Partial Public Class GLDSYS
             ''' <summary>
             ''' Builds and returns a new HPStruct; the instance it is called on only supplies the
             ''' type. The text is copied as ANSI bytes and the record is read from the start of that
-            ''' copy, so str is expected to hold at least the full record width, laid out in field
-            ''' order.
+            ''' copy, so str is expected in field order; a shorter one is first padded with spaces
+            ''' to the full record width.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As PAYROLL_ENC.HPStruct
                 Try

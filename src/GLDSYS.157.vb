@@ -167,9 +167,9 @@ Partial Public Class GLDSYS
 
                     Dim len As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating null.
-                    ' PtrToStructure then reads a full record from that buffer, so str must hold
-                    ' at least a record's worth of characters. Characters outside the ANSI code
-                    ' page may not survive the conversion unchanged.
+                    ' PtrToStructure then reads a full record from that buffer, so a shorter str
+                    ' is first padded with spaces to a record's worth of characters. Characters
+                    ' outside the ANSI code page may not survive the conversion unchanged.
                     Dim ptrStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     ' A new structure is returned. Me is used only for its type and is not
                     ' changed, so callers must use the return value.

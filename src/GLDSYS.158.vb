@@ -69,8 +69,8 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As PAY_DISTRIBUTION.HPStruct
                 Try
                     Dim intsize As Integer = Marshal.SizeOf(Of HPStruct)(Me)
-                    ' The string must supply at least the 88 bytes of this layout after ANSI
-                    ' conversion, because PtrToStructure copies the full structure size from the
+                    ' A shorter string is first padded with spaces to the 88 characters of this
+                    ' layout, because PtrToStructure copies the full structure size from the
                     ' buffer whatever the string's length.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim retVal As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
@@ -169,9 +169,9 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As PAY_DISTRIBUTION.QDBIStruct
                 Try
                     Dim intsize As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
-                    ' As in the HP layout, the string must supply at least the 125 bytes this
-                    ' layout spans, because PtrToStructure copies the full structure size from the
-                    ' buffer.
+                    ' As in the HP layout, a shorter string is first padded with spaces to the 125
+                    ' characters this layout spans, because PtrToStructure copies the full
+                    ' structure size from the buffer.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim retVal As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -360,8 +360,8 @@ Partial Public Class GLDSYS
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact and case-sensitive, unlike PAY_DISTRIBUTION.FromString,
-            ' which trims and upper-cases. Here "qdbi" or "QDBI " returns the HP size.
+            ' Like PAY_DISTRIBUTION.FromString, this trims and upper-cases the name before
+            ' comparing, so "qdbi" or "QDBI " also returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)

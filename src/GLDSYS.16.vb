@@ -76,8 +76,9 @@ Partial Public Class GLDSYS
             ByVal DataFormatString As String) _
         As Integer
 
-            ' Only the exact string "QDBI" selects the QDBI size. Any other value, including an
-            ' empty string or Nothing, falls through to the HP size.
+            ' The value is trimmed and upper-cased first, so "qdbi" also selects the QDBI size.
+            ' Any other value, including an empty string or Nothing, falls through to the HP
+            ' size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -137,8 +137,8 @@ Partial Public Class GLDSYS
                         System.Runtime.InteropServices.Marshal.StructureToPtr(Me, mPtr, True)
                         System.Runtime.InteropServices.Marshal.Copy(mPtr, ByteArray, 0, StructSize)
                     Finally
-                        ' Freed only after the bytes are copied out, since ByteArray is the only copy
-                        ' that survives.
+                        ' Freed after the bytes are copied out, since ByteArray is the only copy that
+                        ' survives. The Finally also frees it when marshalling throws.
                         System.Runtime.InteropServices.Marshal.FreeHGlobal(mPtr)
                     End Try
 
@@ -155,8 +155,8 @@ Partial Public Class GLDSYS
             End Function
             ''' <summary>
             ''' Returns a new HPStruct read from the text and leaves this instance unchanged, so
-            ''' callers must use the result. The text should carry a whole record, at least 614
-            ''' characters, because one full record width is read from its ANSI copy.
+            ''' callers must use the result. A shorter text is first padded with spaces to a whole
+            ''' record of 614 characters, because one full record width is read from its ANSI copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -116,7 +116,8 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi turns each character into one byte using the system ANSI
                     ' code page and adds a null terminator. PtrToStructure then reads SizeOf bytes
-                    ' from that buffer, so str is expected to hold at least one full record.
+                    ' from that buffer, so a shorter str is first padded with spaces to one full
+                    ' record.
                     Dim bte As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = Marshal.PtrToStructure(bte, Me.GetType)
                     Dim qdbiStruct As QDBIStruct = CType(obj, QDBIStruct)
@@ -213,9 +214,8 @@ Partial Public Class GLDSYS
         Private Shared sQDBIInt As QDBIStruct
 
         ''' <summary>
-        ''' This compares against "QDBI" exactly, with no trimming or case change, unlike AsString
-        ''' and FromString. Any other value, including "qdbi" or Nothing, returns the MPE record
-        ''' size.
+        ''' This compares against "QDBI" after trimming and upper-casing, as AsString and
+        ''' FromString do. Any other value, including Nothing, returns the MPE record size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

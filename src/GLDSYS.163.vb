@@ -252,8 +252,9 @@ Partial Public Class GLDSYS
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim retVal As Integer
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing or an empty string, gets the HP record width.
+            ' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI
+            ' layout. Any other value, including Nothing or an empty string, gets the HP
+            ' record width.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     retVal = Marshal.SizeOf(sQDBIInt)

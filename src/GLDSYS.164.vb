@@ -70,9 +70,9 @@ Partial Public Class GLDSYS
                 Return ReturnValue
             End Function
             ''' <summary>
-            ''' Returns a new structure and leaves Me unchanged. The string should hold a full
-            ''' record of at least Marshal.SizeOf characters, because the structure is read from the
-            ''' start of the ANSI copy of the string.
+            ''' Returns a new structure and leaves Me unchanged. A shorter string is first padded
+            ''' with spaces to a full record of Marshal.SizeOf characters, because the structure is
+            ''' read from the start of the ANSI copy of the string.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Dim ReturnValue As HPStruct
@@ -179,9 +179,9 @@ Partial Public Class GLDSYS
                 Return ReturnValue
             End Function
             ''' <summary>
-            ''' Returns a new structure and leaves Me unchanged. The string should hold a full
-            ''' record of at least Marshal.SizeOf characters, because the structure is read from the
-            ''' start of the ANSI copy of the string.
+            ''' Returns a new structure and leaves Me unchanged. A shorter string is first padded
+            ''' with spaces to a full record of Marshal.SizeOf characters, because the structure is
+            ''' read from the start of the ANSI copy of the string.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim ReturnValue As QDBIStruct

@@ -201,11 +201,11 @@ Partial Public Class GLDSYS
                End Function
 
                ''' <summary>
-               ''' Precondition: str must hold at least one full record, 200 characters for this
-               ''' layout. StringToHGlobalAnsi copies the string as ANSI bytes plus a terminator,
-               ''' and PtrToStructure then reads SizeOf(HPStruct) bytes from that buffer whatever
-               ''' the string length. Me is used only for its type and is not changed, so callers
-               ''' assign the result.
+               ''' A str shorter than one full record, 200 characters for this layout, is first
+               ''' padded with spaces. StringToHGlobalAnsi copies the string as ANSI bytes plus a
+               ''' terminator, and PtrToStructure then reads SizeOf(HPStruct) bytes from that
+               ''' buffer whatever the string length. Me is used only for its type and is not
+               ''' changed, so callers assign the result.
                ''' </summary>
                Friend Function FromString(ByVal str As String) As HPStruct
                    Try

@@ -46,8 +46,8 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
-                    ' The input must be at least as long as this record: PtrToStructure reads the
-                    ' full marshalled size from the ANSI copy of str.
+                    ' A shorter input is padded with spaces to this record's length: PtrToStructure
+                    ' reads the full marshalled size from the ANSI copy of str.
                     Dim buf As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     Dim newStruct = CType(Marshal.PtrToStructure(buf, Me.GetType), QDBIStruct)
                     ' The buffer is freed only after PtrToStructure has copied its bytes into the
@@ -473,8 +473,8 @@ Partial Public Class GLDSYS
 
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character through the ANSI code
-                    ' page. PtrToStructure then reads the full record size from that buffer, so
-                    ' str should be at least GetSize("HP-format") characters long.
+                    ' page. PtrToStructure then reads the full record size from that buffer, so a
+                    ' shorter str is first padded with spaces to GetSize("HP-format") characters.
                     Dim buf As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     Dim newStruct = CType(Marshal.PtrToStructure(buf, Me.GetType), HPStruct)
                     ' PtrToStructure has already copied the arrays into managed memory, so the

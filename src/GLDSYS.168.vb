@@ -79,8 +79,8 @@ Partial Public Class GLDSYS
                     ' StringToHGlobalAnsi writes one byte per character in the ANSI code page plus
                     ' a terminating zero, so the block is Len(str)+1 bytes.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
-                    ' PtrToStructure reads the full marshaled size from the block, so str should
-                    ' hold at least that many characters, 85 for this layout.
+                    ' PtrToStructure reads the full marshaled size from the block, so a shorter str
+                    ' is first padded with spaces to that many characters, 85 for this layout.
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     ' A Nothing result falls back to a default structure whose arrays are Nothing.
                     Dim s As QDBIStruct = If(obj Is Nothing, New QDBIStruct, CType(obj, QDBIStruct))

@@ -228,8 +228,9 @@ Partial Public Class GLDSYS
                     Try
                         Marshal.StructureToPtr(Me, tMyPtr, True)
                         Marshal.Copy(tMyPtr, tIntBuf, 0, tMySize)
-                        ' The unmanaged block is freed only after Marshal.Copy has copied its bytes
-                        ' into tIntBuf. The conversion below works only on that managed copy.
+                        ' The Finally frees the unmanaged block after Marshal.Copy has copied its
+                        ' bytes into tIntBuf, and also when marshalling throws. The conversion below
+                        ' works only on that managed copy.
                     Finally
                         Marshal.FreeHGlobal(tMyPtr)
                     End Try

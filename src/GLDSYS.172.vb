@@ -52,8 +52,9 @@ Partial Public Class GLDSYS
 
 
             ''' <summary>
-            ''' str must hold at least one full record (88 characters here). PtrToStructure
-            ''' reads Marshal.SizeOf bytes from the ANSI copy, whatever the string's own length.
+            ''' A shorter str is first padded with spaces to one full record (88 characters
+            ''' here). PtrToStructure reads Marshal.SizeOf bytes from the ANSI copy, whatever
+            ''' the string's own length.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -153,8 +154,8 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' str must hold at least 103 characters, the QDBI record size, for the same reason
-            ''' as the HP FromString.
+            ''' A shorter str is first padded with spaces to 103 characters, the QDBI record
+            ''' size, for the same reason as the HP FromString.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -319,9 +320,8 @@ Partial Public Class GLDSYS
 
 
         ''' <summary>
-        ''' Unlike PO_REQ_DESC.FromString, the format name is not trimmed or upper-cased here.
-        ''' Only the exact text "QDBI" returns the QDBI size, and every other value, "qdbi"
-        ''' included, returns the HP size.
+        ''' As in PO_REQ_DESC.FromString, the format name is trimmed and upper-cased here. So
+        ''' "qdbi" also returns the QDBI size, and every other value returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -281,8 +281,8 @@ Partial Public Class GLDSYS
                     'Marshall String into myStruct
                     Dim MarshalSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' PtrToStructure reads the full record size from this ANSI copy, one byte per
-                    ' character, so str must hold at least a whole record: 167 characters for
-                    ' QDBI, 166 for HP.
+                    ' character, so a shorter str is first padded with spaces to a whole record:
+                    ' 167 characters for QDBI, 166 for HP.
                     myPointer = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MarshalSize)))
                     myStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(myPointer, [GetType]()), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(myPointer)

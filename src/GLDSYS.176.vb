@@ -197,8 +197,8 @@ Partial Public Class GLDSYS
 
       ''' <summary>
       ''' Reads the layout from the start of str and returns a new structure; Me is not changed.
-      ''' str is first turned into ANSI bytes, so it must hold one char per byte and be at least
-      ''' SizeOf(Me) (198) chars long. Chars past that length are ignored.
+      ''' str is padded with spaces to SizeOf(Me) (198) chars if shorter and then turned into
+      ''' ANSI bytes, so it must hold one char per byte. Chars past that length are ignored.
       ''' </summary>
       Friend Function FromString(ByVal str As String) As HPStruct
       Try

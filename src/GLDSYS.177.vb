@@ -86,8 +86,8 @@ Partial Public Class GLDSYS
 
 			''' <summary>
 			''' Returns a new structure and leaves Me unchanged. Fields are filled by position from
-			''' the start of str, so str is expected to hold at least the full record length in
-			''' characters.
+			''' the start of str, and a shorter str is first padded with spaces to the full record
+			''' length in characters.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As QDBIStruct
 				Try
@@ -182,8 +182,9 @@ Partial Public Class GLDSYS
 #Region " Inserts and Updates "
 
 		''' <summary>
-		''' Only the exact value "QDBI" selects the QDBI layout. Any other value, including Nothing
-		''' or an empty string, returns the HP layout size.
+		''' The value is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the QDBI
+		''' layout. Any other value, including Nothing or an empty string, returns the HP layout
+		''' size.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 

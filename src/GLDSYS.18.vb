@@ -88,8 +88,8 @@ Partial Public Class GLDSYS
 #Region "public methods"
 
         ''' <summary>
-        ''' Unlike AsString and FromString, the format name is compared here exactly as given, with
-        ''' no trimming or upper-casing. " qdbi" gets the HP size here but the QDBI layout there.
+        ''' As in AsString and FromString, the format name is trimmed and upper-cased before it is
+        ''' compared, so " qdbi" gets the QDBI size here as well as the QDBI layout there.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -13,9 +13,8 @@ Partial Public Class GLDSYS
     End Sub
     '
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-      ' Only the exact string "QDBI" selects the QDBI size. AsString and FromString trim and
-      ' uppercase the format first, so " qdbi " picks the QDBI layout there but gets the HP size
-      ' here.
+      ' The format is trimmed and uppercased first, as AsString and FromString do, so
+      ' " qdbi " picks the QDBI layout there and gets the QDBI size here.
       If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
@@ -240,8 +239,8 @@ Partial Public Class GLDSYS
         Try
           Dim objSizeOf As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
           ' The string is copied out as ANSI, one byte per character, so field offsets line up
-          ' with the output of AsString. The input has to hold a full 70-character record for
-          ' PtrToStructure to read.
+          ' with the output of AsString. A shorter input is padded with spaces to the full
+          ' 70-character record for PtrToStructure to read.
           Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSizeOf)))
           Dim objRES As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
           System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
@@ -340,7 +339,8 @@ Partial Public Class GLDSYS
         Try
           Dim objSizeOf As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
           ' The string is copied out as ANSI, one byte per character, so field offsets line up
-          ' with the output of AsString. The input has to hold a full 83-character record.
+          ' with the output of AsString. A shorter input is padded with spaces to a full
+          ' 83-character record.
           Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSizeOf)))
           Dim objRES As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
           System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
@@ -437,8 +437,8 @@ Partial Public Class GLDSYS
     End Sub
     '
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-      ' Only the exact string "QDBI" selects the QDBI size. Lowercase or padded values fall
-      ' through to the HP size.
+      ' The format is trimmed and uppercased first, so lowercase or padded forms of "QDBI"
+      ' also select the QDBI size. Any other value falls through to the HP size.
       If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

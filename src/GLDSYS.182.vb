@@ -83,8 +83,8 @@ Partial Public Class GLDSYS
                     ' The string is converted with the system ANSI code page, so characters
                     ' outside that page do not keep their value.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    ' This reads the full record length from the start of the block, so str must
-                    ' hold at least that many characters.
+                    ' This reads the full record length from the start of the block, so a
+                    ' shorter str was padded with spaces to that many characters above.
                     Dim retStruct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
 
                     Marshal.FreeHGlobal(ptr)
@@ -187,8 +187,8 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' The input must be at least 161 characters, or the read below goes past the
-                    ' converted text.
+                    ' A shorter input is padded with spaces to 161 characters, so the read below
+                    ' stays inside the converted text.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim retStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
 
@@ -275,8 +275,8 @@ Partial Public Class GLDSYS
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The match is exact and case-sensitive. Any other value, including Nothing or "qdbi",
-            ' returns the legacy size.
+            ' The name is trimmed and upper-cased first, so "qdbi" also matches. Any other value,
+            ' including Nothing, returns the legacy size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return (Marshal.SizeOf(sQDBIInt))

@@ -279,8 +279,8 @@ Partial Public Class GLDSYS
 #Region " Non-Standard I/O Record Formats"
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Exact, case-sensitive match. Any other value, including Nothing or "", returns the
-            ' HP layout size.
+            ' The name is trimmed and upper-cased before the match. Any other value, including
+            ' Nothing or "", returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try

@@ -163,7 +163,8 @@ Partial Public Class GLDSYS
                     Dim ptrStr As IntPtr
                     ' The string is copied as ANSI bytes with a trailing null. PtrToStructure
                     ' then reads a fixed 474 bytes from that copy, whatever the string length,
-                    ' so callers must pass at least 474 characters in the HP layout.
+                    ' so a shorter str in the HP layout is first padded with spaces to 474
+                    ' characters.
                     ptrStr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strSize)))
 
                     'convert pointer to object

@@ -44,7 +44,8 @@ Partial Public Class GLDSYS
                         Marshal.StructureToPtr(Me, tmpPtr, True)
                         Marshal.Copy(tmpPtr, r, 0, BytesNeeded)
                     Finally
-                        ' Freed only after Marshal.Copy has moved the bytes into r.
+                        ' Freed after Marshal.Copy has moved the bytes into r, or when
+                        ' marshalling throws.
                         Marshal.FreeHGlobal(tmpPtr)
                     End Try
                     ' Each byte becomes one character, so the string is exactly as long as the
@@ -254,8 +255,9 @@ Partial Public Class GLDSYS
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Only the exact, case-sensitive value "QDBI" selects the 185-character layout. Any other
-        ''' value, including Nothing or an empty string, gets the 192-character HP layout.
+        ''' The name is trimmed and upper-cased first, so "QDBI" in any case selects the
+        ''' 185-character layout. Any other value, including Nothing or an empty string, gets the
+        ''' 192-character HP layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -49,8 +49,8 @@ Partial Public Class GLDSYS
 			        Dim Ptr As IntPtr = Marshal.AllocHGlobal(iObjSize)
 
 			        ' The structure has to be copied into unmanaged memory before its bytes
-			        ' can be copied out. The block is freed only after Marshal.Copy has read
-			        ' it.
+			        ' can be copied out. The block is freed after Marshal.Copy has read it, or
+			        ' when either call throws.
 			        Try
 				        Marshal.StructureToPtr(Me, Ptr, True)
 				        Marshal.Copy(Ptr, byteArray, 0, iObjSize)
@@ -77,8 +77,8 @@ Partial Public Class GLDSYS
 				Try
 			        Dim iObjSize As Integer = Marshal.SizeOf(me)
 			        ' StringToHGlobalAnsi writes one byte per character plus a terminating
-			        ' null. PtrToStructure then reads 92 bytes, so str must hold at least 92
-			        ' characters for a full MPE record.
+			        ' null. PtrToStructure then reads 92 bytes, so a shorter str is first padded
+			        ' with spaces to the 92 characters of a full MPE record.
 			        Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 
 					' PtrToStructure builds a new structure with its own char arrays. That is
@@ -191,8 +191,8 @@ Partial Public Class GLDSYS
 			friend Function FromString(str as String) As QDBIStruct
 				Try
 			        Dim iObjSize As Integer = Marshal.SizeOf(me)
-			        ' PtrToStructure reads 128 bytes here, so str must hold at least 128
-			        ' characters for a full QDBI record.
+			        ' PtrToStructure reads 128 bytes here, so a shorter str is first padded with
+			        ' spaces to the 128 characters of a full QDBI record.
 			        Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
 
 					Dim structObj As Object = Marshal.PtrToStructure(Ptr, Me.GetType())
@@ -435,9 +435,8 @@ Partial Public Class GLDSYS
 		''' <param name="DataFormatString">String containing the format of the record ("MPE" or "QDBI").</param>
 		''' <returns>Integer (length of record)</returns>
 		Public	Shared Function GetSize(DataFormatString as String) As Integer
-			' This comparison is exact and case-sensitive, unlike the trimmed, uppercased
-			' check in VOL_DED_PAYMENT.FromString. Values such as "qdbi" or " QDBI" get the
-			' MPE size.
+			' This comparison is trimmed and uppercased, like the check in
+			' VOL_DED_PAYMENT.FromString. Values such as "qdbi" or " QDBI" get the QDBI size.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then 
 				Try
 					' Marshal.SizeOf measures the marshalled layout of the shared structure,

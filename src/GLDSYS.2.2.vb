@@ -43,8 +43,9 @@ Partial Public Class GLDSYS
             ExtraData = New System.Collections.Generic.Dictionary(Of String, Object)()
         End Sub
         ''' <summary>
-        ''' Record size in bytes for the chosen storage format. Only the exact, case-sensitive
-        ''' "QDBI" selects the QDBI layout; any other value, Nothing included, gives the HP size.
+        ''' Record size in bytes for the chosen storage format. The name is trimmed and
+        ''' upper-cased first, so "qdbi" also selects the QDBI layout; any other value, Nothing
+        ''' included, gives the HP size.
         ''' </summary>
         Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -32,8 +32,8 @@ Partial Public Class GLDSYS
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' No trimming or upper-casing is done here, unlike PO_REQ_ADDTL.FromString. Any value
-            ' not equal to "QDBI" gets the HP size.
+            ' The name is trimmed and upper-cased here, as in PO_REQ_ADDTL.FromString. Any value
+            ' that is not then equal to "QDBI" gets the HP size.
             If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -52,8 +52,8 @@ Partial Public Class GLDSYS
 				Try
 					Dim size As Integer = Marshal.SizeOf(Me)
 					' The text is copied as ANSI and read back field by field in declaration
-					' order. str is expected to hold at least a full record of GetSize characters
-					' in the same layout.
+					' order. str is expected in the same layout, and a shorter str is first padded
+					' with spaces to a full record of GetSize characters.
 					Dim strptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim UserDefStruct As HPStruct = CType(Marshal.PtrToStructure(strptr, Me.GetType()), HPStruct)
 					Marshal.FreeHGlobal(strptr)

@@ -417,8 +417,8 @@ Partial Public Class GLDSYS
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			Dim RetVal As Integer
-			' This is a case-sensitive exact match, so "qdbi", Nothing, an empty string and
-			' any other text all get the HP size.
+			' The name is trimmed and upper-cased first, so "qdbi" gets the QDBI size, while
+			' Nothing, an empty string and any other text all get the HP size.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					RetVal = System.Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)

@@ -105,8 +105,8 @@ Partial Public Class GLDSYS
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts with the system ANSI code page. PtrToStructure
-                    ' then reads Marshal.SizeOf(Me) bytes from the start, so str must hold at
-                    ' least 96 characters, and characters past that are ignored.
+                    ' then reads Marshal.SizeOf(Me) bytes from the start, so a shorter str is first
+                    ' padded with spaces to 96 characters, and characters past that are ignored.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim structObj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim returnFromString As HPStruct = CType(structObj, HPStruct)
@@ -331,8 +331,9 @@ Partial Public Class GLDSYS
 
             Dim RowSize As Integer = 0
 
-            ' Only an exact "QDBI" selects the 123-byte layout. Any other value, including Nothing
-            ' or an empty string, falls through to the 96-byte layout.
+            ' The name is trimmed and upper-cased first, so "qdbi" also selects the 123-byte layout.
+            ' Any other value, including Nothing or an empty string, falls through to the 96-byte
+            ' layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Gives 123 for the QDBI layout.

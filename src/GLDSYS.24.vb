@@ -103,8 +103,8 @@ Partial Public Class GLDSYS
 
                Dim size As Integer = Marshal.SizeOf(Me)
                ' The string is copied as ANSI bytes, and PtrToStructure reads Marshal.SizeOf
-               ' bytes from that copy. The input should supply the full record width of 132
-               ' characters.
+               ' bytes from that copy. A shorter input is first padded with spaces to the
+               ' full record width of 132 characters.
                Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                Dim s As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                ' If PtrToStructure gives Nothing, a default HPStruct is returned and all of its

@@ -59,7 +59,8 @@ Partial Public Class GLDSYS
 
                     ' StringToHGlobalAnsi writes one byte per character in the system ANSI
                     ' code page, plus a terminating null. PtrToStructure then reads SizeOf(Me)
-                    ' bytes from that buffer, so str must hold at least a full record.
+                    ' bytes from that buffer, so a shorter str is first padded with spaces to a
+                    ' full record.
                     ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' Returns a new structure and leaves Me unchanged, so callers must use the

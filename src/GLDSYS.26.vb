@@ -192,8 +192,8 @@ Partial Public Class GLDSYS
         ' shared methods
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim size As Integer
-            ' Unlike AsString and FromString, the format name is compared as given, without
-            ' trimming or uppercasing, so " qdbi" returns the MPE size here.
+            ' As in AsString and FromString, the format name is trimmed and uppercased before
+            ' it is compared, so " qdbi" returns the QDBI size here.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     size = Marshal.SizeOf(sQDBIInt)

@@ -63,8 +63,9 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim sz As Integer = Marshal.SizeOf(Me)
-                    ' The string is converted to ANSI with a trailing null, and PtrToStructure
-                    ' reads sz bytes from it, so str should hold at least sz characters.
+                    ' The string is converted to ANSI with a trailing null, and PtrToStructure reads
+                    ' sz bytes from it, so a shorter str is first padded with spaces to sz
+                    ' characters.
                     Dim start As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim ret As HPStruct = DirectCast(Marshal.PtrToStructure(start, Me.GetType), HPStruct)
 
@@ -168,7 +169,8 @@ Partial Public Class GLDSYS
                 Try
                     Dim sz As Integer = Marshal.SizeOf(Me)
                     Dim start As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
-                    ' As in HPStruct.FromString, str should hold at least 42 characters.
+                    ' As in HPStruct.FromString, a shorter str is padded with spaces to 42
+                    ' characters.
                     Dim ret As QDBIStruct = DirectCast(Marshal.PtrToStructure(start, Me.GetType), QDBIStruct)
 
                     Marshal.FreeHGlobal(start)

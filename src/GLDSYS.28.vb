@@ -177,8 +177,8 @@ Partial Public Class GLDSYS
                 Try
                     Dim size As Integer
                     size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the full record width from this buffer whatever the
-                    ' length of str, so str must hold at least 86 characters, and any extra
+                    ' PtrToStructure reads the full record width from this buffer, so a shorter
+                    ' str is first padded with spaces to 86 characters, and any extra
                     ' characters are ignored. StringToHGlobalAnsi narrows each character to one
                     ' ANSI byte before the read.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
@@ -297,7 +297,7 @@ Partial Public Class GLDSYS
                     Dim size As Integer
                     size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
-                    ' Same rule as the HP layout, but here str must hold at least 101 characters.
+                    ' Same rule as the HP layout, but here a shorter str is padded to 101 characters.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim parsedStruc As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
@@ -377,8 +377,8 @@ Partial Public Class GLDSYS
         ''' raw records.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' This test is exact and case-sensitive, unlike the trimmed, upper-cased test in
-            ' CA_FIELD_DEF.FromString. Only "QDBI" itself selects the QDBI size; any other value
+            ' The name is trimmed and upper-cased first, like the test in
+            ' CA_FIELD_DEF.FromString, so "qdbi" or " QDBI" selects the QDBI size; any other value
             ' gets the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

@@ -188,9 +188,9 @@ Partial Public Class GLDSYS
                 Try
                     Dim lBuffLen As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lBuffLen)))
-                    ' PtrToStructure reads Marshal.SizeOf bytes from the copied text. str is
-                    ' expected to hold the whole record: 38 characters for this layout and 45 for
-                    ' QDBI.
+                    ' PtrToStructure reads Marshal.SizeOf bytes from the copied text. A shorter
+                    ' str is first padded with spaces to the whole record: 38 characters for this
+                    ' layout and 45 for QDBI.
                     Dim temp As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, (Me.GetType)), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return temp
@@ -339,8 +339,8 @@ Partial Public Class GLDSYS
             ReDim DcdToRfuFlag(5)
         End Sub
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact and case-sensitive with no trimming, unlike BIG_ODOMETER.
-            ' For example, "qdbi" returns the HP size.
+            ' As in BIG_ODOMETER, the name is trimmed and upper-cased before this comparison.
+            ' For example, "qdbi" returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -58,9 +58,9 @@ Partial Public Class GLDSYS
 
             ''' <summary>
             ''' StringToHGlobalAnsi copies str as ANSI bytes plus a terminating null, and
-            ''' PtrToStructure reads SizeOf bytes from that copy. str must therefore hold at least
-            ''' the full 165-character layout. The instance this is called on supplies only the
-            ''' type, and its fields are not read.
+            ''' PtrToStructure reads SizeOf bytes from that copy. A shorter str is therefore first
+            ''' padded with spaces to the full 165-character layout. The instance this is called
+            ''' on supplies only the type, and its fields are not read.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -158,8 +158,9 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' Same conversion as in the other layouts, so str must hold at least the 22-character
-            ''' HP layout. The result is a new value and the instance called on is left unchanged.
+            ''' Same conversion as in the other layouts, so a shorter str is padded with spaces to
+            ''' the 22-character HP layout. The result is a new value and the instance called on is
+            ''' left unchanged.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -239,7 +240,7 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' Expects str to hold at least the 23-character QDBI layout.
+            ''' Pads a shorter str with spaces to the 23-character QDBI layout.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

@@ -211,8 +211,8 @@ Partial Public Class GLDSYS
                 Try
                     sz = Marshal.SizeOf(Me)
                     ' The copy is made in the system ANSI code page. PtrToStructure then reads
-                    ' Marshal.SizeOf(HPStruct) bytes from it, so str should be at least one full
-                    ' record long.
+                    ' Marshal.SizeOf(HPStruct) bytes from it, so a shorter str is first padded with
+                    ' spaces to one full record.
                     Dim nPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim o As HPStruct
                     o = CType(Marshal.PtrToStructure(nPtr, Me.GetType), HPStruct)

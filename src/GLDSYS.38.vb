@@ -216,8 +216,8 @@ Partial Public Class GLDSYS
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The match is exact and case-sensitive. Any other value, including Nothing, returns
-            ' the HP layout size.
+            ' The name is trimmed and upper-cased before the match. Any other value, including
+            ' Nothing, returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

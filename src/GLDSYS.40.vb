@@ -274,8 +274,8 @@ Partial Public Class GLDSYS
         Public CsrApprovedFlag As String 'PIC 9(1).
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim rintSize As Integer
-            ' Only "QDBI" selects the QDBI layout. Any other value, including an empty string or
-            ' Nothing, gives the HP size.
+            ' Only "QDBI", after Trim and UCase, selects the QDBI layout. Any other value,
+            ' including an empty string or Nothing, gives the HP size.
             If Microsoft.VisualBasic.Trim(Microsoft.VisualBasic.UCase(DataFormatString)) = "QDBI" Then
                 Try
                     rintSize = Marshal.SizeOf(sQDBIInt)

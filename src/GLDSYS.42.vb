@@ -89,8 +89,9 @@ Partial Public Class GLDSYS
 
             ''' <summary>
             ''' PtrToStructure reads the full layout width, 296 characters, from the ANSI copy of
-            ''' str, so str must be at least that long. Fields are taken by position only, so one
-            ''' missing or extra character shifts every later field.
+            ''' str, so a shorter str is first padded with spaces to that length. Fields are
+            ''' taken by position only, so one missing or extra character shifts every later
+            ''' field.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -211,7 +212,8 @@ Partial Public Class GLDSYS
             End Function 'AsString
 
             ''' <summary>
-            ''' str must be at least the QDBI width of 311 characters; fields are taken by position.
+            ''' A shorter str is padded with spaces to the QDBI width of 311 characters; fields are
+            ''' taken by position.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

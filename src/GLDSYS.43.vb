@@ -31,8 +31,8 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' Only the exact string "QDBI" picks the QDBI size; any other value, Nothing included,
-        ''' gets the HP size.
+        ''' The name is trimmed and upper-cased first, so "qdbi" also picks the QDBI size; any
+        ''' other value, Nothing included, gets the HP size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim ReturnValue As Integer

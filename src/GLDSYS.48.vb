@@ -33,8 +33,8 @@ Partial Public Class GLDSYS
                     Dim myInt As Integer = Marshal.SizeOf(Me)
                     Dim myString As String = str
                     ' The ANSI buffer must hold at least Marshal.SizeOf(Me) bytes, because
-                    ' PtrToStructure reads that many. So str should be at least that many
-                    ' characters long.
+                    ' PtrToStructure reads that many. So a shorter str is first padded with spaces
+                    ' to that many characters.
                     Dim bar As IntPtr = Marshal.StringToHGlobalAnsi(If(myString Is Nothing, myString, myString.PadRight(myInt)))
                     ' PtrToStructure builds a new copy, so Me is left unchanged and callers must
                     ' use the returned value.

@@ -86,8 +86,8 @@ Partial Public Class GLDSYS
 
             ''' <summary>
             ''' Returns a new layout and leaves this one unchanged. PtrToStructure reads the full
-            ''' layout length from the ANSI copy of str. The input must therefore be at least that
-            ''' long: 352 characters for HP, 451 for QDBI.
+            ''' layout length from the ANSI copy of str. A shorter input is therefore first padded
+            ''' with spaces to that length: 352 characters for HP, 451 for QDBI.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
 

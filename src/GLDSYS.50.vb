@@ -64,7 +64,7 @@ Partial Public Class GLDSYS
                     ' of the Chr calls in ByteArrayToString. A stored string only round-trips when
                     ' both sides run under the same code page, because packed-decimal bytes above
                     ' 127 pass through it. PtrToStructure then reads Marshal.SizeOf(Me) bytes, so
-                    ' the ANSI form of str must be at least that long.
+                    ' a shorter str is first padded with spaces to that length.
                     ptrStructure = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     buffer = Marshal.PtrToStructure(ptrStructure, (Me.GetType))
                     tempStruct = CType(buffer, QDBIStruct)

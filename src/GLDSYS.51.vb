@@ -166,9 +166,9 @@ Partial Public Class GLDSYS
             End Function
             ''' <summary>
             ''' Reverse of AsString. The ANSI bytes of str are laid over the structure, and each
-            ''' field takes its slice by position. str must be at least the record width (166
-            ''' characters here) so that PtrToStructure reads SizeOf bytes from inside the copied
-            ''' buffer.
+            ''' field takes its slice by position. A shorter str is first padded with spaces to
+            ''' the record width (166 characters here) so that PtrToStructure reads SizeOf bytes
+            ''' from inside the copied buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 '***************************************************************
@@ -424,8 +424,8 @@ Partial Public Class GLDSYS
 
             End Function
             ''' <summary>
-            ''' Lays the ANSI bytes of str over this layout by position. str must be at least 243
-            ''' characters so the read stays inside the copied buffer.
+            ''' Lays the ANSI bytes of str over this layout by position. A shorter str is first
+            ''' padded with spaces to 243 characters so the read stays inside the copied buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 '***************************************************************

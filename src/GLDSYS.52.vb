@@ -92,9 +92,9 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' Parses a record string into a new HPStruct. The string must hold at least the
-            ''' full record length, because PtrToStructure reads that many bytes from the copied
-            ''' buffer.
+            ''' Parses a record string into a new HPStruct. A shorter string is first padded with
+            ''' spaces to the full record length, because PtrToStructure reads that many bytes from
+            ''' the copied buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As D_ACCT_SUM_CTL.HPStruct
                 Dim retVal As D_ACCT_SUM_CTL.HPStruct

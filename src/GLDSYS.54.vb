@@ -49,8 +49,8 @@ Partial Public Class GLDSYS
             ''' <summary>
             ''' Returns a new structure parsed from str and leaves this instance unchanged, so
             ''' callers must use the return value. The text is copied out as ANSI bytes and read at
-            ''' fixed offsets, so it should hold at least one full record. Short fields keep their
-            ''' padding characters.
+            ''' fixed offsets, so a shorter one is first padded with spaces to one full record.
+            ''' Short fields keep their padding characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim thingy As New QDBIStruct
@@ -140,8 +140,8 @@ Partial Public Class GLDSYS
             End Function
             ''' <summary>
             ''' Like the QDBI version, this returns a new HPStruct read from the ANSI copy of str
-            ''' and does not change this instance. The input should be at least one full HP record
-            ''' long.
+            ''' and does not change this instance. A shorter input is first padded with spaces to
+            ''' one full HP record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Dim TMPStruct As New HPStruct
@@ -253,9 +253,9 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' Returns the marshaled byte length of one AP detail record in the given data format. Only
-        ''' "QDBI" selects the QDBI layout. Any other value, including Nothing or an empty string,
-        ''' gets the HP layout size.
+        ''' Returns the marshaled byte length of one AP detail record in the given data format. The
+        ''' name is trimmed and upper-cased first, so "qdbi" also selects the QDBI layout. Any other
+        ''' value, including Nothing or an empty string, gets the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

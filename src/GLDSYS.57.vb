@@ -254,9 +254,9 @@ Partial Public Class GLDSYS
         ''' <returns>Returns size of the structure</returns>
         ''' <remarks></remarks>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects the QDBI size. Any other value, including
-            ' Nothing, which Visual Basic compares as an empty string, falls through to the MPE
-            ' size.
+            ' The name is trimmed and upper-cased before it is compared with "QDBI". Any other
+            ' value, including Nothing, which Visual Basic compares as an empty string, falls
+            ' through to the MPE size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)

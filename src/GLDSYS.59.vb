@@ -343,8 +343,9 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim FixedSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' The same width rule applies here: the input should hold at least 167
-                    ' characters, and a Nothing input yields a default structure.
+                    ' The same width rule applies here: a shorter input is first padded with
+                    ' spaces to 167 characters, and a Nothing input yields a default
+                    ' structure.
                     Dim pd As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(FixedSize)))
                     Dim tramp As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(pd, Me.GetType)
                     Dim RetVal As QDBIStruct

@@ -235,8 +235,8 @@ Partial Public Class GLDSYS
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero,
                     ' so characters outside the ANSI code page do not survive the round trip.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(szStruct)))
-                    ' PtrToStructure reads the structure's full marshalled size from the buffer,
-                    ' so str should be at least that long.
+                    ' PtrToStructure reads the structure's full marshalled size from the buffer, so
+                    ' a shorter str was first padded with spaces to that length.
                     Dim retSt As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     ' The buffer can be freed here because PtrToStructure has already copied its
                     ' contents into retSt.

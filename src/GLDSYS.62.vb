@@ -144,8 +144,8 @@ Private Structure HPStruct
                         Dim len As Integer = Marshal.SizeOf(Me)
                         ' The string is converted with the system ANSI code page and gets a
                         ' terminating zero byte. PtrToStructure then reads Marshal.SizeOf(Me)
-                        ' bytes from that buffer, so str should hold at least a full record: 166
-                        ' or 215 characters.
+                        ' bytes from that buffer, so a shorter str is first padded with spaces
+                        ' to a full record: 166 or 215 characters.
                         Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                         ' The result is a new value and Me is left unchanged, so callers must use
                         ' the returned structure.
@@ -455,8 +455,9 @@ Private Structure QDBIStruct
             ''' <summary>Retrieves record length.
             ''' </summary>
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-                ' Only the exact value "QDBI" selects the 215-byte layout. Any other value,
-                ' including Nothing, returns the 166-byte HP size.
+                ' The name is trimmed and upper-cased, and then only "QDBI" selects the
+                ' 215-byte layout. Any other value, including Nothing, returns the 166-byte
+                ' HP size.
                 If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         Return Marshal.SizeOf(sQDBIInt)

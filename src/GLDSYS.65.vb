@@ -345,8 +345,8 @@ Partial Public Class GLDSYS
 
             ''' <summary>
             ''' Me is read only for its size and type and is not changed; the caller gets a new
-            ''' HPStruct. PtrToStructure reads 540 bytes from the buffer, so str is expected to hold
-            ''' at least 540 one-byte characters, such as a string made by AsString.
+            ''' HPStruct. PtrToStructure reads 540 bytes from the buffer, so a str shorter than the
+            ''' 540 one-byte characters that AsString makes is first padded with spaces.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -331,9 +331,9 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' Returns the byte width of one record in the named storage format. Only the exact text
-        ''' "QDBI" selects the QDBIStruct size; any other value, including Nothing or an empty
-        ''' string, gets the HPStruct size.
+        ''' Returns the byte width of one record in the named storage format. Only "QDBI", after
+        ''' trimming and upper-casing, selects the QDBIStruct size; any other value, including
+        ''' Nothing or an empty string, gets the HPStruct size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -246,8 +246,8 @@ Partial Public Class GLDSYS
             Friend Function FromString(str As String) As GLDSYS.D_FLDREL_DETAIL.QDBIStruct
                 Try
                     Dim tempSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' str must be at least 126 characters, the full QDBI record width, because
-                    ' PtrToStructure reads that many bytes from this buffer.
+                    ' A shorter str is padded with spaces to 126 characters, the full QDBI record
+                    ' width, because PtrToStructure reads that many bytes from this buffer.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tempSize)))
                     Dim tempObject As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim myStructure As QDBIStruct = If(tempObject Is Nothing, New QDBIStruct, DirectCast(tempObject, QDBIStruct))

@@ -81,7 +81,8 @@ Partial Public Class GLDSYS
                     ReDim someBytes(Marshal.SizeOf(Me) - 1)
                     Dim pStr As IntPtr = Marshal.AllocHGlobal(myLen)
                     ' StructureToPtr copies the fields into the unmanaged buffer, and Marshal.Copy
-                    ' pulls them back as bytes. The buffer is freed only after that copy finishes.
+                    ' pulls them back as bytes. The buffer is freed after that copy finishes, or
+                    ' when either call throws.
                     Try
                         Marshal.StructureToPtr(Me, pStr, True)
                         Marshal.Copy(pStr, someBytes, 0, myLen)
@@ -110,8 +111,8 @@ Partial Public Class GLDSYS
 
                     Dim len As Integer = Marshal.SizeOf(Me)
                     ' The string is copied out as ANSI bytes. PtrToStructure then reads a full
-                    ' record width from this buffer, so the caller must pass a string at least as
-                    ' long as the layout.
+                    ' record width from this buffer, so a shorter string is first padded with spaces
+                    ' to the length of the layout.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     Dim temp As D_FUNDS_XFR_DEF.HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), D_FUNDS_XFR_DEF.HPStruct)
                     ' PtrToStructure has already copied the data into a managed value, so freeing
@@ -221,7 +222,8 @@ Partial Public Class GLDSYS
                     ReDim someBytes(Marshal.SizeOf(Me) - 1)
                     Dim pStr As IntPtr = Marshal.AllocHGlobal(myLen)
                     ' StructureToPtr copies the fields into the unmanaged buffer, and Marshal.Copy
-                    ' pulls them back as bytes. The buffer is freed only after that copy finishes.
+                    ' pulls them back as bytes. The buffer is freed after that copy finishes, or
+                    ' when either call throws.
                     Try
                         Marshal.StructureToPtr(Me, pStr, True)
                         Marshal.Copy(pStr, someBytes, 0, myLen)
@@ -248,8 +250,8 @@ Partial Public Class GLDSYS
 
                     Dim len As Integer = Marshal.SizeOf(Me)
                     ' The string is copied out as ANSI bytes. PtrToStructure then reads a full
-                    ' record width from this buffer, so the caller must pass a string at least as
-                    ' long as the layout.
+                    ' record width from this buffer, so a shorter string is first padded with spaces
+                    ' to the length of the layout.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     Dim temp As D_FUNDS_XFR_DEF.QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), D_FUNDS_XFR_DEF.QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

@@ -104,8 +104,8 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' The input must hold at least a full record, 130 characters for HPStruct, because
-            ''' PtrToStructure reads SizeOf bytes from the ANSI copy of str.
+            ''' Shorter input is first padded with spaces to a full record, 130 characters for
+            ''' HPStruct, because PtrToStructure reads SizeOf bytes from the ANSI copy of str.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
 

@@ -62,8 +62,8 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' Expects str to be a full record in the AsString layout, with one ANSI byte per
-            ''' character.
+            ''' Expects str in the AsString layout, with one ANSI byte per character. A str shorter
+            ''' than a full record is first padded with spaces.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
                 Try

@@ -124,8 +124,8 @@ Partial Public Class GLDSYS
           Try
             Marshal.StructureToPtr(Me, ptrTemp, True)
             Marshal.Copy(ptrTemp, tempBuffer, 0, tempSize)
-            ' The unmanaged block is freed only after Copy has moved all bytes into the managed
-            ' buffer.
+            ' The unmanaged block is freed after Copy has moved all bytes into the managed
+            ' buffer, or when marshalling throws.
           Finally
             Marshal.FreeHGlobal(ptrTemp)
           End Try
@@ -143,8 +143,8 @@ Partial Public Class GLDSYS
 
           Dim tempSize As Integer = Marshal.SizeOf(Me)
           ' The string goes through the system ANSI code page with a null terminator appended, and
-          ' PtrToStructure reads SizeOf bytes from it. The input must therefore hold at least 130
-          ' characters, one byte each, to fill every field.
+          ' PtrToStructure reads SizeOf bytes from it. Shorter input is therefore first padded
+          ' with spaces to 130 characters, one byte each, so every field is filled.
           Dim ptrTemp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tempSize)))
           Dim strTemp As HPStruct = CType(Marshal.PtrToStructure(ptrTemp, Me.GetType), HPStruct)
           Marshal.FreeHGlobal(ptrTemp)
@@ -255,8 +255,8 @@ Partial Public Class GLDSYS
         Try
 
           Dim tempSize As Integer = Marshal.SizeOf(Me)
-          ' The same rule applies as in the HP layout. The string needs at least 144 single-byte
-          ' characters for PtrToStructure to fill every field.
+          ' The same rule applies as in the HP layout. A shorter string is first padded with
+          ' spaces to 144 single-byte characters for PtrToStructure to fill every field.
           Dim ptrTemp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tempSize)))
           Dim strTemp As QDBIStruct = CType(Marshal.PtrToStructure(ptrTemp, Me.GetType), QDBIStruct)
           Marshal.FreeHGlobal(ptrTemp)
@@ -369,8 +369,8 @@ Partial Public Class GLDSYS
 
     End Sub
     ''' <summary>
-    ''' The comparison here is exact, with no Trim or UCase. "qdbi" or " QDBI" therefore returns the
-    ''' HP size, which differs from how FromString picks its layout.
+    ''' The name is trimmed and upper-cased before the comparison. "qdbi" or " QDBI" therefore
+    ''' returns the QDBI size, which matches how FromString picks its layout.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
       If Trim(UCase(DataFormatString)) = "QDBI" Then

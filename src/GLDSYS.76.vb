@@ -127,8 +127,8 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes str as one ANSI byte per character plus a
                     ' terminating null. PtrToStructure then reads the full record length from that
-                    ' buffer, so str should be at least the record length. Fields are filled from
-                    ' the front of the string in declaration order.
+                    ' buffer, so a shorter str is first padded with spaces to the record length.
+                    ' Fields are filled from the front of the string in declaration order.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim returnStruct As Object = Marshal.PtrToStructure(ptr, Me.[GetType]())
                     Dim st As QDBIStruct = If(returnStruct Is Nothing, New QDBIStruct(), DirectCast(returnStruct, QDBIStruct))

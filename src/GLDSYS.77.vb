@@ -54,8 +54,8 @@ Partial Public Class GLDSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim input As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads Marshal.SizeOf bytes (98 here) from the ANSI copy of
-                    ' str, so str is expected to carry the whole record. Characters past 98 are
-                    ' not read.
+                    ' str, so a shorter str was padded with spaces to the whole record.
+                    ' Characters past 98 are not read.
                     Dim retval As HPStruct = CType(Marshal.PtrToStructure(input, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(input)
                     FromString = retval
@@ -286,9 +286,8 @@ Partial Public Class GLDSYS
         End Sub
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim retval As Integer
-            ' This comparison is exact and case-sensitive. Only "QDBI" returns the QDBI size;
-            ' "qdbi" or padded text returns the HP size, whereas FromString trims and upper-cases
-            ' first.
+            ' The name is trimmed and upper-cased first, as FromString does, so "qdbi" or padded
+            ' text also returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     retval = Marshal.SizeOf(GLDSYS.D_MSG_LIBRARY.sQDBIInt)

@@ -90,9 +90,9 @@ Partial Public Class GLDSYS
                 Dim formttd As HPStruct
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
-                    ' StringToHGlobalAnsi writes one byte per character plus a terminator. The
-                    ' string should be at least the record length, because PtrToStructure reads a
-                    ' full structure's worth of bytes from this buffer.
+                    ' StringToHGlobalAnsi writes one byte per character plus a terminator. A
+                    ' shorter string is first padded with spaces to the record length, because
+                    ' PtrToStructure reads a full structure's worth of bytes from this buffer.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     formttd = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -206,8 +206,8 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' The input string should be at least 637 characters, because a full structure is read
-            ''' from its ANSI buffer.
+            ''' An input string shorter than 637 characters is first padded with spaces, because a
+            ''' full structure is read from its ANSI buffer.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
 

@@ -111,10 +111,10 @@ Partial Public Class GLDSYS
                 Dim DH_NOTEPADTemp As GLDSYS.D_NOTEPAD.HPStruct
                 Try
                     Dim nStructSize As Integer = Marshal.SizeOf(Me)
-                    ' str must hold at least a full record (90 characters for this layout).
-                    ' PtrToStructure reads that many bytes from a buffer sized only to the
-                    ' string plus its terminator. Each character becomes one byte through the
-                    ' system ANSI code page.
+                    ' A shorter str is first padded with spaces to a full record (90 characters for
+                    ' this layout), since PtrToStructure reads that many bytes from a buffer sized
+                    ' only to the string plus its terminator. Each character becomes one byte
+                    ' through the system ANSI code page.
                     Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nStructSize)))
                     DH_NOTEPADTemp = CType(Marshal.PtrToStructure(iPtr, Me.GetType()), GLDSYS.D_NOTEPAD.HPStruct)
                     Marshal.FreeHGlobal(iPtr)
@@ -200,9 +200,9 @@ Partial Public Class GLDSYS
                 Dim DH_NOTEPADTemp As GLDSYS.D_NOTEPAD.QDBIStruct
                 Try
                     Dim nStructSize As Integer = Marshal.SizeOf(Me)
-                    ' str must hold at least a full record (105 characters for this layout).
-                    ' PtrToStructure reads that many bytes from a buffer sized only to the
-                    ' string plus its terminator.
+                    ' A shorter str is first padded with spaces to a full record (105 characters for
+                    ' this layout), since PtrToStructure reads that many bytes from a buffer sized
+                    ' only to the string plus its terminator.
                     Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nStructSize)))
                     DH_NOTEPADTemp = CType(Marshal.PtrToStructure(iPtr, Me.GetType()), GLDSYS.D_NOTEPAD.QDBIStruct)
                     Marshal.FreeHGlobal(iPtr)
@@ -282,8 +282,8 @@ Partial Public Class GLDSYS
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike D_NOTEPAD.FromString, this match is exact, so "qdbi" or "QDBI " returns
-            ' the HP size.
+            ' As in D_NOTEPAD.FromString, the name is trimmed and upper-cased first, so "qdbi" or
+            ' "QDBI " returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf reads the marshalling layout of the type, not the field contents.

@@ -303,8 +303,8 @@ Partial Public Class GLDSYS
           PfdcntHP = Marshal.SizeOf(Me)
           ' StringToHGlobalAnsi converts through the same ANSI code page that Chr uses. On a
           ' single-byte code page, a string made by ByteArrayToString therefore returns to its
-          ' original bytes. PtrToStructure then reads SizeOf(Me) bytes, so str must hold at
-          ' least the full 94-character record.
+          ' original bytes. PtrToStructure then reads SizeOf(Me) bytes, so a shorter str is first
+          ' padded with spaces to the full 94-character record.
           Dim PfdintPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(PfdcntHP)))
           Dim PfdffIO As HPStruct = CType(Marshal.PtrToStructure(PfdintPtr, Me.GetType), HPStruct)
           Marshal.FreeHGlobal(PfdintPtr)
@@ -395,8 +395,8 @@ Partial Public Class GLDSYS
         Try
           Dim PfdcntQDBI As Integer = Marshal.SizeOf(Me)
           Dim PfdintPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(PfdcntQDBI)))
-          ' str must hold at least 140 characters, since PtrToStructure reads the full structure
-          ' size from the converted string.
+          ' A shorter str is padded with spaces to 140 characters, since PtrToStructure reads the
+          ' full structure size from the converted string.
           Dim PfdQDBIIO As QDBIStruct = CType(Marshal.PtrToStructure(PfdintPtr, Me.GetType), QDBIStruct)
           Marshal.FreeHGlobal(PfdintPtr)
           returnVal = PfdQDBIIO

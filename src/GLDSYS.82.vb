@@ -66,9 +66,9 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the database layout here. There is no trimming or
-        ''' upper-casing as in AsString and FromString, so "qdbi" returns the HP size. SizeOf on a
-        ''' value uses its type, so the size comes from the field declarations alone.
+        ''' The name is trimmed and upper-cased first, as in AsString and FromString, so "qdbi"
+        ''' also selects the database layout here. SizeOf on a value uses its type, so the size
+        ''' comes from the field declarations alone.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -322,7 +322,7 @@ Partial Public Class GLDSYS
 
             ''' <summary>
             ''' str is copied as ANSI bytes, one per char, and the struct is read from the start of
-            ''' that buffer. The string is expected to hold at least the 66-char record width.
+            ''' that buffer. A shorter string is padded with spaces to the 66-char record width.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

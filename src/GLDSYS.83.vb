@@ -38,7 +38,8 @@ Partial Public Class GLDSYS
             '------------------------------------------------------------------------------
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 ' Reads the structure back from the string's ANSI bytes, one byte per character,
-                ' so the string should hold at least a full record's worth of characters.
+                ' after a shorter string is padded with spaces to a full record's worth of
+                ' characters.
                 Try
                     Dim len As Integer = Marshal.SizeOf(Me)
                     Dim pMem As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))

@@ -199,9 +199,9 @@ Partial Public Class GLDSYS
                     ' code page. Under a single-byte code page this is what lines characters up
                     ' with the byte offsets of the layout.
                     ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
-                    ' str must be at least one full record long, 116 characters here.
-                    ' PtrToStructure reads SizeOf(Me) bytes from a buffer only as long as str plus
-                    ' its terminator, and characters past 116 are ignored.
+                    ' A str shorter than one full record, 116 characters here, is first padded
+                    ' with spaces. PtrToStructure reads SizeOf(Me) bytes from a buffer as long as
+                    ' the padded str plus its terminator, and characters past 116 are ignored.
                     tmp = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), D_PO_RECEIPT.HPStruct)
                     ' If there are any strings (or arrays) in the structure data
                     ' they would need to be copied between tmp and Me at this point.
@@ -421,12 +421,12 @@ Partial Public Class GLDSYS
 #End Region
 #Region " GetSize Function "
         ''' <summary>
-        ''' Returns the marshalled byte length of the chosen layout. Any format string other than
-        ''' exactly "QDBI" is treated as MPE.
+        ''' Returns the marshalled byte length of the chosen layout. Any format string that is
+        ''' not "QDBI" after trimming and upper-casing is treated as MPE.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' This compare is exact and case-sensitive, unlike FromString, which trims and
-            ' uppercases first. "qdbi" or " QDBI" returns the MPE size.
+            ' As in FromString, the format is trimmed and uppercased first, so "qdbi" or
+            ' " QDBI" returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -70,8 +70,8 @@ Private Structure QDBIStruct
 	Friend Function FromString(ByVal str As String) As QDBIStruct
 		Try
 			Dim mySize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-			' PtrToStructure reads the full layout size from this buffer, so str should be at
-			' least as long as the layout.
+			' PtrToStructure reads the full layout size from this buffer, so a shorter str is
+			' first padded with spaces to the length of the layout.
 			Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
 			Dim result As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(strPtr, Me.GetType), QDBIStruct)
 			' The buffer is freed only after PtrToStructure has copied its contents into result.
@@ -173,9 +173,9 @@ End Structure
 		
 #Region "GetSize - Get the size of a structure when stored as a String"
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			' This test is exact, with no trimming or case folding, unlike AsString and
-			' FromString. A value such as "qdbi" or "QDBI " gets the HP size here but the QDBI
-			' layout there.
+			' This test trims and upper-cases the name first, as AsString and FromString do. A
+			' value such as "qdbi" or "QDBI " gets the QDBI size here and the QDBI layout
+			' there.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try : GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt) : Catch ex As Exception : MsgBox("Error in GetSizeQDBI.  Class>GLDSYS and structure>D_PO_REQ_XREF.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString()) : Throw New System.ApplicationException("Error in GetSizeQDBI.  Class>GLDSYS and structure>D_PO_REQ_XREF.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString()) : End Try
 			Else

@@ -94,9 +94,9 @@ Partial Public Class GLDSYS
                     ' StringToHGlobalAnsi writes one byte per character plus a trailing null,
                     ' matching the one-byte-per-char layout the fields are marshalled with.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    ' PtrToStructure reads SizeOf bytes from the buffer, so str must be at least
-                    ' the record length or the read runs past the copied data. Characters beyond
-                    ' the record length are ignored.
+                    ' PtrToStructure reads SizeOf bytes from the buffer, so a shorter str is first
+                    ' padded with spaces to the record length and the read stays within the copied
+                    ' data. Characters beyond the record length are ignored.
                     Dim t As HPStruct = Marshal.PtrToStructure(ptr, Me.GetType())
                     Marshal.FreeHGlobal(ptr)
 
@@ -260,8 +260,8 @@ Partial Public Class GLDSYS
                 Try
 
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' The string must be at least 55 characters long, because PtrToStructure reads
-                    ' that many bytes.
+                    ' A shorter string is padded with spaces to 55 characters, because PtrToStructure
+                    ' reads that many bytes.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim t As QDBIStruct = Marshal.PtrToStructure(ptr, Me.GetType())
                     Marshal.FreeHGlobal(ptr)
@@ -406,8 +406,8 @@ Partial Public Class GLDSYS
         Private Shared sQDBIInt As New QDBIStruct
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing or an empty string, returns the HP size.
+            ' After trimming and upper-casing, only "QDBI" selects the QDBI layout. Any other
+            ' value, including Nothing or an empty string, returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

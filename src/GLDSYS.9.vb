@@ -3,8 +3,8 @@ Partial Public Class GLDSYS
         Implements TELTANORNetBase.IMasterfileRetriever
 
         ''' <summary>
-        ''' The comparison is exact and case-sensitive: only "QDBI" selects the QDBI layout, and any
-        ''' other string, including empty or Nothing, returns the HP size.
+        ''' The name is trimmed and upper-cased first: "QDBI" in any case selects the QDBI layout,
+        ''' and any other string, including empty or Nothing, returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'If you add a new DataFormat in the GetStruture, you need to add a corresponding case in the GetSize.

@@ -364,7 +364,8 @@ Partial Public Class GLDSYS
 
                 Try
                     ' PtrToStructure reads SizeOf(Me) bytes, 82 for this layout, from the start of
-                    ' the ANSI copy of str. Callers must pass the whole fixed-width record.
+                    ' the ANSI copy of str. A shorter str is first padded with spaces to the whole
+                    ' fixed-width record.
                     StringSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' ALLOCATE MEMORY, AND POINT TO IT.
                     TempIntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StringSize)))

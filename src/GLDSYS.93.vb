@@ -97,10 +97,10 @@ Partial Public Class GLDSYS
                     ' The string is copied one byte per character through the system ANSI code
                     ' page, matching the one-byte-per-character offsets the layout assumes.
                     Dim intPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizeOfStruct)))
-                    ' PtrToStructure reads Marshal.SizeOf(Me) bytes from the buffer, so the input
-                    ' must hold at least the full record width of 146 characters. Fields are taken
-                    ' by position, so a record shifted by one character misreads every field after
-                    ' it.
+                    ' PtrToStructure reads Marshal.SizeOf(Me) bytes from the buffer, so a shorter
+                    ' input is first padded with spaces to the full record width of 146
+                    ' characters. Fields are taken by position, so a record shifted by one
+                    ' character misreads every field after it.
                     Dim oTemp As Object = Marshal.PtrToStructure(intPtr, Me.GetType)
                     Dim layout As D_REQ_APP_ROUTE.HPStruct
                     If oTemp Is Nothing Then
@@ -284,9 +284,9 @@ Partial Public Class GLDSYS
                 Try
                     Dim sizeOfStruct As Int32 = Marshal.SizeOf(Me)
                     Dim intPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizeOfStruct)))
-                    ' PtrToStructure reads Marshal.SizeOf(Me) bytes, so the input must hold at
-                    ' least the 143 characters of this layout. A shift of one character misreads
-                    ' every later field.
+                    ' PtrToStructure reads Marshal.SizeOf(Me) bytes, so a shorter input is first
+                    ' padded with spaces to the 143 characters of this layout. A shift of one
+                    ' character misreads every later field.
                     Dim oTemp As Object = Marshal.PtrToStructure(intPtr, Me.GetType)
                     Dim layout As D_REQ_APP_ROUTE.QDBIStruct
                     If oTemp Is Nothing Then

@@ -104,9 +104,8 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' The format name is compared exactly as given. Only "QDBI" selects the QDBI size; any
-        ''' other value, including "qdbi" or " QDBI", returns the HP layout size. AsString, by
-        ''' contrast, trims and uppercases first.
+        ''' The format name is trimmed and uppercased first, as AsString does, so "qdbi" or
+        ''' " QDBI" also selects the QDBI size; any other value returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -114,8 +114,8 @@ Partial Public Class GLDSYS
             End Function
 
             ''' <summary>
-            ''' Reads the fields back at the same fixed offsets that AsString wrote them at, so
-            ''' str is expected to hold a whole record in this layout.
+            ''' Reads the fields back at the same fixed offsets that AsString wrote them at; a
+            ''' shorter str is first padded with spaces to a whole record in this layout.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As GLDSYS.D_REQ_COPY.HPStruct
                 Try
@@ -290,8 +290,8 @@ Partial Public Class GLDSYS
         ''' reads and buffers.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike AsString, this comparison is exact and case-sensitive. "qdbi" or " QDBI"
-            ' falls through to the HP size.
+            ' Like AsString, this comparison trims and upper-cases first, so "qdbi" or " QDBI"
+            ' gets the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -313,8 +313,8 @@ Partial Public Class GLDSYS
                     Dim tSize As Int32
                     tSize = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI, one byte per character, and PtrToStructure
-                    ' reads Marshal.SizeOf(Me) bytes from it. For the HP fields declared here, str
-                    ' should therefore hold at least 160 characters.
+                    ' reads Marshal.SizeOf(Me) bytes from it. For the HP fields declared here, a
+                    ' shorter str is therefore first padded with spaces to 160 characters.
                     Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tSize)))
                     Dim tmpPoHPRec As HPStruct = Marshal.PtrToStructure(p, Me.GetType())
                     Marshal.FreeHGlobal(p)

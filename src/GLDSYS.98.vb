@@ -138,8 +138,8 @@ Partial Public Class GLDSYS
 
 
         ''' <summary>
-        ''' Any value other than exactly "QDBI" gives the host layout size. Unlike AsString and
-        ''' FromString, there is no trimming or upper-casing here.
+        ''' Any value other than "QDBI" gives the host layout size. As in AsString and FromString,
+        ''' the name is trimmed and upper-cased first.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -76,7 +76,7 @@ Partial Public Class GLDSYS
 
 
 			''' <summary>
-			''' The input must be at least as long as the structure size in characters.
+			''' A shorter input is first padded with spaces to the structure size in characters.
 			''' PtrToStructure reads that many bytes from the ANSI copy.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As QDBIStruct
@@ -179,9 +179,8 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' Only the exact string "QDBI" selects the database layout. Any other value, including
-        ''' "qdbi" or " QDBI ", returns the host layout size. This differs from AsString, which
-        ''' trims and upper-cases its argument.
+        ''' The name is trimmed and upper-cased first, as in AsString, so "qdbi" or " QDBI " also
+        ''' selects the database layout. Any other value returns the host layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer   'returns the size of the structure as a number of bytes (for strings = # of chars in string
             Select Case Trim(UCase(DataFormatString))

@@ -115,8 +115,8 @@ Partial Public Class GLDSYS
                     'set the variables
                     Size = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI, one byte per character plus a terminating
-                    ' zero. str should hold at least the record length, 150 characters here,
-                    ' because PtrToStructure reads that many bytes.
+                    ' zero. A shorter str is padded with spaces to the record length, 150 characters
+                    ' here, because PtrToStructure reads that many bytes.
                     pArray = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     UDT = Marshal.PtrToStructure(pArray, Me.GetType)
 
@@ -286,8 +286,9 @@ Partial Public Class GLDSYS
 
                     'set the variables
                     Size = Marshal.SizeOf(Me)
-                    ' The string is copied as ANSI with a terminating zero. str should hold at
-                    ' least 188 characters because PtrToStructure reads the full record length.
+                    ' The string is copied as ANSI with a terminating zero. A shorter str is padded
+                    ' with spaces to 188 characters because PtrToStructure reads the full record
+                    ' length.
                     pArray = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     UDT = Marshal.PtrToStructure(pArray, Me.GetType)
 

@@ -37,8 +37,8 @@ Partial Public Class GLDSYS
         ''' the QDBI fields to 3+2+30+8+8+8+8 = 67.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
-            ' This match is exact and case-sensitive, with no trimming. "qdbi" or " QDBI" falls
-            ' through to the HP size, while AsString and FromString would treat them as QDBI.
+            ' This match trims and upper-cases, as AsString and FromString do, so "qdbi" or
+            ' " QDBI" also gets the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf depends only on the declared layout, so the shared buffer's contents
@@ -328,8 +328,8 @@ Partial Public Class GLDSYS
                 End Try
             End Function
             ''' <summary>
-            ''' Works the same way as the HP version. The input should hold at least 67 ANSI
-            ''' characters.
+            ''' Works the same way as the HP version. A shorter input is first padded with
+            ''' spaces to 67 characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

@@ -92,7 +92,7 @@ Partial Public Class GLDSYS
                     ' Size of each structure in bytes
                     Dim hostStructSize As Integer
                     hostStructSize = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' str must hold at least as many characters as the struct size (50 here),
+                    ' A shorter str is first padded with spaces to the struct size (50 here),
                     ' because PtrToStructure reads that many bytes from the ANSI buffer;
                     ' characters beyond that are not read.
                     Dim pstruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(hostStructSize)))
@@ -210,8 +210,9 @@ Partial Public Class GLDSYS
                     ' Size of each structure in bytes
                     Dim hostStructSize As Integer
                     hostStructSize = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' str must hold at least 63 characters, the QDBI struct size, because
-                    ' PtrToStructure reads that many bytes from the ANSI buffer.
+                    ' A shorter str is first padded with spaces to 63 characters, the QDBI
+                    ' struct size, because PtrToStructure reads that many bytes from the
+                    ' ANSI buffer.
                     Dim pstruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(hostStructSize)))
                     Dim ms As QDBIStruct = CType(Marshal.PtrToStructure(pstruct, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(pstruct)

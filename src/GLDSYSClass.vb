@@ -113,9 +113,8 @@ Partial Public Class GLDSYS
                     Dim ANewHPStruct As HPStruct
                     System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts the string through the system ANSI code page.
-                    ' The string should hold at least one full record, because PtrToStructure
-                    ' copies the structure's whole size from this buffer whatever the string
-                    ' length.
+                    ' A shorter string is first padded with spaces to one full record, because
+                    ' PtrToStructure copies the structure's whole size from this buffer.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ANewHPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -247,8 +246,8 @@ Friend AuditTime() As Char      ''''252(8)
                 Try
                     Dim ANewHPStruct As QDBIStruct
                     System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' As in the HP version, str should hold at least 260 characters, because
-                    ' PtrToStructure reads the full structure size from this buffer.
+                    ' As in the HP version, a shorter str is padded with spaces to 260 characters,
+                    ' because PtrToStructure reads the full structure size from this buffer.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ANewHPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

@@ -17,8 +17,8 @@ Partial Public Class GLDSYS
 
             ''' <summary>
             ''' StringToHGlobalAnsi copies str into unmanaged memory at one byte per character, and
-            ''' PtrToStructure then reads the structure's full marshaled size from that memory. str
-            ''' is expected to hold a complete record of at least that many characters.
+            ''' PtrToStructure then reads the structure's full marshaled size from that memory. A
+            ''' shorter str is first padded with spaces to a complete record of that many characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
 
@@ -136,8 +136,8 @@ Partial Public Class GLDSYS
         End Sub
 
         ''' <summary>
-        ''' The match here is exact and case-sensitive, while AsString trims and upper-cases first.
-        ''' So " qdbi " gets the MPE size here but the QDBI layout from AsString, and any other
+        ''' The name is trimmed and upper-cased first, as AsString does, so " qdbi " gets the QDBI
+        ''' size here, matching the QDBI layout from AsString, and any other
         ''' string, Nothing included, gives the MPE size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer

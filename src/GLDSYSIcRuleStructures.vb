@@ -23,8 +23,9 @@ Partial Public Class GLDSYS
         End Sub
 
 		''' <summary>
-		''' Only the exact string "QDBI" selects the QDBI layout size. Any other value, including
-		''' Nothing or an empty string, returns the HP layout size.
+		''' The name is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the QDBI
+		''' layout size. Any other value, including Nothing or an empty string, returns the HP
+		''' layout size.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			If Trim(UCase(DataFormatString)) = "QDBI" Then

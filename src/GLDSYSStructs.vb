@@ -164,8 +164,8 @@ Partial Public Structure PO_REQ_CONTROL
 
                 Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                 Dim strct As Object
-                ' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI copy, so str must
-                ' hold at least that many single-byte characters.
+                ' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI copy, so a
+                ' shorter str is first padded with spaces to that many single-byte characters.
                 strct = Marshal.PtrToStructure(ptr, Me.GetType)
                 Dim retVal As QDBIStruct
                 If strct Is Nothing Then
@@ -266,8 +266,8 @@ Partial Public Structure PO_REQ_DEF_SPLIT
     Public Shared Shadows Function GetSize(ByVal DataFormatString As String) As Integer
         Dim retval As Integer
         Dim size As Integer
-        ' Unlike AsString and FromString, this comparison is exact and case-sensitive, so "qdbi"
-        ' or " QDBI" gets the HP size.
+        ' As in AsString and FromString, the name is trimmed and upper-cased before this
+        ' comparison, so "qdbi" or " QDBI" gets the QDBI size.
         If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                 size = Marshal.SizeOf(sQDBIInt)

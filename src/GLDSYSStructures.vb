@@ -9,8 +9,8 @@ Partial Public Class GLDSYS
         ''' for anything else.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects that size here. There is no trimming or case
-            ' folding, so "qdbi" or " QDBI" return the HP size.
+            ' The text is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects
+            ' that size here.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf measures the unmanaged layout of the staging structure. The

@@ -65,8 +65,8 @@ Partial Public Class GLDSYS
 #Region "Size-function"
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size. Unlike AsString and FromString, the
-        ''' name is not trimmed or upper-cased here, so "qdbi" returns the HP size.
+        ''' The name is trimmed and upper-cased first, as in AsString and FromString, so "qdbi"
+        ''' also returns the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If (Trim(UCase(DataFormatString)) = "QDBI") Then
@@ -500,8 +500,8 @@ Partial Public Class GLDSYS
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim bufferSend As IntPtr
                     ' StringToHGlobalAnsi writes one ANSI byte per character plus a terminating
-                    ' null. str is expected to hold a whole record of Marshal.SizeOf(Me)
-                    ' characters (132).
+                    ' null. A shorter str is first padded with spaces to a whole record of
+                    ' Marshal.SizeOf(Me) characters (132).
                     bufferSend = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' PtrToStructure copies the bytes into new managed arrays, so the unmanaged
                     ' buffer can be freed right after.

@@ -172,8 +172,8 @@ Partial Public Class GLDSYS
                     Dim iStructSize As Integer = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI, one byte per character, and PtrToStructure
                     ' then reads a full HP record (192 bytes) from that buffer whatever the string
-                    ' length. So str must hold at least one complete record, and any characters
-                    ' past it are ignored.
+                    ' length. So a shorter str is first padded with spaces to one complete record,
+                    ' and any characters past it are ignored.
                     Dim ptrMemory As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructSize)))
                     Dim tmpStruct As HPStruct = Marshal.PtrToStructure(ptrMemory, Me.GetType)
                     Marshal.FreeHGlobal(ptrMemory)
@@ -264,8 +264,9 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim iStructSize As Integer = Marshal.SizeOf(Me)
-                    ' As with the HP layout, str must hold at least a full QDBI record of 185
-                    ' characters, because PtrToStructure reads that many bytes from the ANSI copy.
+                    ' As with the HP layout, a shorter str is first padded with spaces to a full
+                    ' QDBI record of 185 characters, because PtrToStructure reads that many bytes
+                    ' from the ANSI copy.
                     Dim ptrMemory As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructSize)))
                     Dim tmpStruct As QDBIStruct = Marshal.PtrToStructure(ptrMemory, Me.GetType)
                     Marshal.FreeHGlobal(ptrMemory)
@@ -351,8 +352,8 @@ Partial Public Class GLDSYS
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact string QDBI selects the QDBI size here. There is no trimming or
-            ' upper-casing as in FromString, so " qdbi" returns the HP size.
+            ' The name is trimmed and upper-cased first, as in FromString, so " qdbi" also
+            ' selects the QDBI size here.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

@@ -75,8 +75,9 @@ Partial Public Class GLDSYS
 
             ''' <summary>
             ''' The result depends only on str. The current contents of this instance are used only
-            ''' for their type and size. str should hold at least the 188 characters of the record,
-            ''' because PtrToStructure reads the full structure size from the buffer.
+            ''' for their type and size. A str shorter than the 188 characters of the record is
+            ''' first padded with spaces, because PtrToStructure reads the full structure size from
+            ''' the buffer.
             ''' </summary>
             Friend Function FromString(str As String) As HPStruct
                 Try

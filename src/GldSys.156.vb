@@ -443,7 +443,7 @@ Partial Public Class GLDSYS
                     Dim objSize As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to bytes with the system ANSI code page.
                     ' PtrToStructure then reads a full record's worth of bytes from the start of
-                    ' that block, so str should hold at least the whole record width.
+                    ' that block, so a shorter str is first padded with spaces to the record width.
                     Dim PtrU As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
                     ' Me.GetType() only names HPStruct here. The contents of Me are not read.
                     Dim utf As HPStruct = CType(Marshal.PtrToStructure(PtrU, Me.GetType()), HPStruct)

@@ -67,8 +67,8 @@ Partial Public Class GLDSYS
 					Dim size As Integer = Marshal.SizeOf(Me)
 					Dim ptr As IntPtr
 					' The string is converted to ANSI bytes and SizeOf bytes are read from that
-					' copy. str must therefore hold a whole record: 99 characters for HP, 113 for
-					' QDBI.
+					' copy. A shorter str is therefore padded with spaces to a whole record: 99
+					' characters for HP, 113 for QDBI.
 					ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim tmp As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
 					Marshal.FreeHGlobal(ptr)

@@ -165,9 +165,10 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Builds a new record from str and leaves this one unchanged. str must be at least the
-            ''' marshaled record length, because PtrToStructure reads that many bytes from the ANSI
-            ''' copy. Each character lands at the byte offset of its position.
+            ''' Builds a new record from str and leaves this one unchanged. A shorter str is first
+            ''' padded with spaces to the marshaled record length, because PtrToStructure reads that
+            ''' many bytes from the ANSI copy. Each character lands at the byte offset of its
+            ''' position.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

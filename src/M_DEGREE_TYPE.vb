@@ -30,8 +30,8 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Only an exact "QDBI" picks that layout. Any other value, Nothing included, returns
-            ' the HP size.
+            ' Only "QDBI", after trimming and upper-casing, picks that layout. Any other value,
+            ' Nothing included, returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -69,7 +69,7 @@ Partial Class PERPAY
             End Function
 
             ''' <summary>
-            ''' str must hold at least as many ANSI characters as the record size (52 here).
+            ''' A str shorter than the record size (52 here) is first padded with spaces, because
             ''' PtrToStructure reads that many bytes from the copy made by StringToHGlobalAnsi.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As PERPAY.M_ETHNIC.HPStruct
@@ -166,7 +166,7 @@ Partial Class PERPAY
             End Function
 
             ''' <summary>
-            ''' The same rules apply as in the HP version, except that str needs at least 64
+            ''' The same rules apply as in the HP version, except that str is padded to 64
             ''' characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As PERPAY.M_ETHNIC.QDBIStruct
@@ -224,8 +224,8 @@ Partial Class PERPAY
         ' End of Structures that get ASCII strings.
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The format name is compared exactly as given, while AsString and FromString trim
-            ' and upper-case it. So " qdbi" or "qdbi" gets the HP size of 52 here, not 64.
+            ' The format name is trimmed and upper-cased here, as in AsString and FromString. So
+            ' " qdbi" or "qdbi" gets the QDBI size of 64 here, not the HP size of 52.
             If Trim(UCase(DataFormatString)) = "QDBI" Then   'QDBI
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

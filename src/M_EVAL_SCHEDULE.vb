@@ -63,8 +63,8 @@ Partial Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The format name is compared exactly as given, so lowercase or padded "QDBI"
-            ' returns the HP size.
+            ' The format name is trimmed and upper-cased first, so lowercase or padded "QDBI" also
+            ' returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then   'QDBI
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

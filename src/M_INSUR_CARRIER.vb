@@ -143,8 +143,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' PtrToStructure always reads 56 bytes from the start of the buffer, whatever the
-            ''' length of str, so str must hold at least a full record. Characters the ANSI code
-            ''' page cannot encode may not come back unchanged.
+            ''' length of str, so a shorter str is first padded with spaces to a full record.
+            ''' Characters the ANSI code page cannot encode may not come back unchanged.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -239,7 +239,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Reads 69 bytes whatever the length of str, so str must hold a full QDBI record.
+            ''' Reads 69 bytes whatever the length of str, so a shorter str is first padded with
+            ''' spaces to a full QDBI record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

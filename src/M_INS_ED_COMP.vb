@@ -35,8 +35,8 @@ Partial Public Class PERPAY
         Private Shared sQDBIInt As New QDBIStruct
 #End Region 'TELTANOR-VB-CPYLIB.LBPERPAYLIB-CreationAndStrings -- added strings, sqdbiint, etc.
         ''' <summary>
-        ''' Compares DataFormatString exactly, without the Trim and UCase that AsString applies, so
-        ''' "qdbi" gets the HP size here while AsString would build a QDBI image.
+        ''' Compares DataFormatString after the same Trim and UCase that AsString applies, so
+        ''' "qdbi" gets the QDBI size here, matching the QDBI image AsString builds.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -200,8 +200,9 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Reads a record back from str. The string is copied out as ANSI bytes, one per char,
-            ''' and the structure is read from the start of that buffer. For that reason str should
-            ''' be at least the record length. Chars past the record length are ignored.
+            ''' and the structure is read from the start of that buffer. For that reason a shorter
+            ''' str is first padded with spaces to the record length. Chars past the record length
+            ''' are ignored.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -292,8 +293,8 @@ Partial Public Class PERPAY
         Private Shared sQDBIInt As QDBIStruct = New QDBIStruct
 
         ''' <summary>
-        ''' Picks the record size for a format. Here the match is exact and case-sensitive, while
-        ''' AsString trims and upper-cases first, so "qdbi" or " QDBI" returns the HP size.
+        ''' Picks the record size for a format. The name is trimmed and upper-cased first, as in
+        ''' AsString, so "qdbi" or " QDBI" returns the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim i As Int32

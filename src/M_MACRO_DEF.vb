@@ -199,7 +199,7 @@ Partial Public Class MENU
 
         End Sub
         ''' <summary>
-        ''' Exact, case-sensitive match on "QDBI" with no Trim or UCase. Anything else returns the
+        ''' Match on "QDBI" after Trim and UCase, so "qdbi" also matches. Anything else returns the
         ''' 8-char HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer

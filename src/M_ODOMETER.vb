@@ -27,8 +27,8 @@ Partial Public Class GLDSYS
         End Sub
 #Region "Common Routines"
         ''' <summary>
-        ''' The name is compared exactly here, without the trimming and upper-casing AsString uses.
-        ''' So "qdbi" or " QDBI" returns the HP size.
+        ''' The name is trimmed and upper-cased here, as AsString does, so "qdbi" or " QDBI"
+        ''' returns the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'Return size of structure + FILLER (if any)

@@ -216,7 +216,8 @@ Partial Public Class RETSYS
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, bytes, 0, size)
-                        ' Freed only after Marshal.Copy has moved the bytes into the managed array.
+                        ' Freed after Marshal.Copy has moved the bytes into the managed array, and
+                        ' also when either call throws.
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try

@@ -30,10 +30,9 @@ Partial Public Class PERPAY
         Private Shared sHPInt As New HPStruct
         Private Shared sQDBIInt As New QDBIStruct
         ''' <summary>
-        ''' Reports the unmanaged byte size of a layout. The format is compared as given, so only
-        ''' exactly "QDBI" selects QDBI, and anything else, including lower case or Nothing, gives
-        ''' the HP size. AsString trims and upper-cases first, so " qdbi" selects QDBI there but HP
-        ''' here.
+        ''' Reports the unmanaged byte size of a layout. The format is trimmed and upper-cased first,
+        ''' as AsString does, so "qdbi" or " qdbi" also selects QDBI, and anything else, including
+        ''' Nothing, gives the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim ret As Integer

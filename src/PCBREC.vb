@@ -542,9 +542,9 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Builds a new record from a text image. Me supplies only the type and is left
-            ''' unchanged. str must be at least the record width. PtrToStructure reads that many
-            ''' bytes from the ANSI copy, which holds one byte per character plus a terminating
-            ''' zero.
+            ''' unchanged. A shorter str is first padded with spaces to the record width.
+            ''' PtrToStructure reads that many bytes from the ANSI copy, which holds one byte
+            ''' per character plus a terminating zero.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim result As QDBIStruct

@@ -101,7 +101,8 @@ Partial Public Class PERPAY
 
         ''' <summary>
         ''' "QDBI" selects the QDBI width, and any other value, including Nothing, selects the HP
-        ''' width. The test uses =, so case sensitivity follows Option Compare.
+        ''' width. The name is trimmed and upper-cased before the = test, so case and surrounding
+        ''' spaces do not matter.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim iSize As Integer

@@ -46,8 +46,8 @@ Partial Public Structure XPI_D_BELRERA_RET_HDR : Implements LorroZo.TELTANORNetB
         ExtraData = New Dictionary(Of String, Object)()
     End Sub
     ''' <summary>
-    ''' Compares DataFormatString exactly as given, while AsString and FromString trim and uppercase
-    ''' it first. Any value other than "QDBI" returns the HP record size of 92.
+    ''' Trims and uppercases DataFormatString before comparing it, as AsString and FromString do.
+    ''' Any value that is not then "QDBI" returns the HP record size of 92.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
         'Size array for packed structure

@@ -215,8 +215,8 @@ Partial Public Class PERPAY
                     ' The string is converted to the system ANSI code page with a terminating
                     ' null. Characters with no ANSI equivalent may not come back unchanged.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    ' PtrToStructure reads 218 bytes from the buffer whatever the string's length,
-                    ' so the input should hold at least the 218 characters of the layout.
+                    ' PtrToStructure reads 218 bytes from the buffer, so a shorter input was
+                    ' padded with spaces to the 218 characters of the layout.
                     Dim result As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return result

@@ -118,8 +118,8 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' Builds a new record from text and leaves this instance unchanged. The text is
             ''' converted to ANSI bytes and the fields are read in order from the start, so the
-            ''' first 3 characters fill EalDiSsn, the next 9 fill EalSsn, and so on. str is expected
-            ''' to be at least the record width.
+            ''' first 3 characters fill EalDiSsn, the next 9 fill EalSsn, and so on. A shorter str
+            ''' is first padded with spaces to the record width.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -218,8 +218,8 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Only "QDBI" selects the QDBI layout. Any other value, including Nothing, returns the
-            ' HP size.
+            ' Only "QDBI", after Trim and UCase, selects the QDBI layout. Any other value, including
+            ' Nothing, returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

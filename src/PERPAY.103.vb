@@ -83,8 +83,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim numSize As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads Marshal.SizeOf bytes from this ANSI copy, so str must
-                    ' be at least as long as the layout.
+                    ' PtrToStructure reads Marshal.SizeOf bytes from this ANSI copy, so a shorter
+                    ' str is first padded with spaces to the length of the layout.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(numSize)))
                     Dim x As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     ' Freed only when the read succeeds.

@@ -107,8 +107,8 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' This is an exact, case-sensitive match, while AsString trims and uppercases. "qdbi"
-            ' gets the NSK size here but the QDBI layout in AsString. Any other value, including
+            ' The name is trimmed and uppercased first, as in AsString, so "qdbi" gets the QDBI
+            ' size here as well as the QDBI layout in AsString. Any other value, including
             ' Nothing, gives the NSK size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

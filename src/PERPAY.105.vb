@@ -251,7 +251,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' str must hold at least 74 characters, the full QDBI record length.
+                    ' A shorter str is first padded with spaces to 74 characters, the full QDBI
+                    ' record length.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tmp As QDBIStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.[GetType]()), QDBIStruct)
                     ' An exception in PtrToStructure skips this line, and the buffer is not
@@ -340,8 +341,8 @@ Partial Public Class PERPAY
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
-            ' Unlike FromString in D_EMP_ASSIGN, this test is exact and case-sensitive. "qdbi" or
-            ' " QDBI" returns the HP size.
+            ' As in FromString in D_EMP_ASSIGN, the name is trimmed and upper-cased first. "qdbi" or
+            ' " QDBI" returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

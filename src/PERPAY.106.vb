@@ -25,9 +25,9 @@ Partial Public Class PERPAY
     End Sub
 
     ''' <summary>
-    ''' Only an exact, case-sensitive "QDBI" selects the QDBI layout; any other value, including
-    ''' Nothing, gets the HP size. The size comes from the shared layout struct, not from this
-    ''' record's fields.
+    ''' Only "QDBI", trimmed and upper-cased first, selects the QDBI layout; any other value,
+    ''' including Nothing, gets the HP size. The size comes from the shared layout struct, not
+    ''' from this record's fields.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
       If Trim(UCase(DataFormatString)) = "QDBI" Then

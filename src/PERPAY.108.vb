@@ -107,10 +107,10 @@ Partial Public Class PERPAY
                     ' Allocate an unmanaged buffer.
                     Dim pBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lBufferSize)))
 
-                    ' PtrToStructure copies SizeOf(Me) bytes out of the ANSI buffer, so str must
-                    ' hold at least one full record (88 characters for this layout). The buffer is
-                    ' freed only after this copy, because the returned structure holds its own
-                    ' managed arrays.
+                    ' PtrToStructure copies SizeOf(Me) bytes out of the ANSI buffer, so a shorter
+                    ' str is first padded with spaces to one full record (88 characters for this
+                    ' layout). The buffer is freed only after this copy, because the returned
+                    ' structure holds its own managed arrays.
                     Dim output As Object = Marshal.PtrToStructure(pBuffer, Me.GetType)
                     Dim outputTmp As HPStruct = If(output IsNot Nothing, DirectCast(output, HPStruct), Nothing)
 
@@ -219,9 +219,9 @@ Partial Public Class PERPAY
                     ' Allocate an unmanaged buffer.
                     Dim pBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lBufferSize)))
 
-                    ' PtrToStructure copies SizeOf(Me) bytes, so str must hold at least one full
-                    ' QDBI record (104 characters). The buffer stays allocated until this copy is
-                    ' done.
+                    ' PtrToStructure copies SizeOf(Me) bytes, so a shorter str is first padded with
+                    ' spaces to one full QDBI record (104 characters). The buffer stays allocated
+                    ' until this copy is done.
                     Dim output As Object = Marshal.PtrToStructure(pBuffer, Me.GetType)
                     Dim outputTmp As QDBIStruct = If(output IsNot Nothing, DirectCast(output, QDBIStruct), Nothing)
 

@@ -158,9 +158,9 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
 
-            ' This test is exact and case-sensitive, unlike AsString, which trims and upper-cases
-            ' first. " qdbi" or Nothing returns the HP size here, yet AsString turns " qdbi" into
-            ' the QDBI layout.
+            ' Like AsString, this test trims and upper-cases first. " qdbi" returns the QDBI size
+            ' here, as AsString turns " qdbi" into the QDBI layout, and Nothing returns the HP
+            ' size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try

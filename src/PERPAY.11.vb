@@ -188,9 +188,9 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Returns a new HPStruct and leaves Me unchanged. The string must be at least as
-            ''' long as the record, because PtrToStructure reads the full marshaled size from
-            ''' the buffer.
+            ''' Returns a new HPStruct and leaves Me unchanged. A shorter string is first
+            ''' padded with spaces to the record length, because PtrToStructure reads the full
+            ''' marshaled size from the buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -182,8 +182,8 @@ Partial Public Class PERPAY
                     Dim retStruct As HPStruct
                     ' PtrToStructure reads Marshal.SizeOf(HPStruct) bytes from the ANSI buffer and
                     ' fills the char arrays in declaration order. The record string is therefore
-                    ' expected to hold the full 160-char layout, with each field at its fixed
-                    ' offset.
+                    ' expected to have each field at its fixed offset, and a shorter one is first
+                    ' padded with spaces to the full 160-char layout.
                     retStruct = CType(Marshal.PtrToStructure(ptrStr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptrStr)
 
@@ -293,7 +293,7 @@ Partial Public Class PERPAY
                     ' Use Marshal.PtrToStructure to create a managed structure and marshal data from the unmanaged
                     ' memory to the structure.
                     Dim retStruct As QDBIStruct
-                    ' Same rule as the HP layout, but the record string is expected to hold all
+                    ' Same rule as the HP layout, but a shorter record string is padded to all
                     ' 206 chars of the QDBI layout.
                     retStruct = CType(Marshal.PtrToStructure(ptrStr, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(ptrStr)

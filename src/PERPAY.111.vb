@@ -69,8 +69,8 @@ Partial Public Class PERPAY
                 End Try
             End Function
             ''' <summary>
-            ''' Reads the layout from the ANSI form of str, so str must hold a full record. The
-            ''' caller gets a new value and has to assign it back.
+            ''' Reads the layout from the ANSI form of str, first padded with spaces to a full
+            ''' record if shorter. The caller gets a new value and has to assign it back.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -89,9 +89,8 @@ Partial Public Class PERPAY
         End Structure
 
         ''' <summary>
-        ''' This compares the argument unchanged, whereas AsString and FromString trim and
-        ''' upper-case it. Only the exact text "QDBI" selects the QDBI size, and anything else gets
-        ''' the HP size.
+        ''' This trims and upper-cases the argument first, as AsString and FromString do. "QDBI"
+        ''' in any case selects the QDBI size, and anything else gets the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -101,8 +101,8 @@ Partial Public Class PERPAY
             End Function
             ''' <summary>
             ''' Each character of str becomes one ANSI byte, and PtrToStructure then reads the
-            ''' record size from that buffer. The string should therefore be at least one full
-            ''' record long, laid out in field order.
+            ''' record size from that buffer. The string should be laid out in field order, and a
+            ''' shorter one is first padded with spaces to one full record.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
                 Try
@@ -201,8 +201,8 @@ Partial Public Class PERPAY
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Only the exact, case-sensitive value "QDBI" selects the QDBI size. Any other value,
-        ''' including an empty string or Nothing, returns the HP layout size.
+        ''' The name is trimmed and upper-cased, and then only "QDBI" selects the QDBI size. Any
+        ''' other value, including an empty string or Nothing, returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -162,8 +162,8 @@ Partial Public Class PERPAY
                     ' Converts with the system ANSI code page and appends a terminating null byte.
                     Dim pStr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Reads exactly Marshal.SizeOf(Me) bytes, 132 for this layout, from the start
-                    ' of the converted text, so str should hold at least that many characters.
-                    ' Characters past that length are ignored.
+                    ' of the converted text, so a shorter str is first padded with spaces to that
+                    ' many characters. Characters past that length are ignored.
                     Dim a = CType(Marshal.PtrToStructure(pStr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(pStr)
                     Return a
@@ -329,7 +329,8 @@ Partial Public Class PERPAY
                 Try
                     Dim size = Marshal.SizeOf(Me)
                     Dim pStr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    ' Reads 138 bytes, so str should hold at least 138 characters.
+                    ' Reads 138 bytes, so a shorter str is first padded with spaces to 138
+                    ' characters.
                     Dim a = CType(Marshal.PtrToStructure(pStr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(pStr)
                     Return a

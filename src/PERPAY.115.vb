@@ -222,8 +222,9 @@ Partial Public Class PERPAY
                     Try
                         System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
                         System.Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, StructureSize)
-                        ' The unmanaged buffer is freed only after Copy has taken all the bytes.
-                        ' Moving this line earlier would read freed memory.
+                        ' The unmanaged buffer is freed after Copy has taken all the bytes, or
+                        ' when either call throws. Moving this line earlier would read freed
+                        ' memory.
                     Finally
                         System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
                     End Try
@@ -243,8 +244,9 @@ Partial Public Class PERPAY
                 Try
                     StructureSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is turned into ANSI bytes here, and PtrToStructure reads a full
-                    ' 50 bytes from that buffer. So str should hold at least one whole HP record.
-                    ' Characters outside the ANSI code page do not survive this step.
+                    ' 50 bytes from that buffer. So a shorter str is first padded with spaces to
+                    ' one whole HP record. Characters outside the ANSI code page do not survive
+                    ' this step.
                     buffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StructureSize)))
                     ReturnValue = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType), D_EMP_DEGREE.HPStruct)
                     ' PtrToStructure has already copied the data into ReturnValue, so the buffer
@@ -357,8 +359,8 @@ Partial Public Class PERPAY
                 Try
                     StructureSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is turned into ANSI bytes here, and PtrToStructure reads a full
-                    ' 68 bytes from that buffer. So str should hold at least one whole QDBI
-                    ' record.
+                    ' 68 bytes from that buffer. So a shorter str is first padded with spaces to
+                    ' one whole QDBI record.
                     buffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StructureSize)))
                     ReturnValue = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType), D_EMP_DEGREE.QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)

@@ -72,9 +72,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact, case-sensitive, untrimmed text "QDBI" selects the QDBI size. AsString
-        ''' and FromString trim and upper-case first, so " qdbi " picks QDBI there but the HP size
-        ''' here.
+        ''' The name is trimmed and upper-cased first, as in AsString and FromString, so " qdbi "
+        ''' picks the QDBI size here just as it picks QDBI there.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -40,8 +40,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Returns a new structure parsed from str. This instance is left unchanged and is
-            ''' used only for its type. str must hold at least the record size in characters,
-            ''' because PtrToStructure reads that many bytes from the ANSI copy.
+            ''' used only for its type. A shorter str is first padded with spaces to the record
+            ''' size, because PtrToStructure reads that many bytes from the ANSI copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -169,7 +169,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Expects a string of at least 164 characters, one for each byte of the layout.
+            ''' A string shorter than 164 characters, one for each byte of the layout, is
+            ''' first padded with spaces.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

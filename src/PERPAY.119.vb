@@ -66,9 +66,9 @@ Partial Public Class PERPAY
                 End Try
             End Function
             ''' <summary>
-            ''' Returns a new structure and leaves this one unchanged. The string must hold at least
-            ''' the full 128-character record, because PtrToStructure reads that many bytes from the
-            ''' ANSI copy whatever the string's length.
+            ''' Returns a new structure and leaves this one unchanged. A shorter string is first
+            ''' padded with spaces to the full 128-character record, because PtrToStructure reads
+            ''' that many bytes from the ANSI copy whatever the string's length.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -184,9 +184,9 @@ Partial Public Class PERPAY
                 End Try
             End Function
             ''' <summary>
-            ''' Returns a new structure and leaves this one unchanged. The string must hold at least
-            ''' the 149-character record, since PtrToStructure reads the full record size from the
-            ''' ANSI copy.
+            ''' Returns a new structure and leaves this one unchanged. A shorter string is first
+            ''' padded with spaces to the 149-character record, since PtrToStructure reads the full
+            ''' record size from the ANSI copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

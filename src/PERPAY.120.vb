@@ -263,8 +263,8 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Int32 = Marshal.SizeOf(Me)
                     ' The text goes back through the ANSI code page. PtrToStructure then reads
-                    ' SizeOf bytes from the start, so str should be a full record: 100
-                    ' characters for HP.
+                    ' SizeOf bytes from the start, so a shorter str is first padded with spaces to a
+                    ' full record: 100 characters for HP.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object
                     obj = Marshal.PtrToStructure(ptr, Me.GetType)

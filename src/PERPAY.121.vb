@@ -19,8 +19,8 @@ Partial Public Class PERPAY
                     Dim MemPointer As System.IntPtr 'tool to manupilate memory pointer
                     MemPointer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NewRec_size))) 'Pointer to string
                     Dim NewRec_index As D_EMP_EXPERIENCE.QDBIStruct
-                    ' As in the HP layout, str must hold at least a full QDBI record before it is
-                    ' read into the structure.
+                    ' As in the HP layout, a shorter str is padded with spaces to a full QDBI record
+                    ' before it is read into the structure.
                     NewRec_index = CType(Marshal.PtrToStructure(MemPointer, Me.GetType), D_EMP_EXPERIENCE.QDBIStruct)
                     Marshal.FreeHGlobal(MemPointer)
                     Return NewRec_index
@@ -106,8 +106,8 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'Returns the size of the datastructure.  Used to allocate
             Dim rtnInteger As Integer
-            ' This test is case-sensitive and untrimmed, unlike the one in AsString and
-            ' FromString, so "qdbi" or " QDBI" return the MPE size.
+            ' This test trims and upper-cases, like the one in AsString and FromString, so
+            ' "qdbi" or " QDBI" return the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     rtnInteger = Marshal.SizeOf(sQDBIInt)
@@ -330,9 +330,9 @@ Partial Public Class PERPAY
             End Function
             Friend Function FromString(ByVal str As String) As D_EMP_INSERVICE.HPStruct
                 Try
-                    ' str must be at least as long as the record (56 characters for this layout),
-                    ' because PtrToStructure reads that many bytes from the ANSI copy whatever its
-                    ' length.
+                    ' A shorter str is padded with spaces to the record length (56 characters for
+                    ' this layout), because PtrToStructure reads that many bytes from the ANSI copy
+                    ' whatever its length.
                     Dim NewRec_size As Integer = Marshal.SizeOf(Me) 'get the record size
                     Dim MemPointer As System.IntPtr 'tool to manupilate memory pointer
                     MemPointer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NewRec_size))) 'Pointer to string

@@ -271,7 +271,8 @@ Partial Public Class PERPAY
         ''' Reports the byte length of the shared layout instance for the chosen format.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike AsString, this comparison is exact. "qdbi" or " QDBI" reports the HP size.
+            ' Like AsString, this comparison trims and upper-cases. "qdbi" or " QDBI" reports the
+            ' QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

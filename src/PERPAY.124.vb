@@ -204,10 +204,10 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim lintSize As Integer = Marshal.SizeOf(Me)
-                    ' The string must be at least as long as the layout, 118 characters here,
-                    ' because PtrToStructure reads Marshal.SizeOf bytes from the ANSI copy
-                    ' whatever the string's length. Characters outside the ANSI code page do not
-                    ' survive the copy unchanged.
+                    ' A shorter string is first padded with spaces to the layout size, 118
+                    ' characters here, because PtrToStructure reads Marshal.SizeOf bytes from
+                    ' the ANSI copy whatever the string's length. Characters outside the ANSI
+                    ' code page do not survive the copy unchanged.
                     Dim pstr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lintSize)))
                     Dim lHPOut As HPStruct = CType(Marshal.PtrToStructure(pstr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(pstr)
@@ -328,8 +328,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim lintSize As Integer = Marshal.SizeOf(Me)
-                    ' The string must hold at least 134 characters, for the same reason as in
-                    ' HPStruct.FromString.
+                    ' A shorter string is first padded with spaces to 134 characters, for the
+                    ' same reason as in HPStruct.FromString.
                     Dim pstr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lintSize)))
                     Dim lHPOut As QDBIStruct = CType(Marshal.PtrToStructure(pstr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(pstr)

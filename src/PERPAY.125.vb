@@ -82,7 +82,7 @@ Partial Public Class PERPAY
 
           Dim size As Integer = Marshal.SizeOf(Me)
 
-          ' The input must hold at least a full record of characters (see GetSize), because
+          ' A shorter input is first padded with spaces to a full record (see GetSize), because
           ' PtrToStructure reads that many bytes from the copied block. The copy uses the system
           ' ANSI code page, matching Chr in ByteArrayToString.
           Dim ptr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
@@ -133,8 +133,8 @@ Partial Public Class PERPAY
     ''' FromString can read.
     ''' </summary>
     Public Shared Function GetSize(DataFormatString As String) As Integer
-      ' Only the exact text "QDBI" selects the QDBI size here. Any other value, including
-      ' lowercase or padded text, gives the HP size.
+      ' The name is trimmed and upper-cased first, so lowercase or padded "qdbi" also selects the
+      ' QDBI size here. Any other value gives the HP size.
       If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           Return Marshal.SizeOf(sQDBIInt)

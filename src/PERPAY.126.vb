@@ -192,8 +192,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' The format string is compared exactly as given, without the trimming and upper-casing
-        ''' that AsString and FromString apply. Any other value returns the HP layout size.
+        ''' The format string is trimmed and upper-cased before it is compared, as AsString and
+        ''' FromString do, so "qdbi" also selects QDBI. Any other value returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 

@@ -62,8 +62,8 @@ Partial Public Structure D_EMP_PAT_XTRA
             Try
                 Marshal.SizeOf(Me)
                 ' The string is copied to unmanaged memory as ANSI, one byte per character.
-                ' PtrToStructure then reads the full record width from that copy, so the string
-                ' should be at least that many characters long.
+                ' PtrToStructure then reads the full record width from that copy, so a shorter
+                ' string is first padded with spaces to that many characters.
                 Dim intptrStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                 Dim t As Object = Marshal.PtrToStructure(intptrStr, Me.GetType())
                 Dim newStruct As HPStruct
@@ -338,8 +338,9 @@ Partial Public Structure D_EMP_POSITION
     End Sub
 
     ''' <summary>
-    ''' Any value other than exactly "QDBI" returns the HP size, including Nothing, an empty string
-    ''' and lowercase "qdbi", because the comparison is case-sensitive.
+    ''' The value is trimmed and upper-cased before the comparison, so lowercase "qdbi" also
+    ''' returns the QDBI size. Any other value returns the HP size, including Nothing and an empty
+    ''' string.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
         If (Trim(UCase(DataFormatString)) = "QDBI") Then

@@ -415,8 +415,8 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, bytes, 0, size)
-                        ' The unmanaged block is freed only after its contents have been copied
-                        ' into the managed array.
+                        ' The unmanaged block is freed after its contents have been copied into
+                        ' the managed array, or when either call throws.
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try

@@ -237,8 +237,8 @@ Partial Public Class PERPAY
         '''<summary> Returns the record size for the given data format. </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
             Dim size As Int32
-            ' The format name is compared exactly here, while AsString and FromString trim and
-            ' uppercase it first. So "qdbi" or " QDBI" gets the HP size of 38 here instead of 54.
+            ' The format name is trimmed and uppercased here, as AsString and FromString do. So
+            ' "qdbi" or " QDBI" gets the QDBI size of 54 here.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     size = Marshal.SizeOf(sQDBIInt)
@@ -479,9 +479,10 @@ Partial Public Class PERPAY
                 Dim result As HPStruct
                 Try
                     Marshal.SizeOf(Me)
-                    ' str is expected to hold a full record, because PtrToStructure reads the
-                    ' whole 38-byte HPStruct layout from the ANSI copy of the string. Each
-                    ' character is narrowed to one byte through the system ANSI code page.
+                    ' A shorter str is first padded with spaces to a full record, because
+                    ' PtrToStructure reads the whole 38-byte HPStruct layout from the ANSI copy of
+                    ' the string. Each character is narrowed to one byte through the system ANSI
+                    ' code page.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim record As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)

@@ -9,7 +9,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As D_EMP_SITE_PREF.QDBIStruct
                 Try
                     Dim strsize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' As in HPStruct.FromString, str must be at least as long as the QDBI record.
+                    ' As in HPStruct.FromString, a shorter str is space-padded to the QDBI record.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strsize)))
                     Dim obj As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim retValue As D_EMP_SITE_PREF.QDBIStruct
@@ -124,8 +124,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As D_EMP_SKILLS.HPStruct
                 Try
                     Dim strsize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the full record length from this buffer whatever the
-                    ' string's length. So str must hold at least GetSize characters of the
+                    ' PtrToStructure reads the full record length from this buffer, so a shorter str
+                    ' is first padded with spaces to GetSize characters of the
                     ' matching layout.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strsize)))
                     Dim obj As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
@@ -192,8 +192,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Unlike AsString and FromString, this compares DataFormatString exactly. Only "QDBI" in
-        ''' capitals with no spaces returns the QDBI size, and anything else returns the HP size.
+        ''' Like AsString and FromString, this trims and upper-cases DataFormatString first, so
+        ''' "qdbi" or " QDBI" returns the QDBI size, and anything else returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'Returns the size in bytes of the structure in the the specified format.

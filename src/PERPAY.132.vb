@@ -241,8 +241,8 @@ Public Partial Structure D_EMP_SUBJECT
 
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
         Dim DataSize As Integer
-        ' Unlike AsString and FromString, this compares without trimming or upper-casing, so
-        ' "qdbi" or " QDBI" returns the HP size here while those methods treat it as QDBI.
+        ' Like AsString and FromString, this trims and upper-cases before comparing, so "qdbi" or
+        ' " QDBI" returns the QDBI size here as well.
         If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
 

@@ -15,8 +15,9 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim lStructSize As Integer = Marshal.SizeOf(Me)
-                    ' This is the same conversion as QDBIStruct.FromString. str needs at least
-                    ' the structure size in characters, and the result is a new value, not Me.
+                    ' This is the same conversion as QDBIStruct.FromString. A shorter str is
+                    ' first padded with spaces to the structure size, and the result is a new
+                    ' value, not Me.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lStructSize)))
                     Dim s As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -160,7 +161,7 @@ Partial Public Class PERPAY
                 ' --------------------------------------------------------------------
                 Try
                     Dim lStructSize As Integer = Marshal.SizeOf(Me)
-                    ' str must hold at least as many characters as the structure size, because
+                    ' A shorter str is first padded with spaces to the structure size, because
                     ' PtrToStructure reads that many bytes from the ANSI copy. Characters
                     ' above 127 are converted through the system ANSI code page.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lStructSize)))
@@ -298,9 +299,8 @@ Partial Public Class PERPAY
             '             Returns the size of the structure.
             ' --------------------------------------------------------------------
             If Trim(UCase(DataFormatString)) = "QDBI" Then
-                ' Unlike AsString, the format name is compared exactly here. Only "QDBI" in
-                ' upper case with no padding selects the QDBI size; every other value, "qdbi"
-                ' included, gets the HP size.
+                ' As in AsString, the format name is trimmed and upper-cased here. So "qdbi"
+                ' also selects the QDBI size; every other value gets the HP size.
                 Try
                     Return (Marshal.SizeOf(sQDBIInt))
                 Catch ex As Exception

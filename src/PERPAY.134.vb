@@ -76,8 +76,8 @@ Partial Public Class PERPAY
                     Dim strSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
                     ' StringToHGlobalAnsi writes one byte per character through the system ANSI
-                    ' code page. PtrToStructure then reads the full structure size, so the input
-                    ' must hold at least the 38 characters of this layout.
+                    ' code page. PtrToStructure then reads the full structure size, so a shorter
+                    ' input is first padded with spaces to the 38 characters of this layout.
                     Dim exPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If([str] Is Nothing, [str], [str].PadRight(strSize)))
 
                     retHPStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(exPtr, Me.GetType())
@@ -211,8 +211,9 @@ Partial Public Class PERPAY
 
                     Dim strSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
-                    ' PtrToStructure reads the full structure size from the ANSI copy, so the
-                    ' input must hold at least the 50 characters of this layout.
+                    ' PtrToStructure reads the full structure size from the ANSI copy, so a
+                    ' shorter input is first padded with spaces to the 50 characters of this
+                    ' layout.
                     Dim exPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If([str] Is Nothing, [str], [str].PadRight(strSize)))
 
                     retHPStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(exPtr, Me.GetType())
@@ -395,8 +396,8 @@ Partial Public Class PERPAY
 
             Dim retVar As Integer
 
-            ' The format is compared exactly, without the trimming and case folding that
-            ' FromString applies, so "qdbi" returns the other layout's size.
+            ' The format is trimmed and case-folded first, as FromString does, so "qdbi" also
+            ' returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try

@@ -92,8 +92,8 @@ Partial Public Class PERPAY
         Private Shared sQDBIInt As QDBIStruct = New QDBIStruct
 
         ''' <summary>
-        ''' The format is compared exactly here, with no Trim or UCase, unlike AsString and
-        ''' FromString. Any other text, including "qdbi", returns the HP size.
+        ''' The format is trimmed and upper-cased here before the compare, as in AsString
+        ''' and FromString, so "qdbi" also selects QDBI. Any other text returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -305,8 +305,8 @@ Partial Public Class PERPAY
                 Try
                     Dim sLen As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes the string as ANSI bytes plus a terminating null.
-                    ' PtrToStructure then reads the full record length from that pointer, so str
-                    ' is expected to hold at least 36 characters.
+                    ' PtrToStructure then reads the full record length from that pointer, so a
+                    ' shorter str is first padded with spaces to 36 characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sLen)))
                     Dim sHold As HPStruct = CType(Marshal.PtrToStructure(ptr, [GetType]), HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -398,8 +398,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim sLen As Integer = Marshal.SizeOf(Me)
-                    ' The input is expected to hold at least 52 characters, since PtrToStructure
-                    ' reads the whole record length from the copied ANSI bytes.
+                    ' Shorter input is first padded with spaces to 52 characters, since
+                    ' PtrToStructure reads the whole record length from the copied ANSI bytes.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sLen)))
                     Dim sHold As QDBIStruct = CType(Marshal.PtrToStructure(ptr, [GetType]), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

@@ -164,8 +164,8 @@ Partial Public Class PERPAY
         ''' <remarks></remarks>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim recordSize As Integer
-            ' Exact, case-sensitive match: "qdbi", " QDBI" or Nothing all return the HP size,
-            ' whereas AsString trims and upper-cases before comparing.
+            ' Trimmed, upper-cased match, as in AsString: "qdbi" or " QDBI" return the QDBI
+            ' size, while Nothing returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf reports the unmanaged size of the declared layout, so the

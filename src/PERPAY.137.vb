@@ -83,8 +83,8 @@ Partial Public Class PERPAY
 
                     Dim buf As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                     ' PtrToStructure reads the full record length, 84 bytes here, from the ANSI
-                    ' copy, and StringToHGlobalAnsi adds only one null byte after the text, so str
-                    ' must hold at least a full record.
+                    ' copy, and StringToHGlobalAnsi adds only one null byte after the text, so a
+                    ' shorter str is first padded with spaces to a full record.
                     Dim result As PERPAY.D_FORM_CONTROL.HPStruct = DirectCast(Marshal.PtrToStructure(buf, Me.GetType), PERPAY.D_FORM_CONTROL.HPStruct)
                     Marshal.FreeHGlobal(buf)
                     Return result
@@ -203,8 +203,8 @@ Partial Public Class PERPAY
                     Dim len As Integer = Marshal.SizeOf(Me)
 
                     Dim buf As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
-                    ' PtrToStructure reads 143 bytes here, so str must hold at least 143
-                    ' characters.
+                    ' PtrToStructure reads 143 bytes here, so a shorter str is first padded with
+                    ' spaces to 143 characters.
                     Dim result As PERPAY.D_FORM_CONTROL.QDBIStruct = DirectCast(Marshal.PtrToStructure(buf, Me.GetType), PERPAY.D_FORM_CONTROL.QDBIStruct)
                     Marshal.FreeHGlobal(buf)
                     Return result

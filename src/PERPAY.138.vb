@@ -10,8 +10,8 @@ Partial Public Class PERPAY
 		Implements TELTANORNetBase.IMasterfileRetriever
 
 		''' <summary>
-		''' Only the exact text "QDBI" selects the QDBI layout. Any other value, including lower
-		''' case or padded text, returns the HP record size.
+		''' The name is trimmed and upper-cased first, so lower case or padded "qdbi" also selects
+		''' the QDBI layout. Any other value returns the HP record size.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -255,7 +255,8 @@ Partial Public Class PERPAY
 
 			''' <summary>
 			''' StringToHGlobalAnsi copies str as ANSI text. PtrToStructure then reads one whole
-			''' record from that copy, so str is expected to be at least the record length.
+			''' record from that copy, so a shorter str is first padded with spaces to the record
+			''' length.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As HPStruct
 				Try
@@ -349,8 +350,8 @@ Partial Public Class PERPAY
 			Friend Function FromString(ByVal str As String) As QDBIStruct
 				Try
 					Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-					' As in HPStruct.FromString, str is expected to hold at least one full QDBI
-					' record.
+					' As in HPStruct.FromString, a shorter str is padded with spaces to one full
+					' QDBI record.
 					Dim tBuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim returnValue As QDBIStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(tBuffer, Me.GetType), QDBIStruct)
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(tBuffer)

@@ -88,9 +88,9 @@ Partial Public Class PERPAY
         Private Shared sHPInt As New HPStruct
         Private Shared sQDBIInt As New QDBIStruct
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike AsString and FromString, this comparison is exact and case-sensitive. Any
-            ' other value, including lower case or padded text, returns the HP layout size. At one
-            ' byte per Char, that size is 2+1+9+2+2+4+40+6+6+6+4+4+4 = 90.
+            ' As in AsString and FromString, the format is trimmed and upper-cased before this
+            ' comparison, so lower case or padded "QDBI" also matches. Any other value returns the
+            ' HP layout size. At one byte per Char, that size is 2+1+9+2+2+4+40+6+6+6+4+4+4 = 90.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -296,8 +296,8 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, srcbuff, True) ' Transfer to buffer
                         Marshal.Copy(srcbuff, destbuff, 0, lWorkSize)
-                        ' Freed only after Marshal.Copy has copied the bytes into destbuff, because
-                        ' the copy reads from this block.
+                        ' Freed after Marshal.Copy has copied the bytes into destbuff, because the
+                        ' copy reads from this block, or when either call throws.
                     Finally
                         Marshal.FreeHGlobal(srcbuff)
                     End Try
@@ -332,8 +332,8 @@ Partial Public Class PERPAY
                     ' on single-byte code pages, plus a terminating null.
                     Dim srcbuff As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lWorkSize)))
                     ' PtrToStructure reads the full marshalled size (1024 bytes) from the buffer,
-                    ' so the input string is expected to be at least one whole record long. Text
-                    ' past that length is not read.
+                    ' so a shorter input string is first padded with spaces to one whole record.
+                    ' Text past that length is not read.
                     Dim myThingy As Object = Marshal.PtrToStructure(srcbuff, Me.GetType)
 
                     ' Unboxes the copy. lAns is independent of the buffer freed next.

@@ -70,8 +70,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' The input string should hold at least a full record, because the structure is read
-            ''' straight from the converted buffer.
+            ''' A shorter input string is first padded with spaces to a full record, because the
+            ''' structure is read straight from the converted buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -206,8 +206,8 @@ Partial Public Class PERPAY
 #Region "Record Level Methods" ' ************************************************************************************** 
 
         ''' <summary>
-        ''' Only the exact, case-sensitive text "QDBI" selects the QDBI layout; any other value,
-        ''' including an empty string or Nothing, returns the MPE size.
+        ''' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI layout;
+        ''' any other value, including an empty string or Nothing, returns the MPE size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim intSize As Integer

@@ -137,7 +137,7 @@ Partial Public Class PERPAY
             End Function
             ''' <summary>
             ''' PtrToStructure reads the full struct size from the buffer whatever the string length
-            ''' is. Callers must pass a string at least as long as the record.
+            ''' is. A shorter string is first padded with spaces to the record length.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -12,9 +12,8 @@ Partial Public Class PERPAY
 #Region " GetSize  "
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects the QDBI size. AsString trims and uppercases its
-            ' argument, so " qdbi " gives the HP size here but the QDBI text there. Callers that
-            ' need the two to match must pass exactly "QDBI".
+            ' The name is trimmed and uppercased first, as AsString does with its argument, so
+            ' " qdbi " gives the QDBI size here and the QDBI text there.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf returns the unmanaged size of the structure's declared

@@ -188,7 +188,7 @@ Partial Public Class PERPAY
                     Dim objSize As Integer = Marshal.SizeOf(Me)
                     ' Each character is converted to one byte in the system ANSI code page,
                     ' and a terminating null is added. PtrToStructure then reads the full
-                    ' record size from offset 0, so str is expected to be at least 108
+                    ' record size from offset 0, so a shorter str is first padded with spaces to 108
                     ' characters.
                     Dim strBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
 
@@ -329,7 +329,7 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Only Me's type and size are used here. The fields are filled from str starting
-            ''' at offset 0, so str is expected to be at least 150 characters.
+            ''' at offset 0, and a shorter str is first padded with spaces to 150 characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
 

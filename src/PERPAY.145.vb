@@ -17,9 +17,8 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim vRetval As Integer
-            ' This comparison is exact, unlike the one in AsString. Passing "qdbi" or " QDBI"
-            ' here returns the packed-layout size even though AsString would build the QDBI
-            ' record.
+            ' This comparison trims and upper-cases, like the one in AsString. Passing "qdbi" or
+            ' " QDBI" here returns the QDBI size, matching the QDBI record AsString would build.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     vRetval = Marshal.SizeOf(sQDBIInt)

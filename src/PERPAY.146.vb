@@ -108,8 +108,9 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Me is used only for its type and size, so the result is a new struct and the
-            ''' instance it is called on is unchanged. str must hold at least the full layout, 104
-            ''' characters, because PtrToStructure reads that many bytes from the buffer.
+            ''' instance it is called on is unchanged. A shorter str is first padded with spaces
+            ''' to the full layout, 104 characters, because PtrToStructure reads that many bytes
+            ''' from the buffer.
             ''' </summary>
             Friend Function FromString(str As String) As HPStruct
                 Try

@@ -197,8 +197,8 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' The match is exact and case-sensitive, while AsString trims and upper-cases its
-            ' argument, so "qdbi" gets the HP size here but the QDBI layout in AsString. Any
+            ' The argument is trimmed and upper-cased first, as in AsString, so "qdbi" gets the
+            ' QDBI size here, matching the QDBI layout in AsString. Any
             ' value other than "QDBI", Nothing included, returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

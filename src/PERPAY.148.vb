@@ -106,8 +106,8 @@ Partial Public Class PERPAY
                     Dim MyNumBytes As Integer = Marshal.SizeOf(Me)
                     Dim MyBuffer As IntPtr
                     ' StringToHGlobalAnsi writes the string in the system ANSI code page, so
-                    ' column positions match the SizeConst widths. The string is expected to hold
-                    ' a full record, which is 139 characters for this layout.
+                    ' column positions match the SizeConst widths. A shorter string is first padded
+                    ' with spaces to a full record, which is 139 characters for this layout.
                     MyBuffer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MyNumBytes)))
                     ' PtrToStructure builds a new structure, and Me supplies only its type. So
                     ' calling this on the shared default instance is enough, but the result has to

@@ -118,8 +118,8 @@ Partial Public Class PERPAY
 		''' </summary>
 		Public Shared Function GetSize(DataFormatString As String) As Integer
 			Dim iSize As Integer
-			' The format is compared as given, so it is case-sensitive and not trimmed. Any
-			' other value, including Nothing, gives the HP layout size.
+			' The format is trimmed and upper-cased before it is compared, so "qdbi" also
+			' selects QDBI. Any other value, including Nothing, gives the HP layout size.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					iSize = Marshal.SizeOf(sQDBIInt)

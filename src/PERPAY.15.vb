@@ -295,8 +295,8 @@ Partial Public Class PERPAY
             End Function
             ''' <summary>
             ''' Parses a record string into a new structure and leaves this instance unchanged.
-            ''' PtrToStructure reads Marshal.SizeOf bytes from the buffer, so str is expected to
-            ''' hold at least one full record.
+            ''' PtrToStructure reads Marshal.SizeOf bytes from the buffer, so a shorter str is
+            ''' first padded with spaces to one full record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim [structure] As QDBIStruct
@@ -393,8 +393,9 @@ Partial Public Class PERPAY
         ''' Returns the marshalled byte length of one record in the requested format.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing or a different casing, falls through to the HPStruct size.
+            ' The string is trimmed and upper-cased first, so any casing of "QDBI" selects the
+            ' QDBI layout. Any other value, including Nothing, falls through to the HPStruct
+            ' size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

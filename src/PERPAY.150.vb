@@ -65,7 +65,8 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, IntPtr, True)
                         Marshal.Copy(IntPtr, B, 0, BufferLength)
-                        ' Freed only after Marshal.Copy has taken the bytes into B.
+                        ' Freed after Marshal.Copy has taken the bytes into B, or when either call
+                        ' throws.
                     Finally
                         Marshal.FreeHGlobal(IntPtr)
                     End Try
@@ -89,8 +90,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim HPSize As Integer = Marshal.SizeOf(Me)
-                    ' str is expected to hold a full record of this layout, one byte per
-                    ' character. Characters past the record width are not read.
+                    ' A shorter str is first padded with spaces to a full record of this layout, one
+                    ' byte per character. Characters past the record width are not read.
                     Dim IntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(HPSize)))
                     ' PtrToStructure copies the bytes into new managed arrays, so the unmanaged
                     ' buffer can be freed on the next line.

@@ -122,8 +122,8 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
-            ' Unlike AsString, the name is not trimmed or upper-cased here. Only the exact text
-            ' "QDBI" selects the QDBI size; anything else, including "qdbi", returns the HP layout
+            ' As in AsString, the name is trimmed and upper-cased here. "QDBI" in any case,
+            ' including "qdbi", selects the QDBI size; anything else returns the HP layout
             ' size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

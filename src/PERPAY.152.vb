@@ -198,10 +198,10 @@ Partial Public Class PERPAY
                 Try
                     Dim CbSize As Integer = Marshal.SizeOf(Me)
 
-                    ' Only the first SizeOf bytes are read, 138 here, so str must hold at least a
-                    ' full record; anything longer is cut off. StringToHGlobalAnsi converts
-                    ' through the system ANSI code page, so characters outside it do not come
-                    ' through unchanged.
+                    ' Only the first SizeOf bytes are read, 138 here, so a shorter str is first
+                    ' padded with spaces to a full record; anything longer is cut off.
+                    ' StringToHGlobalAnsi converts through the system ANSI code page, so
+                    ' characters outside it do not come through unchanged.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(CbSize)))
                     ' Copy data from unmanaged memory block to the managed object.
                     Dim tempStruct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)

@@ -21,8 +21,8 @@ Partial Public Class PERPAY
         ''' Used for Variable length records
         '''</summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Comparison is exact and case-sensitive; any other value, including Nothing or a
-            ' lower-case "qdbi", selects the HP layout.
+            ' The format is trimmed and upper-cased before comparing, so a lower-case "qdbi" also
+            ' matches; any other value, including Nothing, selects the HP layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Returns the unmanaged marshalled size, which can differ from the managed

@@ -366,9 +366,9 @@ Partial Public Class PERPAY
          Friend Function FromString(ByVal str As String) As HPStruct
             Try
                Dim iLen As Integer = Marshal.SizeOf(Me)
-               ' PtrToStructure below reads the full structure size from this buffer, so str must
-               ' hold at least one whole record. StringToHGlobalAnsi converts through the system
-               ' ANSI code page and appends a trailing null.
+               ' PtrToStructure below reads the full structure size from this buffer, so a
+               ' shorter str is first padded with spaces to one whole record. StringToHGlobalAnsi
+               ' converts through the system ANSI code page and appends a trailing null.
                Dim pLocal As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                FromString = CType(Marshal.PtrToStructure(pLocal, Me.GetType), HPStruct)
                Marshal.FreeHGlobal(pLocal)

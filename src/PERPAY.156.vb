@@ -247,7 +247,7 @@ Partial Public Class PERPAY
       ''' <summary>
       ''' Reads a record from text. The string is copied to unmanaged memory as ANSI, one byte per
       ''' character plus a terminating null. PtrToStructure then reads SizeOf bytes from that block,
-      ''' so str should be at least the record length.
+      ''' so a shorter str is first padded with spaces to the record length.
       ''' </summary>
       Friend Function FromString(ByVal str As String) As QDBIStruct
          Try

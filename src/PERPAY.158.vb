@@ -106,8 +106,9 @@ Partial Public Class PERPAY
 				End Try
 			End Function
 			''' <summary>
-			''' Returns a new structure and leaves this instance unchanged. str should be at least
-			''' the record length, because PtrToStructure reads SizeOf bytes from the ANSI copy.
+			''' Returns a new structure and leaves this instance unchanged. A shorter str is first
+			''' padded with spaces to the record length, because PtrToStructure reads SizeOf bytes
+			''' from the ANSI copy.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As HPStruct
 				Dim tmp As IntPtr
@@ -244,8 +245,8 @@ Partial Public Class PERPAY
 				End Try
 			End Function
 			''' <summary>
-			''' str should be at least the QDBI record length, because PtrToStructure reads that
-			''' many bytes.
+			''' A shorter str is first padded with spaces to the QDBI record length, because
+			''' PtrToStructure reads that many bytes.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As QDBIStruct
 				Dim tmp As IntPtr
@@ -342,8 +343,9 @@ Partial Public Class PERPAY
         Private Shared sHPInt As New HPStruct
         Private Shared sQDBIInt As New QDBIStruct
         ''' <summary>
-        ''' Only the exact, case-sensitive value "QDBI" selects the 154-size layout. Any other
-        ''' value, including Nothing or an empty string, returns the 160-size HP layout.
+        ''' The value is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the
+        ''' 154-size layout. Any other value, including Nothing or an empty string, returns
+        ''' the 160-size HP layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

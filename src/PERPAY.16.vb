@@ -49,8 +49,8 @@ Partial Public Class PERPAY
                     ' The string is copied as ANSI, one byte per character, which is the width the
                     ' fixed Char slots are read back with.
                     ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(anInt)))
-                    ' PtrToStructure reads a full record's width from the buffer, so str must be
-                    ' at least as long as the layout: 70 characters for HP, 71 for QDBI.
+                    ' PtrToStructure reads a full record's width from the buffer, so a shorter str is
+                    ' first padded with spaces to the layout: 70 characters for HP, 71 for QDBI.
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim structToRet As HPStruct = If(obj Is Nothing, New HPStruct(), CType(obj, HPStruct))
                     Marshal.FreeHGlobal(ptr)
@@ -377,8 +377,8 @@ Partial Public Class PERPAY
         ''' </summary>
         public Shared Function GetSize(DataFormatString as String) As Integer
             dim Result as integer 
-                ' This check matches "QDBI" exactly, with no trimming or case folding, unlike
-                ' AsString and FromString. " qdbi" therefore returns the HP size here.
+                ' This check trims and upper-cases before matching "QDBI", as AsString and
+                ' FromString do. " qdbi" therefore returns the QDBI size here.
                 If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Result = Marshal.SizeOf(sQDBIInt)

@@ -13,8 +13,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Copies the text into unmanaged memory as one ANSI byte per character and reads it
-            ''' back as this structure's layout, so the string must be laid out exactly as the QDBI
-            ''' record.
+            ''' back as this structure's layout, so the string must be laid out as the QDBI record;
+            ''' a shorter one is first padded with spaces to the record length.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -135,9 +135,8 @@ Partial Public Class PERPAY
 #Region "size function"
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size. The comparison is case-sensitive and
-        ''' untrimmed, unlike AsString and FromString, so " qdbi" measures the HP record here but
-        ''' converts as QDBI there.
+        ''' The name is trimmed and upper-cased first, as in AsString and FromString, so " qdbi"
+        ''' measures the QDBI record here and converts as QDBI there.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

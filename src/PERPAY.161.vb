@@ -51,8 +51,8 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, Ptr, True)
                         Marshal.Copy(Ptr, Bytes, 0, A)
-                        ' Freed only after Copy has read it; from here on Bytes holds the only copy of
-                        ' the record.
+                        ' Freed after Copy has read it, or when either call throws; from here on Bytes
+                        ' holds the only copy of the record.
                     Finally
                         Marshal.FreeHGlobal(Ptr)
                     End Try
@@ -76,7 +76,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim A As Integer = Marshal.SizeOf(Me)
-                    ' str must have at least as many characters as the layout (208 here), because
+                    ' A shorter str is padded with spaces to the layout size (208 here), because
                     ' PtrToStructure reads that many bytes from this buffer. The string goes
                     ' through the system ANSI code page, as Chr does in ByteArrayToString, so a
                     ' string made by AsString maps back to the same bytes under a single-byte code
@@ -181,7 +181,7 @@ Partial Public Class PERPAY
                 Try
                     Dim A As Integer = Marshal.SizeOf(Me)
                     Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(A)))
-                    ' str must have at least 210 characters for this layout, since PtrToStructure
+                    ' A shorter str was padded with spaces to 210 characters, since PtrToStructure
                     ' reads that many bytes. Me is left unchanged; use the returned value.
                     Dim bob As QDBIStruct = Marshal.PtrToStructure(Ptr, Me.GetType)
                     Marshal.FreeHGlobal(Ptr)

@@ -138,9 +138,9 @@ Partial Public Class PERPAY
                     Dim iLen As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi turns each character into one byte through the
                     ' system ANSI code page and adds a terminating zero. PtrToStructure then
-                    ' reads exactly SizeOf(Me) bytes, so str must hold at least that many
-                    ' characters: 268 for HPStruct and 300 for QDBIStruct. A shorter string
-                    ' leaves the later fields filled from memory past the copied text.
+                    ' reads exactly SizeOf(Me) bytes, so str is first padded with spaces to that
+                    ' many characters: 268 for HPStruct and 300 for QDBIStruct. A shorter string
+                    ' leaves the later fields filled with spaces.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim p1 As HPStruct
                     p1 = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)

@@ -171,8 +171,8 @@ Partial Public Class PERPAY
 
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character for single-byte code
-                    ' pages, plus a terminating zero. The input is expected to hold a full record,
-                    ' at least Marshal.SizeOf(Me) characters.
+                    ' pages, plus a terminating zero. Shorter input is first padded with spaces to
+                    ' a full record of Marshal.SizeOf(Me) characters.
                     Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' This returns a new value and leaves Me unchanged, so callers must use the
                     ' result. PtrToStructure reads exactly the record width from the start of the
@@ -323,8 +323,9 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Only the exact text "QDBI" selects the QDBI width. Any other value, including
-            ' Nothing or an empty string, returns the sHPInt size.
+            ' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI
+            ' width. Any other value, including Nothing or an empty string, returns the
+            ' sHPInt size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
 

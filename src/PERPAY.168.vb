@@ -81,8 +81,8 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, byteArray, 0, intLen)
-                        ' Freed only after Marshal.Copy, because the byte array is filled from this
-                        ' buffer.
+                        ' The Finally frees it after Marshal.Copy has filled the byte array from
+                        ' this buffer, and also when marshalling throws.
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
@@ -101,8 +101,9 @@ Partial Public Class PERPAY
                 Try
                     Dim myLen As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character, so str must already carry
-                    ' the record's raw bytes as characters. It must be at least 156 characters
-                    ' long, because PtrToStructure reads the full structure size from this buffer.
+                    ' the record's raw bytes as characters. A shorter str is padded with spaces to
+                    ' 156 characters, because PtrToStructure reads the full structure size from this
+                    ' buffer.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     strct = CType(obj, HPStruct)

@@ -334,8 +334,8 @@ Partial Public Class PERPAY
             ''' </history>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 ' str is copied out as ANSI text with a terminating null, and PtrToStructure then
-                ' reads the full marshaled size (228 bytes) from that copy. So str should hold at
-                ' least that many characters. The bytes are laid onto the fields in declaration
+                ' reads the full marshaled size (228 bytes) from that copy. A shorter str is first
+                ' padded with spaces to that size. The bytes are laid onto the fields in declaration
                 ' order. Me is left unchanged; the filled record exists only as the return value.
                 ' Text from AsString comes back as the same bytes only when each character
                 ' converts back to the byte it came from.
@@ -525,8 +525,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact, case-sensitive text "QDBI" selects the QDBI layout, because of Option
-        ''' Compare Binary. "qdbi", an empty string and Nothing all return the HP layout's size.
+        ''' The name is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the QDBI
+        ''' layout. An empty string and Nothing return the HP layout's size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

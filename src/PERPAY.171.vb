@@ -172,9 +172,9 @@ Partial Public Class PERPAY
                     ' Each character becomes one byte in the system ANSI code page, followed by a
                     ' terminating null.
                     stuff = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    ' PtrToStructure reads the full record width from the buffer, so str must be
-                    ' at least that many characters long. A new value is returned, and this
-                    ' instance only supplies the type.
+                    ' PtrToStructure reads the full record width from the buffer, so a shorter str
+                    ' was padded with spaces to that many characters above. A new value is
+                    ' returned, and this instance only supplies the type.
                     pstruct = CType(Marshal.PtrToStructure(stuff, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(stuff)
 

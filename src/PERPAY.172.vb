@@ -183,7 +183,7 @@ Partial Public Class PERPAY
                 Try
 
                     Dim iSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' Precondition: str must be at least the full record width, because
+                    ' A shorter str is first padded with spaces to the full record width, because
                     ' PtrToStructure reads a whole record from this copy. The copy uses the system
                     ' ANSI code page, one byte per character, plus a terminating null.
                     Dim iPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
@@ -358,8 +358,9 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim sSize As Integer
 
-            ' Exact, case-sensitive match. Any other value, including Nothing, an empty string or
-            ' "qdbi", returns the HP layout size instead.
+            ' The name is trimmed and upper-cased before the match, so "qdbi" also counts as
+            ' "QDBI". Any other value, including Nothing or an empty string, returns the HP
+            ' layout size instead.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try

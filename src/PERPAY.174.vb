@@ -53,7 +53,8 @@ Partial Public Class PERPAY
                     Try
                         Runtime.InteropServices.Marshal.StructureToPtr(Me, ptrMem, True)
                         Runtime.InteropServices.Marshal.Copy(ptrMem, aByteArray, 0, stSize)
-                        ' The memory is freed only after Copy has moved the bytes into aByteArray.
+                        ' The memory is freed after Copy has moved the bytes into aByteArray, or
+                        ' when StructureToPtr or Copy throws.
                     Finally
                         Runtime.InteropServices.Marshal.FreeHGlobal(ptrMem)
                     End Try
@@ -76,8 +77,8 @@ Partial Public Class PERPAY
                     Dim ptrMem As IntPtr
                     Dim retStruct As HPStruct
                     stSize = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' str must be at least as long as the layout, because PtrToStructure reads
-                    ' Marshal.SizeOf bytes from this buffer. The buffer holds the ANSI bytes of
+                    ' A shorter str is padded with spaces to the layout size, because PtrToStructure
+                    ' reads Marshal.SizeOf bytes from this buffer. The buffer holds the ANSI bytes of
                     ' str plus a terminator. On a single-byte code page each character becomes one
                     ' byte, so a field's position in str equals its offset in the record.
                     ptrMem = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(stSize)))
@@ -181,8 +182,8 @@ Partial Public Class PERPAY
                     Dim retStruct As QDBIStruct
                     stSize = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ptrMem = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(stSize)))
-                    ' As in the HP layout, str must be at least as long as the record, here 122
-                    ' characters.
+                    ' As in the HP layout, a shorter str is first padded with spaces to the record
+                    ' length, here 122 characters.
                     retStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(ptrMem, Me.GetType), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptrMem)
                     Return retStruct

@@ -72,7 +72,7 @@ Partial Public Class PERPAY
             EodHdHoursDay = New Double(6) {}
         End Sub
         ''' <summary>
-        ''' The format check is case-sensitive. Any value other than exactly "QDBI", including
+        ''' The format is trimmed and upper-cased before the check. Any other value, including
         ''' Nothing, measures HPStruct. The size comes from the layout structure, not from the
         ''' fields declared here.
         ''' </summary>

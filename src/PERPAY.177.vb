@@ -23,8 +23,9 @@ Partial Public Class PERPAY
                     Dim len As Integer = Runtime.InteropServices.Marshal.SizeOf(Of HPStruct)(Me)
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Runtime.InteropServices.Marshal.SizeOf(Me))))
 
-                    ' As with the QDBI layout, the text must cover the whole record, and the
-                    ' buffer must not be freed until this read is done.
+                    ' As with the QDBI layout, shorter text is padded with spaces to the
+                    ' whole record, and the buffer must not be freed until this read is
+                    ' done.
                     Dim val As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
 
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
@@ -153,9 +154,10 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As D_PC_ASN_DETAIL.QDBIStruct
                 Try
                     Dim len As Integer = Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(Me)
-                    ' The text must be at least as long as the record. PtrToStructure reads SizeOf
-                    ' bytes from a buffer that holds only the ANSI text and one terminator, and
-                    ' characters with no ANSI mapping are converted lossily.
+                    ' Shorter text is first padded with spaces to the record length.
+                    ' PtrToStructure reads SizeOf bytes from a buffer that holds only the padded
+                    ' ANSI text and one terminator, and characters with no ANSI mapping are
+                    ' converted lossily.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Runtime.InteropServices.Marshal.SizeOf(Me))))
 
                     Dim val As QDBIStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
@@ -297,8 +299,9 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' The comparison is exact and case-sensitive. Every other value, including Nothing and
-            ' lower-case "qdbi", returns the HP record size.
+            ' The name is trimmed and upper-cased before the comparison, so lower-case "qdbi" also
+            ' selects the QDBI size. Every other value, including Nothing, returns the HP record
+            ' size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -404,8 +404,8 @@ Partial Public Class PERPAY
                 Try
                     Dim byteSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Copies str as ANSI bytes with a terminating zero. The struct below is
-                    ' read as a full SizeOf bytes from this buffer, so str should hold at
-                    ' least the record width in characters.
+                    ' read as a full SizeOf bytes from this buffer, so a shorter str is
+                    ' first padded with spaces to the record width in characters.
                     Dim bytes As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(byteSize)))
                     ' Each field takes the next SizeConst bytes in order, so a string produced
                     ' by AsString restores the same field values.

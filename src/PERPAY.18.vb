@@ -102,8 +102,8 @@ Partial Public Class PERPAY
                     Dim retVal As HPStruct
 
                     ' PtrToStructure reads exactly one record's worth of bytes from the start of
-                    ' the ANSI copy. The string must therefore be at least the record width, and
-                    ' any chars beyond it are ignored.
+                    ' the ANSI copy. A shorter string was therefore padded with spaces to the record
+                    ' width, and any chars beyond it are ignored.
                     Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
                     ' This branch returns a default structure whose arrays are all Nothing, not
                     ' blank-filled fields.
@@ -411,8 +411,9 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Returns the raw record length for the named storage format. Only the exact value "QDBI"
-        ''' selects the QDBI size; every other value, including Nothing, returns the HP size.
+        ''' Returns the raw record length for the named storage format. Only "QDBI", after
+        ''' trimming and upper-casing, selects the QDBI size; every other value, including
+        ''' Nothing, returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If (Trim(UCase(DataFormatString)) = "QDBI") Then

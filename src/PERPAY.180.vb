@@ -146,9 +146,9 @@ Partial Public Class PERPAY
             End Try
          End Function
          ''' <summary>
-         ''' Builds a record from a string laid out like the one AsString returns. The string should
-         ''' be at least one full record long, because PtrToStructure reads the whole marshalled
-         ''' size from the buffer.
+         ''' Builds a record from a string laid out like the one AsString returns. A string shorter
+         ''' than one full record is first padded with spaces, because PtrToStructure reads the
+         ''' whole marshalled size from the buffer.
          ''' </summary>
          Friend Function FromString(str As String) As QDBIStruct
             Try
@@ -265,13 +265,12 @@ Partial Public Class PERPAY
       End Sub
 
       ''' <summary>
-      ''' Returns the record length in the requested storage format. Only the exact string "QDBI"
-      ''' selects the QDBI layout. Any other value, including Nothing or an empty string, returns
-      ''' the HP layout size.
+      ''' Returns the record length in the requested storage format. The name is trimmed and
+      ''' upper-cased, and then only "QDBI" selects the QDBI layout. Any other value, including
+      ''' Nothing or an empty string, returns the HP layout size.
       ''' </summary>
       Public Shared Function GetSize(DataFormatString As String) As Integer
-         ' Under the default Option Compare Binary this test is case-sensitive, so "qdbi" falls
-         ' through to the HP size.
+         ' This test trims and upper-cases the name first, so "qdbi" also gets the QDBI size.
          If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                GetSize = Marshal.SizeOf(sQDBIInt)

@@ -195,8 +195,8 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, bytes, 0, size)
-                        ' The block is freed only after Marshal.Copy has moved the bytes into the
-                        ' managed array.
+                        ' The block is freed after Marshal.Copy has moved the bytes into the managed
+                        ' array, and the Finally also frees it when marshalling throws.
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
@@ -223,8 +223,8 @@ Partial Public Class PERPAY
                     ' not come back unchanged.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' PtrToStructure reads Marshal.SizeOf(HPStruct) bytes, which is 412, from the
-                    ' buffer, so str must carry the full record width. Each field array comes back
-                    ' with exactly its SizeConst characters.
+                    ' buffer, so a shorter str is first padded with spaces to the full record width.
+                    ' Each field array comes back with exactly its SizeConst characters.
                     Dim result As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     ' The returned structure holds its own managed arrays, so the unmanaged buffer
                     ' is not needed after PtrToStructure.

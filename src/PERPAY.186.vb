@@ -210,8 +210,9 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Returns a new record parsed from str and leaves Me untouched. PtrToStructure always
-            ''' reads the full record length from the buffer, whatever the string's length. So str
-            ''' must hold at least 477 characters, one per byte, laid out as AsString produces them.
+            ''' reads the full record length from the buffer, whatever the string's length. So a
+            ''' shorter str is first padded with spaces to 477 characters, one per byte, laid out as
+            ''' AsString produces them.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

@@ -178,8 +178,8 @@ Partial Public Class PERPAY
 		End Sub
 
 		''' <summary>
-		''' Only the exact, case-sensitive "QDBI" selects the QDBI size. Any other value, including
-		''' Nothing, returns the HP layout size.
+		''' The value is trimmed and upper-cased first, so "qdbi" also selects the QDBI size. Any
+		''' other value, including Nothing, returns the HP layout size.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			If Trim(UCase(DataFormatString)) = "QDBI" Then

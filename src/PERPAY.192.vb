@@ -210,7 +210,7 @@ Partial Public Class PERPAY
                     ' record length does not count.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads SizeOf(Me) bytes, 184 here, from the copied buffer,
-                    ' so str should be at least that long.
+                    ' so a shorter str was padded with spaces to that length.
                     Dim x As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     res = If(x Is Nothing, New D_PC_RANGE_DEF.HPStruct, CType(x, D_PC_RANGE_DEF.HPStruct))
                     ' Freed only after PtrToStructure has copied the characters into the

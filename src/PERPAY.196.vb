@@ -408,8 +408,8 @@ Partial Public Class PERPAY
                         ' The bytes are copied into the managed array, so they remain readable
                         ' after the unmanaged buffer is freed.
                         Marshal.Copy(ptr, bytes, 0, size)
-                        ' FreeHGlobal runs only on the success path, after the copy. An exception
-                        ' from StructureToPtr or Copy skips this line.
+                        ' FreeHGlobal runs in the Finally, after the copy, and also when
+                        ' StructureToPtr or Copy throws.
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try

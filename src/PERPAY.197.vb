@@ -15,8 +15,8 @@ Partial Public Class PERPAY
 
                     Dim iLength As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The buffer holds one ANSI byte per character. PtrToStructure reads the
-                    ' structure's byte size from it, so str should be at least that many
-                    ' characters long.
+                    ' structure's byte size from it, so a shorter str is first padded with spaces
+                    ' to that many characters.
                     Dim zPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLength)))
                     Dim tmp As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(zPtr, Me.GetType())
                     Dim st As HPStruct = If(tmp IsNot Nothing, CType(tmp, HPStruct), Nothing)

@@ -13,8 +13,8 @@ Partial Public Class PERPAY
 
         Private Partial Structure QDBIStruct
             ''' <summary>
-            ''' str must hold at least this layout's size in characters, because the ANSI buffer is
-            ''' sized to str, not to the structure.
+            ''' A shorter str is first padded with spaces to this layout's size in characters,
+            ''' because the ANSI buffer is sized to str, not to the structure.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -120,7 +120,7 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' str must hold at least the layout size in characters. StringToHGlobalAnsi allocates
+            ''' A shorter str is space-padded to the layout size. StringToHGlobalAnsi allocates
             ''' only str's length plus a terminator, and PtrToStructure reads the full layout size.
             ''' Characters outside the ANSI code page are converted before the fields are filled.
             ''' </summary>
@@ -232,8 +232,8 @@ Partial Public Class PERPAY
         ' primary use is for helping the caller generically have access to the default layout size
         ' to set their own default size.
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike AsString and FromString, this check does not trim or uppercase the name. Only
-            ' exactly "QDBI" returns the QDBI size (78); "qdbi", Nothing or any other value
+            ' Like AsString and FromString, this check trims and uppercases the name. "QDBI" in
+            ' any case, "qdbi" included, returns the QDBI size (78); Nothing or any other value
             ' returns the HP size (68).
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

@@ -42,8 +42,8 @@ Partial Public Class PERPAY
 
 		''' <summary>
 		''' This is the byte length of one record, at one byte per character under ANSI marshalling.
-		''' QDBI is 3+2+4+8+8+8 = 33 and HP is 2+2+4+4+4+4 = 20. The format is compared as passed,
-		''' without the Trim and UCase that AsString applies.
+		''' QDBI is 3+2+4+8+8+8 = 33 and HP is 2+2+4+4+4+4 = 20. The format is compared after the
+		''' same Trim and UCase that AsString applies.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -340,7 +340,7 @@ Partial Public Class PERPAY
 					'Marshal data from an unmanaged block of memory to a newly allocated managed object of the specified type.
 					'' http://msdn.microsoft.com/en-us/library/system.runtime.interopservices.marshal.ptrtostructure%28v=vs.80%29.aspx
 					Dim psLocalString As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
-					' Reads 33 bytes, so str must hold at least 33 characters.
+					' Reads 33 bytes, so a shorter str is first padded with spaces to 33 characters.
 					Dim i As Object = Marshal.PtrToStructure(psLocalString, Me.GetType())
 					Dim retStruct As QDBIStruct
 					If i Is Nothing Then

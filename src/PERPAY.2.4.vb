@@ -46,8 +46,8 @@ Partial Public Class PERPAY
 
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact. Nothing, "qdbi" or " QDBI" all give the host size, while
-            ' AsString trims and upper-cases the same string first.
+            ' The string is trimmed and upper-cased first, as in AsString, so "qdbi" or " QDBI"
+            ' gives the QDBI size, while Nothing gives the host size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

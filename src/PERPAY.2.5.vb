@@ -52,9 +52,9 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The format name is matched exactly as given, without the trimming and upper-casing
-            ' that AsString and FromString apply. Any other value, including lower-case qdbi,
-            ' gives the HP record size.
+            ' The format name is trimmed and upper-cased before the match, as AsString and
+            ' FromString do, so lower-case qdbi also matches. Any other value gives the HP
+            ' record size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
@@ -273,8 +273,9 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' After ANSI conversion, PtrToStructure reads Marshal.SizeOf(Me) bytes, so str
-                    ' should carry a full 122-character record. Anything after that is ignored.
+                    ' After ANSI conversion, PtrToStructure reads Marshal.SizeOf(Me) bytes, so a
+                    ' shorter str is first padded with spaces to a full 122-character record.
+                    ' Anything after that is ignored.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim buffer As HPStruct
                     buffer = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)

@@ -163,7 +163,7 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' str is converted to ANSI and the record is read from the start of that buffer. str
-            ''' must therefore hold at least 56 characters, and any beyond that are ignored.
+            ''' is padded with spaces to 56 characters if shorter, and any beyond that are ignored.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -243,8 +243,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' str must hold at least the 69 characters of this layout, and any beyond that are
-            ''' ignored.
+            ''' str is padded with spaces to the 69 characters of this layout if shorter, and any
+            ''' beyond that are ignored.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

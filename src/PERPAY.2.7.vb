@@ -70,8 +70,8 @@ Partial Public Class PERPAY
 #Region "Sizes of the data items"
 
         ''' <summary>
-        ''' The match here is exact and case-sensitive: only "QDBI" gives the QDBI width. Any other
-        ''' text, including "qdbi" or Nothing, gives the HP width.
+        ''' The name is trimmed and upper-cased before the match, so "qdbi" or " QDBI" also gives
+        ''' the QDBI width. Any other text, including Nothing, gives the HP width.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Select Case Trim(UCase(DataFormatString))

@@ -481,8 +481,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact string "QDBI" selects the SQL layout; any other value, including Nothing
-        ''' or an empty string, gets the Hyper layout size.
+        ''' Only "QDBI", after trimming and upper-casing, selects the SQL layout; any other value,
+        ''' including Nothing or an empty string, gets the Hyper layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 

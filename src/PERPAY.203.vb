@@ -116,8 +116,9 @@ Partial Public Structure D_PI_EMP_DETAIL : Implements IMasterfileRetriever
 
         ''' <summary>
         ''' Builds a new record from str and leaves Me unchanged, so the caller must use the return
-        ''' value. Me supplies only the type and size. str is read as one full record: it should be
-        ''' at least the record width, and any characters past that width are ignored.
+        ''' value. Me supplies only the type and size. str is read as one full record: a shorter
+        ''' str is first padded with spaces to the record width, and any characters past that
+        ''' width are ignored.
         ''' </summary>
         Friend Function FromString(ByVal str As String) As HPStruct
             Try
@@ -266,8 +267,8 @@ Partial Public Structure D_PI_EMP_DETAIL : Implements IMasterfileRetriever
         End Function
 
         ''' <summary>
-        ''' Returns a new QDBIStruct and leaves Me unchanged. str should be at least 314 characters;
-        ''' anything past that width is ignored.
+        ''' Returns a new QDBIStruct and leaves Me unchanged. A shorter str is first padded with
+        ''' spaces to 314 characters; anything past that width is ignored.
         ''' </summary>
         Friend Function FromString(ByVal str As String) As QDBIStruct
             Try

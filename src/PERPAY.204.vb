@@ -77,9 +77,9 @@ Partial Public Class PERPAY
 
         ' the size of the filelayout structure
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact, unlike AsString and FromString, which trim and upper-case
-            ' first. " qdbi" or "Qdbi" therefore gets the HP size here but the QDBI layout there.
-            ' Any value other than "QDBI", empty included, returns the HP size.
+            ' This comparison trims and upper-cases first, as AsString and FromString do. " qdbi" or
+            ' "Qdbi" therefore gets the QDBI size here as well as the QDBI layout there. Any value
+            ' other than "QDBI", empty included, returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

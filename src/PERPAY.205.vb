@@ -153,8 +153,8 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is converted to ANSI in a new buffer, and PtrToStructure then
-                    ' reads a whole record from that buffer, so str must hold at least the full
-                    ' 76-character record.
+                    ' reads a whole record from that buffer, so a shorter str is first padded with
+                    ' spaces to the full 76-character record.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim o = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     ' A Nothing result falls back to a default HPStruct whose arrays are Nothing.
@@ -291,8 +291,9 @@ Partial Public Class PERPAY
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' As in the HP layout, str must hold at least the full 113-character record,
-                    ' because PtrToStructure reads the whole structure from the converted buffer.
+                    ' As in the HP layout, a shorter str is padded with spaces to the full
+                    ' 113-character record, because PtrToStructure reads the whole structure from the
+                    ' converted buffer.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim o = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim s As QDBIStruct = If((o Is Nothing), New QDBIStruct, CType(o, QDBIStruct))
@@ -410,9 +411,8 @@ Partial Public Class PERPAY
         End Sub
         '
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Exact comparison, unlike FromString in D_POSITION_ACCT, which trims and upper-cases.
-            ' Only "QDBI" returns the QDBI size, and any other value, such as "qdbi" or " QDBI",
-            ' returns the HP size.
+            ' Trimmed and upper-cased comparison, as in FromString in D_POSITION_ACCT. "QDBI",
+            ' "qdbi" or " QDBI" returns the QDBI size, and any other value returns the HP size.
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

@@ -214,7 +214,8 @@ Partial Public Class PERPAY
                     'copy the data in the unmanaged memory pointer to this structure.
                     Dim l As New HPStruct
                     ' PtrToStructure reads a full record width from the buffer, 122 bytes for HP.
-                    ' So str is expected to be at least that long and laid out exactly as stored.
+                    ' So str is expected to be laid out exactly as stored, and a shorter one is
+                    ' first padded with spaces to that length.
                     ' StringToHGlobalAnsi first converts each character through the system ANSI
                     ' code page.
                     l = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(sPtr, Me.GetType), HPStruct)
@@ -384,8 +385,8 @@ Partial Public Class PERPAY
                     Dim sPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lRecordSize)))
                     'copy the data in the unmanaged memory pointer to this structure.
                     Dim l As New QDBIStruct
-                    ' The same rule applies here with a 135-byte QDBI record: str is expected to
-                    ' be at least that long, in stored layout.
+                    ' The same rule applies here with a 135-byte QDBI record: str is expected in
+                    ' stored layout, and a shorter one is padded with spaces to that length.
                     l = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(sPtr, Me.GetType), QDBIStruct)
                     'free the memory
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(sPtr)

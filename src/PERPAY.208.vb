@@ -59,8 +59,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Reads one record from the start of str, which must hold at least a full record of
-            ''' GetSize characters. It returns a new structure and leaves Me unchanged.
+            ''' Reads one record from the start of str, first padded with spaces to a full record of
+            ''' GetSize characters if shorter. It returns a new structure and leaves Me unchanged.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -112,8 +112,8 @@ Partial Public Class PERPAY
         End Structure   'HPStruct
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size. Unlike AsString and FromString, this
-        ''' check does no trimming or upper-casing, so "qdbi " returns the other layout's size.
+        ''' The name is trimmed and upper-cased first, as in AsString and FromString, so "qdbi "
+        ''' also returns the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

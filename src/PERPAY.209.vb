@@ -91,8 +91,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Rebuilds the structure from text. The text is converted to ANSI bytes, and a full
-            ''' layout's worth of bytes is read from that copy, so the text should be at least as
-            ''' long as the layout.
+            ''' layout's worth of bytes is read from that copy, so shorter text is first padded
+            ''' with spaces to the length of the layout.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
                 Try
@@ -190,9 +190,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the database layout. Unlike AsString, there is no
-        ''' trimming or case folding here, so "qdbi" gets the host layout size. Any other value,
-        ''' including an empty one, gets the host layout size.
+        ''' The text is trimmed and upper-cased first, as in AsString, so "qdbi" also selects the
+        ''' database layout. Any other value, including an empty one, gets the host layout size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

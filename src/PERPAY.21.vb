@@ -61,7 +61,7 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' Me is read only for its type and size, and the record comes back as a new value. The
             ''' string is copied out as ANSI text and PtrToStructure reads a full record from it, so
-            ''' str must be at least as long as the record.
+            ''' a shorter str is first padded with spaces to the record length.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 'added for consistency
@@ -154,7 +154,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' As in the HP layout, str must hold at least the full record, here 61 bytes.
+            ''' As in the HP layout, a shorter str is first padded with spaces to the full
+            ''' record, here 61 bytes.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 'added for consistency
@@ -242,8 +243,8 @@ Partial Public Class PERPAY
 
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size here. Unlike AsString, the value is not
-        ''' trimmed or upper-cased, so "qdbi" returns the HP size.
+        ''' As in AsString, the value is trimmed and upper-cased first, so "qdbi" also selects the
+        ''' QDBI size here.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -70,9 +70,9 @@ Partial Public Class PERPAY
                     Dim mysize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character in the system ANSI code
                     ' page, then a terminating null. PtrToStructure then lays the first 178 bytes
-                    ' over the fields in declaration order. The input is expected to be a whole HP
-                    ' record of at least 178 characters. Fields are purely positional, so a record
-                    ' shifted by one character misreads every later field.
+                    ' over the fields in declaration order. A shorter input is first padded with
+                    ' spaces to a whole HP record of 178 characters. Fields are purely positional,
+                    ' so a record shifted by one character misreads every later field.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mysize)))
                     Dim oStruct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -165,8 +165,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim mysize As Integer = Marshal.SizeOf(Me)
-                    ' Works as in the HP layout, but the QDBI record is 191 bytes, so the input
-                    ' string must hold at least 191 characters.
+                    ' Works as in the HP layout, but the QDBI record is 191 bytes, so a shorter
+                    ' input string is padded with spaces to 191 characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mysize)))
                     Dim oStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -367,8 +367,8 @@ Partial Public Class PERPAY
         ''' from the shared layout instances.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike D_RULE_HEADER.FromString, this comparison is exact and case-sensitive. Only
-            ' "QDBI" returns the QDBI size; "qdbi", " QDBI" or Nothing return the HP size.
+            ' Like D_RULE_HEADER.FromString, this comparison trims and upper-cases first, so
+            ' "QDBI", "qdbi" and " QDBI" return the QDBI size; Nothing returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

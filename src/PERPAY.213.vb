@@ -280,8 +280,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Parses a flat record into a new HPStruct and leaves Me unchanged. PtrToStructure
-            ''' reads SizeOf(Me) bytes, 222, from the buffer, so str is expected to be at least that
-            ''' long. Characters past position 222 are never read.
+            ''' reads SizeOf(Me) bytes, 222, from the buffer, so a shorter str is first padded with
+            ''' spaces to that length. Characters past position 222 are never read.
             ''' </summary>
             Friend Function FromString(str As String) As HPStruct
                 Dim len As Integer

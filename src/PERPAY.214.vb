@@ -130,9 +130,9 @@ Partial Public Class PERPAY
                 Try
                     Dim q_size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi copies str as ANSI bytes plus one terminator, but
-                    ' PtrToStructure reads the full record width, so str must be at least that
-                    ' long. Characters past the width are ignored. Characters with no ANSI mapping
-                    ' do not come back unchanged.
+                    ' PtrToStructure reads the full record width, so a shorter str is first padded
+                    ' with spaces to that width. Characters past the width are ignored. Characters
+                    ' with no ANSI mapping do not come back unchanged.
                     Dim q_ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(q_size)))
                     ' Me supplies only the type. The parsed record is returned as a new value and
                     ' Me is left unchanged, so callers must use the return value.
@@ -244,8 +244,8 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact string "QDBI" selects the sQDBIInt width; any other value, including
-            ' Nothing, returns the sHPInt width.
+            ' The name is trimmed and upper-cased first, so "qdbi" also selects the sQDBIInt
+            ' width; any other value, including Nothing, returns the sHPInt width.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(PERPAY.D_SCHED_MATRIX.sQDBIInt)

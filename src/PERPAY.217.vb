@@ -206,7 +206,8 @@ Partial Public Class PERPAY
 
                     ' The string is converted with the system ANSI code page into a new
                     ' unmanaged buffer. PtrToStructure then reads TypeSize bytes from it, so
-                    ' str must hold at least one full record of characters.
+                    ' a shorter str is first padded with spaces to one full record of
+                    ' characters.
                     Dim strPtr As System.IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(TypeSize)))
 
                     ' copy data to hpRet structure and return

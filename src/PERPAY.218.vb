@@ -188,8 +188,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Returns a new structure parsed from the text and leaves the instance it is called on
-            ''' unchanged. The text should hold at least one full record, because PtrToStructure
-            ''' reads the whole structure size from the buffer.
+            ''' unchanged. A shorter text is first padded with spaces to one full record, because
+            ''' PtrToStructure reads the whole structure size from the buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 ' populates structure from string.
@@ -315,8 +315,8 @@ Partial Public Class PERPAY
         ''' managed size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing or an empty string, returns the HP layout size.
+            ' After trimming and upper-casing, only "QDBI" selects the QDBI layout. Any other
+            ' value, including Nothing or an empty string, returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

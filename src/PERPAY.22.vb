@@ -46,9 +46,9 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the full layout width from this buffer, so str must
-                    ' hold at least 64 characters for the HP layout. The ANSI copy of str is one
-                    ' byte per character.
+                    ' PtrToStructure reads the full layout width from this buffer, so str is first
+                    ' padded with spaces to 64 characters for the HP layout. The ANSI copy of str is
+                    ' one byte per character.
                     Dim MyPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = Marshal.PtrToStructure(MyPtr, Me.GetType)
                     ' If nothing comes back, a default structure with unset arrays is returned.
@@ -137,9 +137,9 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the full layout width from this buffer, so str must
-                    ' hold at least 89 characters for the QDBI layout. The ANSI copy of str is one
-                    ' byte per character.
+                    ' PtrToStructure reads the full layout width from this buffer, so str is first
+                    ' padded with spaces to 89 characters for the QDBI layout. The ANSI copy of str
+                    ' is one byte per character.
                     Dim MyPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = Marshal.PtrToStructure(MyPtr, Me.GetType)
                     Dim BfctBfte As QDBIStruct = If(obj Is Nothing, New QDBIStruct, DirectCast(obj, QDBIStruct))
@@ -295,8 +295,8 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This match is case-sensitive and untrimmed, unlike D_BFTE_CTL_TRANS.FromString. A
-            ' value such as "qdbi" returns the HP size.
+            ' This match is trimmed and upper-cased, as in D_BFTE_CTL_TRANS.FromString. A value such
+            ' as "qdbi" returns the QDBI size.
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

@@ -12,7 +12,8 @@ Partial Public Class PERPAY
     Partial Private Structure HPStruct
         ''' <summary>
         ''' Rebuilds a record from text in the packed layout. PtrToStructure reads one whole record
-        ''' from the start of the ANSI buffer, so the text should hold at least a full record.
+        ''' from the start of the ANSI buffer, so a shorter text is first padded with spaces to a
+        ''' full record.
         ''' </summary>
         Friend Function FromString(ByVal str As String) As HPStruct
             Try
@@ -234,8 +235,8 @@ Partial Public Class PERPAY
 
 #Region "Public"
         ''' <summary>
-        ''' Only the exact string "QDBI" selects the QDBI layout. Any other value, including Nothing
-        ''' or an empty string, returns the HP record size.
+        ''' The value is trimmed and upper-cased first, so "qdbi" also selects the QDBI layout. Any
+        ''' other value, including Nothing or an empty string, returns the HP record size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -112,9 +112,9 @@ Partial Public Class PERPAY
                     Dim iStruct As Object
                     ' PtrToStructure reads the full marshaled width of HPStruct from the
                     ' buffer, which is 142 characters. StringToHGlobalAnsi allocates only the
-                    ' string's length plus a terminator, so str should hold at least one whole
-                    ' record. Each character passes through the system ANSI code page and
-                    ' becomes one byte before the layout is applied.
+                    ' string's length plus a terminator, so a shorter str was padded with
+                    ' spaces to one whole record. Each character passes through the system
+                    ' ANSI code page and becomes one byte before the layout is applied.
                     iStruct = Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType)
                     If iStruct Is Nothing Then
                         pRec = New HPStruct()
@@ -263,8 +263,8 @@ Partial Public Class PERPAY
 
                     Dim iStruct As Object
                     ' PtrToStructure reads the full QDBIStruct width, which is 178 characters,
-                    ' so str should be at least that long. The ANSI one-byte-per-character
-                    ' conversion applies here as well.
+                    ' so a shorter str was padded with spaces to that length. The ANSI
+                    ' one-byte-per-character conversion applies here as well.
                     iStruct = Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType)
                     If iStruct Is Nothing Then
                         pRec = New QDBIStruct()

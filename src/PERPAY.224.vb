@@ -94,8 +94,8 @@ Partial Public Class PERPAY
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This compare is exact and case-sensitive, unlike AsString and FromString, which trim
-            ' and upper-case first. Here "qdbi" or " QDBI" returns the legacy size.
+            ' This compare trims and upper-cases first, as AsString and FromString do. Here "qdbi"
+            ' or " QDBI" returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Only the layout size is read here, so the buffer's current contents do not

@@ -18,7 +18,7 @@ Partial Public Class PERPAY
 
                     ' The string is copied to unmanaged memory as ANSI text with a terminating
                     ' null. The structure is then read from that block at its marshalled size, so
-                    ' the input must hold at least that many characters.
+                    ' a shorter input is first padded with spaces to that many characters.
                     buf = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
                     Dim lpData = Marshal.PtrToStructure(buf, Me.GetType())
@@ -137,7 +137,7 @@ Partial Public Class PERPAY
 
                     ' The string is copied to unmanaged memory as ANSI text with a terminating
                     ' null. The structure is then read from that block at Marshal.SizeOf length,
-                    ' so the input must hold at least that many characters.
+                    ' so a shorter input is first padded with spaces to that many characters.
                     buf = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
                     Dim lpData = Marshal.PtrToStructure(buf, Me.GetType())
@@ -233,8 +233,8 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Only "QDBI" selects the QDBI layout size. Any other value, including Nothing, falls
-            ' through to the HP layout size.
+            ' Only "QDBI", after trimming and upper-casing, selects the QDBI layout size. Any
+            ' other value, including Nothing, falls through to the HP layout size.
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

@@ -64,9 +64,9 @@ Partial Public Class PERPAY
                 Dim HPtemp As HPStruct
                 Try
                     Dim bytearray_size As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy of str, so str must
-                    ' hold at least one full record. Each character becomes one byte in the system
-                    ' ANSI code page.
+                    ' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy of str, so a
+                    ' shorter str is first padded with spaces to one full record. Each character
+                    ' becomes one byte in the system ANSI code page.
                     ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bytearray_size)))
                     HPtemp = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)

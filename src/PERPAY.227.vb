@@ -103,8 +103,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Returns a new QDBIStruct and leaves Me unchanged, so the result must be assigned.
-            ''' str is copied as ANSI bytes and should be at least the record size in characters,
-            ''' since a full record is read from the copy.
+            ''' A shorter str is padded with spaces to the record size in characters and copied
+            ''' as ANSI bytes, since a full record is read from the copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -195,9 +195,9 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact string "QDBI" selects the QDBI size. Any other value, including Nothing,
-        ''' "qdbi" or " QDBI", returns the HP size. Unlike AsString and FromString, the name is not
-        ''' trimmed or upper-cased here.
+        ''' As in AsString and FromString, the name is trimmed and upper-cased here, so "qdbi" or
+        ''' " QDBI" also selects the QDBI size. Any other value, including Nothing, returns the HP
+        ''' size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -399,7 +399,8 @@ Partial Public Class PERPAY
             ''' Parses a fixed-width record into a new HPStruct. Me supplies only the type, so the
             ''' caller must keep the returned value, as FromString in M_ABS_REASON does. The string
             ''' is copied as ANSI bytes, one byte per character, and PtrToStructure reads a full
-            ''' record from that copy, so str should be at least GetSize characters long.
+            ''' record from that copy, so a shorter str is first padded with spaces to GetSize
+            ''' characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -104,8 +104,9 @@ Partial Public Class PERPAY
 
                 Try
                     Dim length As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the full record length from this buffer, so str should
-                    ' hold at least 67 characters; characters past that are ignored.
+                    ' PtrToStructure reads the full record length from this buffer, so a shorter str
+                    ' is first padded with spaces to 67 characters; characters past that are
+                    ' ignored.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
                     Dim result As PERPAY.M_ABS_REASON.QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), PERPAY.M_ABS_REASON.QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -233,8 +234,8 @@ Partial Public Class PERPAY
         Private Shared sQDBIInt As PERPAY.M_ABT_AC_RULES.QDBIStruct = New PERPAY.M_ABT_AC_RULES.QDBIStruct
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim length As Integer
-            ' Only the exact string "QDBI" measures sQDBIInt; any other value, including Nothing,
-            ' measures sHPInt.
+            ' Only "QDBI", after Trim and UCase, measures sQDBIInt; any other value, including
+            ' Nothing, measures sHPInt.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     length = Marshal.SizeOf(sQDBIInt)

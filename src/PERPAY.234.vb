@@ -48,8 +48,8 @@ Partial Public Class PERPAY
                     Dim tmpData As New QDBIStruct
                     iSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is turned back into ANSI bytes, one per character, and
-                    ' PtrToStructure reads a full record from them, so the string is expected to
-                    ' hold at least the record size in characters.
+                    ' PtrToStructure reads a full record from them, so a shorter string is first
+                    ' padded with spaces to the record size in characters.
                     Dim tmpPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     tmpData = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(tmpPtr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(tmpPtr)
@@ -157,8 +157,8 @@ Partial Public Class PERPAY
 
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' The check is against the exact text "QDBI"; any other value, including Nothing,
-            ' returns the HPStruct size.
+            ' The check is against "QDBI" after trimming and upper-casing; any other value,
+            ' including Nothing, returns the HPStruct size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

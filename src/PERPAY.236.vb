@@ -245,8 +245,8 @@ Partial Public Class [PERPAY]
                     Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>M_ABT_AC_SCHED.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
-                    ' The message box is shown before the exception is thrown, and the native
-                    ' block is not freed on this path.
+                    ' The message box is shown before the exception is thrown; the native
+                    ' block was already freed by the Finally above.
                     Throw New ApplicationException("Error in Internal AsString.  Class>PERPAY and structure>M_ABT_AC_SCHED.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
                 End Try
             End Function
@@ -255,8 +255,8 @@ Partial Public Class [PERPAY]
                 Try
                     Dim intSize As Int32 = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero,
-                    ' so str must hold at least the 108 characters of the layout for
-                    ' PtrToStructure to read inside the allocated block.
+                    ' and a shorter str is first padded with spaces to the 108 characters of the
+                    ' layout, so PtrToStructure reads inside the allocated block.
                     Dim structureHandle As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
 
                     ' PtrToStructure reads Marshal.SizeOf(HPStruct) bytes from the start of the

@@ -199,9 +199,9 @@ Partial Public Class PERPAY
                 Try
                     Dim strLen As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure below reads Marshal.SizeOf(HPStruct) bytes from this buffer
-                    ' whatever the string's length, so str must hold at least a full record of 240
-                    ' characters. Characters outside the system ANSI code page are replaced in
-                    ' this conversion and do not come back unchanged.
+                    ' whatever the string's length, so a shorter str is first padded with spaces
+                    ' to a full record of 240 characters. Characters outside the system ANSI code
+                    ' page are replaced in this conversion and do not come back unchanged.
                     Dim ptrData As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strLen)))
                     result = CType(Marshal.PtrToStructure(ptrData, Me.GetType), HPStruct)
                     ' PtrToStructure has already copied the bytes into new managed arrays, so the

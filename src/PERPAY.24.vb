@@ -222,8 +222,8 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, MyPtr, True)
                         Marshal.Copy(MyPtr, MyByteArray, 0, MyStrLength)
-                        ' The buffer is freed only on the success path. If an earlier step throws, the
-                        ' exception is rethrown before this line runs.
+                        ' The buffer is freed in the Finally block, on the success path and also
+                        ' when an earlier step throws.
                     Finally
                         Marshal.FreeHGlobal(MyPtr)
                     End Try
@@ -235,9 +235,9 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Reads Marshal.SizeOf(Me) bytes from the start of str. str must be at least that
-            ''' long, 194 characters here, and each character must map to a single ANSI byte, or the
-            ''' fields that follow shift.
+            ''' Reads Marshal.SizeOf(Me) bytes from the start of str. A shorter str is first padded
+            ''' with spaces to that length, 194 characters here. Each character must map to a single
+            ''' ANSI byte, or the fields that follow shift.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -401,7 +401,7 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Same rules as the HP FromString, but str must hold at least 205 characters.
+            ''' Same rules as the HP FromString, but a shorter str is padded to 205 characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

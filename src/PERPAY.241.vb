@@ -18,8 +18,8 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim size As Integer
-            ' Any value other than exactly "QDBI", including Nothing or an empty string, measures
-            ' the raw file layout.
+            ' Any value other than "QDBI" after trimming and upper-casing, including Nothing or
+            ' an empty string, measures the raw file layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     size = Marshal.SizeOf(sQDBIInt)

@@ -237,8 +237,8 @@ Partial Public Class PERPAY
                     ' Characters outside that code page do not come back unchanged.
                     ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     ' PtrToStructure reads the full marshaled width from ptr whatever the
-                    ' length of str. The input is expected to hold at least 636 characters so
-                    ' every field reads from the string.
+                    ' length of str. A shorter input is first padded with spaces to 636 characters
+                    ' so every field reads from the string.
                     Dim oData As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
 
                     ' The marshaled Char arrays are copied into managed arrays here. That is

@@ -260,8 +260,8 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' FromString returns a new QDBIStruct and leaves the instance it is called on
             ''' unchanged. The string is converted to ANSI, one byte per character at the same
-            ''' position. Then Marshal.SizeOf(Me) bytes are read from its start, so str must
-            ''' hold at least that many characters.
+            ''' position. Then Marshal.SizeOf(Me) bytes are read from its start, so a shorter
+            ''' str is first padded with spaces to that many characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

@@ -13,9 +13,9 @@ Partial Public Class PERPAY
       ''' </summary>
       Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
          Dim lintSize As Integer
-         ' The format name is compared exactly here, while AsString and FromString trim and
-         ' uppercase it. So "qdbi" gives the HP size here but the QDBI layout there, and any value
-         ' other than exactly QDBI returns the HP size.
+         ' The format name is trimmed and uppercased here, as AsString and FromString do. So
+         ' "qdbi" gives the QDBI size here and the QDBI layout there, and any other value
+         ' returns the HP size.
          If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                lintSize = Marshal.SizeOf(sQDBIInt)
@@ -251,7 +251,8 @@ Partial Public Class PERPAY
             Try
                Dim lintRecSize As Integer = Marshal.SizeOf(Me)
                ' The string is converted to ANSI bytes and read back field by field, so it is
-               ' expected to hold one complete record as produced by AsString.
+               ' expected to hold a record as produced by AsString; a shorter one is first padded
+               ' with spaces to the full record size.
                Dim myptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lintRecSize)))
                Dim lobjReturnStruct As PERPAY.M_ABT_ROLL_CODE.HPStruct = CType(Marshal.PtrToStructure(myptr, Me.GetType), PERPAY.M_ABT_ROLL_CODE.HPStruct)
                Marshal.FreeHGlobal(myptr)

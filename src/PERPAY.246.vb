@@ -12,8 +12,8 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' The format name is compared exactly here, while AsString and FromString trim and
-            ' uppercase it. So "qdbi" returns the HP size here but selects the QDBI layout there.
+            ' The format name is trimmed and uppercased here, as AsString and FromString do. So
+            ' "qdbi" returns the QDBI size here and selects the QDBI layout there.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
@@ -255,8 +255,9 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi copies str as ANSI bytes plus a terminating null.
-                    ' PtrToStructure then reads SizeOf bytes from that block, so str should be at
-                    ' least 60 characters long.
+                    ' StringToHGlobalAnsi copies str as ANSI bytes plus a terminating null.
+                    ' PtrToStructure then reads SizeOf bytes from that block, so a shorter str is
+                    ' first padded with spaces to 60 characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim myA As HPStruct
                     myA = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
@@ -358,8 +359,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' As in HPStruct, PtrToStructure reads SizeOf bytes from the ANSI copy, so str
-                    ' should be at least 73 characters long.
+                    ' As in HPStruct, PtrToStructure reads SizeOf bytes from the ANSI copy, so a
+                    ' shorter str is first padded with spaces to 73 characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim myA As QDBIStruct
                     myA = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)

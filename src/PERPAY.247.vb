@@ -58,8 +58,8 @@ Partial Public Class PERPAY
 				Try
 					Dim structSize As Integer = Marshal.SizeOf(Me)
 					Dim structHandle As IntPtr
-					' str should hold at least one full record (GetSize characters), because
-					' PtrToStructure reads that many bytes from this ANSI copy.
+					' A shorter str is padded with spaces to one full record (GetSize characters),
+					' because PtrToStructure reads that many bytes from this ANSI copy.
 					structHandle = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 					Dim retStruct As HPStruct = DirectCast(Marshal.PtrToStructure(structHandle, Me.GetType), HPStruct)
 					Marshal.FreeHGlobal(structHandle)
@@ -174,8 +174,8 @@ Partial Public Class PERPAY
 		End Structure
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			' Only the exact text "QDBI" selects the QDBI size here. Unlike AsString and
-			' FromString there is no Trim or UCase, so "qdbi" or " QDBI" returns the HP size.
+			' The name is trimmed and upper-cased first, as in AsString and FromString, so "qdbi"
+			' or " QDBI" also selects the QDBI size here.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					GetSize = Marshal.SizeOf(sQDBIInt)

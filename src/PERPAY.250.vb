@@ -246,8 +246,8 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' This returns a new structure and leaves Me unchanged. The string is copied to
             ''' unmanaged ANSI memory and the structure is read from the start of that block. The
-            ''' read always covers the full SizeOf bytes, so str is expected to be a whole record.
-            ''' Typically that is the output of AsString.
+            ''' read always covers the full SizeOf bytes, so a str shorter than a whole record is
+            ''' first padded with spaces. Typically str is the output of AsString.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -494,8 +494,8 @@ Partial Public Class PERPAY
         Private Shared sHPInt As HPStruct = New HPStruct
         Private Shared sQDBIInt As QDBIStruct = New QDBIStruct
         ''' <summary>
-        ''' Only the exact, case-sensitive text "QDBI" selects the 431-byte layout. Any other value,
-        ''' including Nothing or an empty string, returns the HPStruct size.
+        ''' After trimming and upper-casing, only the text "QDBI" selects the 431-byte layout. Any
+        ''' other value, including Nothing or an empty string, returns the HPStruct size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -83,7 +83,8 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' Builds a new record from str and leaves Me unchanged. StringToHGlobalAnsi converts
             ''' str to the ANSI code page, and PtrToStructure reads Marshal.SizeOf bytes from that
-            ''' buffer. So str should hold at least one full record, 104 characters here.
+            ''' buffer. So a shorter str is first padded with spaces to one full record, 104
+            ''' characters here.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -209,8 +210,8 @@ Partial Public Class PERPAY
                 End Try
             End Function
             ''' <summary>
-            ''' Same rule as HPStruct.FromString: str should hold at least 123 characters, because a
-            ''' full QDBI record is read from the converted buffer.
+            ''' Same rule as HPStruct.FromString: a shorter str is first padded with spaces to 123
+            ''' characters, because a full QDBI record is read from the converted buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

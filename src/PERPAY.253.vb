@@ -61,9 +61,9 @@ Partial Public Class PERPAY
                 End Try
             End Function
             ''' <summary>
-            ''' Reads fields positionally from the start of str. Pass a string at least one full
-            ''' record long, 52 characters here, so that every field is read from the record
-            ''' itself.
+            ''' Reads fields positionally from the start of str. A string shorter than one full
+            ''' record, 52 characters here, is first padded with spaces, so every field is read
+            ''' from the padded record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -166,8 +166,8 @@ Partial Public Class PERPAY
                 End Try
             End Function
             ''' <summary>
-            ''' str should hold at least 64 characters, the full QDBI record length, so that all
-            ''' fields are read from the record.
+            ''' A shorter str is first padded with spaces to 64 characters, the full QDBI record
+            ''' length, so that all fields are read from the padded record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -317,9 +317,8 @@ Partial Public Class PERPAY
         ''' Record length in characters: 64 for QDBI and 52 for any other value.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The layout name is compared exactly as given, without trimming or case folding.
-            ' Only the exact text "QDBI" selects the 64-character size, while AsString and
-            ' FromString also accept " qdbi ".
+            ' The layout name is trimmed and upper-cased first, as in AsString and
+            ' FromString, so " qdbi " also selects the 64-character size.
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

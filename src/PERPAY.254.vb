@@ -93,7 +93,7 @@ Partial Public Class PERPAY
                     lQDBILen = System.Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(Me)
                     ' StringToHGlobalAnsi copies the string as one byte per char plus a
                     ' terminating null. PtrToStructure then reads SizeOf(QDBIStruct) bytes, 69
-                    ' here, so the input must be at least 69 characters long.
+                    ' here, so a shorter input is first padded with spaces to 69 characters.
                     Dim strptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     ' [GetType]() is the runtime type of Me, so the bytes are rebuilt in this same
                     ' layout.
@@ -192,9 +192,8 @@ Partial Public Structure M_COUNTRY_STATE
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' This compares against "QDBI" exactly, while AsString and FromString trim and
-            ' uppercase first. So "qdbi" or " QDBI" gets the HP size of 54 here but the 66-char
-            ' QDBI layout there.
+            ' This trims and upper-cases before comparing with "QDBI", as AsString and FromString
+            ' do, so "qdbi" or " QDBI" gets the QDBI size here as well as the QDBI layout there.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
@@ -417,8 +416,8 @@ Partial Public Structure M_COUNTRY_STATE
                     lHPLen = System.Runtime.InteropServices.Marshal.SizeOf(Of HPStruct)(Me)
                     ' StringToHGlobalAnsi copies the string as ANSI bytes plus a terminating null.
                     ' PtrToStructure then reads SizeOf(HPStruct) bytes, 54 here, from that buffer.
-                    ' The input must therefore be at least 54 characters long. The fields come
-                    ' back in a new structure and Me is not changed.
+                    ' A shorter input is therefore first padded with spaces to 54 characters. The
+                    ' fields come back in a new structure and Me is not changed.
                     Dim strptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     Dim hp As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(strptr, [GetType]()), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(strptr)

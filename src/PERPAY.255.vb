@@ -117,8 +117,9 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike AsString and FromString, this compares the exact text. Only "QDBI" in upper
-            ' case and without spaces returns the QDBI size; anything else returns the HP size.
+            ' As in AsString and FromString, the text is trimmed and upper-cased first, so
+            ' "QDBI" in any case and with surrounding spaces returns the QDBI size; anything
+            ' else returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Measures the marshaled size of the QDBI layout, which is the record length
@@ -318,8 +319,9 @@ Partial Public Class PERPAY
                 Try
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     ' Each character becomes one ANSI byte in the system code page. PtrToStructure
-                    ' then reads the structure's full size from this buffer, so str is expected to
-                    ' supply at least that many characters in field order.
+                    ' then reads the structure's full size from this buffer, so str supplies its
+                    ' characters in field order and a shorter str is first padded with spaces to
+                    ' that size.
                     Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim tmp As HPStruct = Marshal.PtrToStructure(strPtr, Me.GetType())
                     Marshal.FreeHGlobal(strPtr)

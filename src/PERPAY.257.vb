@@ -272,8 +272,8 @@ Partial Public Class PERPAY
                     Dim l_tempPtr As IntPtr
                     Dim l_Length As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi copies the text and adds one terminating zero.
-                    ' PtrToStructure then reads the full 134 bytes from that block, so the input
-                    ' is expected to be at least 134 characters.
+                    ' PtrToStructure then reads the full 134 bytes from that block, so shorter
+                    ' input is first padded with spaces to 134 characters.
                     l_tempPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Length)))
                     Dim l_temp As HPStruct
                     Dim l_tempObject As Object
@@ -402,8 +402,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Same parsing as HPStruct.FromString, but it reads 146 bytes, so the input is
-            ''' expected to be at least 146 characters.
+            ''' Same parsing as HPStruct.FromString, but it reads 146 bytes, so shorter
+            ''' input is first padded with spaces to 146 characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim l_Return As QDBIStruct

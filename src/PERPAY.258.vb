@@ -120,9 +120,9 @@ Partial Public Class PERPAY
         Private Shared sQDBIInt As QDBIStruct = Nothing
 
         ''' <summary>
-        ''' DataFormatString is compared to "QDBI" exactly, without the Trim and UCase that AsString
-        ''' and FromString apply. So "qdbi" or " QDBI" is converted as QDBI but sized here as the HP
-        ''' layout. Any value other than "QDBI" selects HP.
+        ''' DataFormatString is trimmed and upper-cased before it is compared to "QDBI", as AsString
+        ''' and FromString do. So "qdbi" or " QDBI" is converted as QDBI and also sized here as
+        ''' QDBI. Any other value selects HP.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'Function should be independant of any instance and for that reason I created as Shared.
@@ -420,8 +420,8 @@ Partial Public Class PERPAY
                     Dim iStructsize As Integer = Marshal.SizeOf(Me)
 
                     ' StringToHGlobalAnsi writes one byte per char plus a terminating null.
-                    ' PtrToStructure then reads SizeOf(Me) bytes from that block, so str is
-                    ' expected to hold a full 66-char record.
+                    ' PtrToStructure then reads SizeOf(Me) bytes from that block, so a shorter str
+                    ' is first padded with spaces to a full 66-char record.
                     Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructsize)))
 
                     FromString = CType(Marshal.PtrToStructure(pStruct, Me.GetType), HPStruct)

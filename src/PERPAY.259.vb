@@ -100,8 +100,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Builds and returns a new structure from the string; the instance it is called on
-            ''' is not changed, so callers must use the return value. The string is expected to
-            ''' hold at least the full record width.
+            ''' is not changed, so callers must use the return value. A shorter string is first
+            ''' padded with spaces to the full record width.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -263,8 +263,8 @@ Partial Public Class PERPAY
         ''' <returns>Size in bytes</returns>
         ''' <remarks></remarks>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing, returns the HP layout size.
+            ' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI layout.
+            ' Any other value, including Nothing, returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf gives the marshaled width of the layout type, and the field

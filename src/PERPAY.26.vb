@@ -82,9 +82,10 @@ Partial Public Class PERPAY
                     ' one-byte-per-character form that AsString produces.
                     ptrStruct = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructSize)))
 
-                    ' PtrToStructure reads the full structure size from the buffer, so the input
-                    ' is expected to be at least the record width. The result is a new value, and
-                    ' this instance is left as it was, so the caller must assign the return value.
+                    ' PtrToStructure reads the full structure size from the buffer, so shorter
+                    ' input was padded with spaces to the record width. The result is a new value,
+                    ' and this instance is left as it was, so the caller must assign the return
+                    ' value.
                     structRetVal = DirectCast(Marshal.PtrToStructure(ptrStruct, [GetType]()), QDBIStruct)
                     Marshal.FreeHGlobal(ptrStruct)
 

@@ -190,7 +190,7 @@ Partial Public Class PERPAY
                 Try
                     Dim localstr As New HPStruct
                     Dim length As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' The input must be at least 104 characters long, the HP record width, because
+                    ' The input is padded with spaces to 104 characters, the HP record width, because
                     ' PtrToStructure reads a full record from this buffer. Each character becomes
                     ' one ANSI byte, so characters outside the ANSI code page do not round-trip.
                     Dim UniSrc As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))

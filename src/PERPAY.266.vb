@@ -274,8 +274,8 @@ Partial Public Class PERPAY
                 Try
                     Dim numBytes As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
-                    ' PtrToStructure reads SizeOf(Me) bytes from this buffer, so str is expected
-                    ' to carry at least a full record of characters.
+                    ' PtrToStructure reads SizeOf(Me) bytes from this buffer, so a shorter str is
+                    ' first padded with spaces to a full record of characters.
                     Dim fromBuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(numBytes)))
 
                     Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(fromBuffer, Me.GetType())
@@ -386,8 +386,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' This works the same way as HPStruct.FromString. Here str must carry at least the
-            ''' 67-character Ingres record.
+            ''' This works the same way as HPStruct.FromString. Here a shorter str is padded to the
+            ''' 67-character QDBI record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -495,8 +495,8 @@ Partial Public Class PERPAY
 
 
         ''' <summary>
-        ''' Unlike the format checks in M_DEGREE_TYPE, this comparison is neither trimmed nor
-        ''' upper-cased. "qdbi" or " QDBI" therefore returns the MPE size.
+        ''' Like the format checks in M_DEGREE_TYPE, this comparison is trimmed and upper-cased.
+        ''' "qdbi" or " QDBI" therefore returns the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 

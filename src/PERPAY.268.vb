@@ -68,7 +68,8 @@ Partial Public Class PERPAY
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes and read back in field declaration
-                    ' order, so it should hold a full record in the same layout AsString produces.
+                    ' order, so it should be in the same layout AsString produces; a shorter one
+                    ' is first padded with spaces to a full record.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim internalStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -156,8 +157,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
-        ''' Nothing, returns the HP layout size.
+        ''' The string is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects
+        ''' the QDBI layout. Any other value, including Nothing, returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             ' ** Data format type and length follows, structure-dependent.

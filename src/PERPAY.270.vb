@@ -146,7 +146,8 @@ Partial Public Class PERPAY
                     szBuf = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi encodes str with the system ANSI code page and adds
                     ' a terminating zero. PtrToStructure then reads Marshal.SizeOf bytes (254)
-                    ' whatever the length of str, so str must hold a whole record.
+                    ' whatever the length of str, so a shorter str is first padded with spaces to a
+                    ' whole record.
                     pointer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(szBuf)))
                     obj1 = Marshal.PtrToStructure(pointer, Me.GetType())
                     If obj1 Is Nothing Then

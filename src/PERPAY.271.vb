@@ -83,8 +83,8 @@ Partial Public Class PERPAY
             End Function
             ''' <summary>
             ''' Unpacks a record string. The fields of Me are not changed; the parsed copy is
-            ''' returned. The string should hold at least the full record length, since
-            ''' PtrToStructure reads that many bytes from the ANSI copy.
+            ''' returned. A shorter string is first padded with spaces to the full record length,
+            ''' since PtrToStructure reads that many bytes from the ANSI copy.
             ''' </summary>
             Friend Function FromString(str As String) As M_EMP_ADDTL_DATA.QDBIStruct
                 Dim ReturnQDBI As QDBIStruct
@@ -197,8 +197,9 @@ Partial Public Class PERPAY
         Public EmerRelation2 As String
         Public Rfu As String
         ''' <summary>
-        ''' Returns the packed size of the QDBI layout only when DataFormatString is "QDBI". Any
-        ''' other value, including Nothing, returns the HP layout size.
+        ''' Returns the packed size of the QDBI layout when DataFormatString is "QDBI" after
+        ''' trimming and upper-casing. Any other value, including Nothing, returns the HP layout
+        ''' size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim ReturnValue As Integer

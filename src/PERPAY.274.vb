@@ -213,9 +213,9 @@ Partial Public Class PERPAY
                 Try
                     Dim iLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)  'Get Size of structure
                     ' StringToHGlobalAnsi converts the text with the system ANSI code page into
-                    ' str.Length bytes plus a terminating zero. PtrToStructure then reads exactly
-                    ' SizeOf(Me) bytes from that copy, so the text is expected to hold at least
-                    ' 416 characters, one per byte, in the form AsString produces.
+                    ' one byte per character plus a terminating zero. PtrToStructure then reads
+                    ' exactly SizeOf(Me) bytes from that copy, so a shorter text is first padded with
+                    ' spaces to 416 characters, one per byte, in the form AsString produces.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))  'Alloc Unmanaged memory to hold the structure ,copy Byte to structure,get structure from pointer
                     ' The parsed record comes back as a new HPStruct. Me supplies only its type
                     ' and is left unchanged, so callers must take the return value.

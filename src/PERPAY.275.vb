@@ -53,9 +53,9 @@ Partial Public Class PERPAY
 
 
             ''' <summary>
-            ''' PtrToStructure reads a full record from the ANSI copy of str, so str should supply
-            ''' at least the record size in characters. The result is returned and Me is left
-            ''' unchanged.
+            ''' PtrToStructure reads a full record from the ANSI copy of str, so a shorter str is
+            ''' first padded with spaces to the record size in characters. The result is returned
+            ''' and Me is left unchanged.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

@@ -106,8 +106,8 @@ Partial Public Class PERPAY
 
                     Dim MemSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is copied as ANSI, one byte per character plus a terminator.
-                    ' PtrToStructure then reads only the first 54 bytes, so str is expected to
-                    ' hold a full record, and characters past 54 are ignored.
+                    ' PtrToStructure then reads only the first 54 bytes, so a shorter str is first
+                    ' padded with spaces to a full record, and characters past 54 are ignored.
                     Dim myIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MemSize)))
                     Dim tmpData As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(myIntPtr, Me.GetType()), HPStruct)
                     FromString = tmpData
@@ -220,8 +220,8 @@ Partial Public Class PERPAY
                 Try
 
                     Dim MemSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' Only the first 67 bytes of the ANSI copy are read, so str is expected to
-                    ' hold a full record, and later characters are ignored.
+                    ' Only the first 67 bytes of the ANSI copy are read, so a shorter str is first
+                    ' padded with spaces to a full record, and later characters are ignored.
                     Dim myIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MemSize)))
                     Dim tmpData As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(myIntPtr, Me.GetType()), QDBIStruct)
                     FromString = tmpData
@@ -306,8 +306,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' This test is exact, unlike AsString and FromString. Lower-case or padded "QDBI"
-        ''' therefore returns the HP size, 54, not 67.
+        ''' Like AsString and FromString, this test trims and upper-cases first. Lower-case or
+        ''' padded "QDBI" therefore returns the QDBI size, 67, not 54.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

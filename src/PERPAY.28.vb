@@ -146,7 +146,7 @@ Partial Public Class PERPAY
                     Dim len As Integer = Marshal.SizeOf(Me)
                     ' The text is converted to ANSI with the system code page, one byte per
                     ' character. PtrToStructure then reads Marshal.SizeOf bytes from the
-                    ' start, so the text should hold at least 199 characters.
+                    ' start, so a shorter text is first padded with spaces to 199 characters.
                     Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
 
                     ' The char arrays are copied into managed memory here, which is why the

@@ -354,8 +354,9 @@ Partial Public Class PERPAY
                     Try
                         Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
                         Runtime.InteropServices.Marshal.Copy(buffer, returnedBytes, 0, NumBytes)
-                        ' The block is freed only after its bytes are copied into returnedBytes, which
-                        ' is managed memory and stays valid.
+                        ' The block is freed after its bytes are copied into returnedBytes, which is
+                        ' managed memory and stays valid. The Finally also frees it if marshalling
+                        ' throws.
                     Finally
                         Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
                     End Try

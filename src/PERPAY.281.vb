@@ -99,7 +99,7 @@ Partial Public Class PERPAY
                     Dim byteArray(Marshal.SizeOf(Of QDBIStruct)(Me) - 1) As Byte
                     Dim ptrStruct As IntPtr = Marshal.AllocHGlobal(Count)
                     ' The structure is copied into unmanaged memory and then into the managed byte
-                    ' array. That memory is released only on this success path.
+                    ' array. That memory is released in the Finally, also when marshalling throws.
                     Try
                         Marshal.StructureToPtr(Of QDBIStruct)(Me, ptrStruct, True)
                         Marshal.Copy(ptrStruct, byteArray, 0, Count)
@@ -127,9 +127,9 @@ Partial Public Class PERPAY
                 Try
                     Dim Count As Integer = Marshal.SizeOf(Of QDBIStruct)(Me)
                     Dim ptrStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
-                    ' PtrToStructure reads the full structure size from the ANSI copy, so str is
-                    ' expected to hold at least that many characters. Characters not in the ANSI
-                    ' code page may arrive replaced.
+                    ' PtrToStructure reads the full structure size from the ANSI copy, so a
+                    ' shorter str is first padded with spaces to that many characters.
+                    ' Characters not in the ANSI code page may arrive replaced.
                     Dim Data As QDBIStruct = DirectCast(Marshal.PtrToStructure(ptrStruct, Me.[GetType]()), QDBIStruct)
                     Marshal.FreeHGlobal(ptrStruct)
                     FromString = Data
@@ -214,9 +214,8 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Overloads Function GetSize(DataFormatString As String) As Integer
 
-            ' This test is exact and case-sensitive, unlike AsString, which trims and upper-cases
-            ' its format. " qdbi" therefore gives the other layout's size here but selects QDBI in
-            ' AsString.
+            ' As in AsString, the format is trimmed and upper-cased before this test, so " qdbi"
+            ' selects QDBI here as well as in AsString.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

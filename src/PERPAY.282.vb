@@ -183,8 +183,8 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes plus a terminating null, and
-                    ' PtrToStructure reads a full layout's worth from the start, so str is
-                    ' expected to hold at least 54 characters.
+                    ' PtrToStructure reads a full layout's worth from the start, so a
+                    ' shorter str is first padded with spaces to 54 characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim tmpObj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     ' Falls back to an empty structure when no object comes back.

@@ -125,9 +125,9 @@ Partial Public Class PERPAY
             ' Takes a string and copies it into a structure
             Friend Function FromString(ByVal str As String) As HPStruct
                 ' Builds and returns a new HPStruct. Me supplies only its size and type and is
-                ' left unchanged. str should hold at least as many characters as the record's
-                ' unmanaged size, laid out as AsString produces them, because PtrToStructure reads
-                ' that many bytes from the copied string.
+                ' left unchanged. str is laid out as AsString produces it, and a shorter str is
+                ' first padded with spaces to the record's unmanaged size, because PtrToStructure
+                ' reads that many bytes from the copied string.
                 Try
                     Dim myLen As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating null,

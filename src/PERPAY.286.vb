@@ -19,8 +19,8 @@ Partial Public Class PERPAY
 
 					Dim strPoint As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 
-					' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI buffer, so str
-					' is expected to hold the full 69-character record.
+					' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI buffer, so a
+					' shorter str was first padded with spaces to the full 69-character record.
 					Dim obj As Object = Marshal.PtrToStructure(strPoint, Me.GetType())
 
 					Dim pkt As QDBIStruct = If((obj Is Nothing), New QDBIStruct(), CType(obj, QDBIStruct))
@@ -108,8 +108,8 @@ Partial Public Class PERPAY
 		End Sub
 
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			' This is an exact, case-sensitive match. "qdbi" or " QDBI" falls to the MPE size of
-			' 56, although AsString and FromString trim and upper-case the same argument.
+			' The name is trimmed and upper-cased first, as AsString and FromString do. "qdbi" or
+			' " QDBI" gets the QDBI size, and any other value falls to the MPE size of 56.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
@@ -361,8 +361,8 @@ Partial Public Class PERPAY
 
 					Dim strPoint As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 
-					' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI buffer, so str
-					' is expected to hold the full 56-character record.
+					' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI buffer, so a
+					' shorter str was first padded with spaces to the full 56-character record.
 					Dim obj As Object = Marshal.PtrToStructure(strPoint, Me.GetType())
 
 					Dim pkt As HPStruct = If((obj Is Nothing), New HPStruct(), CType(obj, HPStruct))

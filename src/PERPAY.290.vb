@@ -142,8 +142,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the whole 256-byte record from this buffer, so the
-                    ' input is expected to be at least one full record long.
+                    ' PtrToStructure reads the whole 256-byte record from this buffer, so a shorter
+                    ' input is first padded with spaces to one full record.
                     Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' The result is a new structure, and the instance this is called on is left
                     ' unchanged.

@@ -17,8 +17,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim tqdbi As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the full size of this layout from the ANSI copy, so str
-                    ' must be at least that many characters long.
+                    ' PtrToStructure reads the full size of this layout from the ANSI copy, so a
+                    ' shorter str is first padded with spaces to that many characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tqdbi)))
                     Dim retval As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim m_qdbi As QDBIStruct = CType(retval, QDBIStruct)
@@ -121,8 +121,8 @@ Partial Public Class PERPAY
 
             Dim Ret As Integer
 
-            ' This comparison is exact and case-sensitive, unlike AsString and FromString, which
-            ' trim and upper-case. So "qdbi" or " QDBI" returns the HP size, 56, instead of 69.
+            ' This comparison trims and upper-cases, as AsString and FromString do. So "qdbi" or
+            ' " QDBI" returns the QDBI size, 69, instead of the HP size, 56.
             If Trim(UCase(DataFormatString)) = "QDBI" Then  ' We want the QDBI size
                 Try
                     ' This is 69 for this layout.
@@ -365,8 +365,9 @@ Partial Public Class PERPAY
                 Try
                     Dim tqdbi As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero,
-                    ' and PtrToStructure then reads SizeOf(HPStruct) bytes, 56 here. So str must
-                    ' hold at least 56 characters. Characters beyond 56 are ignored.
+                    ' and PtrToStructure then reads SizeOf(HPStruct) bytes, 56 here. So a shorter
+                    ' str is first padded with spaces to 56 characters. Characters beyond 56 are
+                    ' ignored.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tqdbi)))
                     Dim retval As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim m_hp As HPStruct = CType(retval, HPStruct)
@@ -475,7 +476,8 @@ Partial Public Class PERPAY
                 Try
                     Dim tqdbi As Integer = Marshal.SizeOf(Me)
                     ' As in the HP layout, PtrToStructure reads SizeOf(QDBIStruct) bytes, 69 here,
-                    ' so str must hold at least 69 characters. Characters beyond 69 are ignored.
+                    ' so a shorter str is first padded with spaces to 69 characters. Characters beyond
+                    ' 69 are ignored.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tqdbi)))
                     Dim retval As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim m_qdbi As QDBIStruct = CType(retval, QDBIStruct)

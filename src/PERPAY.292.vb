@@ -109,9 +109,8 @@ Partial Public Class PERPAY
             ''' <remarks>Throws an ApplicationException</remarks>
 
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-                ' Only the exact text "QDBI" selects the QDBI size here. AsString and FromString
-                ' trim and upper-case the format first, but this method does not, so "qdbi" or "
-                ' QDBI" returns the MPE size.
+                ' The name is trimmed and upper-cased first, as in AsString and FromString, so
+                ' "qdbi" or " QDBI" also selects the QDBI size here.
                 If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         ' Marshal.SizeOf gives the unmanaged size of the structure, which is the

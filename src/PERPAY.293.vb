@@ -61,9 +61,9 @@ Partial Public Class PERPAY
       Friend Function FromString(ByVal str As String) As HPStruct
         Try
           Dim strsz As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Of HPStruct)(Me)
-          ' PtrToStructure reads a full record's worth of bytes from this buffer. The string
-          ' should therefore hold at least that many characters, because the ANSI copy adds only
-          ' one terminating zero byte.
+          ' PtrToStructure reads a full record's worth of bytes from this buffer. A shorter
+          ' string is therefore first padded with spaces to that many characters, because the
+          ' ANSI copy adds only one terminating zero byte.
           Dim ip As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
           ' This builds and returns a new record from the string. Me supplies only the type and is
           ' left unchanged.
@@ -233,8 +233,8 @@ Partial Public Class PERPAY
       End Sub
 
       Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-        ' This is an exact, case-sensitive match. Only "QDBI" selects the 211-byte layout;
-        ' anything else, including Nothing or "qdbi", gives the 198-byte HP size.
+        ' The format is trimmed and upper-cased first, so "QDBI" or "qdbi" selects the 211-byte
+        ' layout; anything else, including Nothing, gives the 198-byte HP size.
         Select Case Trim(UCase(DataFormatString))
           Case "QDBI"
             Try

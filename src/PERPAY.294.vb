@@ -105,9 +105,9 @@ Partial Public Class PERPAY
                 Try
                     Dim myLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is copied as ANSI with a terminating null, and PtrToStructure
-                    ' reads SizeOf bytes from that copy. So str is expected to hold a full
-                    ' 56-character record. The unmanaged copy is freed right after the structure
-                    ' is read out.
+                    ' reads SizeOf bytes from that copy. So a shorter str is first padded with
+                    ' spaces to a full 56-character record. The unmanaged copy is freed right
+                    ' after the structure is read out.
                     Dim ptrdummy As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
                     Dim ret As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptrdummy, Me.GetType()), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrdummy)
@@ -188,8 +188,8 @@ Partial Public Class PERPAY
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim myLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' PtrToStructure reads SizeOf bytes from the ANSI copy, so str is expected to
-                    ' hold a full 69-character record.
+                    ' PtrToStructure reads SizeOf bytes from the ANSI copy, so a shorter str is first
+                    ' padded with spaces to a full 69-character record.
                     Dim ptrdummy As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myLen)))
                     Dim ret As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptrdummy, Me.GetType()), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrdummy)
@@ -264,9 +264,9 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only exactly "QDBI" selects the QDBI size. Unlike AsString, the format is not trimmed or
-        ''' upper-cased here, so "qdbi" or " QDBI" gets the MPE size. SizeOf measures the layout of
-        ''' the shared record, not its field values.
+        ''' As in AsString, the format is trimmed and upper-cased here, so "qdbi" or " QDBI" also
+        ''' gets the QDBI size. SizeOf measures the layout of the shared record, not its field
+        ''' values.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

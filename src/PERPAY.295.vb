@@ -144,9 +144,9 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' PtrToStructure reads the full record length from the ANSI copy of str whatever the
-            ''' string's length, so str must hold at least one whole record. Characters past the
-            ''' record are ignored. Characters outside the ANSI code page are altered by
-            ''' StringToHGlobalAnsi.
+            ''' string's length, so a shorter str is first padded with spaces to one whole record.
+            ''' Characters past the record are ignored. Characters outside the ANSI code page are
+            ''' altered by StringToHGlobalAnsi.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -255,7 +255,8 @@ Partial Public Class PERPAY
             End Function ' Friend Function AsString() As String
 
             ''' <summary>
-            ''' As with HPStruct, str must hold at least the 73 characters of a QDBI record.
+            ''' As with HPStruct, a shorter str is first padded with spaces to the 73
+            ''' characters of a QDBI record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -340,8 +341,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Unlike AsString, the format name is compared exactly, without trimming or case folding.
-        ''' So "qdbi" or " QDBI" returns the HP size.
+        ''' As in AsString, the format name is trimmed and upper-cased before it is compared. So
+        ''' "qdbi" or " QDBI" returns the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -126,9 +126,9 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim sz As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' str must be at least as long as the record (64 here). PtrToStructure reads
-                    ' SizeOf bytes from a buffer that holds only the string's characters plus a
-                    ' terminator.
+                    ' A shorter str is first padded with spaces to the record length (64 here),
+                    ' because PtrToStructure reads SizeOf bytes from a buffer that holds only
+                    ' the string's characters plus a terminator.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim dt As HPStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
@@ -218,8 +218,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim sz As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' str must hold at least 77 characters for the same reason as in the HP
-                    ' reader.
+                    ' A shorter str is first padded with spaces to 77 characters for the
+                    ' same reason as in the HP reader.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim dt As QDBIStruct = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
@@ -300,8 +300,8 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' This is an exact, case-sensitive match, unlike AsString, which trims and
-            ' upper-cases. "qdbi" gets the HP size here but the QDBI layout from AsString.
+            ' The name is trimmed and upper-cased, as in AsString. "qdbi" gets the QDBI
+            ' size here, matching the QDBI layout from AsString.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
 

@@ -258,8 +258,8 @@ Partial Public Class PERPAY
             End Function
             ''' <summary>
             ''' PtrToStructure reads exactly Marshal.SizeOf(HPStruct) bytes (188) from the Ansi copy
-            ''' of str. So str is expected to hold at least one full record, and any characters past
-            ''' byte 188 are ignored.
+            ''' of str. So a shorter str is first padded with spaces to one full record, and any
+            ''' characters past byte 188 are ignored.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As EMP_ACH_DISTRIBUTION.HPStruct
                 Try
@@ -389,8 +389,8 @@ Partial Public Class PERPAY
                 End Try
             End Function
             ''' <summary>
-            ''' Works like HPStruct.FromString but reads 183 bytes, so str is expected to hold at
-            ''' least one full QDBI record.
+            ''' Works like HPStruct.FromString but reads 183 bytes, so a shorter str is first
+            ''' padded with spaces to one full QDBI record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As EMP_ACH_DISTRIBUTION.QDBIStruct
                 Try

@@ -170,8 +170,8 @@ Implements IMasterfileRetriever
                     ' 238-character line gives 239 bytes.
                     ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))					                'Allocate the physical memory Locator pointer for string data
                     ' Reads exactly the structure's size from the start of the buffer, so
-                    ' characters past 238 are ignored. str is expected to hold a full
-                    ' 238-character record.
+                    ' characters past 238 are ignored. A shorter str is first padded with spaces
+                    ' to a full 238-character record.
                     obj = Marshal.PtrToStructure(ptr, Me.GetType)
                     ' Each ANSI byte becomes one Char in the matching field array.
                     rStruct = CType(obj, HPStruct)											'Copy the physical memory to the Structure.  Also does the conversion to defined Structure object	

@@ -123,8 +123,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Parses one record from the start of str. Characters beyond the record length are
-            ''' ignored. The input should be at least the record length (54 here) so that
-            ''' PtrToStructure reads only bytes the string supplied.
+            ''' ignored. A shorter input is first padded with spaces to the record length (54
+            ''' here), so PtrToStructure reads only bytes from the padded string.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -251,7 +251,8 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr
 
                     size = Marshal.SizeOf(Me)
-                    ' As with the HP layout, the input should be at least 67 characters long.
+                    ' As with the HP layout, a shorter input is padded with spaces to 67
+                    ' characters.
                     ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     result = CType(Marshal.PtrToStructure(ptr, Me.[GetType]), QDBIStruct)
 
@@ -347,8 +348,8 @@ Partial Public Class PERPAY
         ''' buffer into records.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike FromString, this comparison is exact and case-sensitive. "qdbi" or " QDBI"
-            ' returns the HP size.
+            ' Like FromString, this comparison trims and upper-cases first, so "qdbi" or " QDBI"
+            ' returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

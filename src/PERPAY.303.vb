@@ -301,8 +301,8 @@ Partial Public Structure M_LIST_MASTER : Implements IMasterfileRetriever
       End Try
     End Function
     ''' <summary>
-    ''' str is expected to carry at least Marshal.SizeOf(Me) characters, one per byte. The parsed
-    ''' value is returned and Me is left as it was.
+    ''' A str shorter than Marshal.SizeOf(Me) characters, one per byte, is first padded with
+    ''' spaces. The parsed value is returned and Me is left as it was.
     ''' </summary>
     Friend Function FromString(ByVal str As String) As QDBIStruct
       Try
@@ -407,8 +407,8 @@ Partial Public Structure M_LOCATION_EXT : Implements IMasterfileRetriever
     ExtraData = New Dictionary(Of String, Object)
   End Sub
   ''' <summary>
-  ''' Unlike AsString, this match is case-sensitive and untrimmed. "qdbi" or " QDBI" returns the MPE
-  ''' size.
+  ''' As in AsString, the name is trimmed and upper-cased before the match. "qdbi" or " QDBI"
+  ''' returns the QDBI size.
   ''' </summary>
   Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
     If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -335,9 +335,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' This comparison is exact and case-sensitive, whereas AsString and FromString trim
-        ''' and upper-case the name. Here, any value other than "QDBI" returns the HP record
-        ''' size.
+        ''' This comparison trims and upper-cases the name first, as AsString and FromString do.
+        ''' Here, any value that is not then "QDBI" returns the HP record size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

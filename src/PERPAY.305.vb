@@ -98,8 +98,8 @@ Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
                 Dim temp As HPStruct
 
-                ' PtrToStructure reads the full marshalled size of the layout from the buffer. The
-                ' string is therefore expected to hold at least one complete record.
+                ' PtrToStructure reads the full marshalled size of the layout from the buffer. A
+                ' shorter string was therefore padded with spaces to one complete record.
                 Dim outTmp = Marshal.PtrToStructure(pDataInUnmanagedMemory, Me.GetType)
                 ' A Nothing result falls back to a default structure whose arrays are all Nothing.
                 temp = If(outTmp IsNot Nothing, DirectCast(outTmp, HPStruct), New HPStruct)
@@ -335,9 +335,9 @@ Partial Public Structure M_MEDICAL
     Private Shared sQDBIInt As New QDBIStruct
 
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-        ' The format is compared exactly here, without the Trim and UCase used by AsString and
-        ' FromString. So "qdbi" or " QDBI" returns the HP size here but selects the QDBI layout
-        ' there.
+        ' The format is trimmed and upper-cased here before the compare, as in AsString and
+        ' FromString. So "qdbi" or " QDBI" returns the QDBI size here and selects the QDBI
+        ' layout there.
         If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                 GetSize = Marshal.SizeOf(sQDBIInt)

@@ -97,8 +97,8 @@ Partial Public Class PERPAY
 
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
                     ' The structure is copied into unmanaged memory so that its fixed-width byte
-                    ' image can be read back with Marshal.Copy. The buffer is only freed after
-                    ' that copy.
+                    ' image can be read back with Marshal.Copy. The buffer is freed after that copy,
+                    ' or when StructureToPtr or Copy throws.
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, aryData, 0, iSize)
@@ -273,8 +273,8 @@ Partial Public Class PERPAY
         End Structure
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects the QDBI size here, while AsString and FromString
-            ' also accept any case and surrounding spaces. Anything else, including Nothing,
+            ' As in AsString and FromString, "QDBI" in any case and with surrounding spaces
+            ' selects the QDBI size here. Anything else, including Nothing,
             ' returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

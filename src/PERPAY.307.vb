@@ -57,8 +57,8 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, RecordPtr, True)
                         Marshal.Copy(RecordPtr, Buffer, 0, BufferSize)
-                        ' The memory is freed only after the bytes are copied out, so Buffer holds its
-                        ' own copy.
+                        ' The Finally frees the memory after the bytes are copied out, so Buffer
+                        ' holds its own copy. It also frees it when marshalling throws.
                     Finally
                         Marshal.FreeHGlobal(RecordPtr)
                     End Try
@@ -72,8 +72,9 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' After ANSI conversion, PtrToStructure reads Marshal.SizeOf(Me) bytes, so str
-                    ' should hold a full 39-character record. Characters beyond that are ignored.
+                    ' After ANSI conversion, PtrToStructure reads Marshal.SizeOf(Me) bytes, so a
+                    ' shorter str is first padded with spaces to a full 39-character record.
+                    ' Characters beyond that are ignored.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim buffer As QDBIStruct
                     buffer = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)

@@ -55,9 +55,10 @@ Partial Public Class PERPAY
                 End Try
             End Function
             ''' <summary>
-            ''' PtrToStructure reads Marshal.SizeOf bytes from the ANSI copy of str. The input
-            ''' should be at least the full record length, 135 characters, so that the read
-            ''' stays inside the buffer. The result is a new instance, and Me is left unchanged.
+            ''' PtrToStructure reads Marshal.SizeOf bytes from the ANSI copy of str. A shorter
+            ''' input is first padded with spaces to the full record length, 135 characters, so
+            ''' that the read stays inside the buffer. The result is a new instance, and Me is left
+            ''' unchanged.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -162,8 +163,8 @@ Partial Public Class PERPAY
         ''' "QDBI", including Nothing, gives the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact and case-sensitive, unlike AsString, which trims and
-            ' upper-cases. So "qdbi" returns the HP size here but selects the QDBI layout
+            ' This comparison trims and upper-cases first, like AsString. So "qdbi" returns the
+            ' QDBI size here, as it selects the QDBI layout
             ' there.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

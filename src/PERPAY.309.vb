@@ -53,8 +53,8 @@ Partial Public Class PERPAY
         Try
           Dim StructSize As Integer = Marshal.SizeOf(Of HPStruct)(Me)
           Dim unmanagedPointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
-          ' PtrToStructure reads a full record width from the ANSI copy of str, so str is expected
-          ' to hold a complete record.
+          ' PtrToStructure reads a full record width from the ANSI copy of str, so a shorter str
+          ' is first padded with spaces to a complete record.
           Dim retStruct As Object = Marshal.PtrToStructure(unmanagedPointer, Me.GetType)
           ' If the result is Nothing, this falls back to a default struct whose char arrays are
           ' unset.
@@ -282,8 +282,8 @@ Partial Public Class PERPAY
         ''' legacy size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact and case-sensitive. FromString trims and uppercases the
-            ' format name, so " qdbi" selects the database layout there but the legacy size here.
+            ' As in FromString, the format name is trimmed and uppercased before this comparison,
+            ' so " qdbi" selects the database layout here as well.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)

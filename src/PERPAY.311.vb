@@ -213,8 +213,8 @@ Partial Public Class PERPAY
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' str is copied as ANSI text into unmanaged memory, and PtrToStructure then
-                    ' reads a full record width from it. The caller must pass at least 452
-                    ' characters here (465 for QDBI), with fields positioned as declared.
+                    ' reads a full record width from it. A shorter str is first padded with spaces
+                    ' to 452 characters here (465 for QDBI); fields are positioned as declared.
                     Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim retVal As Object = Marshal.PtrToStructure(pnt, Me.GetType)
                     ' A Nothing result gives an empty HPStruct whose character arrays are all
@@ -351,8 +351,8 @@ Partial Public Class PERPAY
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
-                    ' str must span the full 465-character QDBI record, because PtrToStructure
-                    ' reads that many positions from the copied text.
+                    ' A shorter str is first padded with spaces to the full 465-character QDBI
+                    ' record, because PtrToStructure reads that many positions from the copied text.
                     Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim retVal As Object = Marshal.PtrToStructure(pnt, Me.GetType)
                     FromString = If(retVal Is Nothing, New QDBIStruct, CType(retVal, QDBIStruct))

@@ -242,8 +242,8 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' The match is exact and case-sensitive. "qdbi", Nothing, an empty string or any other
-            ' value falls through to the HP size.
+            ' The name is trimmed and upper-cased before the match, so "qdbi" also selects QDBI.
+            ' Nothing, an empty string or any other value falls through to the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -44,8 +44,8 @@ Partial Public Class PERPAY
                 Try
                     Dim sz As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a trailing null. The
-                    ' text must come from AsString and be at least sz characters long, because
-                    ' PtrToStructure reads exactly sz bytes from it.
+                    ' text must come from AsString; a shorter one is first padded with spaces to sz
+                    ' characters, because PtrToStructure reads exactly sz bytes from it.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim o As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     sNewHP = DirectCast(o, HPStruct)

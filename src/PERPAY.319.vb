@@ -32,8 +32,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' The string must hold at least as many characters as the marshaled record,
-                    ' because PtrToStructure reads that many bytes from the ANSI copy.
+                    ' A shorter string is first padded with spaces to the size of the marshaled
+                    ' record, because PtrToStructure reads that many bytes from the ANSI copy.
                     Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim s As QDBIStruct = CType(Marshal.PtrToStructure(i, [GetType]()), QDBIStruct)
                     ' The returned structure already holds its own copy of the fields, so the
@@ -129,8 +129,8 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The match is case-sensitive, and any other value, including Nothing, selects the
-            ' host layout.
+            ' The name is trimmed and upper-cased before the match, and any other value, including
+            ' Nothing, selects the host layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -75,7 +75,8 @@ Partial Public Class PERPAY
                     intSize = Marshal.SizeOf(Me)
                     Dim iNow As IntPtr
                     ' The ANSI copy gives one byte per character. PtrToStructure then reads a full
-                    ' record width from it, so str should hold at least 70 characters.
+                    ' record width from it, so a shorter str is first padded with spaces to 70
+                    ' characters.
                     iNow = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     Dim pStr As Object
                     pStr = Marshal.PtrToStructure(iNow, Me.GetType)
@@ -192,8 +193,8 @@ Partial Public Class PERPAY
                     Dim intSize As Integer
                     intSize = Marshal.SizeOf(Me)
                     Dim iNow As IntPtr
-                    ' PtrToStructure reads the full record width from this copy, so str should
-                    ' hold at least 71 characters.
+                    ' PtrToStructure reads the full record width from this copy, so a shorter str
+                    ' is padded with spaces to 71 characters.
                     iNow = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     Dim pStr As Object
                     pStr = Marshal.PtrToStructure(iNow, Me.GetType)
@@ -253,8 +254,8 @@ Partial Public Class PERPAY
 
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size. Lower-case or padded names fall to the
-        ''' HP size, unlike AsString and FromString, which trim and upper-case the name first.
+        ''' The name is trimmed and upper-cased first, as in AsString and FromString, so lower-case
+        ''' or padded names also select the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim retVal As Integer
@@ -467,7 +468,8 @@ Partial Public Class PERPAY
 
 
         ''' <summary>
-        ''' Same exact-match rule as JOB_FUNCTION.GetSize: only "QDBI" selects the QDBI size.
+        ''' Same rule as JOB_FUNCTION.GetSize: after trimming and upper-casing, only "QDBI"
+        ''' selects the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim retVal As Integer

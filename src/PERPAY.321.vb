@@ -215,9 +215,9 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' The input must hold at least 142 characters, because PtrToStructure reads the full
-            ''' record from the start of the converted text. Characters go through the system ANSI
-            ''' code page, one byte each.
+            ''' A shorter input is first padded with spaces to 142 characters, because PtrToStructure
+            ''' reads the full record from the start of the converted text. Characters go through the
+            ''' system ANSI code page, one byte each.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -83,8 +83,8 @@ Partial Public Class PERPAY
 					RecordSzie = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' StringToHGlobalAnsi writes one byte per character in the system ANSI
 					' code page, plus a terminating zero. PtrToStructure then reads exactly
-					' Marshal.SizeOf bytes, which is 110 for this layout. The input is
-					' expected to hold at least a full record, and characters past it are
+					' Marshal.SizeOf bytes, which is 110 for this layout. A shorter input is
+					' first padded with spaces to a full record, and characters past it are
 					' ignored.
 					Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(RecordSzie)))
 					Dim HPRet As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
@@ -193,7 +193,7 @@ Partial Public Class PERPAY
 					Dim RecordSzie As Integer
 					RecordSzie = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' This reads the same way as the HP layout, but the record here is 173
-					' bytes, so the input is expected to hold at least 173 characters.
+					' bytes, so a shorter input is padded with spaces to 173 characters.
 					Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(RecordSzie)))
 					Dim HPRet As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)

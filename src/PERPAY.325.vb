@@ -28,8 +28,9 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only "QDBI" selects the QDBI layout; any other value, including Nothing, measures
-        ''' HPStruct. The size comes from the shared layout structures, not this structure's fields.
+        ''' Only "QDBI", after Trim and UCase, selects the QDBI layout; any other value, including
+        ''' Nothing, measures HPStruct. The size comes from the shared layout structures, not this
+        ''' structure's fields.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim sizeReturn As Integer

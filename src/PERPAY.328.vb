@@ -86,8 +86,9 @@ Partial Public Class PERPAY
 					Try
 						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
 						System.Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-						' The unmanaged buffer may be freed only after Copy has read it. The returned
-						' string is built from the managed copy.
+						' On success the unmanaged buffer may be freed only after Copy has read it;
+						' when either call throws, the Finally frees it as well. The returned string
+						' is built from the managed copy.
 					Finally
 						System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
 					End Try
@@ -105,8 +106,8 @@ Partial Public Class PERPAY
 			''' <summary>
 			''' Parses a string into a new structure and returns it. Me supplies only the type and
 			''' size and is left unchanged. PtrToStructure reads the full structure size from the
-			''' converted buffer, so the string must hold at least 294 characters, as AsString
-			''' produces.
+			''' converted buffer, so a shorter string is first padded with spaces to the 294
+			''' characters that AsString produces.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As HPStruct
 				Try
@@ -263,9 +264,9 @@ Partial Public Class PERPAY
 			End Function
 
 			''' <summary>
-			''' Me only supplies the type and size here and is left unchanged. The string must hold
-			''' at least 335 characters, because the whole structure size is read from the converted
-			''' buffer.
+			''' Me only supplies the type and size here and is left unchanged. A shorter string is
+			''' first padded with spaces to 335 characters, because the whole structure size is read
+			''' from the converted buffer.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As QDBIStruct
 				Try

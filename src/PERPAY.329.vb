@@ -98,9 +98,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' The match here is exact and case-sensitive, unlike AsString and FromString, which trim
-        ''' and uppercase the format first. Any other value, including "qdbi" or " QDBI", reports
-        ''' the HP size.
+        ''' This trims and uppercases the format first, as AsString and FromString do. "qdbi" or
+        ''' " QDBI" reports the QDBI size, and any other value reports the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -431,7 +430,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' str must supply at least 64 chars, since every field is read from a fixed offset.
+            ''' A shorter str is padded to 64 chars with spaces, since every field is read from a
+            ''' fixed offset.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As M_PAY_CODE.QDBIStruct
                 Try

@@ -8,8 +8,9 @@ Partial Public Class PERPAY
     Partial Public Structure M_PAY_DED_RULE
         Implements IMasterfileRetriever
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" picks the 67-character size. No trimming or case folding
-            ' is done here, so any other value, Nothing included, gives the 54-character HP size.
+            ' The format is trimmed and upper-cased first, so "QDBI" or " qdbi" picks the
+            ' 67-character size. Any other value, Nothing included, gives the 54-character HP
+            ' size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
@@ -211,8 +212,8 @@ Partial Public Class PERPAY
                     Dim ps As IntPtr ' pointer to a structure
                     ' StringToHGlobalAnsi converts str to bytes in the system ANSI code page and
                     ' adds a terminating null. PtrToStructure then reads the full layout size from
-                    ' that buffer, so str is expected to hold at least 54 characters here, one
-                    ' byte each.
+                    ' that buffer, so a shorter str is first padded with spaces to 54 characters
+                    ' here, one byte each.
                     ps = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nBytes)))
                     Dim tmpStruct As HPStruct
                     tmpStruct = System.Runtime.InteropServices.Marshal.PtrToStructure(ps, Me.GetType())
@@ -325,7 +326,7 @@ Partial Public Class PERPAY
                     Dim nBytes As Integer ' the number of bytes in the structure
                     nBytes = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ps As IntPtr ' pointer to a structure
-                    ' As for the HP layout, str is expected to hold at least the full 67
+                    ' As for the HP layout, a shorter str is padded with spaces to the full 67
                     ' characters, one byte each.
                     ps = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nBytes)))
                     Dim tmpStruct As QDBIStruct

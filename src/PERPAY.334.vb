@@ -75,8 +75,8 @@ Partial Public Class PERPAY
 
                     ' The string is converted to the system ANSI code page, one byte per character
                     ' for single-byte code pages, and a terminating zero is appended.
-                    ' PtrToStructure below reads SizeOf bytes from this block, so str must hold at
-                    ' least that many characters (318).
+                    ' PtrToStructure below reads SizeOf bytes from this block, so a shorter str is
+                    ' first padded with spaces to that many characters (318).
                     Dim iPtr2 As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLength)))
                     ' Me supplies only the type here. The fields are read into a new value, and Me
                     ' is left unchanged.

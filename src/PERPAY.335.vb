@@ -450,8 +450,8 @@ Partial Public Class PERPAY
 			''' <returns>Structure</returns>
 			Friend Function FromString(str As String) As QDBIStruct
 				' The result is a new value; Me is left unchanged, so callers must use what is
-				' returned. The string must convert to at least 332 ANSI bytes, because
-				' PtrToStructure reads the full layout from the buffer.
+				' returned. A shorter string is first padded with spaces to 332 characters,
+				' because PtrToStructure reads the full layout from the buffer.
 				Try
 					Dim ISize As Integer = Marshal.SizeOf(Me)
 
@@ -535,8 +535,9 @@ Partial Public Class PERPAY
 		Private Shared sQDBIInt As QDBIStruct = Nothing
 #End Region
 		Public Shared Function GetSize(DataFormatString As String) As Integer
-			' Only the exact string "QDBI" selects that layout. Any other value, including Nothing
-			' or an empty string, falls through to the HP layout size.
+			' The name is trimmed and upper-cased first, so "qdbi" also selects that layout. Any
+			' other value, including Nothing or an empty string, falls through to the HP layout
+			' size.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Marshal.SizeOf(sQDBIInt)

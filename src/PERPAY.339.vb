@@ -217,9 +217,9 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Returns a new QDBIStruct and does not change the instance it is called on. That
-            ''' instance only supplies the type. Fields are taken by position, so the string must
-            ''' hold the whole record, one character per byte, in the same order as the declarations
-            ''' above.
+            ''' instance only supplies the type. Fields are taken by position, one character per
+            ''' byte, in the same order as the declarations above. A shorter string is first padded
+            ''' with spaces to the whole record.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
 

@@ -53,8 +53,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Only the type of Me is used, and the result is a new record read from str. str is
-            ''' converted to ANSI text and a full record length is read from it, so it is expected
-            ''' to hold at least GetSize characters.
+            ''' converted to ANSI text and a full record length is read from it, so a shorter str
+            ''' is first padded with spaces to GetSize characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -197,9 +197,8 @@ Partial Public Class PERPAY
 
 
         ''' <summary>
-        ''' Unlike AsString and FromString, this compares the format name exactly as given, without
-        ''' trimming or upper-casing. Only "QDBI" returns the QDBI length, so "qdbi" or " QDBI"
-        ''' return the HP length.
+        ''' As in AsString and FromString, this trims and upper-cases the format name before
+        ''' comparing. So "qdbi" or " QDBI" return the QDBI length.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -347,8 +346,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' This uses the same exact "QDBI" comparison as M_PAY_TYPE.GetSize, so any other text,
-        ''' including other casing, returns the HP size.
+        ''' This uses the same trimmed, upper-cased "QDBI" comparison as M_PAY_TYPE.GetSize, so
+        ''' other casing also matches and any other text returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -149,8 +149,9 @@ Partial Public Class PERPAY
         Try
           Dim TmpStruct As New HPStruct
           Dim TmpSize As Integer = Marshal.SizeOf(Me)
-          ' The ANSI copy holds Len(str) bytes plus a terminating null, while PtrToStructure reads
-          ' the full record width, so str is expected to be at least 414 characters.
+          ' The ANSI copy holds one byte per character of the string plus a terminating null,
+          ' while PtrToStructure reads the full record width, so a shorter str is first padded
+          ' with spaces to 414 characters.
           Dim ptr2 As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(TmpSize)))
           Dim D2 = Marshal.PtrToStructure(ptr2, Me.GetType)
           ' A Nothing string gives IntPtr.Zero, for which PtrToStructure returns Nothing. The

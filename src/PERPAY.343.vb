@@ -229,8 +229,8 @@ Partial Public Class PERPAY
                 Try
                     Dim tmpSize As Integer = Marshal.SizeOf(Me)
                     ' The text is converted to ANSI with a terminating null. The fields are filled
-                    ' from the first record-length bytes, so str is expected to hold one full
-                    ' record.
+                    ' from the first record-length bytes, so a shorter str is first padded with
+                    ' spaces to one full record.
                     Dim tmppointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tmpSize)))
                     Dim tmp As QDBIStruct = CType(Marshal.PtrToStructure(tmppointer, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(tmppointer)
@@ -317,8 +317,8 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing or an empty string, returns the HP layout size.
+            ' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI layout. Any
+            ' other value, including Nothing or an empty string, returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -48,8 +48,8 @@ Partial Public Class PERPAY
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' The string is converted with the system ANSI code page and gets a
-                    ' terminating null. PtrToStructure then reads a full record, so the string is
-                    ' expected to hold at least the record length.
+                    ' terminating null. PtrToStructure then reads a full record, so a shorter string
+                    ' is first padded with spaces to the record length.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' Only the type of Me is used here; its field values play no part in the
                     ' result.
@@ -433,8 +433,8 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim iSize As Integer
-            ' Unlike AsString and FromString, the name is compared exactly as passed. Only the
-            ' exact text "QDBI" selects the QDBI size.
+            ' As in AsString and FromString, the name is trimmed and upper-cased before it is
+            ' compared, so "qdbi" or " QDBI" also selects the QDBI size.
             Dim qdbiFormatName As String = Trim(UCase(DataFormatString))
             If qdbiFormatName = "QDBI" Then
                 Try

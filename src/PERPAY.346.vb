@@ -81,9 +81,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Builds a new HPStruct from a record string. Me only supplies the size and type,
-            ''' and it is left unchanged. str should cover the full record width, because
-            ''' PtrToStructure reads SizeOf(Me) bytes from the copy whatever the string's
-            ''' length.
+            ''' and it is left unchanged. A shorter str is first padded with spaces to the full
+            ''' record width, because PtrToStructure reads SizeOf(Me) bytes from the copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
 

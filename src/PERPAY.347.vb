@@ -62,9 +62,9 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Returns a new HPStruct parsed from str, and Me supplies only the type. str must hold
-            ''' at least a full record, because PtrToStructure reads Marshal.SizeOf bytes and
-            ''' ignores anything past them.
+            ''' Returns a new HPStruct parsed from str, and Me supplies only the type. A shorter str
+            ''' is first padded with spaces to a full record, because PtrToStructure reads
+            ''' Marshal.SizeOf bytes and ignores anything past them.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -161,7 +161,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Same contract as HPStruct.FromString: str must hold at least a full QDBI record.
+            ''' Same contract as HPStruct.FromString: a shorter str is padded with spaces to a
+            ''' full QDBI record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -338,8 +339,8 @@ Partial Public Class PERPAY
         Private Shared sQDBIInt As QDBIStruct = New QDBIStruct
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The comparison is exact. Unlike M_PI_TABLE.FromString, a lower-case or padded "QDBI"
-            ' falls through to the HP size.
+            ' Like M_PI_TABLE.FromString, this trims and upper-cases first, so a lower-case or
+            ' padded "QDBI" also gets the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Dim temp As Integer

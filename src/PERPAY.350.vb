@@ -236,9 +236,9 @@ Partial Public Class PERPAY
                 Try
                     Dim iLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts with the current ANSI code page and adds a
-                    ' terminating null, so a 332-character string becomes 333 bytes. The string
-                    ' should be at least the record width, because only the first SizeOf(Me) bytes
-                    ' are read and anything after them is ignored.
+                    ' terminating null, so a 332-character string becomes 333 bytes. A shorter
+                    ' string is first padded with spaces to the record width. Only the first
+                    ' SizeOf(Me) bytes are read and anything after them is ignored.
                     Dim pBuff As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     ' Marshal string to structure.
                     retVal = System.Runtime.InteropServices.Marshal.PtrToStructure(pBuff, Me.GetType())

@@ -243,9 +243,9 @@ Partial Public Class PERPAY
 
                 Try
 
-                    ' The string should hold at least one full record, because PtrToStructure
-                    ' reads the whole marshaled size from the buffer. Characters past that
-                    ' width are ignored.
+                    ' A shorter string is padded with spaces to one full record, because
+                    ' PtrToStructure reads the whole marshaled size from the buffer. Characters past
+                    ' that width are ignored.
                     intValue = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
                     ' The text is converted to one byte per character through the ANSI code
@@ -381,8 +381,9 @@ Partial Public Class PERPAY
 
             Dim intValue As Integer
 
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing or an empty string, falls through to the HPStruct size.
+            ' Only a name that reads "QDBI" once trimmed and upper-cased selects the QDBI
+            ' layout. Any other value, including Nothing or an empty string, falls through to
+            ' the HPStruct size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     intValue = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

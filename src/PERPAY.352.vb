@@ -35,8 +35,8 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The comparison is exact and case-sensitive, unlike M_PROGRAM_GRAD, which trims
-            ' and uppercases. So "qdbi", " QDBI" or Nothing return the HP layout size.
+            ' The name is trimmed and uppercased first, as in M_PROGRAM_GRAD. So "qdbi" or
+            ' " QDBI" return the QDBI layout size, while Nothing returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

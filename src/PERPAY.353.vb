@@ -77,8 +77,9 @@ Partial Public Class PERPAY
                     ' Char fields of the layout.
                     ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
-                    ' PtrToStructure reads Marshal.SizeOf(HPStruct) bytes from the copied text, so
-                    ' str should hold at least 78 characters, one per byte, in field order.
+                    ' PtrToStructure reads Marshal.SizeOf(HPStruct) bytes from the copied text,
+                    ' one per byte in field order, so a shorter str was padded with spaces to 78
+                    ' characters.
                     tmp = CType(Marshal.PtrToStructure(ptr, CType(Me, Object).GetType), HPStruct)
 
                     'free the unmanaged memory.
@@ -204,8 +205,8 @@ Partial Public Class PERPAY
 
                     ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
-                    ' Same rule as the HP layout: str should hold at least 91 characters, one per
-                    ' byte, in QDBI field order.
+                    ' Same rule as the HP layout: str is read one character per byte in QDBI
+                    ' field order, and a shorter str was padded with spaces to 91 characters.
                     tmp = CType(Marshal.PtrToStructure(ptr, CType(Me, Object).GetType), QDBIStruct)
 
                     'free the unmanaged memory.
@@ -405,8 +406,8 @@ Partial Public Class PERPAY
         Public AuditTime As Integer
         '
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects the database size. Unlike AsString here, other
-            ' casing or surrounding spaces fall through to the host size.
+            ' The name is trimmed and upper-cased first, as in AsString, so other casing or
+            ' surrounding spaces still select the database size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Sized from the structure's own field layout, independent of any field

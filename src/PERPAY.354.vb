@@ -60,7 +60,7 @@ Partial Public Class PERPAY
                 Try
                     Dim myStructSize As Integer = Marshal.SizeOf(Me)
                     ' The string is copied out as ANSI bytes and the structure is read from that
-                    ' buffer, so str should hold at least a full 54-character record.
+                    ' buffer, so a shorter str is padded with spaces to a full 54-character record.
                     Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myStructSize)))
                     ' PtrToStructure returns a boxed copy; the CType below unboxes it into the
                     ' result.
@@ -154,7 +154,7 @@ Partial Public Class PERPAY
                 Try
                     Dim myStructSize As Integer = Marshal.SizeOf(Me)
                     ' The string is copied out as ANSI bytes and the structure is read from that
-                    ' buffer, so str should hold at least a full 67-character record.
+                    ' buffer, so a shorter str is padded with spaces to a full 67-character record.
                     Dim pStruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myStructSize)))
                     Dim theObject As Object = Marshal.PtrToStructure(pStruct, Me.GetType)
                     theStruct = CType(theObject, QDBIStruct)
@@ -383,8 +383,8 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim size As Integer
-            ' Unlike the format check in M_REFUSAL_REASON, the name is matched exactly here, so
-            ' "qdbi" or " QDBI" returns the HP size.
+            ' As in the format check in M_REFUSAL_REASON, the name is trimmed and upper-cased here,
+            ' so "qdbi" or " QDBI" returns the QDBI size.
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

@@ -71,9 +71,9 @@ Partial Public Class PERPAY
                 Try
                     Dim iDataSize As Integer = Marshal.SizeOf(Me)
                     Dim pDataBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iDataSize)))
-                    ' PtrToStructure reads Marshal.SizeOf bytes (54 here) from the ANSI copy
-                    ' of str, so str must supply at least that many characters. Only the
-                    ' leading 54 are mapped, and anything after them is ignored.
+                    ' PtrToStructure reads Marshal.SizeOf bytes (54 here) from the ANSI copy of
+                    ' str, so a shorter str was padded with spaces to that many characters. Only
+                    ' the leading 54 are mapped, and anything after them is ignored.
                     Dim Result As HPStruct = CType(Marshal.PtrToStructure(pDataBuffer, Me.GetType()), HPStruct)
 
                     Marshal.FreeHGlobal(pDataBuffer)
@@ -418,8 +418,8 @@ Partial Public Class PERPAY
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike M_REPORT_CODE, this comparison is exact: "qdbi" or " QDBI" returns the HP
-            ' size.
+            ' Like M_REPORT_CODE, this comparison trims and upper-cases first: "qdbi" or " QDBI"
+            ' returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

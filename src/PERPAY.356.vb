@@ -179,9 +179,9 @@ Partial Public Class PERPAY
                     Dim Result As QDBIStruct
                     num1 = Marshal.SizeOf(Me)
                     sptrstr = str
-                    ' str should hold a full 72-character record. StringToHGlobalAnsi converts it
-                    ' through the ANSI code page, and PtrToStructure then reads the record width
-                    ' in bytes from that buffer.
+                    ' A shorter str is first padded with spaces to a full 72-character record. It is
+                    ' then converted through the ANSI code page, and PtrToStructure reads the record
+                    ' width in bytes from that buffer.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(sptrstr Is Nothing, sptrstr, sptrstr.PadRight(num1)))
                     objectvar = Marshal.PtrToStructure(ptr, Me.GetType)
                     Result = If(objectvar Is Nothing, New QDBIStruct, CType(objectvar, QDBIStruct))
@@ -271,8 +271,8 @@ Partial Public Class PERPAY
                     Dim Result As HPStruct
                     num1 = Marshal.SizeOf(Me)
                     sptrstr = str
-                    ' str should hold a full 60-character record. It is converted through the ANSI
-                    ' code page before PtrToStructure reads it.
+                    ' A shorter str is first padded with spaces to a full 60-character record. It is
+                    ' converted through the ANSI code page before PtrToStructure reads it.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(sptrstr Is Nothing, sptrstr, sptrstr.PadRight(num1)))
                     objectvar = Marshal.PtrToStructure(ptr, Me.GetType)
                     Result = If(objectvar Is Nothing, New HPStruct, CType(objectvar, HPStruct))
@@ -371,8 +371,8 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' This is an exact, case-sensitive match, unlike the trimmed, upper-cased test in
-            ' M_RET_SYSTEM. Here "qdbi" or " QDBI" gets the HP size.
+            ' The name is trimmed and upper-cased first, like the test in
+            ' M_RET_SYSTEM. Here "qdbi" or " QDBI" gets the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
@@ -382,7 +382,7 @@ Partial Public Class PERPAY
                 End Try
             Else
                 Try
-                    ' Any format other than the exact string QDBI returns the HP size.
+                    ' Any format other than QDBI, after Trim and UCase, returns the HP size.
                     GetSize = Marshal.SizeOf(sHPInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeMPE.  Class>PERPAY and structure>M_SEN_CLASS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

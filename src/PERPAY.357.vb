@@ -108,8 +108,8 @@ Partial Public Class PERPAY
                     Dim structSize = System.Runtime.InteropServices.Marshal.SizeOf(Of HPStruct)(Me)
                     ' StringToHGlobalAnsi converts through the system ANSI code page and adds one
                     ' terminating zero byte. PtrToStructure then reads the full record length from
-                    ' that buffer, so str must hold at least 54 single-byte characters for this
-                    ' layout.
+                    ' that buffer, so a shorter str is first padded with spaces to 54 single-byte
+                    ' characters for this layout.
                     Dim mem As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     Dim NewData As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(mem, Me.GetType), HPStruct)
 
@@ -287,7 +287,7 @@ Partial Public Class PERPAY
 
                     Dim structSize = System.Runtime.InteropServices.Marshal.SizeOf(Of QDBIStruct)(Me)
                     ' The same rule applies as for the MPE layout, but this record is 67 bytes, so
-                    ' str must hold at least 67 single-byte characters.
+                    ' a shorter str is padded with spaces to 67 single-byte characters.
                     Dim mem As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     Dim NewData As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(mem, Me.GetType), QDBIStruct)
 
@@ -629,8 +629,8 @@ Partial Public Class PERPAY
         ''' defines size at runtime for this structure depending upon whether it is MPE or Q
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike AsString and FromString, this test is exact. "qdbi" or " QDBI" returns the
-            ' MPE size, although those methods would treat either as QDBI.
+            ' As in AsString and FromString, the name is trimmed and upper-cased before this
+            ' test, so "qdbi" or " QDBI" returns the QDBI size here too.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 'Q
                 Try

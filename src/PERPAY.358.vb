@@ -421,8 +421,8 @@ Partial Public Class PERPAY
         Private Shared sQDBIInt As QDBIStruct = New QDBIStruct
 
         ''' <summary>
-        ''' Record size in bytes of the chosen layout. The name is compared as given, so unlike
-        ''' AsString and FromString of M_SKILL_CODE, "qdbi" or " QDBI" selects the HP layout.
+        ''' Record size in bytes of the chosen layout. The name is trimmed and upper-cased first, as
+        ''' in AsString and FromString of M_SKILL_CODE, so "qdbi" or " QDBI" selects the QDBI layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -237,8 +237,8 @@ Partial Public Class PERPAY
                 Try
                     Dim bufferSize As Integer = Marshal.SizeOf(Me)
                     ' The string is copied to ANSI bytes and PtrToStructure reads a full record
-                    ' from them, so str is expected to hold at least the whole record length for
-                    ' its format.
+                    ' from them, so a shorter str is first padded with spaces to the whole record
+                    ' length for its format.
                     Dim hMem As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bufferSize)))
                     FromString = CType(Marshal.PtrToStructure(hMem, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(hMem)
@@ -405,8 +405,8 @@ Partial Public Class PERPAY
 
 #Region "GetSize"
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' This test is an exact, case-sensitive match with no trimming, unlike AsString and
-            ' FromString. "qdbi" or " QDBI" therefore returns the MPE size.
+            ' This test trims and upper-cases before matching, as AsString and FromString do.
+            ' "qdbi" or " QDBI" therefore returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

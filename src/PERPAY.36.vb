@@ -229,7 +229,8 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, str, 0, numBytes)
-                        ' Freed only after Marshal.Copy has taken the bytes into the managed array.
+                        ' Freed after Marshal.Copy has taken the bytes into the managed array, and
+                        ' also when either call throws.
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
@@ -250,8 +251,8 @@ Partial Public Class PERPAY
                     ' Each character becomes one ANSI byte, followed by a terminating zero byte.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' PtrToStructure reads a full record's worth of bytes from the buffer whatever
-                    ' the string length, so callers should pass text at least as long as the
-                    ' record. The result is a new value: Me only supplies the type and is not
+                    ' the string length, so shorter text was first padded with spaces to the record
+                    ' length. The result is a new value: Me only supplies the type and is not
                     ' changed, so callers must use the returned structure.
                     Dim returnData As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
                     ' Freed only after PtrToStructure has copied the data into the managed arrays.

@@ -225,8 +225,9 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' Each char of str becomes one byte in the system ANSI code page, and
                     ' PtrToStructure then reads the full record width, 196 bytes, from that
-                    ' buffer. So str must be at least that long, and any binary COMP bytes in
-                    ' it must be chars that the code page maps back to the same byte values.
+                    ' buffer. So a shorter str is first padded with spaces to that length,
+                    ' and any binary COMP bytes in it must be chars that the code page maps
+                    ' back to the same byte values.
                     Dim pMyByteArray As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     FromString = CType(Marshal.PtrToStructure(pMyByteArray, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(pMyByteArray)

@@ -135,9 +135,9 @@ Partial Public Class PERPAY
          Friend Function FromString(ByVal str As String) As QDBIStruct
             Try
                Dim tCount As Integer = Marshal.SizeOf(Me)
-               ' str must hold at least the record length in characters, because PtrToStructure
-               ' reads that many bytes from this copy whatever the string's length. The copy is
-               ' ANSI, one byte per character plus a terminating zero.
+               ' A shorter str is padded with spaces to the record length in characters, because
+               ' PtrToStructure reads that many bytes from this copy whatever the string's length.
+               ' The copy is ANSI, one byte per character plus a terminating zero.
                Dim PSTemp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tCount)))
                ' The result is a new value; Me only supplies the type and size and is left
                ' unchanged.
@@ -273,8 +273,9 @@ Partial Public Class PERPAY
 #Region "Sizes for the structures"
 
       ''' <summary>
-      ''' Only the exact string "QDBI" selects the QDBI size; any other value, including Nothing,
-      ''' returns the HP structure size, and a failure there is reported under the MPE name.
+      ''' After trimming and upper-casing, only "QDBI" selects the QDBI size; any other value,
+      ''' including Nothing, returns the HP structure size, and a failure there is reported under
+      ''' the MPE name.
       ''' </summary>
       Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
          'this returns the amount of memory (in bytes) that is required to store

@@ -252,9 +252,9 @@ Partial Public Class PERPAY
                     Dim psize As Integer
                     psize = Marshal.SizeOf(Me)
 
-                    ' str must hold at least the full record (174 characters for HPStruct),
-                    ' because PtrToStructure reads SizeOf(Me) bytes from this buffer whatever the
-                    ' string length is.
+                    ' A shorter str is first padded with spaces to the full record (174
+                    ' characters for HPStruct), because PtrToStructure reads SizeOf(Me) bytes
+                    ' from this buffer whatever the string length is.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(psize)))
                     Dim ret As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     ' A null result from PtrToStructure becomes a default HPStruct, whose arrays

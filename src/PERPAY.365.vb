@@ -168,8 +168,9 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi converts each character to the current ANSI code
                     ' page and adds one terminating null byte.
                     Dim buff As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizevar)))
-                    ' PtrToStructure reads SizeOf(Me) bytes from the buffer, so str is
-                    ' expected to hold at least a full record of that many characters.
+                    ' PtrToStructure reads SizeOf(Me) bytes from the buffer, so a
+                    ' shorter str is first padded with spaces to a full record of that
+                    ' many characters.
                     Dim obj As Object = Runtime.InteropServices.Marshal.PtrToStructure(buff, Me.GetType)
                     Dim retstruct As QDBIStruct = CType(obj, QDBIStruct)
                     ' Freeing after PtrToStructure is in order because the ByValArray fields
@@ -277,9 +278,8 @@ Partial Public Class PERPAY
             ExtraData = New Generic.Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size here. Unlike AsString and
-        ''' FromString there is no trimming or case folding, so callers must pass it in that
-        ''' form to get the size that matches the record they build.
+        ''' The name is trimmed and upper-cased first, as in AsString and FromString, so any
+        ''' casing or padding of "QDBI" gives the size that matches the record they build.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'Pass the DataFormatSting appropriate to the target system.

@@ -45,7 +45,7 @@ Partial Public Class PERPAY
         Try
           Dim intStructSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
           ' The string is converted to ANSI and PtrToStructure reads the full structure width from
-          ' that buffer, so str must hold at least one full record of characters.
+          ' that buffer, so a shorter str is first padded with spaces to one full record.
           Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructSize)))
           Dim st As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
           System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
@@ -158,8 +158,8 @@ Partial Public Class PERPAY
 
         Try
           Dim intStructSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-          ' As in the HP form, str must hold at least one full 69-character record, because the
-          ' whole structure width is read from the converted buffer.
+          ' As in the HP form, a shorter str is padded with spaces to one full 69-character record,
+          ' because the whole structure width is read from the converted buffer.
           Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructSize)))
           Dim st As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
           System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
@@ -263,8 +263,8 @@ Partial Public Class PERPAY
     ''' the string AsString produces for the same format.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-      ' This match is exact and case-sensitive, unlike AsString and FromString, which trim and
-      ' uppercase first. Any other value, including "qdbi" or " QDBI", returns the HP size.
+      ' This match trims and uppercases first, as AsString and FromString do, so "qdbi" or " QDBI"
+      ' returns the QDBI size. Any other value returns the HP size.
       If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
@@ -491,8 +491,8 @@ Partial Public Class PERPAY
 
         Try
           Dim intStructSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-          ' str must hold at least one full 54-character record, because PtrToStructure reads the
-          ' whole structure width from the converted buffer.
+          ' A shorter str is padded with spaces to one full 54-character record, because
+          ' PtrToStructure reads the whole structure width from the converted buffer.
           Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intStructSize)))
           Dim st As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
           System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)

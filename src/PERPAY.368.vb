@@ -173,8 +173,9 @@ Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
             Try
                 Dim size As Integer = Marshal.SizeOf(Me)
                 ' StringToHGlobalAnsi writes one byte per character plus a terminating null.
-                ' PtrToStructure then reads Marshal.SizeOf bytes from the start, so str is
-                ' expected to be at least the record length, e.g. 54 characters for HP.
+                ' PtrToStructure then reads Marshal.SizeOf bytes from the start, so a
+                ' shorter str is first padded with spaces to the record length, e.g. 54
+                ' characters for HP.
                 Dim pin As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                 Dim obj As Object = Marshal.PtrToStructure(pin, Me.GetType())
                 Dim retVal As HPStruct = If(obj Is Nothing, Nothing, CType(obj, HPStruct))
@@ -296,8 +297,9 @@ Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 #Region "Public Methods"
 
     ''' <summary>
-    ''' This compares exactly to "QDBI", with no trimming or case folding, unlike AsString and
-    ''' FromString. So "qdbi", " QDBI" and Nothing all return the HP size of 54.
+    ''' This trims and upper-cases the name before comparing to "QDBI", as AsString and
+    ''' FromString do. So "qdbi" and " QDBI" return the QDBI size, and Nothing returns the HP
+    ''' size of 54.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 

@@ -129,8 +129,8 @@ Partial Public Class PERPAY
                     Dim length As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts each character through the system ANSI code
                     ' page, and PtrToStructure then reads SizeOf bytes, 118 here, from that
-                    ' buffer. The input must hold at least one full record, with one byte per
-                    ' character after conversion.
+                    ' buffer. A shorter input is first padded with spaces to one full record, with
+                    ' one byte per character after conversion.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
                     FromString = CType(Marshal.PtrToStructure(ptr, Me.GetType), PERPAY.PAY_DEDUCTIONS.HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -254,8 +254,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As PERPAY.PAY_DEDUCTIONS.QDBIStruct
                 Try
                     Dim length As Integer = Marshal.SizeOf(Me)
-                    ' As for the HP layout, the input must hold at least one full record, which is
-                    ' 122 bytes here.
+                    ' As for the HP layout, a shorter input is padded with spaces to one full
+                    ' record, which is 122 bytes here.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
                     FromString = CType(Marshal.PtrToStructure(ptr, Me.GetType), PERPAY.PAY_DEDUCTIONS.QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

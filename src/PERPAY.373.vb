@@ -77,9 +77,8 @@ Partial Public Class PERPAY
                     ' positions in str match field offsets in the record.
                     ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(constSize)))
                     ' PtrToStructure reads the record's byte size from the ANSI copy of str
-                    ' into a new value, so str is expected to hold at least that many ANSI
-                    ' bytes. After this the native buffer is no longer needed and can be
-                    ' freed.
+                    ' into a new value, so a shorter str is first padded with spaces to that many
+                    ' characters. After this the native buffer is no longer needed and can be freed.
                     sh = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     strResult = sh

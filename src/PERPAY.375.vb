@@ -37,8 +37,8 @@ Partial Public Class PERPAY
 					Dim Size As Integer = Marshal.SizeOf(Me)
 					Dim StrPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 					' PtrToStructure reads the full record size from the ANSI copy, so the string
-					' must hold one character per byte, as AsString builds it, and be at least as
-					' long as the record layout.
+					' must hold one character per byte, as AsString builds it. A shorter string is
+					' first padded with spaces to the length of the record layout.
 					Dim LocalStruct As QDBIStruct = Marshal.PtrToStructure(StrPtr, Me.GetType)
 					Marshal.FreeHGlobal(StrPtr)
 					FromString = LocalStruct
@@ -192,8 +192,8 @@ Partial Public Class PERPAY
 		End Sub
 
 		''' <summary>
-		''' Only the exact value "QDBI" selects that layout; any other value, including an empty
-		''' string or Nothing, returns the HP size.
+		''' "QDBI", after trimming and upper-casing, selects that layout; any other value,
+		''' including an empty string or Nothing, returns the HP size.
 		''' </summary>
 		Public Shared Function GetSize(DataFormatString As String) As Integer
 			If Trim(UCase(DataFormatString)) = "QDBI" Then

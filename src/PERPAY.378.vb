@@ -259,9 +259,9 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts with the system ANSI code page and appends a
-                    ' terminating zero byte. PtrToStructure then reads SizeOf(Me) bytes, so str
-                    ' must hold at least 2 characters. Characters the code page cannot represent
-                    ' are replaced during the conversion.
+                    ' terminating zero byte. PtrToStructure then reads SizeOf(Me) bytes, so a
+                    ' shorter str is first padded with spaces to 2 characters. Characters the code
+                    ' page cannot represent are replaced during the conversion.
                     Dim strg As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim ds1 As PERPAY.PCCREC.HPStruct = CType(
                         Runtime.InteropServices.Marshal.PtrToStructure(strg, Me.GetType), PERPAY.PCCREC.HPStruct)

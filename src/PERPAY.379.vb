@@ -45,8 +45,8 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is copied to unmanaged memory as ANSI, one byte per character.
-                    ' PtrToStructure then reads a full record from this block, so str is expected
-                    ' to hold at least the marshalled size of the structure.
+                    ' PtrToStructure then reads a full record from this block, so a shorter str
+                    ' is first padded with spaces to the marshalled size of the structure.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     obj = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim retobj As QDBIStruct = Nothing
@@ -222,8 +222,9 @@ Partial Public Class PERPAY
         ''' <param name="DataFormatString">"QDBI" for the QDBI format, otherwise the HP format</param>
         ''' <returns>The size of the record in bytes</returns>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact string "QDBI" selects the QDBI size. Any other value, including
-            ' Nothing or an empty string, returns the HP size.
+            ' The string is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects
+            ' the QDBI size. Any other value, including Nothing or an empty string, returns
+            ' the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

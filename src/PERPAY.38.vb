@@ -87,8 +87,8 @@ Partial Public Class PERPAY
                 Try
                     Dim lngStructSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi copies the text as ANSI bytes plus a terminating zero.
-                    ' PtrToStructure then reads SizeOf(Me) bytes, so str must be at least the
-                    ' record length; extra characters are ignored.
+                    ' PtrToStructure then reads SizeOf(Me) bytes, so a shorter str is first padded
+                    ' with spaces to the record length; extra characters are ignored.
                     Dim temp As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lngStructSize)))
 
                     ' PtrToStructure builds a new value. Me supplies only the type and is left

@@ -216,9 +216,9 @@ Partial Public Class PERPAY
             End Try
          End Function
          ''' <summary>
-         ''' Returns a new QDBIStruct parsed from the text and leaves Me unchanged. The string
-         ''' should hold at least the full record length, because PtrToStructure reads that many
-         ''' bytes from the buffer.
+         ''' Returns a new QDBIStruct parsed from the text and leaves Me unchanged. A shorter
+         ''' string is first padded with spaces to the full record length, because
+         ''' PtrToStructure reads that many bytes from the buffer.
          ''' </summary>
          Friend Function FromString(str As String) As QDBIStruct
             Try

@@ -201,9 +201,10 @@ Partial Public Class PERPAY
           ' The string is converted to the ANSI code page with a trailing null, which matches the
           ' one-byte-per-character layout.
           Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bufferSize)))
-          ' PtrToStructure reads the full record size from the ANSI buffer, so str is expected to
-          ' carry the whole record at one character per byte. Me supplies only the type; the
-          ' parsed record is returned and Me is left unchanged.
+          ' PtrToStructure reads the full record size from the ANSI buffer, so str carries the
+          ' record at one character per byte; a shorter str was first padded with spaces to the
+          ' whole record. Me supplies only the type; the parsed record is returned and Me is left
+          ' unchanged.
           Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
           Dim result As QDBIStruct = If(obj Is Nothing, New QDBIStruct(), CType(obj, QDBIStruct))
           System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
@@ -312,7 +313,8 @@ Partial Public Class PERPAY
     ''' including Nothing or an empty string, falls through to the HPStruct size.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-      ' The comparison is an exact string match, so "qdbi" selects the other layout.
+      ' The name is trimmed and upper-cased before the match, so "qdbi" also selects the
+      ' QDBI layout.
       If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -85,8 +85,8 @@ Partial Public Class PERPAY
             End Function
             ''' <summary>
             ''' Returns a new HPStruct and leaves this one unchanged. Only Me.GetType and the layout
-            ''' are used. The input should be at least one full record long, because PtrToStructure
-            ''' reads the whole marshalled size from the copied string.
+            ''' are used. A shorter input is first padded with spaces to one full record, because
+            ''' PtrToStructure reads the whole marshalled size from the copied string.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -77,9 +77,9 @@ Partial Public Class PERPAY
                 Return mTemp
             End Function
             ''' <summary>
-            ''' Reads a record image back into a new structure. The string should hold at least the
-            ''' record width in characters, since PtrToStructure reads a full structure's worth of
-            ''' bytes from the buffer.
+            ''' Reads a record image back into a new structure. A string shorter than the record
+            ''' width is first padded with spaces, since PtrToStructure reads a full structure's
+            ''' worth of bytes from the buffer.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
                 Dim temp As QDBIStruct
@@ -198,8 +198,8 @@ Partial Public Class PERPAY
         ''' Returns the record width for the requested storage format.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing or an empty string, returns the HP layout size.
+            ' The name is trimmed and upper-cased, and then only "QDBI" selects the QDBI layout.
+            ' Any other value, including Nothing or an empty string, returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(Of PC_POS_ALLOCATION.QDBIStruct)(sQDBIInt)

@@ -93,8 +93,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Me supplies only the type and size here, and the result is always a new structure.
-            ''' The input must be at least as long as the record. Characters beyond the record width
-            ''' are not read.
+            ''' A shorter input is first padded with spaces to the record length. Characters beyond
+            ''' the record width are not read.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -99,7 +99,8 @@ Partial Public Class PERPAY
                     Try
                         Runtime.InteropServices.Marshal.StructureToPtr(Me, DataPointer, True)
                         Runtime.InteropServices.Marshal.Copy(DataPointer, TmpArray, 0, BuffSize)
-                        ' The unmanaged buffer is freed here only on the success path.
+                        ' The Finally frees the unmanaged buffer on the success path and
+                        ' also when either call throws.
                     Finally
                         Runtime.InteropServices.Marshal.FreeHGlobal(DataPointer)
                     End Try
@@ -114,9 +115,9 @@ Partial Public Class PERPAY
                 Return X
             End Function
             ''' <summary>
-            ''' Returns a new structure and leaves this instance unchanged. str must hold at
-            ''' least the full record width, because PtrToStructure reads that many bytes from
-            ''' the copied buffer.
+            ''' Returns a new structure and leaves this instance unchanged. A shorter str is
+            ''' first padded with spaces to the full record width, because PtrToStructure
+            ''' reads that many bytes from the copied buffer.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
                 Dim X As QDBIStruct
@@ -234,8 +235,9 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim x As Integer
-            ' Only the exact, case-sensitive "QDBI" selects the QDBI layout. Any other value,
-            ' including an empty string or Nothing, returns the HPStruct size.
+            ' The value is trimmed and upper-cased first, so "qdbi" also selects the QDBI
+            ' layout. Any other value, including an empty string or Nothing, returns the
+            ' HPStruct size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     x = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -15,8 +15,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim MyStructSize As Integer = Marshal.SizeOf(Me)
-                    ' As with QDBIStruct, PtrToStructure reads Marshal.SizeOf(Me) bytes from
-                    ' this ANSI copy, so the string should be at least that long.
+                    ' As with QDBIStruct, PtrToStructure reads Marshal.SizeOf(Me) bytes from this
+                    ' ANSI copy, so a shorter string is first padded with spaces to that length.
                     Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MyStructSize))) 'Allocate memory for string.
                     Dim structPtr As Object = Marshal.PtrToStructure(iPtr, Me.GetType()) 'Create structure object.
                     Dim iStruct As HPStruct = CType(structPtr, HPStruct) 'Cast the structure object to this structure.
@@ -129,8 +129,8 @@ Partial Public Class PERPAY
                 Try
                     Dim MyStructSize As Integer = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI bytes with a trailing null. PtrToStructure
-                    ' then reads the structure's full size from that copy, so the string
-                    ' should hold at least 104 characters to fill every field.
+                    ' then reads the structure's full size from that copy, so a shorter string is
+                    ' first padded with spaces to 104 characters.
                     Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MyStructSize))) 'Allocate memory for string.
                     ' Each Char array is filled from consecutive bytes of the copy. For
                     ' example, SeqNo comes from bytes 12 through 15.

@@ -175,8 +175,8 @@ Partial Public Class PERPAY
                     ' The text is converted to one ANSI byte per character, the same encoding
                     ' AsString reads back. A character that needs more than one byte in the system
                     ' code page would push later fields out of place. PtrToStructure reads the
-                    ' full record width from here, so str should supply at least that many
-                    ' characters.
+                    ' full record width from here, so a shorter str is first padded with spaces to
+                    ' that many characters.
                     Dim stringPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' Each Char array in the new structure is created with its SizeConst length
                     ' from the bytes at its offset.

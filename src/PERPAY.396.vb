@@ -182,9 +182,9 @@ Partial Public Class PERPAY
                 Try
                     Dim localbuffer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     ' The string is converted to ANSI, one byte per character, which mirrors the
-                    ' byte-per-character form AsString produces. str should be at least as long as
-                    ' the marshalled size, because PtrToStructure reads that many bytes from this
-                    ' buffer.
+                    ' byte-per-character form AsString produces. A shorter str is first padded
+                    ' with spaces to the marshalled size, because PtrToStructure reads that many
+                    ' bytes from this buffer.
                     Dim mybuffer As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     Dim the_array As QDBIStruct
                     Dim qdbiStructObject As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(mybuffer, Me.GetType)

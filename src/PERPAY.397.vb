@@ -508,8 +508,8 @@ Partial Public Class PERPAY
 
             Dim iReturn As Integer
 
-            ' Unlike the comment record's AsString and FromString, this check neither trims nor
-            ' upper-cases, so " qdbi" returns the MPE size.
+            ' As in the comment record's AsString and FromString, this check trims and upper-cases,
+            ' so " qdbi" returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try
@@ -526,7 +526,7 @@ Partial Public Class PERPAY
             Else
 
                 Try
-                    ' Any format other than exactly "QDBI" returns the MPE record size.
+                    ' Any other format, once trimmed and upper-cased, returns the MPE record size.
                     iReturn = System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
 
                 Catch ex As Exception

@@ -268,8 +268,8 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me) 'Get the array size
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating null.
-                    ' PtrToStructure then reads Marshal.SizeOf bytes from that copy, so str is
-                    ' expected to supply at least the full layout length.
+                    ' PtrToStructure then reads Marshal.SizeOf bytes from that copy, so a shorter
+                    ' str is first padded with spaces to the full layout length.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size))) 'Allocate the memory and copy the string data
                     FromString = CType(Marshal.PtrToStructure(ptr, Me.GetType), PERPAY.PHST_D_FORMAT.QDBIStruct) 'Cast the unmanaged object into the structure
                     Marshal.FreeHGlobal(ptr) 'Release the memory

@@ -198,8 +198,8 @@ Partial Public Class PERPAY
 
             Dim RSize As Integer
 
-            ' The match is exact. Any other value, including Nothing or an empty string, falls
-            ' through to the HP layout size.
+            ' The match is made after Trim and UCase. Any other value, including Nothing or
+            ' an empty string, falls through to the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     RSize = Marshal.SizeOf(sQDBIInt)

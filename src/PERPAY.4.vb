@@ -197,8 +197,8 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts str to the system ANSI code page and adds a
                     ' terminating zero. PtrToStructure then reads exactly Marshal.SizeOf bytes, so
-                    ' str is expected to carry the full 1,024-character record, and characters
-                    ' past position 1,024 are never read.
+                    ' a shorter str is first padded with spaces to the full 1,024-character
+                    ' record, and characters past position 1,024 are never read.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Me supplies only the target type. Me is not changed; a new HPStruct is
                     ' returned.

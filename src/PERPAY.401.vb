@@ -316,8 +316,8 @@ Partial Public Class PERPAY
                ' in a newly allocated buffer.
                Dim i As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objectsize)))
                ' PtrToStructure reads Marshal.SizeOf(Me) bytes from the buffer. The string is
-               ' expected to hold a full record, with each column at the offset set by the field
-               ' order.
+               ' expected to hold each column at the offset set by the field order; a shorter
+               ' one was padded with spaces to a full record.
                Dim tempHp As HPStruct = Marshal.PtrToStructure(i, Me.GetType)
                ' The buffer can be freed here because the fields have already been copied into
                ' managed arrays.

@@ -899,10 +899,10 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Builds a record from a raw database string and returns it as a new value. Me
-            ''' supplies only the type, so callers must use the return value. The string must be
-            ''' at least as long as the record layout, because PtrToStructure reads the full
-            ''' layout size from the ANSI copy whatever the string's length. Characters past
-            ''' that length are ignored.
+            ''' supplies only the type, so callers must use the return value. A shorter string
+            ''' is first padded with spaces to the record layout size, because PtrToStructure
+            ''' reads the full layout size from the ANSI copy whatever the string's length.
+            ''' Characters past that length are ignored.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -1069,9 +1069,9 @@ Partial Public Class PERPAY
 #End If
 
         ''' <summary>
-        ''' Returns the raw record length in bytes for the named format. Only the exact string
-        ''' "QDBI" selects that layout, and any other value, including Nothing, falls through to
-        ''' the HPStruct layout.
+        ''' Returns the raw record length in bytes for the named format. The name is trimmed and
+        ''' upper-cased first, so "qdbi" also selects that layout, and any other value,
+        ''' including Nothing, falls through to the HPStruct layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 #If TARGET_DB = "INFORMIX" Then

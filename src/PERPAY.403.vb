@@ -260,8 +260,8 @@ Partial Public Class PERPAY
                 Try
                     Dim newSize As Integer = Marshal.SizeOf(Me)
                     ' The string is copied to unmanaged memory as ANSI bytes and the record is
-                    ' read from there, so str must hold at least a full record of single-byte
-                    ' characters: 66 for this layout.
+                    ' read from there, so a shorter str is first padded with spaces to a full record
+                    ' of single-byte characters: 66 for this layout.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(newSize)))
                     Dim rtn As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)

@@ -17,8 +17,8 @@ Partial Public Class PERPAY
                 Dim a(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                 Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
 
-                ' The unmanaged buffer is freed only after Copy has taken the bytes out, so the
-                ' free must stay after the copy.
+                ' The unmanaged buffer is freed after Copy has taken the bytes out, so the free
+                ' must stay after the copy. The Finally also frees it if marshalling throws.
                 Try
                     System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
                     System.Runtime.InteropServices.Marshal.Copy(ptr, a, 0, size)
@@ -33,9 +33,9 @@ Partial Public Class PERPAY
             End Try
         End Function
         ''' <summary>
-        ''' The input must hold at least SizeOf characters, because PtrToStructure reads that many
-        ''' bytes from the ANSI copy of str; the copy is freed only after the structure has been
-        ''' built.
+        ''' A shorter input is first padded with spaces to SizeOf characters, because PtrToStructure
+        ''' reads that many bytes from the ANSI copy of str; the copy is freed only after the
+        ''' structure has been built.
         ''' </summary>
         Friend Function FromString(ByVal str As String) As QDBIStruct
             Try

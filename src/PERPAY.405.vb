@@ -88,8 +88,8 @@ Partial Public Class PERPAY
 
 #Region "Methods"
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This check matches case exactly and does not trim, unlike AsString and FromString.
-            ' Any other value, including "qdbi", returns the HP layout size.
+            ' This check trims and upper-cases first, as AsString and FromString do, so "qdbi"
+            ' also matches. Any other value returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
@@ -270,9 +270,9 @@ Partial Public Class PERPAY
                     ' if the layout cannot be marshalled.
                     Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi turns each character into one byte through the system
-                    ' ANSI code page, the reverse of Chr in ByteArrayToString. The string must
-                    ' hold at least the 16 characters of this layout, because PtrToStructure reads
-                    ' that many bytes from the buffer.
+                    ' ANSI code page, the reverse of Chr in ByteArrayToString. A shorter string is
+                    ' first padded with spaces to the 16 characters of this layout, because
+                    ' PtrToStructure reads that many bytes from the buffer.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -352,8 +352,9 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Marshal.SizeOf(Me)
-                    ' The string must hold at least the 31 characters of this layout, because
-                    ' PtrToStructure reads that many bytes from the buffer.
+                    ' A shorter string is first padded with spaces to the 31 characters of
+                    ' this layout, because PtrToStructure reads that many bytes from the
+                    ' buffer.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -425,8 +426,8 @@ Partial Public Class PERPAY
 
 #Region "Methods"
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This check matches case exactly and does not trim. Any value other than "QDBI"
-            ' returns the HP layout size.
+            ' This check trims and upper-cases first. Any value other than "QDBI" returns
+            ' the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

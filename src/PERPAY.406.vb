@@ -57,8 +57,8 @@ Partial Public Class PERPAY
                 Try
                     Dim ByteCnt As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts the text to the ANSI code page and appends a
-                    ' terminating null. PtrToStructure then reads a full record from that buffer,
-                    ' so str is expected to hold at least 58 characters.
+                    ' terminating null. PtrToStructure then reads a full record from that buffer, so
+                    ' a shorter str is first padded with spaces to 58 characters.
                     Dim AllocArea As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ByteCnt)))
                     Dim obj As Object = Marshal.PtrToStructure(AllocArea, Me.GetType)
                     ' Falls back to a default record, whose arrays are Nothing, if unmarshalling
@@ -164,8 +164,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim ByteCnt As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads a full 83-byte record here, so str is expected to hold
-                    ' at least 83 characters.
+                    ' PtrToStructure reads a full 83-byte record here, so a shorter str is padded
+                    ' with spaces to 83 characters.
                     Dim AllocArea As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ByteCnt)))
                     Dim obj As Object = Marshal.PtrToStructure(AllocArea, Me.GetType)
                     Dim temp As QDBIStruct = If(obj Is Nothing, New QDBIStruct(), CType(obj, QDBIStruct))
@@ -402,8 +402,8 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim InDataFormatString As String = Trim(UCase(DataFormatString))
-            ' Unlike PROG_OPTION.AsString, the name is compared as given, without trimming or
-            ' upper-casing, so " QDBI" selects the HP size.
+            ' As in PROG_OPTION.AsString, the name is trimmed and upper-cased before it is compared,
+            ' so " QDBI" selects the QDBI size.
             If InDataFormatString = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

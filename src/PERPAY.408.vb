@@ -362,9 +362,9 @@ Partial Public Class PERPAY
         Try
           Dim iLen As Integer = Marshal.SizeOf(Me)
           ' StringToHGlobalAnsi writes the string as ANSI bytes followed by a terminating null.
-          ' str should hold at least the record length in characters (158 here), because the next
-          ' step reads that many bytes from the buffer. Characters past the record length are
-          ' ignored.
+          ' A shorter str is first padded with spaces to the record length (158 here), because
+          ' the next step reads that many bytes from the buffer. Characters past the record
+          ' length are ignored.
           Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
           Dim strTemp As New HPStruct
           ' PtrToStructure reads Marshal.SizeOf bytes in field order and builds new managed Char
@@ -605,7 +605,7 @@ Partial Public Class PERPAY
           Try
             Marshal.StructureToPtr(Me, ptr, True)
             Marshal.Copy(ptr, arr, 0, iLen)
-            ' The buffer is freed only after its bytes are copied into arr.
+            ' The buffer is freed after its bytes are copied into arr, or when marshalling throws.
           Finally
             Marshal.FreeHGlobal(ptr)
           End Try
@@ -626,8 +626,8 @@ Partial Public Class PERPAY
         Try
           Dim iLen As Integer = Marshal.SizeOf(Me)
 
-          ' str should be at least 118 characters long, because PtrToStructure reads the full
-          ' record width from this buffer. Extra characters are ignored.
+          ' A shorter str is first padded with spaces to 118 characters, because PtrToStructure
+          ' reads the full record width from this buffer. Extra characters are ignored.
           Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
           Dim strTemp As New QDBIStruct
           strTemp = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)

@@ -13,9 +13,9 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' Builds a record from a fixed-width text line. The string is copied to unmanaged
             ''' memory as ANSI, one byte per character. The layout is then read from the start of
-            ''' that buffer, so the line should be at least as long as the layout's size. A Nothing
-            ''' input gives a null pointer, PtrToStructure returns Nothing for it, and an empty
-            ''' structure is returned.
+            ''' that buffer, so a shorter line is first padded with spaces to the layout's size. A
+            ''' Nothing input gives a null pointer, PtrToStructure returns Nothing for it, and an
+            ''' empty structure is returned.
             ''' </summary>
             Friend Function FromString(str As String) As PERPAY.PYH_D_CL_SENIORITY.HPStruct
                 Try
@@ -220,9 +220,9 @@ Partial Public Class PERPAY
                 End Try
             End Function
             ''' <summary>
-            ''' Reads a QDBI line back into the layout under the same rules as the HP version. The
-            ''' input should be at least 237 characters, the length AsString produces. A Nothing
-            ''' input returns an empty structure.
+            ''' Reads a QDBI line back into the layout under the same rules as the HP version. A
+            ''' shorter input is first padded with spaces to 237 characters, the length AsString
+            ''' produces. A Nothing input returns an empty structure.
             ''' </summary>
             Friend Function FromString(str As String) As PERPAY.PYH_D_CL_SENIORITY.QDBIStruct
                 Try

@@ -149,8 +149,8 @@ Partial Public Class PERPAY
                     Size = Marshal.SizeOf(Me)
 
                     Dim oTemp As Object
-                    ' Precondition: str must hold at least the full record, because PtrToStructure
-                    ' reads the structure's whole size from this buffer.
+                    ' A shorter str is first padded with spaces to the full record, because
+                    ' PtrToStructure reads the structure's whole size from this buffer.
                     Dim nPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 
                     oTemp = Marshal.PtrToStructure(nPtr, Me.GetType)

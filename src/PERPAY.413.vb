@@ -102,8 +102,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Returns a new structure and leaves this one unchanged, so the caller must assign the
-            ''' result. str should hold at least one full record, because PtrToStructure reads the
-            ''' whole layout from the converted buffer.
+            ''' result. A shorter str is first padded with spaces to one full record, because
+            ''' PtrToStructure reads the whole layout from the converted buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

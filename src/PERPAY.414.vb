@@ -69,8 +69,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI copy of str, so str
-            ''' is expected to hold at least that many characters.
+            ''' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI copy of str, so a
+            ''' shorter str is first padded with spaces to that many characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Dim thisstruct As HPStruct
@@ -183,8 +183,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' As in HPStruct.FromString, str is expected to hold at least Marshal.SizeOf(Me)
-            ''' characters.
+            ''' As in HPStruct.FromString, a shorter str is first padded with spaces to
+            ''' Marshal.SizeOf(Me) characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim thisstruct As QDBIStruct
@@ -293,8 +293,9 @@ Partial Public Class PERPAY
         ''' format's buffer.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This test needs the exact text "QDBI". Lower case or padded text falls through
-            ' to the MPE/XL size, whereas AsString trims and uppercases the format first.
+            ' This test trims and uppercases the format first, as AsString does, so lower
+            ' case or padded "QDBI" passes it. Any other text falls through to the MPE/XL
+            ' size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -94,8 +94,8 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi copies str into unmanaged memory as ANSI, one byte per
                     ' character, plus a terminating null.
                     Dim p As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StrLen)))
-                    ' PtrToStructure reads 98 bytes from that copy, so str is expected to hold at
-                    ' least 98 characters. Characters beyond 98 are ignored.
+                    ' PtrToStructure reads 98 bytes from that copy, so a shorter str is padded with
+                    ' spaces to 98 characters. Characters beyond 98 are ignored.
                     FromString = CType(Runtime.InteropServices.Marshal.PtrToStructure(p, Me.GetType()), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(p)
                 Catch ex As Exception
@@ -216,8 +216,8 @@ Partial Public Class PERPAY
                 Try
                     Dim StrLen As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim p As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StrLen)))
-                    ' PtrToStructure reads 115 bytes from the ANSI copy, so str is expected to
-                    ' hold at least 115 characters.
+                    ' PtrToStructure reads 115 bytes from the ANSI copy, so a shorter str is padded
+                    ' with spaces to 115 characters.
                     FromString = CType(Runtime.InteropServices.Marshal.PtrToStructure(p, Me.GetType()), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(p)
                 Catch ex As Exception

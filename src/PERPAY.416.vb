@@ -79,8 +79,8 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' Parses a record back from text. The string is copied into unmanaged memory as ANSI,
             ''' one byte per character plus a terminating zero. PtrToStructure then reads the
-            ''' structure's full size from that buffer, so the string should hold at least a full
-            ''' record.
+            ''' structure's full size from that buffer, so a shorter string is first padded with
+            ''' spaces to a full record.
             ''' </summary>
             Friend Function FromString(str As String) As HPStruct
                 Try

@@ -66,9 +66,9 @@ Partial Public Class PERPAY
                     Dim iSize As Integer
                     iSize = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi copies str plus a terminating null. PtrToStructure then
-                    ' reads the full record length, so str must hold at least that many characters
-                    ' (107 here). Characters the current ANSI code page cannot map do not survive
-                    ' the copy.
+                    ' reads the full record length, so a shorter str is first padded with spaces to
+                    ' that many characters (107 here). Characters the current ANSI code page cannot
+                    ' map do not survive the copy.
                     Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     FromString = CType(Marshal.PtrToStructure(iPtr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(iPtr)
@@ -138,8 +138,8 @@ Partial Public Class PERPAY
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Only the exact text "QDBI" selects that layout here. Unlike AsString and FromString, the
-        ''' name is not trimmed or uppercased, so "qdbi" or " QDBI" returns the HP size of 1478
+        ''' The name is trimmed and uppercased first here, as in AsString and FromString, so "qdbi"
+        ''' or " QDBI" also selects that layout. Any other value returns the HP size of 1478
         ''' bytes.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
@@ -352,8 +352,8 @@ Partial Public Class PERPAY
                 Try
                     Dim iSize As Integer
                     iSize = Marshal.SizeOf(Me)
-                    ' The same rule applies here: str must be at least 1478 characters long, since
-                    ' the full record is read from the ANSI copy.
+                    ' The same rule applies here: a shorter str is first padded with spaces to 1478
+                    ' characters, since the full record is read from the ANSI copy.
                     Dim iPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     FromString = CType(Marshal.PtrToStructure(iPtr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(iPtr)

@@ -48,8 +48,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Returns a new value and leaves Me unchanged. str should be at least
-            ''' Marshal.SizeOf(Me) characters long, because PtrToStructure reads that many bytes
+            ''' Returns a new value and leaves Me unchanged. A shorter str is first padded with
+            ''' spaces to Marshal.SizeOf(Me) characters, because PtrToStructure reads that many bytes
             ''' from the ANSI copy. Characters outside the system ANSI code page are altered by that
             ''' conversion.
             ''' </summary>
@@ -174,7 +174,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Input should hold at least 150 characters, the size PtrToStructure reads.
+            ''' Shorter input is first padded with spaces to 150 characters, the size
+            ''' PtrToStructure reads.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim oRetVal As QDBIStruct

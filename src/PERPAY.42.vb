@@ -209,8 +209,8 @@ Partial Public Class PERPAY
 
                     lSize = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes with a terminating null. Fields are
-                    ' read from the start of this buffer, so the string should be at least the
-                    ' full record width of 214 characters.
+                    ' read from the start of this buffer, so a shorter string is first padded with
+                    ' spaces to the full record width of 214 characters.
                     ptrItem = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lSize)))
                     Dim tempObject As Object
                     ' PtrToStructure reads Marshal.SizeOf bytes from the buffer and splits them

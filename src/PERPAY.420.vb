@@ -172,8 +172,8 @@ Partial Public Class PERPAY
 
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This match is exact and case-sensitive, unlike the trimmed, upper-cased match in
-            ' AsString and FromString. "qdbi" or " QDBI" here returns the standard size of 1044.
+            ' This match is trimmed and upper-cased, like the match in AsString and FromString.
+            ' "qdbi" or " QDBI" here returns the QDBI size, not the standard size of 1044.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
@@ -349,8 +349,8 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, p, True)
                         Marshal.Copy(p, hpArray, 0, hpSize)
-                        ' The block is freed only after its bytes have been copied into the managed
-                        ' array.
+                        ' The block is freed after its bytes have been copied into the managed array,
+                        ' and the Finally also frees it when marshalling throws.
                     Finally
                         Marshal.FreeHGlobal(p)
                     End Try
@@ -370,8 +370,8 @@ Partial Public Class PERPAY
 
                     Dim hpSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero,
-                    ' and PtrToStructure then reads exactly SizeOf bytes. So str must hold at
-                    ' least GetSize characters for the fields to be filled from it.
+                    ' and PtrToStructure then reads exactly SizeOf bytes. So a shorter str is first
+                    ' padded with spaces to GetSize characters for the fields to be filled from it.
                     Dim p As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(hpSize)))
                     Dim ret As HPStruct = CType(Marshal.PtrToStructure(p, Me.GetType()), [HPStruct])
                     ' PtrToStructure copies the bytes into ret, so the unmanaged block can be

@@ -96,9 +96,8 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects the wide size here. Unlike AsString and
-            ' FromString there is no trimming or upper-casing, so any other spelling returns the
-            ' short layout's size.
+            ' The name is trimmed and upper-cased first, as in AsString and FromString, so "qdbi"
+            ' also selects the wide size here. Any other value returns the short layout's size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

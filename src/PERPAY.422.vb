@@ -95,8 +95,9 @@ Partial Public Class PERPAY
 #Region " Public class-independent code "
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike AsString and FromString, the name is matched exactly here, so only "QDBI"
-            ' returns the QDBI size of 238 bytes. Anything else returns the HP size of 106.
+            ' As in AsString and FromString, the name is trimmed and upper-cased here, so
+            ' "qdbi" or " QDBI" also returns the QDBI size of 238 bytes. Anything else returns
+            ' the HP size of 106.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
@@ -330,7 +331,7 @@ Partial Public Class PERPAY
                     'Copy passed-in-string to the unmanaged memory.
                     ptrBuffer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lngSize)))
                     ' PtrToStructure reads SizeOf(Me) bytes, 106 here, from the ANSI copy of str,
-                    ' so str should hold at least that many characters.
+                    ' so a shorter str is first padded with spaces to that many characters.
                     Dim retVal As PERPAY.PYH_M_REP_CYCLE.HPStruct = CType(Marshal.PtrToStructure(ptrBuffer, Me.GetType), PERPAY.PYH_M_REP_CYCLE.HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptrBuffer)
 

@@ -8,8 +8,8 @@ Partial Public Class PERPAY
         Implements IMasterfileRetriever
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Exact, case-sensitive match; any other value, including Nothing, uses the HP
-            ' layout.
+            ' Match after Trim and UCase, so "qdbi" also matches; any other value, including
+            ' Nothing, uses the HP layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Gives the marshaled unmanaged size, which can differ from the managed

@@ -326,7 +326,7 @@ Partial Public Class PERPAY
 
                 Dim strctTemp As HPStruct
 
-                ' str must hold at least the structure's size in ANSI bytes, because
+                ' A shorter str is first padded with spaces to the structure's size, because
                 ' PtrToStructure reads that many bytes from the copied buffer. StringToHGlobalAnsi
                 ' and the Chr calls in ByteArrayToString both use the system ANSI code page, so a
                 ' string from AsString converts back to the same bytes on the same machine.

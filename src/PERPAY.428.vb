@@ -101,8 +101,8 @@ Partial Public Class PERPAY
                 Try
                     iSize = Marshal.SizeOf(Me)
                     ' The copy is ANSI, one byte per character plus a terminating null.
-                    ' PtrToStructure then reads SizeOf bytes from it, so str must be at least a
-                    ' full record long.
+                    ' PtrToStructure then reads SizeOf bytes from it, so a shorter str is first
+                    ' padded with spaces to a full record.
                     Retptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     data = Marshal.PtrToStructure(Retptr, Me.GetType)
                     tmp = CType(data, QDBIStruct)
@@ -304,8 +304,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' The format is compared exactly here, with no trimming or upper-casing. So "qdbi" returns
-        ''' the HP size here while AsString and FromString treat it as QDBI.
+        ''' The format is trimmed and upper-cased here first. So "qdbi" returns the QDBI size here,
+        ''' just as AsString and FromString treat it as QDBI.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -55,8 +55,8 @@ Partial Public Class PERPAY
             End Function
             ''' <summary>
             ''' Returns a new structure and leaves Me unchanged, so the result has to be assigned.
-            ''' PtrToStructure reads a full record from the ANSI copy of str, so str should be at
-            ''' least one record long.
+            ''' PtrToStructure reads a full record from the ANSI copy of str, so a shorter str is
+            ''' first padded with spaces to one record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -161,8 +161,8 @@ Partial Public Class PERPAY
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Unlike AsString, this compares the format name exactly, so "qdbi" or " QDBI" reports the
-        ''' HP record size.
+        ''' Like AsString, this trims and upper-cases the format name first, so "qdbi" or " QDBI"
+        ''' reports the QDBI record size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim mySize As Integer

@@ -134,9 +134,10 @@ Partial Public Class PERPAY
         Try
           Dim size As Integer = Marshal.SizeOf(Me)
           ' Each character becomes one byte in the system ANSI code page, then PtrToStructure
-          ' reads SizeOf(Me) bytes from that buffer, 68 for this layout. The input must be at
-          ' least that long, and extra characters are ignored. A character with no ANSI mapping
-          ' is replaced, which changes the decoded value of its field.
+          ' reads SizeOf(Me) bytes from that buffer, 68 for this layout. A shorter input is
+          ' first padded with spaces to that length, and extra characters are ignored. A
+          ' character with no ANSI mapping is replaced, which changes the decoded value of its
+          ' field.
           Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
           Dim tmpRecord As HPStruct = CType(Marshal.PtrToStructure(pointer, Me.GetType), HPStruct)
           Marshal.FreeHGlobal(pointer)
@@ -224,8 +225,8 @@ Partial Public Class PERPAY
       Friend Function FromString(str As String) As QDBIStruct
         Try
           Dim size As Integer = Marshal.SizeOf(Me)
-          ' The same rule applies to the QDBI layout, which is 104 bytes: the input must hold at
-          ' least 104 characters, and anything after them is ignored.
+          ' The same rule applies to the QDBI layout, which is 104 bytes: a shorter input is
+          ' first padded with spaces to 104 characters, and anything after them is ignored.
           Dim pointer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
           Dim tmpRecord As QDBIStruct = CType(Marshal.PtrToStructure(pointer, Me.GetType), QDBIStruct)
           Marshal.FreeHGlobal(pointer)
@@ -308,8 +309,8 @@ Partial Public Class PERPAY
     ''' size of the nested structure counts, not its content.
     ''' </summary>
     Public Shared Function GetSize(DataFormatString As String) As Integer
-      ' Unlike STRS.FromString, this comparison is exact, so "qdbi" or " QDBI" returns the HP
-      ' size.
+      ' As in STRS.FromString, the name is trimmed and upper-cased, so "qdbi" or " QDBI"
+      ' returns the QDBI size.
       If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           Return Marshal.SizeOf(sQDBIInt)

@@ -63,8 +63,8 @@ Partial Public Class PERPAY
                Dim structSize As Integer = Marshal.SizeOf(Me)
 
                ' StringToHGlobalAnsi copies str as ANSI bytes plus a terminator, and
-               ' PtrToStructure then reads a full 48 bytes, so str must hold at least 48
-               ' characters.
+               ' PtrToStructure then reads a full 48 bytes, so a shorter str is first padded
+               ' with spaces to 48 characters.
                Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                ' A new struct is returned and this one is left as it was, so callers must use the
                ' result.
@@ -148,7 +148,8 @@ Partial Public Class PERPAY
             Try
                Dim structSize As Integer = Marshal.SizeOf(Me)
 
-               ' PtrToStructure reads 63 bytes here, so str must hold at least 63 characters.
+               ' PtrToStructure reads 63 bytes here, so a shorter str is first padded with
+               ' spaces to 63 characters.
                Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                Dim retStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()),
                                                 QDBIStruct)

@@ -42,8 +42,9 @@ Partial Public Class PERPAY
         ''' Callers can use it to slice records.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' This match is exact and case-sensitive, unlike AsString. Any other value, including
-            ' "qdbi", " QDBI" or an empty string, gets the HP layout size.
+            ' As in AsString, the name is trimmed and upper-cased before this match, so "qdbi"
+            ' or " QDBI" gets the QDBI size. Any other value, including an empty string, gets
+            ' the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
@@ -58,7 +59,8 @@ Partial Public Class PERPAY
                 End Try
             Else
                 Try
-                    ' The HP layout size, used for every format string other than an exact "QDBI".
+                    ' The HP layout size, used for every format string that is not "QDBI" once
+                    ' trimmed and upper-cased.
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
 
                 Catch ex As Exception

@@ -109,8 +109,8 @@ Partial Public Class PERPAY
 
                     ' The string is copied to unmanaged memory as ANSI bytes, one byte per
                     ' character. Then PtrToStructure reads the full record width from that memory,
-                    ' so str should hold at least a whole 142-character record. A character
-                    ' outside the current ANSI code page does not keep its original byte.
+                    ' so a shorter str is first padded with spaces to a whole 142-character record.
+                    ' A character outside the current ANSI code page does not keep its original byte.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' Me supplies only the type and size here. The record comes entirely from str,
                     ' and a new structure is returned rather than filling this one.

@@ -124,9 +124,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size. "qdbi", " QDBI" or Nothing give the
-        ''' MPE size, while AsString trims and ignores case, so the two can disagree for the same
-        ''' argument.
+        ''' The name is trimmed and upper-cased, as AsString does, so "qdbi" or " QDBI" also
+        ''' select the QDBI size. Nothing gives the MPE size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

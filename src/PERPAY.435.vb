@@ -83,9 +83,9 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
 
                     ' The string is copied as ANSI with a trailing null. PtrToStructure then reads
-                    ' the full HPStruct width from that buffer, so str must hold at least the
-                    ' whole 110-character record. Each character must fit one byte of the code
-                    ' page.
+                    ' the full HPStruct width from that buffer, so a shorter str is first padded
+                    ' with spaces to the whole 110-character record. Each character must fit one
+                    ' byte of the code page.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     Dim myPS As HPStruct = CType(Marshal.PtrToStructure(ptr, GetType(HPStruct)), HPStruct)
@@ -206,9 +206,9 @@ Partial Public Class PERPAY
 
                     Dim size As Integer = Marshal.SizeOf(Me)
 
-                    ' Same rule as the HP layout. str must hold at least the whole 144-character
-                    ' QDBI record, because PtrToStructure reads that many bytes from the copied
-                    ' buffer.
+                    ' Same rule as the HP layout. A shorter str is first padded with spaces to
+                    ' the whole 144-character QDBI record, because PtrToStructure reads that
+                    ' many bytes from the copied buffer.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     Dim myPS As QDBIStruct = CType(Marshal.PtrToStructure(ptr, GetType(QDBIStruct)), QDBIStruct)

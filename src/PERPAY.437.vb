@@ -112,9 +112,9 @@ Partial Public Class PERPAY
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Unlike AsString, this match is case-sensitive and untrimmed, so "qdbi" or " QDBI"
-        ''' returns the HP size. Any value other than exactly "QDBI", including Nothing, selects
-        ''' the HP layout.
+        ''' As in AsString, the name is trimmed and upper-cased before the match, so "qdbi" or
+        ''' " QDBI" returns the QDBI size. Any other value, including Nothing, selects the HP
+        ''' layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

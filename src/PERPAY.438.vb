@@ -184,9 +184,9 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character, which matches the
-                    ' one-byte-per-Char layout of this structure. str is expected to hold at least
-                    ' the full 122-character record, because PtrToStructure reads that many bytes
-                    ' from the buffer.
+                    ' one-byte-per-Char layout of this structure. A shorter str is first padded with
+                    ' spaces to the full 122-character record, because PtrToStructure reads that
+                    ' many bytes from the buffer.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim aStructure As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     ' The buffer is freed only after PtrToStructure has copied its bytes into the

@@ -57,8 +57,8 @@ Partial Public Class PERPAY
                 Try
                     Dim Size As Integer = Marshal.SizeOf(Me)
                     ' The string is copied as ANSI, one byte per character, and PtrToStructure
-                    ' then reads the whole record length from it, so the input must be at least as
-                    ' long as the record.
+                    ' then reads the whole record length from it, so a shorter input is first
+                    ' padded with spaces to the length of the record.
                     Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     Dim Temp As Object = Marshal.PtrToStructure(Ptr, Me.GetType)
                     Dim retval As HPStruct
@@ -205,8 +205,8 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Unlike AsString and FromString, this test neither trims nor uppercases, so "qdbi" or
-            ' " QDBI" returns the HP size while those methods would use the QDBI layout.
+            ' Like AsString and FromString, this test trims and uppercases first, so "qdbi" or
+            ' " QDBI" returns the QDBI size here as well.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

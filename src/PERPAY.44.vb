@@ -193,8 +193,8 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim result As Integer
-            ' The comparison is exact and case-sensitive. Any other value, including Nothing or
-            ' "qdbi", returns the HP layout size.
+            ' The name is trimmed and upper-cased before the comparison. Any other value,
+            ' including Nothing, returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     result = Marshal.SizeOf(sQDBIInt)

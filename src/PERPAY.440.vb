@@ -20,8 +20,8 @@ Partial Public Class PERPAY
 #Region " HP Fields Accessors "
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Only an exact QDBI match selects the QDBI layout; any other value, Nothing included,
-            ' gets the HP size.
+            ' Only a QDBI match, after Trim and UCase, selects the QDBI layout; any other value,
+            ' Nothing included, gets the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Gives the unmanaged size from the structure's layout, which can differ from

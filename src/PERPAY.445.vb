@@ -45,7 +45,8 @@ Partial Public Class PERPAY
                     Dim p As IntPtr = IntPtr.Zero
 
                     ' The string is converted with the system ANSI code page, and PtrToStructure
-                    ' then reads size bytes from it, so str must yield at least size bytes.
+                    ' then reads size bytes from it, so a shorter str is first padded with
+                    ' spaces to size characters.
                     p = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     o = Runtime.InteropServices.Marshal.PtrToStructure(p, Me.GetType())
                     Dim t As HPStruct = DirectCast(o, HPStruct)

@@ -32,8 +32,8 @@ Partial Public Class PERPAY
 					Try
 						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, iPointer, True)
 						System.Runtime.InteropServices.Marshal.Copy(iPointer, bArray, 0, objSize)
-						' The unmanaged block is freed only after its bytes are in bArray. An
-						' exception before this line skips the free.
+						' The unmanaged block is freed after its bytes are in bArray, and
+						' also when an exception is thrown before this line.
 					Finally
 						System.Runtime.InteropServices.Marshal.FreeHGlobal(iPointer)
 					End Try
@@ -179,8 +179,8 @@ Partial Public Class PERPAY
 		End Sub
 
 		''' <summary>
-		''' Only the exact text "QDBI" selects the QDBI size. Any other value, including lowercase,
-		''' returns the HP size.
+		''' The name is trimmed and upper-cased first, so lowercase "qdbi" also selects the QDBI
+		''' size. Any other value returns the HP size.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 

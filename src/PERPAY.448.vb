@@ -5,7 +5,8 @@ Partial Public Class PERPAY
 #Region " Shared "
 
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			' Anything other than exactly "QDBI", including Nothing, gets the master file size.
+			' Anything that is not "QDBI" once trimmed and upper-cased, including Nothing,
+			' gets the master file size.
 			If (Trim(UCase(DataFormatString)) = "QDBI") Then
 				Try
 					'Size QDBI

@@ -288,7 +288,7 @@ Partial Public Class PERPAY
                     ' The string is copied with the system ANSI code page into a null-terminated
                     ' unmanaged buffer, so field widths count bytes of that encoding, not .NET
                     ' characters. PtrToStructure below reads Marshal.SizeOf(HPStruct) bytes, which
-                    ' is 408, so str is expected to hold one full record.
+                    ' is 408, so a shorter str is first padded with spaces to one full record.
                     ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intLen)))
                     tmpStruct = Marshal.PtrToStructure(ptr, Me.GetType)
                     FromString = If(tmpStruct Is Nothing, New HPStruct, DirectCast(tmpStruct, HPStruct))

@@ -190,8 +190,8 @@ Partial Public Class PERPAY
                     Try
                         System.Runtime.InteropServices.Marshal.StructureToPtr(Me, pStr, True)
                         System.Runtime.InteropServices.Marshal.Copy(pStr, bytes, 0, qdbiSize)
-                        ' The buffer is freed only after Copy has taken the bytes. Freeing it earlier
-                        ' would leave Copy reading released memory.
+                        ' The buffer is freed after Copy has taken the bytes, or when marshalling
+                        ' throws. Freeing it earlier would leave Copy reading released memory.
                     Finally
                         System.Runtime.InteropServices.Marshal.FreeHGlobal(pStr)
                     End Try
@@ -216,8 +216,9 @@ Partial Public Class PERPAY
                     Dim str_size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one ANSI byte per character plus a terminating
                     ' zero. PtrToStructure then reads SizeOf(Me) bytes, 366 for this layout, so
-                    ' str should hold the full 366-character record. Characters 0 to 7 fill
-                    ' Txcit36EffDate, 8 to 15 fill Txcit36AuditDate, and so on in field order.
+                    ' a shorter str is first padded with spaces to the full 366-character
+                    ' record. Characters 0 to 7 fill Txcit36EffDate, 8 to 15 fill
+                    ' Txcit36AuditDate, and so on in field order.
                     Dim pStr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(str_size)))
                     Dim res As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(pStr, Me.GetType)
                     ' The result is a new structure and Me is left unchanged, so callers must use

@@ -77,7 +77,7 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' Builds a new record from text and leaves this instance unchanged. The string is
             ''' copied as one ANSI byte per character, and PtrToStructure reads structSize bytes
-            ''' from it, so str is expected to hold at least the full record width.
+            ''' from it, so a shorter str is first padded with spaces to the full record width.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -192,8 +192,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact value "QDBI" selects the QDBI layout. Any other value, including
-        ''' Nothing or an empty string, returns the HPStruct size.
+        ''' Only "QDBI", after trimming and upper-casing, selects the QDBI layout. Any other value,
+        ''' including Nothing or an empty string, returns the HPStruct size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim returnValue As Integer

@@ -42,8 +42,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Rebuilds the record layout from a string that AsString produced. The string
-            ''' should hold at least as many characters as the record has bytes, because
+            ''' Rebuilds the record layout from a string that AsString produced. A shorter string
+            ''' is first padded with spaces to as many characters as the record has bytes, because
             ''' PtrToStructure reads that many bytes from the start of the ANSI copy.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
@@ -157,8 +157,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Returns the byte length of the chosen layout. This comparison is exact and
-        ''' case-sensitive, unlike AsString, so "qdbi" or " QDBI" gets the HP size. Any value
+        ''' Returns the byte length of the chosen layout. This comparison trims and upper-cases
+        ''' first, like AsString, so "qdbi" or " QDBI" gets the QDBI size. Any value
         ''' other than "QDBI" gives the HP size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer

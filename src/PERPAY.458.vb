@@ -125,8 +125,8 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts the text through the system ANSI code page.
-                    ' PtrToStructure then reads a full record from that buffer, so str must be at
-                    ' least as long as the record.
+                    ' PtrToStructure then reads a full record from that buffer, so a shorter str
+                    ' is first padded with spaces to the record length.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure copies the fields into new managed arrays, which is why the
                     ' unmanaged buffer can be freed straight after.

@@ -84,9 +84,9 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Int32 = Marshal.SizeOf(Me)
-                    ' The text is converted to ANSI bytes in unmanaged memory. It should be at
-                    ' least a full record long, because PtrToStructure reads a full record's width
-                    ' from this buffer.
+                    ' The text is converted to ANSI bytes in unmanaged memory. Shorter text is
+                    ' first padded with spaces to a full record, because PtrToStructure reads a
+                    ' full record's width from this buffer.
                     Dim pBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' A new structure is returned and Me is left unchanged, so callers must use
                     ' the return value.
@@ -186,8 +186,9 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact, case-sensitive value "QDBI" selects the QDBI size. Any other value,
-        ''' including Nothing or an empty string, returns the HP size.
+        ''' The value is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the
+        ''' QDBI size. Any other value, including Nothing or an empty string, returns the HP
+        ''' size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -28,9 +28,8 @@ Partial Public Class PERPAY
         ''' layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike AsString and FromString, this test does not trim or upper-case its input.
-            ' Only the exact text "QDBI" selects the QDBI size; "qdbi" or " QDBI" returns the HP
-            ' size.
+            ' Like AsString and FromString, this test trims and upper-cases its input first. So
+            ' "qdbi" or " QDBI" selects the QDBI size; any other value returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
@@ -234,8 +233,8 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = CType(Marshal.SizeOf(Me), Integer)
                     ' The string is copied to unmanaged memory as ANSI text, one byte per
-                    ' character. PtrToStructure then reads the full record length from it, so str
-                    ' should be at least 58 characters long (80 for QDBI).
+                    ' character. PtrToStructure then reads the full record length from it, so a
+                    ' shorter str is first padded with spaces to 58 characters (80 for QDBI).
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim ret As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -320,8 +319,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = CType(Marshal.SizeOf(Me), Integer)
-                    ' As in HPStruct, str should be at least 80 characters long, because 80 bytes
-                    ' are read from the copy.
+                    ' As in HPStruct, a shorter str is padded with spaces to 80 characters, because
+                    ' 80 bytes are read from the copy.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim ret As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)

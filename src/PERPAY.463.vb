@@ -253,9 +253,9 @@ Partial Public Class PERPAY
         Public W2npMiscFlags As String
         Public W2npRfu50 As String
         ''' <summary>
-        ''' Returns the byte length of a stored record. Only the exact string "QDBI" selects the
-        ''' QDBI layout. Any other value, including Nothing or a different case, returns the HP
-        ''' size.
+        ''' Returns the byte length of a stored record. The name is trimmed and upper-cased
+        ''' first, so "QDBI" in any case selects the QDBI layout. Any other value, including
+        ''' Nothing, returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -315,8 +315,8 @@ Partial Public Class PERPAY
 
             End Function
             ''' <summary>
-            ''' Reads a full record from the start of str. The input is converted to the system ANSI
-            ''' code page first, so it must hold at least the whole layout.
+            ''' Reads a full record from the start of str. A shorter input is padded with spaces to
+            ''' the whole layout, then converted to the system ANSI code page.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As TXI_D_W2_NOPRT_AUTH.HPStruct
                 Try

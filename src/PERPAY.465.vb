@@ -71,9 +71,9 @@ Partial Public Structure TXI_D_W2_NOPRT_AUTH
 		Friend Function FromString(str As String) As QDBIStruct
 			Try
 				Dim structSize As Integer = Marshal.SizeOf(Me)
-				' PtrToStructure reads Marshal.SizeOf(Me) bytes from this buffer, so str must hold
-				' at least the full record width (148 for this layout). Any characters past that
-				' width are ignored.
+				' PtrToStructure reads Marshal.SizeOf(Me) bytes from this buffer, so a shorter
+				' str is first padded with spaces to the full record width (148 for this layout).
+				' Any characters past that width are ignored.
 				Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
 				Dim temp As QDBIStruct = CType(Marshal.PtrToStructure(buffer, Me.GetType), QDBIStruct)
 				Marshal.FreeHGlobal(buffer)
@@ -172,9 +172,9 @@ Partial Public Structure TXI_D_W2_Record
 
     #Region "Public Shared Methods"
 	Public Shared Function GetSize(DataFormatString As String) As Integer
-		' This test is exact and case-sensitive, unlike AsString and FromString, which trim and
-		' upper-case the format. " qdbi" therefore returns the MPE size here, and any value other
-		' than "QDBI" falls to the MPE branch.
+		' Like AsString and FromString, this test trims and upper-cases the format first.
+		' " qdbi" therefore returns the QDBI size here, and any other value falls to the
+		' MPE branch.
 		If Trim(UCase(DataFormatString)) = "QDBI" Then
 			Try
 				Return Marshal.SizeOf(sQDBIInt)

@@ -95,9 +95,9 @@ Partial Public Class PERPAY
                     Dim a As Integer = Marshal.SizeOf(Me)
 
                     ' The text is written out as one ANSI byte per character, and PtrToStructure
-                    ' then reads the full layout width. The input should therefore be at least as
-                    ' long as the record (1082 characters) and laid out field by field in declared
-                    ' order.
+                    ' then reads the full layout width. The input is laid out field by field in
+                    ' declared order, and a shorter one is first padded with spaces to the record
+                    ' length (1082 characters).
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(a)))
                     Dim [structure] As Object = Marshal.PtrToStructure(ptr, Me.[GetType]())
                     ' If nothing is produced, a default record is returned, and its arrays are
@@ -217,8 +217,9 @@ Partial Public Class PERPAY
                 Try
                     Dim a As Integer = Marshal.SizeOf(Me)
 
-                    ' As in the other layout, the input should be at least 1064 characters in
-                    ' declared field order, because PtrToStructure reads the whole layout.
+                    ' As in the other layout, the input is in declared field order, and a shorter
+                    ' one is first padded with spaces to 1064 characters, because PtrToStructure
+                    ' reads the whole layout.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(a)))
                     Dim [structure] As Object = Marshal.PtrToStructure(ptr, Me.[GetType]())
                     Dim stuff As QDBIStruct = If([structure] Is Nothing, New QDBIStruct(), CType([structure], QDBIStruct))

@@ -59,9 +59,10 @@ Partial Public Class PERPAY
 
                     'Next, get bytes into the structure and back into the string.
                     Dim hglobal As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    ' PtrToStructure reads a whole record's worth of bytes from the buffer, so the
-                    ' string must hold at least the record's length in characters. The result is
-                    ' built from the string alone, and of Me only its type is used.
+                    ' PtrToStructure reads a whole record's worth of bytes from the buffer, so a
+                    ' shorter string is first padded with spaces to the record's length in
+                    ' characters. The result is built from the string alone, and of Me only its
+                    ' type is used.
                     Dim retHist As HPStruct = CType(Marshal.PtrToStructure(hglobal, Me.GetType), HPStruct)
                     ' The marshaler has already copied the bytes into the new structure's arrays,
                     ' so the unmanaged buffer can be freed before the structure is returned.
@@ -203,8 +204,8 @@ Partial Public Class PERPAY
                     'Next, get bytes into the structure and back into the string.
                     Dim hglobal As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads the full record size, 79 bytes by the offset notes, so
-                    ' the string must supply at least 79 characters. Only the type of Me is used,
-                    ' not its field values.
+                    ' a shorter string is first padded with spaces to 79 characters. Only the
+                    ' type of Me is used, not its field values.
                     Dim retHist As QDBIStruct = CType(Marshal.PtrToStructure(hglobal, Me.GetType), QDBIStruct)
                     ' The returned structure holds its own copies of the field arrays, so freeing
                     ' the buffer here leaves it intact.
@@ -313,8 +314,8 @@ Partial Public Class PERPAY
         ''' <param name="DataFormatString">"QDBI" for the index layout; anything else for the file layout.</param>
         ''' <returns>Size of the structure in bytes.</returns>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Only the string "QDBI" selects the index layout. Nothing or any other value returns
-            ' the size of the HP layout.
+            ' The string is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the
+            ' index layout. Nothing or any other value returns the size of the HP layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

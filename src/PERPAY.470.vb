@@ -91,8 +91,8 @@ Partial Public Class PERPAY
                     ' one-byte-per-character record that AsString produces.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nsize)))
 
-                    ' PtrToStructure reads the full layout size from ptr, so str needs at least
-                    ' the record length in characters to fill every field.
+                    ' PtrToStructure reads the full layout size from ptr, so a shorter str was first
+                    ' padded with spaces to the record length to fill every field.
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     ' If nothing comes back, an empty structure is returned in place of a failure.
                     Dim dwn As HPStruct = If(obj Is Nothing, New HPStruct(), CType(obj, HPStruct))
@@ -207,8 +207,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Reads from the unmanaged copy of str and leaves this instance unchanged; str must
-            ''' cover the whole record length.
+            ''' Reads from the unmanaged copy of str and leaves this instance unchanged; a shorter
+            ''' str is first padded with spaces to the whole record length.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

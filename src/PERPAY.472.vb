@@ -73,8 +73,8 @@ Partial Public Class PERPAY
                     Dim size As Integer = Marshal.SizeOf(Me)
                     Dim pStrData As IntPtr
                     ' This is an ANSI copy with a terminating zero. PtrToStructure then reads
-                    ' SizeOf(Me) bytes from it, so str is expected to hold at least one full
-                    ' record of characters.
+                    ' SizeOf(Me) bytes from it, so a shorter str is first padded with spaces to
+                    ' one full record of characters.
                     pStrData = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' PtrToStructure copies the bytes into new Char arrays, so the record returned
@@ -226,8 +226,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' This test is exact and case-sensitive, unlike AsString and FromString. "qdbi" or " QDBI"
-        ''' gives the HP size here but the QDBI layout there.
+        ''' This test trims and upper-cases first, like AsString and FromString, so "qdbi" or
+        ''' " QDBI" gives the QDBI size here as well as the QDBI layout there.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

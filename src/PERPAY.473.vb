@@ -186,9 +186,9 @@ Partial Public Class PERPAY
 		End Sub
 
 		''' <summary>
-		''' The format text is compared exactly here, without trimming or case folding as AsString
-		''' and FromString do. Only "QDBI" gives the QDBI width of 8+8+8+30+4+4 = 62 one-byte
-		''' characters. Any other value gives the HP width of 4+4+4+30+2+2 = 46.
+		''' The format text is trimmed and upper-cased here, as AsString and FromString do, so
+		''' "QDBI" or "qdbi" gives the QDBI width of 8+8+8+30+4+4 = 62 one-byte characters. Any
+		''' other value gives the HP width of 4+4+4+30+2+2 = 46.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -349,8 +349,8 @@ Partial Public Class PERPAY
 
 			''' <summary>
 			''' The string is copied to unmanaged memory as ANSI, one byte per character, and
-			''' PtrToStructure reads a whole layout from it. The input is therefore expected to hold
-			''' at least GetSize characters for the chosen format.
+			''' PtrToStructure reads a whole layout from it. A shorter input is therefore first padded
+			''' with spaces to GetSize characters for the chosen format.
 			''' </summary>
 			Friend Function FromString(str As String) As TXLALNC.HPStruct
 				Try

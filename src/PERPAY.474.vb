@@ -75,9 +75,9 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Unlike AsString and FromString, this check does not trim or upper-case the
-            ' format name. Only the exact text "QDBI" gives the QDBI size (62); any other
-            ' text, including "qdbi", gives the MPE size (46).
+            ' As in AsString and FromString, this check trims and upper-cases the format
+            ' name. So "QDBI" or "qdbi" gives the QDBI size (62); any other text gives
+            ' the MPE size (46).
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
@@ -504,8 +504,8 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' As in TXLASTAT, only the exact, case-sensitive text "QDBI" selects the QDBI
-            ' size. Everything else returns the MPE size.
+            ' As in TXLASTAT, the text is trimmed and upper-cased, so "qdbi" also selects
+            ' the QDBI size. Everything else returns the MPE size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -192,7 +192,7 @@ Partial Public Class PERPAY
                     Size = Runtime.interopservices.marshal.SizeOf(Me)
 
                     ' PtrToStructure reads SizeOf(Me) bytes from this ANSI copy, which is 46 bytes
-                    ' for this layout, so str must hold at least a full record.
+                    ' for this layout, so a shorter str is first padded with spaces to a full record.
                     RecordPntr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     RtnRec = CType(Runtime.InteropServices.Marshal.PtrToStructure(RecordPntr, Me.GetType), TXLASTRS.HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(RecordPntr)
@@ -281,7 +281,8 @@ Partial Public Class PERPAY
                 Try
                     Size = Runtime.interopservices.marshal.SizeOf(Me)
 
-                    ' PtrToStructure reads 62 bytes here, so str must hold a full QDBI record.
+                    ' PtrToStructure reads 62 bytes here, so a shorter str is first padded with
+                    ' spaces to a full QDBI record.
                     RecordPntr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     RtnRec = CType(Runtime.InteropServices.Marshal.PtrToStructure(RecordPntr, Me.GetType), TXLASTRS.QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(RecordPntr)
@@ -365,8 +366,8 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim RtnSize As Integer
 
-            ' Unlike AsString and FromString, this compares without Trim or UCase. Only the exact
-            ' text "QDBI" returns the QDBI size, and any other spelling returns the HP size.
+            ' Like AsString and FromString, this compares after Trim and UCase. So "QDBI",
+            ' "qdbi" or " QDBI" returns the QDBI size, and any other value returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     RtnSize = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -181,7 +181,8 @@ Partial Public Class PERPAY
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes the string as ANSI bytes followed by a
                     ' terminating zero, and PtrToStructure then reads SizeOf bytes from that
-                    ' buffer. str therefore needs at least 46 characters.
+                    ' buffer. A shorter str is therefore first padded with spaces to 46
+                    ' characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     Dim sHP As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -265,7 +266,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
-                    ' str needs at least 62 characters for this layout.
+                    ' A shorter str is first padded with spaces to the 62 characters of
+                    ' this layout.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     Dim sQDBI As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -349,8 +351,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Matches "QDBI" exactly, without the trimming and upper-casing that AsString applies, so
-        ''' "qdbi" here reports the compact size.
+        ''' Matches "QDBI" after the same trimming and upper-casing that AsString applies, so
+        ''' "qdbi" here reports the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Select Case Trim(UCase(DataFormatString))

@@ -18,8 +18,8 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character in the system ANSI code
                     ' page and adds a terminating zero byte.
                     Dim tIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tSize)))
-                    ' PtrToStructure reads SizeOf(Me) bytes starting at the copied string, so the
-                    ' string must hold at least one full record.
+                    ' PtrToStructure reads SizeOf(Me) bytes starting at the copied string, so a
+                    ' shorter string was padded with spaces to one full record above.
                     Dim tStruct As TXLOC36.HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(tIntPtr, Me.GetType), TXLOC36.HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(tIntPtr)
 
@@ -162,8 +162,8 @@ Partial Public Class PERPAY
                     ' The string is converted to ANSI bytes. Characters outside the system code
                     ' page do not survive the round trip.
                     Dim tIntPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tSize)))
-                    ' At least SizeOf(Me) characters of input are needed, because that many bytes
-                    ' are read from the copied string.
+                    ' A shorter input was padded with spaces to SizeOf(Me) characters, because
+                    ' that many bytes are read from the copied string.
                     Dim tStruct As TXLOC36.QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(tIntPtr, Me.GetType), TXLOC36.QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(tIntPtr)
 
@@ -255,9 +255,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Unlike AsString and FromString, this compares the text without trimming or upper-casing
-        ''' it. Only the exact text "QDBI" returns the QDBI size; "qdbi", " QDBI" or any other value
-        ''' returns the HP size.
+        ''' Like AsString and FromString, this trims and upper-cases the text before comparing it.
+        ''' "QDBI", "qdbi" or " QDBI" returns the QDBI size; any other value returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Select Case Trim(UCase(DataFormatString))

@@ -94,9 +94,9 @@ Partial Public Class PERPAY
                 Try
                     Dim strlen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes str as ANSI bytes plus a terminating zero, and
-                    ' PtrToStructure then reads SizeOf(Me) bytes. The input must therefore hold at
-                    ' least the full record length, 64 characters for this layout, for every field
-                    ' to come from its own text.
+                    ' PtrToStructure then reads SizeOf(Me) bytes. A shorter input is therefore
+                    ' first padded with spaces to the full record length, 64 characters for this
+                    ' layout.
                     Dim mPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strlen)))
                     ' Me only supplies the type here. The result is a new struct that the caller
                     ' must assign back, as the public FromString does.

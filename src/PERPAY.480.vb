@@ -74,8 +74,8 @@ Partial Public Class PERPAY
                 Try
                     Dim bytes As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes. PtrToStructure then reads
-                    ' Marshal.SizeOf bytes from the start of that block, so the string is
-                    ' expected to hold at least the full record width.
+                    ' Marshal.SizeOf bytes from the start of that block, so a shorter string
+                    ' is first padded with spaces to the full record width.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bytes)))
                     ' Me is used only for its type. The result is a new value, and the fields
                     ' of Me are left unchanged.
@@ -282,8 +282,9 @@ Partial Public Class PERPAY
 
 #Region "TXOHSERS GetSize"
         ''' <summary>
-        ''' Only the exact value "QDBI" selects the QDBI width. Any other value, including
-        ''' Nothing or an empty string, returns the HP width.
+        ''' The value is trimmed and upper-cased first, so "qdbi" also selects the QDBI
+        ''' width. Any other value, including Nothing or an empty string, returns the HP
+        ''' width.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

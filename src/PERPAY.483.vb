@@ -210,7 +210,7 @@ Partial Public Class PERPAY
           Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
           ' StringToHGlobalAnsi copies the string through the system ANSI code page and adds a
           ' terminating null. PtrToStructure then reads a full record's bytes from that buffer, so
-          ' str must hold at least one whole record of 190 characters.
+          ' a shorter str is first padded with spaces to one whole record of 190 characters.
           Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
           ' PtrToStructure copies the bytes into new managed arrays, so the unmanaged buffer can
           ' be freed immediately afterwards.

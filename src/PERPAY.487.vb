@@ -209,8 +209,8 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, byteArray, 0, size)
-                        ' The buffer is freed only after Marshal.Copy has read all of it into the
-                        ' managed array.
+                        ' The Finally frees the buffer after Marshal.Copy has read all of it into
+                        ' the managed array, and also when marshalling throws.
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
@@ -233,9 +233,9 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Rebuilds a record from its flat text form. str should be at least the record width
-            ''' in characters, each one mapping to a single ANSI byte, or the fields will not line
-            ''' up.
+            ''' Rebuilds a record from its flat text form. A shorter str is padded with spaces to
+            ''' the record width. Each character must map to a single ANSI byte, or the fields will
+            ''' not line up.
             ''' </summary>
             Friend Function FromString( _
                     ByVal str As String _

@@ -123,7 +123,7 @@ Partial Public Class PERPAY
 
                     Dim SizeOfQDBIInt As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads Marshal.SizeOf(Me) bytes (252) from this ANSI copy, so
-                    ' str is expected to carry a full record's worth of characters.
+                    ' a shorter str is first padded with spaces to a full record's length.
                     Dim QDBIIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(SizeOfQDBIInt)))
 
                     ' The result is a new value and Me is not changed, so callers must assign it,
@@ -335,9 +335,9 @@ Partial Public Class PERPAY
         ''' <remarks>This size is expecially useful for working with lists and for efficient data transfer.</remarks>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' This is an exact, case-sensitive match with no trimming, unlike AsString and
-            ' FromString, which trim and upper-case first. "qdbi" or " QDBI" gets the HP size
-            ' here, as does any other value, including Nothing.
+            ' The name is trimmed and upper-cased first, as in AsString and FromString, so
+            ' "qdbi" or " QDBI" gets the QDBI size here. Any other value, including Nothing,
+            ' gets the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
 
                 Try

@@ -75,7 +75,7 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' Builds a new structure from the first Marshal.SizeOf bytes of the ANSI form of str.
             ''' Characters beyond that length are ignored, and the instance it is called on is not
-            ''' changed. str is expected to hold at least one full record.
+            ''' changed. A shorter str is first padded with spaces to one full record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -281,9 +281,9 @@ Partial Public Class PERPAY
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Returns the marshaled record length for the format. Only the exact text "QDBI" selects
-        ''' the QDBI size; it is not trimmed or case-folded here, and every other value gives the HP
-        ''' size.
+        ''' Returns the marshaled record length for the format. The text is trimmed and case-folded
+        ''' here, so "qdbi" or " QDBI" also selects the QDBI size, and every other value gives the
+        ''' HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -123,8 +123,8 @@ Partial Public Class PERPAY
                     Dim SIZE As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminator.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(SIZE)))
-                    ' PtrToStructure reads the full structure width from the buffer, so str should
-                    ' be at least that many characters long.
+                    ' PtrToStructure reads the full structure width from the buffer, so a shorter
+                    ' str was first padded with spaces to that many characters.
                     Dim x = DirectCast(Marshal.PtrToStructure(ptr, [GetType]()), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return x
@@ -224,8 +224,8 @@ Partial Public Class PERPAY
         '// The following Shared functions deal with the general activities of the files
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' This is an exact, case-sensitive match. Any other value, including "qdbi" or "
-            ' QDBI", returns the HP size, while AsString trims and upper-cases before choosing.
+            ' The name is trimmed and upper-cased before the match, as AsString does, so
+            ' "qdbi" or " QDBI" returns the QDBI size. Any other value returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -91,8 +91,8 @@ Partial Public Class PERPAY
                     Dim factory As Integer = Marshal.SizeOf(Me)
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(factory)))
                     ' PtrToStructure reads Marshal.SizeOf bytes from the start of the ANSI copy,
-                    ' so str must hold at least a full record: 84 characters for this layout.
-                    ' Characters past that are ignored.
+                    ' so a shorter str was padded with spaces to a full record: 84 characters
+                    ' for this layout. Characters past that are ignored.
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim hpint As HPStruct = CType(obj, HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -211,8 +211,8 @@ Partial Public Class PERPAY
                 Try
                     Dim factory As Integer = Marshal.SizeOf(Me)
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(factory)))
-                    ' The QDBI record is 8+8+8+30+5 plus ten rates of 6, so str must hold at least
-                    ' 119 characters. Characters past that are ignored.
+                    ' The QDBI record is 8+8+8+30+5 plus ten rates of 6, so a shorter str was
+                    ' padded with spaces to 119 characters. Characters past that are ignored.
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim hpint As QDBIStruct = CType(obj, QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -354,8 +354,8 @@ Partial Public Class PERPAY
         Public IsDirty As Boolean
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike TXSIT03.FromString, this test is exact. "qdbi" or " QDBI" returns the HP
-            ' size.
+            ' As in TXSIT03.FromString, the name is trimmed and upper-cased first. "qdbi" or
+            ' " QDBI" returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -33,7 +33,8 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, arr, 0, arrSize)
-                        ' Freed only after Marshal.Copy has taken the bytes.
+                        ' Freed in the Finally after Marshal.Copy has taken the bytes, and also when
+                        ' marshalling throws.
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
@@ -57,8 +58,8 @@ Partial Public Class PERPAY
                 Dim ret As TXSIT05.QDBIStruct
                 Try
                     Dim arrSize As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads this struct's full marshalled size from the buffer, so
-                    ' str is expected to hold a complete record.
+                    ' PtrToStructure reads this struct's full marshalled size from the buffer, so a
+                    ' shorter str is first padded with spaces to a complete record.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arrSize)))
                     Dim data As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     ret = If(data Is Nothing, New TXSIT05.QDBIStruct, CType(data, TXSIT05.QDBIStruct))
@@ -155,9 +156,8 @@ Partial Public Class PERPAY
 
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
                 Dim ret As Integer
-                ' The format is compared exactly as given, while AsString and FromString trim and
-                ' uppercase it. So "qdbi" or " QDBI" here returns the HP size of 50 rather than
-                ' 70.
+                ' The format is trimmed and upper-cased here, as AsString and FromString do. So
+                ' "qdbi" or " QDBI" here returns the QDBI size of 70 rather than the HP size of 50.
                 If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         ret = Marshal.SizeOf(sQDBIInt)
@@ -368,8 +368,8 @@ Partial Public Class PERPAY
                     Try
                         Dim arrSize As Integer = Marshal.SizeOf(Me)
                         ' StringToHGlobalAnsi writes one byte per character plus a terminating
-                        ' zero. PtrToStructure then reads SizeOf bytes, so str is expected to hold
-                        ' a full 50-character record.
+                        ' zero. PtrToStructure then reads SizeOf bytes, so a shorter str is first
+                        ' padded with spaces to a full 50-character record.
                         Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arrSize)))
                         Dim data As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                         ret = If(data Is Nothing, New TXSIT14.HPStruct, CType(data, TXSIT14.HPStruct))
@@ -487,8 +487,8 @@ Partial Public Class PERPAY
                     Dim ret As TXSIT14.QDBIStruct
                     Try
                         Dim arrSize As Integer = Marshal.SizeOf(Me)
-                        ' The input is expected to hold a full 70-character QDBI record, since
-                        ' PtrToStructure reads that many bytes from the buffer.
+                        ' A shorter input is first padded with spaces to a full 70-character QDBI
+                        ' record, since PtrToStructure reads that many bytes from the buffer.
                         Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arrSize)))
                         Dim data As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                         ret = If(data Is Nothing, New TXSIT14.QDBIStruct, CType(data, TXSIT14.QDBIStruct))

@@ -85,9 +85,8 @@ Partial Public Class PERPAY
 
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The format is compared exactly as passed, unlike AsString and FromString, which trim
-            ' and upper-case it first. Only "QDBI" itself gives 102; any other value, including
-            ' "qdbi", gives the HP size of 66.
+            ' The format is trimmed and upper-cased first, as in AsString and FromString. So "QDBI"
+            ' or "qdbi" gives 102; any other value gives the HP size of 66.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)
@@ -288,7 +287,8 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character in the system ANSI code
                     ' page, plus a terminating null. This matches the one-byte-per-character Chr
                     ' conversion used when writing. PtrToStructure then reads Marshal.SizeOf(Me)
-                    ' bytes, so str must be at least that long: 66 characters for this layout.
+                    ' bytes, so a shorter str is first padded with spaces to that length: 66
+                    ' characters for this layout.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     Dim hpClass As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     ' PtrToStructure has already copied the bytes into managed arrays, so the

@@ -15,8 +15,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim t As QDBIStruct, structSize As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' The string must give at least the marshalled size of QDBIStruct in ANSI
-                    ' bytes, because the layout is read straight from this unmanaged copy.
+                    ' A shorter string is first padded with spaces to the marshalled size of
+                    ' QDBIStruct, because the layout is read straight from this unmanaged copy.
                     Dim pMem As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(System.Runtime.InteropServices.Marshal.SizeOf(Me))))
                     t = System.Runtime.InteropServices.Marshal.PtrToStructure(pMem, Me.GetType())
                     ' PtrToStructure has already copied the fields into t, so the unmanaged copy
@@ -104,8 +104,8 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
             Const formatQDBI As String = "QDBI"
-            ' The match is exact and case-sensitive; any other format string gets the HP layout
-            ' size.
+            ' The name is trimmed and upper-cased before the match; any other format string gets
+            ' the HP layout size.
             If Trim(UCase(DataFormatString)) = formatQDBI Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

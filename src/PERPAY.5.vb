@@ -188,9 +188,10 @@ Partial Public Class PERPAY
                     Dim size As Integer
                     size = Marshal.SizeOf(Me)
                     ' PtrToStructure always reads Marshal.SizeOf(Me) bytes, 1024 for this layout,
-                    ' so str must be at least a full record. StringToHGlobalAnsi allocates one
-                    ' byte per character plus a trailing zero under a single-byte code page, so a
-                    ' 1024-character record gives 1025 bytes and the terminator is never read.
+                    ' so a shorter str is first padded with spaces to a full record.
+                    ' StringToHGlobalAnsi allocates one byte per character plus a trailing zero under
+                    ' a single-byte code page, so a 1024-character record gives 1025 bytes and the
+                    ' terminator is never read.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim QDBI As New QDBIStruct
                     QDBI = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
@@ -410,8 +411,8 @@ End Class 'PERPAY
                 ReDim RfuAmt(3)
             End Sub
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-                ' Only this exact string selects the QDBI size. Any other value, including
-                ' Nothing, returns the HP layout size.
+                ' Only this string, after trimming and upper-casing, selects the QDBI size. Any
+                ' other value, including Nothing, returns the HP layout size.
                 If Trim(UCase(DataFormatString)) = "QDBI" Then
                     Try
                         ' Marshal.SizeOf gives the unmanaged size of the layout, not the managed

@@ -248,9 +248,9 @@ Partial Public Class PERPAY
                 Try
                     Dim intsize As Integer = Marshal.SizeOf(Me)
                     ' The structure is read straight from this Ansi copy, and it reads as many
-                    ' bytes as the structure is long, so str must hold at least a full HP record
-                    ' of 146 characters. Each character passes through the system Ansi code page
-                    ' on the way.
+                    ' bytes as the structure is long, so a shorter str is first padded with
+                    ' spaces to a full HP record of 146 characters. Each character passes
+                    ' through the system Ansi code page on the way.
                     Dim temp2Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intsize)))
                     Dim s As HPStruct = CType(Marshal.PtrToStructure(temp2Ptr, Me.GetType), HPStruct)
                     ' This free must follow PtrToStructure, which has by then copied the bytes

@@ -125,8 +125,8 @@ Partial Public Class PERPAY
                     Dim int As Integer = Marshal.SizeOf(Me)
                     Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(int)
-                    ' The buffer must be freed only after Marshal.Copy has read it, since arr then
-                    ' holds the only copy of the record bytes.
+                    ' The buffer is freed after Marshal.Copy has read it, or when marshalling throws;
+                    ' arr then holds the only copy of the record bytes.
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, arr, 0, int)
@@ -148,8 +148,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Rebuilds a record from a string laid out the way AsString produces it. The string is
-            ''' expected to hold at least the layout width, 238 characters, with fields in
-            ''' declaration order.
+            ''' expected to hold its fields in declaration order; a shorter one is first padded with
+            ''' spaces to the layout width, 238 characters.
             ''' </summary>
             Friend Function FromString([str] As String) As HPStruct
 
@@ -337,8 +337,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Expects at least 406 characters in QDBIStruct order. A 238-character HPStruct string
-            ''' does not fit this layout.
+            ''' Expects QDBIStruct order; a shorter str is padded with spaces to 406 characters.
+            ''' A 238-character HPStruct string does not fit this layout.
             ''' </summary>
             Friend Function FromString([str] As String) As QDBIStruct
 

@@ -42,9 +42,9 @@ Partial Public Class PERPAY
                 ''THIS ROUTINE ACCEPTS A STRING AND RETURNS A STRUCTURE FILLED WITH THE DATA
                 Try
                     Dim nSize As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the full structure size from this buffer, so str should
-                    ' hold at least that many characters. StringToHGlobalAnsi writes only the
-                    ' string's own characters and a terminator.
+                    ' PtrToStructure reads the full structure size from this buffer, so a shorter
+                    ' str is first padded with spaces to that many characters. StringToHGlobalAnsi
+                    ' writes only the string's own characters and a terminator.
                     Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     Dim tmpobj As Object
                     tmpobj = System.Runtime.InteropServices.Marshal.PtrToStructure(strPtr, Me.GetType())
@@ -280,8 +280,9 @@ Partial Public Class PERPAY
                 ''THIS ROUTINE ACCEPTS A STRING AND RETURNS A STRUCTURE FILLED WITH THE DATA
                 Try
                     Dim nSize As Integer = Marshal.SizeOf(Me)
-                    ' Same rule as the HP layout: str should be at least as long as the QDBI
-                    ' record, because the whole structure size is read from the ANSI copy.
+                    ' Same rule as the HP layout: a shorter str is first padded with spaces
+                    ' to the QDBI record length, because the whole structure size is read
+                    ' from the ANSI copy.
                     Dim strPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     Dim tmpobj As Object
                     ' Me.GetType() is QDBIStruct, so the returned value is a new copy. The
@@ -381,8 +382,8 @@ Partial Public Class PERPAY
             Txsit41TaxPct = New Double(29) {}
         End Sub
         ''' <summary>
-        ''' Only the exact value "QDBI" selects the QDBI layout. Any other value, including an empty
-        ''' string or Nothing, returns the HP size.
+        ''' The value is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the QDBI
+        ''' layout. Any other value, including an empty string or Nothing, returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
             Dim Value As Integer

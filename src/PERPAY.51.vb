@@ -152,9 +152,9 @@ Partial Public Class PERPAY
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim RetVar As QDBIStruct
-                ' PtrToStructure reads a full 260-byte record from the ANSI copy of str, so str
-                ' needs at least that many characters. Characters outside the ANSI code page
-                ' change during that conversion.
+                ' PtrToStructure reads a full 260-byte record from the ANSI copy of str, so a
+                ' shorter str is first padded with spaces to that many characters. Characters
+                ' outside the ANSI code page change during that conversion.
                 Try
                     'Get the size of this structure
                     Dim size As Integer = Marshal.SizeOf(Me)
@@ -286,8 +286,8 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim RetVar As Integer
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, Nothing
-            ' included, returns the HP size.
+            ' Only a name that reads "QDBI" once trimmed and upper-cased selects the QDBI
+            ' layout. Any other value, Nothing included, returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     RetVar = Marshal.SizeOf([sQDBIInt])

@@ -66,8 +66,8 @@ Partial Public Class PERPAY
                     Dim size = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character in the system ANSI
                     ' code page plus a terminating zero, so the string is read back as the raw
-                    ' layout. It should hold one character per layout byte, as AsString
-                    ' produces.
+                    ' layout. A shorter string is first padded with spaces to one character
+                    ' per layout byte, the length AsString produces.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' Me only supplies the type. The current instance is left unchanged and a

@@ -35,7 +35,7 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' Returns a new structure and leaves Me unchanged, so callers must assign the result.
             ''' str is copied to unmanaged memory as ANSI text and SizeOf bytes are read back from
-            ''' it, so str should be at least that many characters long.
+            ''' it, so a shorter str is first padded with spaces to that many characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

@@ -32,9 +32,9 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' str must be at least Marshal.SizeOf(Me) characters, since PtrToStructure reads
-            ''' that many bytes from the ANSI copy. The decoded value is returned, and Me is not
-            ''' changed.
+            ''' A shorter str is first padded with spaces to Marshal.SizeOf(Me) characters, since
+            ''' PtrToStructure reads that many bytes from the ANSI copy. The decoded value is
+            ''' returned, and Me is not changed.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -134,8 +134,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Unlike AsString and FromString, the name is not trimmed or upper-cased here, so
-        ''' "qdbi" or " QDBI" gets the HP size. Sizes are QDBI 8+8+8+30+6+6+6 = 72 and HP
+        ''' As in AsString and FromString, the name is trimmed and upper-cased here, so
+        ''' "qdbi" or " QDBI" gets the QDBI size. Sizes are QDBI 8+8+8+30+6+6+6 = 72 and HP
         ''' 4+4+4+30+4+4+4 = 54.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
@@ -331,8 +331,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' str must be at least 54 characters, since PtrToStructure reads that many bytes
-            ''' from an ANSI copy of only str.Length + 1 bytes. The result is returned, not
+            ''' A shorter str is first padded with spaces to 54 characters, since PtrToStructure
+            ''' reads that many bytes from the ANSI copy. The result is returned, not
             ''' stored in Me, so callers assign it back to sHPInt.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
@@ -442,7 +442,7 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' str must be at least 72 characters, for the same reason as in
+            ''' A shorter str is first padded with spaces to 72 characters, for the same reason as in
             ''' HPStruct.FromString. Callers assign the returned value back to sQDBIInt.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct

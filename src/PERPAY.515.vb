@@ -83,9 +83,9 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' The format is compared exactly as given here, while AsString and FromString trim and
-            ' upper-case it first. " qdbi" therefore gets the HP size from GetSize but is written
-            ' in the QDBI layout by AsString.
+            ' The format is trimmed and upper-cased here, as AsString and FromString do. " qdbi"
+            ' therefore gets the QDBI size from GetSize and is written in the QDBI layout by
+            ' AsString.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
@@ -292,8 +292,8 @@ Partial Public Class PERPAY
                     ' way out.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     ' PtrToStructure always reads the full marshaled size of the record. The
-                    ' string must therefore hold at least that many characters. A shorter string
-                    ' leaves the tail of the read outside the text it came from.
+                    ' string is therefore first padded with spaces to that many characters, so a
+                    ' shorter string gives blanks in the tail of the record.
                     Dim rec As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     Return rec

@@ -47,9 +47,9 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Me is left unchanged, and a new record parsed from str is returned. str should hold
-            ''' at least one full record, because PtrToStructure reads the whole record size from
-            ''' the buffer.
+            ''' Me is left unchanged, and a new record parsed from str is returned. A shorter str is
+            ''' first padded with spaces to one full record, because PtrToStructure reads the whole
+            ''' record size from the buffer.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
                 Try
@@ -134,7 +134,7 @@ Partial Public Class PERPAY
         Private Shared sQDBIInt As New QDBIStruct
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' The match is exact and case-sensitive. Any other value, including Nothing or an
+            ' The match is made after Trim and UCase. Any other value, including Nothing or an
             ' empty string, returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

@@ -437,9 +437,9 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Me is used only for its type, and the result is a new HPStruct. str should hold at
-            ''' least SizeOf(Me) characters, because PtrToStructure reads that many bytes from the
-            ''' buffer.
+            ''' Me is used only for its type, and the result is a new HPStruct. A shorter str is first
+            ''' padded with spaces to SizeOf(Me) characters, because PtrToStructure reads that many
+            ''' bytes from the buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -86,8 +86,8 @@ Partial Public Class PERPAY
                 Try
                     struct_size = SizeOf(Me)                            'get size of structure in bytes
                     ' StringToHGlobalAnsi turns each character into one ANSI byte. PtrToStructure
-                    ' then reads the full structure size from that copy, so the string passed in
-                    ' is expected to be at least one record long.
+                    ' then reads the full structure size from that copy, so a shorter string
+                    ' passed in is first padded with spaces to one record.
                     struct_ptr = StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(struct_size)))               'get a pointer to the string
                     ct = PtrToStructure(struct_ptr, Me.GetType)         'copy pointer contents to correct structure type
                     ' If PtrToStructure returns Nothing, an empty HPStruct is returned whose

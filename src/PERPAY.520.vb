@@ -193,7 +193,7 @@ Partial Public Class PERPAY
                     ' their value.
                     Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize))) 'copy to hglobal
                     ' PtrToStructure reads a full record of SizeOf(Me) bytes from the buffer, so
-                    ' str should carry at least 566 characters.
+                    ' a shorter str is first padded with spaces to 566 characters.
                     Obj = Marshal.PtrToStructure(pStr, Me.GetType) 'marshall pointer to object
                     FromString = CType(Obj, QDBIStruct) 'cast object back to structure
                     ' The returned structure already holds its own managed Char arrays, so the
@@ -295,8 +295,9 @@ Partial Public Class PERPAY
         ''' Returns the marshalled record length for the requested data format.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The comparison is exact and case-sensitive. Any other value, including Nothing or an
-            ' empty string, falls through to the HPStruct size.
+            ' The name is trimmed and upper-cased before the comparison, so "qdbi" also selects
+            ' QDBI. Any other value, including Nothing or an empty string, falls through to the
+            ' HPStruct size.
             If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -119,8 +119,8 @@ Partial Public Class PERPAY
                     Dim buflen = Marshal.SizeOf(Me)
                     ' str is read from its first character and converted through the system
                     ' ANSI code page. PtrToStructure then reads one full block from the start
-                    ' of the buffer, so str must begin at this record's lead and be at least
-                    ' 108 characters long.
+                    ' of the buffer, so str must begin at this record's lead, and a shorter str
+                    ' is padded with spaces to 108 characters.
                     Dim ptrdest As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(buflen)))
                     Dim stcTemp = CType(Marshal.PtrToStructure(ptrdest, Me.GetType), HPStruct)
                     ' PtrToStructure copies the data into new managed Char arrays, so the
@@ -271,8 +271,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim buflen = Marshal.SizeOf(Me)
-                    ' str must begin at this record's lead and hold at least 168 characters,
-                    ' because a full block is read from its start.
+                    ' str must begin at this record's lead, and a shorter str is padded with spaces
+                    ' to 168 characters, because a full block is read from its start.
                     Dim ptrdest As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(buflen)))
                     Dim stcTemp = CType(Marshal.PtrToStructure(ptrdest, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptrdest)
@@ -383,8 +383,8 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact value "QDBI" selects the wider layout. Any other value, including
-            ' Nothing or an empty string, falls through to the HP size.
+            ' After trimming and upper-casing, only "QDBI" selects the wider layout. Any other
+            ' value, including Nothing or an empty string, falls through to the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

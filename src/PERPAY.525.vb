@@ -200,8 +200,9 @@ Partial Public Class PERPAY
                     ' character that maps to more than one byte shifts every field after it.
                     Dim Ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
                     ' PtrToStructure reads the layout's full size from Ptr, whatever the length of
-                    ' str. So str is expected to hold the whole 160-character record, one ANSI
-                    ' byte per character, or later fields are read from the wrong place.
+                    ' str. A shorter str was padded with spaces to the whole 160-character record;
+                    ' each character must give one ANSI byte, or later fields are read from the
+                    ' wrong place.
                     Dim Tmp As Object = Runtime.InteropServices.Marshal.PtrToStructure(Ptr, Me.GetType)
                     ' If PtrToStructure gives Nothing, a default HPStruct with all arrays Nothing
                     ' is returned instead of failing.

@@ -13,9 +13,9 @@ Implements LorroZo.TELTANORNetBase.IMasterfileRetriever
 
 Partial Private Structure QDBIStruct
   ''' <summary>
-  ''' str must hold at least as many characters as the structure has bytes, because the structure
-  ''' is read straight from the ANSI copy of the string. PtrToStructure copies the data into a new
-  ''' value, so the buffer can be freed right after.
+  ''' A shorter str is first padded with spaces to as many characters as the structure has
+  ''' bytes, because the structure is read straight from the ANSI copy of the string.
+  ''' PtrToStructure copies the data into a new value, so the buffer can be freed right after.
   ''' </summary>
   Friend Function FromString(ByVal str As String) As VOLDED_FREQ.QDBIStruct
     Try
@@ -115,8 +115,8 @@ Public Sub New(ByVal dummy As String)
 End Sub
 
 Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-  ' The match is exact and case-sensitive, unlike AsString. "qdbi", Nothing or any other value
-  ' gives the MPE size.
+  ' As in AsString, the name is trimmed and upper-cased before the match, so "qdbi" gets
+  ' the QDBI size. Nothing or any other value gives the MPE size.
   If Trim(UCase(DataFormatString)) = "QDBI" Then
     Try
       GetSize = Marshal.SizeOf(sQDBIInt)

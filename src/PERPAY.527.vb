@@ -166,7 +166,7 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' Copies str into unmanaged memory as ANSI bytes, one per character, and reads the
             ''' layout straight from those bytes. Fields are taken by position from the start of
-            ''' str, so str is expected to hold one whole HP record.
+            ''' str, and a shorter str is first padded with spaces to one whole HP record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -276,8 +276,8 @@ Partial Public Class PERPAY
                 End Try
             End Function
             ''' <summary>
-            ''' Same as the HP version, but str is expected to hold one whole 278-character QDBI
-            ''' record.
+            ''' Same as the HP version, but a shorter str is padded to one whole 278-character
+            ''' QDBI record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -447,8 +447,8 @@ Partial Public Class PERPAY
         ''' the record length.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects the QDBI size. Unlike VOL_DEDS.FromString, there
-            ' is no trimming or case folding here, so "qdbi" or "QDBI " returns the HP size.
+            ' As in VOL_DEDS.FromString, the text is trimmed and upper-cased here, so "qdbi" or
+            ' "QDBI " also selects the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -158,9 +158,9 @@ Partial Public Class PERPAY
                     QDBINum = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim QDBIIntPtr As IntPtr
 
-                    ' The ANSI copy is only as long as str plus a terminating null, while
-                    ' PtrToStructure reads SizeOf(Me) bytes from it, so str should be at least
-                    ' the full record width.
+                    ' The ANSI copy is only as long as the string plus a terminating null, while
+                    ' PtrToStructure reads SizeOf(Me) bytes from it, so a shorter str is first
+                    ' padded with spaces to the full record width.
                     QDBIIntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(QDBINum)))
                     Dim tmp1 As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(QDBIIntPtr, Me.GetType()), QDBIStruct)
 
@@ -310,9 +310,8 @@ Partial Public Class PERPAY
         ''' characters for QDBI and 72 for the other layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact and case-sensitive, but AsString and FromString trim
-            ' and upper-case the format first, so " qdbi" selects QDBI there and the other
-            ' size here.
+            ' Like AsString and FromString, this comparison trims and upper-cases the format
+            ' first, so " qdbi" selects QDBI here too.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
@@ -629,8 +628,8 @@ Partial Public Class PERPAY
                     COMPNum = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim COMPIntPtr As IntPtr
 
-                    ' str should be at least the HP record width, since PtrToStructure reads
-                    ' SizeOf(Me) bytes from this null-terminated ANSI copy.
+                    ' A shorter str is padded with spaces to the HP record width, since
+                    ' PtrToStructure reads SizeOf(Me) bytes from this null-terminated ANSI copy.
                     COMPIntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(COMPNum)))
                     Dim tmp1 As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(COMPIntPtr, Me.GetType()), HPStruct)
 

@@ -175,8 +175,8 @@ Partial Public Class PERPAY
                 Try
                     Dim BytesRequired As Integer = Marshal.SizeOf(Me)
                     ' The string is converted to ANSI bytes with a terminating null.
-                    ' PtrToStructure then reads the full marshaled size from this buffer, so str
-                    ' is expected to hold at least that many characters.
+                    ' PtrToStructure then reads the full marshaled size from this buffer, so a
+                    ' shorter str is first padded with spaces to that many characters.
                     Dim ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(BytesRequired)))
                     Dim aStructure As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     ' PtrToStructure copies each field into new managed Char arrays, so the buffer
@@ -386,8 +386,8 @@ Partial Public Class PERPAY
         ''' Returns the record size in bytes for the named storage format.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Only the exact value "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing, returns the size of the HP layout.
+            ' The value is trimmed and upper-cased, and then only "QDBI" selects the QDBI layout.
+            ' Any other value, including Nothing, returns the size of the HP layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

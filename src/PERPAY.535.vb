@@ -947,8 +947,8 @@ Partial Public Class PERPAY
         ''' <param name="DataFormatString">HP or QDBI (defaults to HP)</param>
         ''' <returns>Size of the structure</returns>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing or an empty string, falls through to the HP size.
+            ' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI layout. Any
+            ' other value, including Nothing or an empty string, falls through to the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf on the boxed instance measures the marshaled layout of its type,

@@ -193,8 +193,9 @@ Partial Public Class PERPAY
 
                     ' The text is copied into unmanaged memory in the system ANSI code page, with
                     ' a terminating null. PtrToStructure then reads a full layout's worth of bytes
-                    ' from this block, so the input should be at least as long as the layout. The
-                    ' block is released with FreeHGlobal once the structure has been copied out.
+                    ' from this block, so a shorter input is first padded with spaces to the
+                    ' length of the layout. The block is released with FreeHGlobal once the
+                    ' structure has been copied out.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
                     ' Me.GetType is HPStruct, so the boxed result always casts back to HPStruct

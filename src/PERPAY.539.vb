@@ -183,8 +183,8 @@ Partial Public Class PERPAY
                 Try
                     Dim typesize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero.
-                    ' PtrToStructure then reads a full record's worth of bytes, so str is expected
-                    ' to be at least as long as the record.
+                    ' PtrToStructure then reads a full record's worth of bytes, so a shorter str is
+                    ' first padded with spaces to the record length.
                     Dim newptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(typesize)))
                     Dim newbyte As QDBIStruct
                     newbyte = CType(Marshal.PtrToStructure(newptr, Me.GetType()), QDBIStruct)
@@ -374,8 +374,8 @@ Partial Public Class PERPAY
 
         ' Use this to create a QDBI file in code:
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing, falls through to the HPStruct size.
+            ' After trimming and upper-casing, only "QDBI" selects the QDBI layout. Any other
+            ' value, including Nothing, falls through to the HPStruct size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' For the QDBIStruct layout this is 1024.

@@ -315,7 +315,7 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' str must hold at least the full record length. PtrToStructure reads
+            ''' A shorter str is padded with spaces to the full record length. PtrToStructure reads
             ''' Marshal.SizeOf bytes from the buffer, whatever the string's length.
             ''' </summary>
             Friend Function FromString(str As String) As HPStruct

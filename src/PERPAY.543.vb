@@ -402,8 +402,8 @@ Partial Public Class PERPAY
                 Try
                     ' StringToHGlobalAnsi writes one ANSI byte per character and adds a null
                     ' terminator. Character positions in str therefore map straight onto field
-                    ' offsets: characters 0-2 fill DiNo and 3-11 fill Ssn. str is expected to hold
-                    ' the full fixed-width block.
+                    ' offsets: characters 0-2 fill DiNo and 3-11 fill Ssn. A shorter str is first
+                    ' padded with spaces to the full fixed-width block.
                     Dim size As Integer = SizeOf(Me),
                         memPtr As IntPtr = StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(SizeOf(Me)))),
                         retVal As Object = PtrToStructure(memPtr, [GetType]()),
@@ -482,8 +482,8 @@ Partial Public Class PERPAY
 
         Public IsDirty As Boolean
         ''' <summary>
-        ''' The format string must equal "QDBI" to get the 1024-byte QDBI size. Every other value,
-        ''' including Nothing, gets the size of HPStruct.
+        ''' The format string, trimmed and upper-cased, must equal "QDBI" to get the 1024-byte
+        ''' QDBI size. Every other value, including Nothing, gets the size of HPStruct.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
 

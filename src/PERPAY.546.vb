@@ -196,8 +196,8 @@ Partial Public Class PERPAY
                     Dim objSize As Integer = Marshal.SizeOf(Me)
                     ' Converts with the system ANSI code page at one byte per character and
                     ' appends a terminating zero. PtrToStructure then reads Marshal.SizeOf
-                    ' bytes from this buffer, so str is expected to be at least the full
-                    ' 1024-character width.
+                    ' bytes from this buffer, so a shorter str is first padded with spaces
+                    ' to the full 1024-character width.
                     Dim ptrData As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
                     Dim strstr As Object = Marshal.PtrToStructure(ptrData, Me.GetType())
                     ' If PtrToStructure gives Nothing, an empty structure with all arrays

@@ -282,8 +282,8 @@ Partial Public Class PERPAY
                     Dim SizeOfStruct As Integer = SizeOf(Me)
                     ' StringToHGlobalAnsi writes str in the system ANSI code page with a
                     ' terminating zero byte. PtrToStructure then reads the full layout width (1024
-                    ' bytes) from that buffer, so str is expected to be a whole record as AsString
-                    ' produces it, one character per byte.
+                    ' bytes) from that buffer, so a shorter str is first padded with spaces to a
+                    ' whole record as AsString produces it, one character per byte.
                     Dim NewStructurePointer As IntPtr = StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(SizeOfStruct)))
                     Dim NewStructure As QDBIStruct = CType(PtrToStructure(NewStructurePointer, Me.GetType), QDBIStruct)
                     ' The buffer is released right after the copy; the returned structure holds

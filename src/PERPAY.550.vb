@@ -196,7 +196,7 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' The input line is expected to hold at least one full record. PtrToStructure
+            ''' A shorter input line is first padded with spaces to one full record. PtrToStructure
             ''' reads the marshalled size of HPStruct from the copied string, whatever the
             ''' line's length.
             ''' </summary>

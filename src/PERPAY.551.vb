@@ -225,9 +225,9 @@ Partial Public Class PERPAY
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero,
                     ' which matches the one-byte-per-character layout.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
-                    ' PtrToStructure reads a full record's worth of bytes from the buffer, so str
-                    ' should be at least as long as the record (1024 characters). Characters past
-                    ' that length are ignored.
+                    ' PtrToStructure reads a full record's worth of bytes from the buffer, so a
+                    ' shorter str is first padded with spaces to the record length (1024
+                    ' characters). Characters past that length are ignored.
                     strFromBytes = Marshal.PtrToStructure(ptr, Me.GetType())
                     ' The buffer can be freed here because PtrToStructure has already copied every
                     ' field into new managed arrays.

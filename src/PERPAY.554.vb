@@ -178,8 +178,9 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Parses a fixed-width record into a new QDBIStruct. This instance supplies only its
-            ''' type and is not changed. Expects str to hold at least the full record width, because
-            ''' PtrToStructure reads that many bytes from the buffer whatever the string's length.
+            ''' type and is not changed. A shorter str is first padded with spaces to the full
+            ''' record width, because PtrToStructure reads that many bytes from the buffer whatever
+            ''' the string's length.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -788,8 +789,8 @@ Partial Public Class PERPAY
         ''' <param name="DataFormatString">string with either QDBI or MPE</param>
         ''' <returns>Length of either format</returns>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects the QDBI layout. Any other value, Nothing
-            ' included, returns the size of the HP layout.
+            ' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI
+            ' layout. Any other value, Nothing included, returns the size of the HP layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(W2REC16.sQDBIInt)

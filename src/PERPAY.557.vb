@@ -294,9 +294,9 @@ Partial Public Class PERPAY
             End Function
             ''' <summary>
             ''' Reverse of AsString. It returns a new HPStruct built from str and leaves Me
-            ''' unchanged; Me supplies only the size and the type. The string must hold at least the
-            ''' full record length, because PtrToStructure reads SizeOf bytes from the start of the
-            ''' buffer whatever the length of the string.
+            ''' unchanged; Me supplies only the size and the type. A shorter string is first padded
+            ''' with spaces to the full record length, because PtrToStructure reads SizeOf bytes
+            ''' from the start of the buffer whatever the length of the string.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -161,8 +161,8 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, arr, 0, size)
-                        ' Freed only after the copy into arr, because arr then holds the only managed
-                        ' copy of the bytes.
+                        ' Freed after the copy into arr, because arr then holds the only managed
+                        ' copy of the bytes. The Finally also frees it when marshalling throws.
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
@@ -184,8 +184,8 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' Converts the string to ANSI bytes with a terminating null. PtrToStructure
-                    ' reads the full record size from this buffer, so str must hold at least one
-                    ' full record of characters.
+                    ' reads the full record size from this buffer, so a shorter str is first padded
+                    ' with spaces to one full record of characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim result As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     ' Freed only after PtrToStructure has copied the bytes into the managed arrays
@@ -386,8 +386,8 @@ Partial Public Class PERPAY
         ''' Returns the marshaled record size for the given data format.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only a value equal to "QDBI" selects that layout. Any other value, including
-            ' Nothing, returns the HPStruct size.
+            ' Only a value equal to "QDBI" after Trim and UCase selects that layout. Any other
+            ' value, including Nothing, returns the HPStruct size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

@@ -658,9 +658,9 @@ Partial Public Class PERPAY
             Try
                Dim iLen as Integer = Marshal.SizeOf(Me)
                ' StringToHGlobalAnsi writes one byte per character plus a terminating zero.
-               ' PtrToStructure then reads the full structure size from that buffer, so str must
-               ' supply at least one character per record position, which is 1024 for this layout;
-               ' characters beyond that are not read.
+               ' PtrToStructure then reads the full structure size from that buffer, so str is
+               ' padded with spaces to one character per record position, which is 1024 for this
+               ' layout; characters beyond that are not read.
                Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                ' The result is a new HPStruct; Me only supplies the type and is left unchanged.
                Dim aHPInfo As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()),HPStruct)

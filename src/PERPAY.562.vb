@@ -195,8 +195,8 @@ Partial Public Class PERPAY
                     Dim tempStructure As New QDBIStruct
                     ' PtrToStructure reads a full Marshal.SizeOf(QDBIStruct) bytes from the
                     ' start of the buffer, 1024 for this layout, and fills the fields in
-                    ' declaration order. The ANSI form of str therefore has to be at least
-                    ' that long. Only the type of Me is used here, not its contents.
+                    ' declaration order. A shorter str is therefore first padded with spaces to
+                    ' that length. Only the type of Me is used here, not its contents.
                     tempStructure = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(stringpointer, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(stringpointer)
 
@@ -396,9 +396,9 @@ Partial Public Class PERPAY
         Public Rfu As String
 
         ''' <summary>
-        ''' Any format string other than exactly "QDBI", including empty or Nothing, is answered
-        ''' with the HPStruct size. The error texts call the two branches GetSizeQDBI and
-        ''' GetSizeMPE.
+        ''' Any format string that is not "QDBI" after trimming and upper-casing, including empty
+        ''' or Nothing, is answered with the HPStruct size. The error texts call the two branches
+        ''' GetSizeQDBI and GetSizeMPE.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -181,9 +181,9 @@ Partial Public Class PERPAY
                     ' Each character becomes one ANSI byte, which keeps string positions aligned
                     ' with the byte offsets of the layout.
                     Dim ptrToStruct As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSizeOfStruct)))
-                    ' PtrToStructure reads SizeOf(Me) bytes from the start of the buffer, so str
-                    ' should be at least one full record long; field boundaries come only from
-                    ' position, never from separators.
+                    ' PtrToStructure reads SizeOf(Me) bytes from the start of the buffer, so a
+                    ' shorter str was padded with spaces to one full record; field boundaries
+                    ' come only from position, never from separators.
                     returnStruct = Runtime.InteropServices.Marshal.PtrToStructure(ptrToStruct, Me.GetType)
                     ' The block from StringToHGlobalAnsi must be released with FreeHGlobal, which
                     ' happens only when PtrToStructure succeeds.

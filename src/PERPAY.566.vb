@@ -280,8 +280,8 @@ Partial Public Class PERPAY
         Private Shared sQDBIInt As QDBIStruct
 
         Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact string "QDBI" selects the QDBI size. Any other value, including
-            ' Nothing or an empty string, returns the HP size.
+            ' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI size. Any
+            ' other value, including Nothing or an empty string, returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt) 'MPIO size

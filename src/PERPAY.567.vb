@@ -63,9 +63,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim HPSize = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' The text is converted to ANSI and the structure is read from its start. str
-                    ' must be at least as long as the record (44 characters) for every field to
-                    ' come from the input.
+                    ' The text is converted to ANSI and the structure is read from its start. A
+                    ' str shorter than the record (44 characters) is first padded with spaces.
                     Dim p As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(HPSize)))
                     Dim HpStruct As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(p, Me.GetType()), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(p)

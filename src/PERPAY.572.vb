@@ -205,9 +205,9 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Builds and returns a new record from text; Me is left unchanged. str should hold
-            ''' at least the 544 characters of a full record, one character per byte. Characters
-            ''' past 544 are ignored.
+            ''' Builds and returns a new record from text; Me is left unchanged. A shorter str is
+            ''' first padded with spaces to the 544 characters of a full record, one character per
+            ''' byte. Characters past 544 are ignored.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

@@ -147,7 +147,8 @@ Partial Public Class PERPAY
                     Dim ByteLen As Integer = Marshal.SizeOf(Me)
                     ' Each character becomes one ANSI byte, so character n of str lands at
                     ' byte n of the record. PtrToStructure reads a full record's worth of
-                    ' bytes from this copy, so str is expected to hold the whole record.
+                    ' bytes from this copy, so a shorter str is first padded with spaces to
+                    ' the whole record.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ByteLen)))
                     Dim intermediateStruct As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim newStruct As HPStruct = CType(intermediateStruct, HPStruct)

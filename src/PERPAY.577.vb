@@ -198,9 +198,9 @@ Partial Public Class PERPAY
 
 #Region "Factory retrieval Routines"
         ''' <summary>
-        ''' Returns the marshaled byte size of a layout, not of any record's data. Only the exact,
-        ''' case-sensitive text "QDBI" selects the QDBI layout; any other value, including "qdbi" or
-        ''' Nothing, returns the HP layout size.
+        ''' Returns the marshaled byte size of a layout, not of any record's data. The text is
+        ''' trimmed and upper-cased first, so "QDBI", "qdbi" or " QDBI" selects the QDBI layout; any
+        ''' other value, including Nothing, returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -182,8 +182,8 @@ Partial Public Class PERPAY
                     Dim arr(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(size)
 
-                    ' The unmanaged block is freed only after Copy has taken the bytes out of
-                    ' it.
+                    ' The unmanaged block is freed after Copy has taken the bytes out of it,
+                    ' or when either call throws.
                     Try
                         Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
                         Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
@@ -203,7 +203,7 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Input is expected to hold at least one character per record byte.
+            ''' Shorter input is padded with spaces to one character per record byte.
             ''' StringToHGlobalAnsi converts with the system ANSI code page, so a character
             ''' outside that page does not come back as the same byte.
             ''' </summary>
@@ -394,9 +394,9 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Reports the record length for a format before reading. Unlike FromString, the
-        ''' comparison here is exact and case-sensitive, so "qdbi" or " QDBI" gets the default
-        ''' layout size.
+        ''' Reports the record length for a format before reading. As in FromString, the name
+        ''' is trimmed and upper-cased before the comparison, so "qdbi" or " QDBI" gets the
+        ''' QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -408,8 +408,8 @@ Partial Public Class PERPAY
                 End Try
             Else
                 Try
-                    ' Any format name other than the exact "QDBI" falls back to this layout's
-                    ' size.
+                    ' Any format name that is not "QDBI" after trimming and upper-casing
+                    ' falls back to this layout's size.
                     Return Runtime.InteropServices.Marshal.SizeOf(sHPInt)
                 Catch ex As System.Exception
                     MsgBox("Error in GetSizeMPE.  Class>PERPAY and structure>XPI_D_BELRERA_RET_C.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

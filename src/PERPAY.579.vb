@@ -249,10 +249,10 @@ Partial Public Class PERPAY
                 Try
                     Dim arraySize As Integer
                     arraySize = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the full record size from this buffer, so str must hold
-                    ' at least 162 characters. StringToHGlobalAnsi converts through the system
-                    ' ANSI code page, one byte per character, the same width ByteArrayToString
-                    ' produces.
+                    ' PtrToStructure reads the full record size from this buffer, so a shorter str
+                    ' is first padded with spaces to 162 characters. StringToHGlobalAnsi converts
+                    ' through the system ANSI code page, one byte per character, the same width
+                    ' ByteArrayToString produces.
                     Dim pointer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arraySize)))
                     Dim workStruct As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(pointer, Me.GetType), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(pointer)

@@ -7,8 +7,8 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim RetVal As Integer
-            ' Unlike AsString and FromString, the format name is compared exactly here, without
-            ' Trim or UCase. Any other spelling, such as lowercase "qdbi", gets the MPE size.
+            ' As in AsString and FromString, the format name is trimmed and upper-cased here, so
+            ' lowercase "qdbi" also gets the QDBI size. Any other value gets the MPE size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     RetVal = Marshal.SizeOf(sQDBIInt)
@@ -220,8 +220,8 @@ Partial Public Class PERPAY
                 Try
                     Dim mySize As Integer = Marshal.SizeOf(Me)
                     ' The string goes through the ANSI code page and PtrToStructure reads the full
-                    ' record width from it. The string must carry at least that many characters,
-                    ' one per record byte, as AsString produces them.
+                    ' record width from it. A shorter string is first padded with spaces to that
+                    ' many characters, one per record byte, as AsString produces them.
                     Dim bytePtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                     ' Me serves only for its type here, so any HPStruct value gives the same
                     ' result.

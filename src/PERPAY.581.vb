@@ -57,8 +57,8 @@ Partial Public Structure XPI_D_BELRERA_RET_D : Implements LorroZo.TELTANORNetBas
             Try
 
                 Dim d As Integer = Marshal.SizeOf(Me)
-                ' str must hold at least SizeOf(Me) characters, because PtrToStructure reads that
-                ' many bytes from the ANSI copy made here.
+                ' A shorter str is padded with spaces to SizeOf(Me) characters, because PtrToStructure
+                ' reads that many bytes from the ANSI copy made here.
                 Dim pnt As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(d)))
                 Dim ret As QDBIStruct = CType(Marshal.PtrToStructure(pnt, Me.GetType()), QDBIStruct)
                 ' The returned structure holds its own copy of the data, so the buffer can be

@@ -16,8 +16,8 @@ Partial Public Class PERPAY
 
         ''' <summary>
         ''' Builds a new QDBIStruct from the text of a fixed-layout record and leaves the instance
-        ''' it is called on unchanged. The string should hold at least the marshalled size of the
-        ''' structure, because the whole layout is read from its buffer.
+        ''' it is called on unchanged. A string shorter than the marshalled size of the structure
+        ''' is first padded with spaces, because the whole layout is read from its buffer.
         ''' </summary>
         Friend Function FromString(str As String) As QDBIStruct
           Try
@@ -245,8 +245,8 @@ Partial Public Class PERPAY
 
 #Region "GetSize Function"
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Only "QDBI" selects the QDBI layout. Any other value, including Nothing, returns the
-            ' size of the HP layout.
+            ' After trimming and upper-casing, only "QDBI" selects the QDBI layout. Any other
+            ' value, including Nothing, returns the size of the HP layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -49,7 +49,7 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' Builds a new layout from a raw record string. The string is converted to ANSI and
             ''' read back with PtrToStructure, which reads the full marshaled size from the buffer.
-            ''' So the string should be at least that many characters long.
+            ''' So a shorter string is first padded with spaces to that many characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Dim objT As HPStruct

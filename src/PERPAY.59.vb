@@ -209,9 +209,9 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Builds a structure from the first SizeOf(HPStruct) characters of str. Precondition:
-            ''' str holds at least 196 characters, because PtrToStructure reads that many bytes from
-            ''' the copied buffer.
+            ''' Builds a structure from the first SizeOf(HPStruct) characters of str. A str shorter
+            ''' than 196 characters is first padded with spaces, because PtrToStructure reads that
+            ''' many bytes from the copied buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

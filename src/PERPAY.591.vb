@@ -11,7 +11,7 @@ Partial Public Class PERPAY
                Dim size As Integer = Marshal.SizeOf(Me)
                ' The string is copied to unmanaged memory as ANSI, one byte per character.
                ' PtrToStructure then reads the record's full marshaled size from that memory, so
-               ' the string is expected to be at least that long.
+               ' a shorter string is first padded with spaces to that length.
                Dim myObjectIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                Dim retval As Object = Marshal.PtrToStructure(myObjectIntPtr, Me.GetType())
                ' A Nothing result gives an empty default record instead of a failed cast.
@@ -172,8 +172,8 @@ Partial Public Class PERPAY
       End Sub
 
       ''' <summary>
-      ''' Only the exact text "QDBI" selects the QDBI layout. Any other value, including Nothing,
-      ''' returns the HP layout size.
+      ''' After trimming and upper-casing, only "QDBI" selects the QDBI layout. Any other value,
+      ''' including Nothing, returns the HP layout size.
       ''' </summary>
       Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
          If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -216,8 +216,8 @@ Partial Public Class PERPAY
                     TheSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim nextOne As IntPtr
                     ' The string is copied to unmanaged memory as ANSI, one byte per character,
-                    ' and PtrToStructure then reads SizeOf(Me) bytes from it. The input is
-                    ' expected to hold at least one full record, which is 60 characters for this
+                    ' and PtrToStructure then reads SizeOf(Me) bytes from it. A shorter input is
+                    ' first padded with spaces to one full record, which is 60 characters for this
                     ' layout.
                     nextOne = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(TheSize)))
                     Dim lTmp As Object

@@ -45,8 +45,8 @@ Partial Public Class PERPAY
                     ' character, to mirror the per-byte Chr mapping in ByteArrayToString.
                     Dim hGlobal = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizeOfStruct)))
                     ' The bytes are read in the layout of this structure. The result is a new
-                    ' value, and Me is left unchanged. The input needs at least as many ANSI bytes
-                    ' as the layout size.
+                    ' value, and Me is left unchanged. A shorter input is first padded with spaces
+                    ' to the layout size.
                     value = CType(Marshal.PtrToStructure(hGlobal, Me.GetType()), QDBIStruct)
                     Marshal.FreeHGlobal(hGlobal)
                 Catch ex As Exception
@@ -106,8 +106,8 @@ Partial Public Class PERPAY
         Private Shared sQDBIInt As QDBIStruct = Nothing
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' The match is exact and case-sensitive. Any other value, including Nothing or "",
-            ' falls through to the HP layout size.
+            ' The name is trimmed and upper-cased before the match. Any other value, including
+            ' Nothing or "", falls through to the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Only the layout of the shared instance matters here. Its field values do not

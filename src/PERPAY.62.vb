@@ -173,8 +173,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' The record must hold at least SizeOf(Me) characters, which is 124 for this
-                    ' layout. StringToHGlobalAnsi stores one byte per character, and
+                    ' A shorter record is padded with spaces to SizeOf(Me) characters, which is 124
+                    ' for this layout. StringToHGlobalAnsi stores one byte per character, and
                     ' PtrToStructure then reads exactly SizeOf(Me) bytes from that buffer.
                     ' Characters outside the ANSI code page do not keep their value.
                     Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
@@ -287,7 +287,7 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' The record must hold at least 137 characters, the QDBI SizeOf(Me).
+                    ' A shorter record is padded with spaces to 137 characters, the QDBI SizeOf(Me).
                     ' StringToHGlobalAnsi stores one byte per character, and PtrToStructure reads
                     ' exactly that many bytes from the buffer.
                     Dim i As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))

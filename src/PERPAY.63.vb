@@ -129,8 +129,8 @@ Partial Public Class PERPAY
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
 
-            ' Only the exact text QDBI selects the QDBI size here. AsString and FromString trim
-            ' and upper-case the format, but this does not, so "qdbi" returns the MPE/iX size.
+            ' The name is trimmed and upper-cased first, as in AsString and FromString, so "qdbi"
+            ' also selects the QDBI size here.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

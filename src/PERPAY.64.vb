@@ -64,8 +64,8 @@ Partial Public Class PERPAY
 					Dim lngStructSize As Integer = Marshal.SizeOf(Me)
 
 					' StringToHGlobalAnsi writes the string as ANSI bytes plus a terminating null.
-					' PtrToStructure then reads the full record width from that block, so the
-					' string is expected to hold at least that many characters.
+					' PtrToStructure then reads the full record width from that block, so a
+					' shorter string is first padded with spaces to that many characters.
 					Dim InMemIntPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lngStructSize)))
 					Dim obj As Object = Marshal.PtrToStructure(InMemIntPtr, Me.[GetType]())
 					' PtrToStructure returns a boxed copy. A default structure is substituted only
@@ -232,8 +232,8 @@ Partial Public Class PERPAY
 		End Sub
 
 		''' <summary>
-		''' Only an exact "QDBI" selects the QDBI width. Any other value, including Nothing or an
-		''' empty string, returns the HPStruct width.
+		''' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI width. Any
+		''' other value, including Nothing or an empty string, returns the HPStruct width.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 

@@ -180,9 +180,9 @@ Partial Public Class PERPAY
 
             End Function
             ''' <summary>
-            ''' Parses record text back into the buffer. str must hold at least the full record
-            ''' length, because PtrToStructure reads Marshal.SizeOf of HPStruct bytes from the start
-            ''' of the copied string whatever its length.
+            ''' Parses record text back into the buffer. A shorter str is first padded with spaces
+            ''' to the full record length, because PtrToStructure reads Marshal.SizeOf of HPStruct
+            ''' bytes from the start of the copied string.
             ''' </summary>
             Friend Function FromString(str As String) As HPStruct
 

@@ -83,9 +83,9 @@ Partial Public Class PERPAY
                Dim size As Integer
                Dim ptr As IntPtr
                size = Marshal.SizeOf(Me)
-               ' The input must be at least as long as the layout (136 characters for this one,
-               ' 179 for QDBIStruct), because PtrToStructure reads that many bytes from a buffer
-               ' of only the string's length plus one.
+               ' A shorter input is first padded with spaces to the length of the layout (136
+               ' characters for this one, 179 for QDBIStruct), because PtrToStructure reads that
+               ' many bytes from a buffer of the padded string's length plus one.
                ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                Dim obj As Object
                ' The ANSI bytes are split into the fixed-width Char arrays in declaration order.

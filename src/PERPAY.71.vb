@@ -24,8 +24,8 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim iSize As Integer
 
-            ' Only a value equal to "QDBI" selects the QDBI layout; any other value, including an
-            ' empty or Nothing string, measures the HP layout.
+            ' Only a value equal to "QDBI" once trimmed and upper-cased selects the QDBI layout;
+            ' any other value, including an empty or Nothing string, measures the HP layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf gives the unmanaged, marshaled byte size, which can differ

@@ -37,8 +37,8 @@ Partial Public Class PERPAY
                     Dim size As Integer
                     size = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one ANSI byte per character plus a trailing null.
-                    ' PtrToStructure then reads SizeOf bytes, so str should hold at least that
-                    ' many characters, as AsString produces.
+                    ' PtrToStructure then reads SizeOf bytes, so a shorter str is first padded with
+                    ' spaces to that many characters, the length AsString produces.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim st As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)

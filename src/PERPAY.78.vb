@@ -29,7 +29,8 @@ Partial Public Class PERPAY
                     Try
                         System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
                         System.Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, iSize)
-                        ' The buffer is freed only after Copy has taken the bytes out.
+                        ' The buffer is freed after Copy has taken the bytes out, or here
+                        ' in the Finally when marshalling throws.
                     Finally
                         System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
                     End Try
@@ -52,8 +53,8 @@ Partial Public Class PERPAY
                     ' AsString holds only where that page maps each character back to the byte Chr
                     ' produced from it.
                     bufferStr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
-                    ' PtrToStructure reads SizeOf(Me) bytes from the buffer, so the string should
-                    ' be at least that many characters long, as AsString output is.
+                    ' PtrToStructure reads SizeOf(Me) bytes from the buffer, so a shorter string is
+                    ' first padded with spaces to that many characters, the length of AsString output.
                     Dim result As QDBIStruct = _
                         DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(bufferStr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(bufferStr)
@@ -144,7 +145,8 @@ Partial Public Class PERPAY
             ReDim Day(365)
         End Sub
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Only an exact match picks the QDBI size; any other value reports the HP layout size.
+            ' The format is trimmed and upper-cased, so "qdbi" also picks the QDBI size; any other
+            ' value reports the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return SizeOf(sQDBIInt)

@@ -330,7 +330,8 @@ Partial Public Class PERPAY
             ''' <summary>
             ''' Fills a new HPStruct from fixed-width text. The first character maps to DiNo, and
             ''' fields follow in declaration order. PtrToStructure reads SizeOf(Me) bytes, 1024, so
-            ''' str is expected to be at least that long. Characters past that length are not read.
+            ''' a shorter str is first padded with spaces to that length. Characters past that
+            ''' length are not read.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

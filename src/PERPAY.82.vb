@@ -39,7 +39,8 @@ Partial Public Class PERPAY
 
                     Dim pwcsBuffer As IntPtr
                     ' The string is written as ANSI bytes and the record is read back from them,
-                    ' so it should carry at least the structure's size, as AsString produces.
+                    ' so a shorter one is first padded with spaces to the structure's size, as
+                    ' AsString produces.
                     pwcsBuffer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(int32StructSize)))
                     Dim oHP = Marshal.PtrToStructure(pwcsBuffer, Me.GetType())
                     ' If nothing is returned, the result is a default HPStruct.

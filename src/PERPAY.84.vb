@@ -53,8 +53,8 @@ Partial Public Class PERPAY
             ''' <returns>QDBIStruct, filled in with the proper data</returns>
             Friend Function FromString(str As String) As QDBIStruct
                 ' PtrToStructure reads as many bytes as the marshaled size of the structure from
-                ' the ANSI copy of str, so str should be at least that long. The result is a new
-                ' QDBIStruct, and Me is left unchanged.
+                ' the ANSI copy of str, so a shorter str is first padded with spaces to that length.
+                ' The result is a new QDBIStruct, and Me is left unchanged.
                 Try
                     Dim intSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     'string to IntPtr
@@ -165,8 +165,8 @@ Partial Public Class PERPAY
 
         ''' <include file="Documentation.xml" path="Documentation/Members/Member[@name='GetSize']/*" />
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' This test is exact and case-sensitive, while AsString trims and upper-cases. So
-            ' "qdbi" or " QDBI" gets the HP size here but the QDBI layout there.
+            ' This test trims and upper-cases, as AsString does. So "qdbi" or " QDBI" gets the QDBI
+            ' size here and the QDBI layout there.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -8,8 +8,8 @@ Partial Public Class PERPAY
         Implements IMasterfileRetriever
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size of 100 characters. Any other value,
-        ''' including lower case or padded text, returns the HP size of 88.
+        ''' "QDBI" selects the QDBI size of 100 characters, in any case and with surrounding
+        ''' spaces. Any other value returns the HP size of 88.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -239,8 +239,8 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts str to ANSI bytes plus a terminating null.
-                    ' PtrToStructure then reads the full structure size, so str must hold at least
-                    ' the 88-character record.
+                    ' PtrToStructure then reads the full structure size, so a shorter str is first
+                    ' padded with spaces to the 88-character record.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim hps As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -317,8 +317,9 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Same rule as the HP layout: str must hold at least the 100-character QDBI record,
-            ''' because the full structure size is read from the buffer.
+            ''' Same rule as the HP layout: a shorter str is first padded with spaces to the
+            ''' 100-character QDBI record, because the full structure size is read from the
+            ''' buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

@@ -90,9 +90,9 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact, case-sensitive value "QDBI" selects the QDBI size; any other string
-        ''' returns the HP size. AsString trims and uppercases its argument, so pass "QDBI" exactly
-        ''' when the size must match the layout AsString produces.
+        ''' The name is trimmed and upper-cased, and then only "QDBI" selects the QDBI size; any
+        ''' other string returns the HP size. AsString trims and uppercases its argument the same
+        ''' way, so the size matches the layout AsString produces.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim Size As Integer

@@ -151,7 +151,7 @@ Partial Public Class PERPAY
             ''' Returns a new structure built from str and leaves Me unchanged; Me serves only for
             ''' its size and type. StringToHGlobalAnsi writes str in the system ANSI code page plus
             ''' a terminating null. PtrToStructure then reads Marshal.SizeOf bytes from that buffer,
-            ''' so str is expected to hold the full 394-character record.
+            ''' so a shorter str is first padded with spaces to the full 394-character record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

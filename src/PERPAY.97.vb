@@ -136,8 +136,8 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact, case-sensitive "QDBI" selects the QDBI size. Any other value,
-            ' including Nothing, returns the HP size.
+            ' Only a name that reads "QDBI" once trimmed and upper-cased selects the QDBI size.
+            ' Any other value, including Nothing, returns the HP size.
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

@@ -53,8 +53,8 @@ Partial Public Class PERPAY
     End Sub
 
     ''' <summary>
-    ''' Only "QDBI" selects the QDBI size. Any other value, including Nothing or an empty string,
-    ''' returns the HP size.
+    ''' After trimming and upper-casing, only "QDBI" selects the QDBI size. Any other value,
+    ''' including Nothing or an empty string, returns the HP size.
     ''' </summary>
     Public Shared Function GetSize(DataFormatString As String) As Integer
         If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -165,8 +165,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only "QDBI" selects the QDBI layout. Any other value, including Nothing or an empty
-        ''' string, returns the HPStruct size.
+        ''' Only "QDBI", after Trim and UCase, selects the QDBI layout. Any other value,
+        ''' including Nothing or an empty string, returns the HPStruct size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

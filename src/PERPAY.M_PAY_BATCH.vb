@@ -50,8 +50,8 @@ Partial Public Class PERPAY
 
 #Region "Structure methods"
         ''' <summary>
-        ''' Only "QDBI" selects the QDBI layout. Every other value, Nothing included, gets the HP
-        ''' layout size.
+        ''' Only "QDBI", after trimming and upper-casing, selects the QDBI layout. Every other
+        ''' value, Nothing included, gets the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -154,10 +154,10 @@ Partial Public Class PERPAY
                     ' ByteArrayToString builds its strings the same way, one byte per
                     ' character.
                     Dim intPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
-                    ' PtrToStructure reads SizeOf bytes, 106 here, from the copied buffer
-                    ' whatever the string's length, so callers must pass a full record. It
-                    ' copies the fields into new arrays, which is why the buffer can be freed
-                    ' on the next line.
+                    ' PtrToStructure reads SizeOf bytes, 106 here, from the copied buffer, so a
+                    ' shorter string was padded with spaces to a full record above. It copies the
+                    ' fields into new arrays, which is why the buffer can be freed on the next
+                    ' line.
                     Dim rv As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(intPtr, Me.GetType), HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(intPtr)
                     Return rv
@@ -248,8 +248,8 @@ Partial Public Class PERPAY
                 Try
                     Dim structSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim intPtr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
-                    ' This reads 154 bytes from the buffer, so the record must hold at least
-                    ' 154 characters.
+                    ' This reads 154 bytes from the buffer, so a shorter record was padded with
+                    ' spaces to 154 characters.
                     Dim rv As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(intPtr, Me.GetType), QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(intPtr)
                     Return rv

@@ -242,8 +242,8 @@ Partial Public Class PERPAY
     ''' Returns the byte width of one record for the chosen storage layout.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-      ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including Nothing,
-      ' falls through to the HP layout.
+      ' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI layout. Any
+      ' other value, including Nothing, falls through to the HP layout.
       If Trim(UCase(DataFormatString)) = "QDBI" Then
         Try
           Return Marshal.SizeOf(sQDBIInt)

@@ -54,7 +54,7 @@ Partial Public Structure D_EMP_COMMENT
         End Function
         ' <summary> Loads structure from a string </summary>
         Friend Function FromString(str As String) As HPStruct
-            ' Expects str to hold at least 96 characters. StringToHGlobalAnsi converts it to ANSI
+            ' Pads a shorter str with spaces to 96 characters. StringToHGlobalAnsi converts it to ANSI
             ' bytes, and PtrToStructure reads only the first 96 bytes, so any characters beyond
             ' those are ignored.
             Try
@@ -139,7 +139,7 @@ Partial Public Structure D_EMP_COMMENT
         End Function
         ' <summary> Loads structure from a string </summary>
         Friend Function FromString(str As String) As QDBIStruct
-            ' Expects str to hold at least 100 characters. Only the first 100 bytes of the ANSI
+            ' Pads a shorter str with spaces to 100 characters. Only the first 100 bytes of the ANSI
             ' copy are read.
             Try
                 Dim tStructSize As Integer = Marshal.SizeOf(Me)

@@ -147,9 +147,9 @@ Partial Public Class PERPAY
 
 		End Sub
 		''' <summary>
-		''' Returns the unmanaged size of the matching layout structure, not of W2REC21 itself. Only
-		''' "QDBI" selects QDBIStruct; any other value, including Nothing or an empty string,
-		''' selects HPStruct.
+		''' Returns the unmanaged size of the matching layout structure, not of W2REC21 itself.
+		''' "QDBI" selects QDBIStruct after trimming and upper-casing, so "qdbi" does too; any other
+		''' value, including Nothing or an empty string, selects HPStruct.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			If (Trim(UCase(DataFormatString)) = "QDBI") Then

@@ -437,8 +437,9 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Returns the marshaled record length for a file format. Only the exact text "QDBI"
-        ''' selects the index layout. Any other value, Nothing included, gets the HP layout size.
+        ''' Returns the marshaled record length for a file format. Only "QDBI", after trimming and
+        ''' upper-casing, selects the index layout. Any other value, Nothing included, gets the HP
+        ''' layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim iret As Integer

@@ -36,8 +36,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size. Lower case, padding or Nothing all
-        ''' give the HP size, while AsString and FromString trim and upper-case first. With one byte
+        ''' The text is trimmed and upper-cased first, as in AsString and FromString, so lower case
+        ''' or padded "QDBI" also selects the QDBI size. Nothing gives the HP size. With one byte
         ''' per character the sizes are 85 for QDBI and 61 for HP.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
@@ -247,8 +247,9 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
-                    ' StringToHGlobalAnsi allocates length plus one bytes, but PtrToStructure
-                    ' reads 61, so str should carry the full record.
+                    ' StringToHGlobalAnsi allocates length plus one bytes and PtrToStructure
+                    ' reads 61, so a shorter str is first padded with spaces to the full
+                    ' record.
                     Dim tempPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
                     Dim strstruct As HPStruct = CType(Marshal.PtrToStructure(tempPtr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(tempPtr)

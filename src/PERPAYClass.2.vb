@@ -107,9 +107,9 @@ Partial Public Class PERPAY
 				Try
 					Dim mySize As Integer = SizeOf(Me)
 					' The string is converted with the system ANSI code page into a
-					' null-terminated unmanaged copy. str must hold at least SizeOf(Me)
-					' characters, here 210, because PtrToStructure reads a full record from that
-					' buffer.
+					' null-terminated unmanaged copy. A shorter str is first padded with spaces to
+					' SizeOf(Me) characters, here 210, because PtrToStructure reads a full record
+					' from that buffer.
 					Dim myIntPtr As IntPtr = StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
 					' Only the type of this instance is used, so the result does not depend on its
 					' field values.
@@ -248,8 +248,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim mySize As Integer = SizeOf(Me)
-                    ' str must hold at least 311 characters for this layout, or PtrToStructure
-                    ' reads beyond the converted buffer.
+                    ' A shorter str is first padded with spaces to 311 characters for this layout,
+                    ' so PtrToStructure never reads beyond the converted buffer.
                     Dim myIntPtr As IntPtr = StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(mySize)))
                     Dim myOBJ As Object = PtrToStructure(myIntPtr, Me.GetType)
                     Dim myInt As QDBIStruct = If(myOBJ Is Nothing, Nothing, CType(myOBJ, QDBIStruct))

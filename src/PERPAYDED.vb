@@ -91,8 +91,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only "QDBI" selects the QDBI layout; any other value, including Nothing, returns the HP
-        ''' layout size.
+        ''' After trimming and upper-casing, only "QDBI" selects the QDBI layout; any other value,
+        ''' including Nothing, returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -91,10 +91,10 @@ Partial Public Class PERPAY
                     Dim Size As Integer
                     Size = Marshal.SizeOf(Me)
                     Dim x As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
-                    ' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI copy, so str
-                    ' must hold at least the whole record, 52 characters for this layout. The
-                    ' result holds its own copy of the bytes, which is why the buffer can be freed
-                    ' on the next line.
+                    ' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI copy, so a
+                    ' shorter str is first padded with spaces to the whole record, 52 characters
+                    ' for this layout. The result holds its own copy of the bytes, which is why
+                    ' the buffer can be freed on the next line.
                     Dim y As HPStruct = CType(Marshal.PtrToStructure(x, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(x)
                     FromString = y
@@ -244,8 +244,8 @@ Partial Public Class PERPAY
                     Dim Size As Integer
                     Size = Marshal.SizeOf(Me)
                     Dim x As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
-                    ' Same rule as the HP layout: str must hold at least the 64 characters of the
-                    ' QDBI record.
+                    ' Same rule as the HP layout: a shorter str is padded with spaces to the 64
+                    ' characters of the QDBI record.
                     Dim y As QDBIStruct = CType(Marshal.PtrToStructure(x, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(x)
                     FromString = y
@@ -350,8 +350,9 @@ Partial Public Class PERPAY
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The comparison is exact. Only "QDBI" in upper case with no spaces gives the QDBI
-            ' size; anything else, including Nothing, gives the HP size.
+            ' The name is trimmed and upper-cased first, so "QDBI" in any case and with
+            ' surrounding spaces gives the QDBI size; anything else, including Nothing, gives
+            ' the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

@@ -104,8 +104,8 @@ Partial Public Class PERPAY
    End Sub
 
    ''' <summary>
-   ''' Only the exact text "QDBI" returns the QDBI size. Any other value, Nothing included, returns
-   ''' the HP structure size.
+   ''' The value is trimmed and upper-cased first, so "qdbi" also returns the QDBI size. Any other
+   ''' value, Nothing included, returns the HP structure size.
    ''' </summary>
    Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
       If Trim(UCase(DataFormatString)) = "QDBI" Then

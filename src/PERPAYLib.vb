@@ -325,9 +325,9 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' Builds a record from a string laid out as AsString produces it. The result is a new
-            ''' value and Me is left unchanged, so callers must use the returned record. The string
-            ''' must be at least as long as the record, because the full layout size is read from
-            ''' its buffer.
+            ''' value and Me is left unchanged, so callers must use the returned record. A string
+            ''' shorter than the record is first padded with spaces, because the full layout size
+            ''' is read from its buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -443,9 +443,9 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Returns the stored record size in bytes for the given file format. Only the exact value
-        ''' "QDBI" selects the QDBI layout. Any other value, including Nothing or an empty string,
-        ''' returns the HP layout size.
+        ''' Returns the stored record size in bytes for the given file format. The value is trimmed
+        ''' and upper-cased, and then only "QDBI" selects the QDBI layout. Any other value,
+        ''' including Nothing or an empty string, returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -115,7 +115,8 @@ Partial Public Class PERPAY
                     Try
                         Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
                         Runtime.InteropServices.Marshal.Copy(ptr, arr, 0, size)
-                        ' The native buffer is freed only after Copy has taken its bytes.
+                        ' The native buffer is freed after Copy has taken its bytes, or by the Finally
+                        ' when marshalling throws.
                     Finally
                         Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     End Try
@@ -240,8 +241,8 @@ Partial Public Class PERPAY
 
 
             ''' <summary>
-            ''' Same steps as the HP FromString, but the input should cover the full 66-character
-            ''' QDBI layout.
+            ''' Same steps as the HP FromString, but a shorter input is padded with spaces to the full
+            ''' 66-character QDBI layout.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

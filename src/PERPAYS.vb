@@ -174,8 +174,9 @@ Partial Public Class PERPAY
                     Dim siStruct As Integer = Marshal.SizeOf(Me)
                     Dim ptrNew As IntPtr
                     ' StringToHGlobalAnsi converts to the system ANSI code page and adds a null
-                    ' terminator. PtrToStructure then reads a full record's worth of bytes, so str
-                    ' is expected to be a full-width record such as AsString returns.
+                    ' terminator. PtrToStructure then reads a full record's worth of bytes, so a
+                    ' shorter str is first padded with spaces to a full-width record such as
+                    ' AsString returns.
                     ptrNew = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(siStruct)))
                     ' PtrToStructure copies the data into a managed structure, which is why the
                     ' unmanaged buffer can be freed on the next line.
@@ -370,8 +371,8 @@ Partial Public Class PERPAY
         Private Shared sQDBIInt As QDBIStruct
 
         ''' <summary>
-        ''' Only "QDBI" selects the QDBI layout size. Any other value, including Nothing, returns
-        ''' the HP layout's size.
+        ''' Only "QDBI", after Trim and UCase, selects the QDBI layout size. Any other value,
+        ''' including Nothing, returns the HP layout's size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -33,8 +33,8 @@ Partial Public Class PERPAY
       End Sub
 
       ''' <summary>
-      ''' Only the exact string "QDBI" selects the QDBI layout. Any other value, including Nothing
-      ''' or an empty string, returns the HPStruct size.
+      ''' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI layout. Any
+      ''' other value, including Nothing or an empty string, returns the HPStruct size.
       ''' </summary>
       Public Shared Function GetSize(DataFormatString As String) As Integer
          ' Returns the byte size of the structure as defined in the assembly.  Either MPE or QDBI data format

@@ -40,9 +40,8 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'Get the sizes of appropriate layout structure.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
-                ' The test here is exact and case-sensitive, unlike AsString, which trims and
-                ' uppercases first. So " qdbi" gets the HP size here even though AsString would
-                ' write a QDBI record for it.
+                ' The test here trims and uppercases first, as AsString does. So " qdbi" gets the
+                ' QDBI size here, matching the QDBI record AsString would write for it.
                 Try
                     ' Marshal.SizeOf gives the unmanaged size of QDBIStruct, which is the QDBI
                     ' record length. Only the type of the shared buffer matters, not its contents.
@@ -58,7 +57,7 @@ Partial Public Class PERPAY
                 End Try
             Else
                 Try
-                    ' Every value other than exactly "QDBI" gives the HP layout size.
+                    ' Every other value, once trimmed and uppercased, gives the HP layout size.
                     Return System.Runtime.InteropServices.Marshal.SizeOf(Of HPStruct)(sHPInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeMPE.  Class>PERPAY and structure>D_EMP_MEMBERSHIP.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString())

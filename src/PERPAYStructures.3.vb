@@ -73,8 +73,9 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, I, True)
                         Marshal.Copy(I, asByte, 0, asize)
-                        ' The block is freed only after Marshal.Copy has taken the bytes out; freeing
-                        ' it first would leave Copy reading released memory.
+                        ' The block is freed after Marshal.Copy has taken the bytes out; freeing
+                        ' it first would leave Copy reading released memory. The Finally also frees it
+                        ' when marshalling throws.
                     Finally
                         Marshal.FreeHGlobal(I)
                     End Try
@@ -89,8 +90,8 @@ Partial Public Class PERPAY
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim asize As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads a full record from this block, so str must hold at
-                    ' least a record's length of characters (67 for this layout).
+                    ' PtrToStructure reads a full record from this block, so a shorter str is first
+                    ' padded with spaces to a record's length of characters (67 for this layout).
                     Dim I As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(asize)))
                     Dim retStruct As QDBIStruct = CType(Marshal.PtrToStructure(I, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(I)
@@ -163,8 +164,8 @@ Partial Public Class PERPAY
 
 #Region "Methods"
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike AsString and FromString, the format is compared as given, without Trim or
-            ' UCase, so "qdbi" or " QDBI" gets the HP record size.
+            ' As in AsString and FromString, the format is compared after Trim and UCase, so
+            ' "qdbi" or " QDBI" gets the QDBI record size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
@@ -356,8 +357,9 @@ Partial Public Class PERPAY
                     Try
                         Marshal.StructureToPtr(Me, I, True)
                         Marshal.Copy(I, asByte, 0, asize)
-                        ' The block is freed only after Marshal.Copy has taken the bytes out; freeing
-                        ' it first would leave Copy reading released memory.
+                        ' The block is freed after Marshal.Copy has taken the bytes out; freeing
+                        ' it first would leave Copy reading released memory. The Finally also frees it
+                        ' when marshalling throws.
                     Finally
                         Marshal.FreeHGlobal(I)
                     End Try
@@ -373,8 +375,9 @@ Partial Public Class PERPAY
                 Try
                     Dim asize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts with the system ANSI code page, and
-                    ' PtrToStructure then reads a full record from that block, so str must hold at
-                    ' least a record's length of characters (56 for this layout).
+                    ' PtrToStructure then reads a full record from that block, so a shorter str is
+                    ' first padded with spaces to a record's length of characters (56 for this
+                    ' layout).
                     Dim I As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(asize)))
                     Dim retStruct As HPStruct = CType(Marshal.PtrToStructure(I, Me.GetType), HPStruct)
                     ' PtrToStructure has already copied the fields into managed arrays, so the

@@ -182,10 +182,10 @@ Partial Public Class PERPAY
                 Return sRtn
             End Function
             ''' <summary>
-            ''' Expects str to hold a whole record of GetSize characters. StringToHGlobalAnsi makes
-            ''' an ANSI copy with a trailing null, and PtrToStructure reads SizeOf(Me) bytes from
-            ''' that copy into a new structure. That is why the buffer can be freed straight
-            ''' afterwards.
+            ''' A shorter str is first padded with spaces to a whole record of GetSize characters.
+            ''' StringToHGlobalAnsi makes an ANSI copy with a trailing null, and PtrToStructure
+            ''' reads SizeOf(Me) bytes from that copy into a new structure. That is why the buffer
+            ''' can be freed straight afterwards.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Dim retStruct As HPStruct
@@ -353,8 +353,8 @@ Partial Public Class PERPAY
         End Sub
         ''' <summary>
         ''' Returns 62 for "QDBI" and 46 for anything else, including Nothing. The argument is
-        ''' compared exactly, without the Trim and UCase that AsString and FromString apply. So "
-        ''' qdbi" gets the HP size here but the QDBI layout there.
+        ''' trimmed and upper-cased first, as AsString and FromString do, so " qdbi" also gets
+        ''' the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim retVal As Integer

@@ -93,8 +93,8 @@ Partial Public Class PERPAY
 
             ''' <summary>
             ''' The string is copied to unmanaged memory as ANSI, one byte per character, and read
-            ''' back as a whole record. It is expected to hold at least one full record width,
-            ''' because PtrToStructure reads that many bytes from the copy.
+            ''' back as a whole record. A shorter string is first padded with spaces to one full
+            ''' record width, because PtrToStructure reads that many bytes from the copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim QDBI As QDBIStruct
@@ -208,9 +208,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size; any other value, including Nothing or
-        ''' "qdbi", returns the HP size. AsString trims and upper-cases its argument, but this
-        ''' method does neither.
+        ''' The argument is trimmed and upper-cased first, as in AsString, so "QDBI" or "qdbi"
+        ''' selects the QDBI size; any other value, including Nothing, returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim iReturn As Integer

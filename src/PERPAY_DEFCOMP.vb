@@ -31,8 +31,8 @@ Partial Public Class PERPAY
         ''' GetSize - returns the internal structure size, in bytes, for the given data format.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The name is compared exactly as given, unlike FromString, which trims and uppercases
-            ' it. "qdbi" or " QDBI" therefore return the HP size.
+            ' The name is trimmed and uppercased before it is compared, as in FromString.
+            ' "qdbi" or " QDBI" therefore return the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf on the shared instance returns the unmanaged size of this structure's

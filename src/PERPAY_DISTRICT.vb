@@ -123,7 +123,7 @@ Partial Public Class PERPAY
 
 				' StringToHGlobalAnsi writes one byte per character plus a terminator, and
 				' PtrToStructure reads exactly Marshal.SizeOf(Me) bytes from that block, so
-				' str should hold at least a full record of characters.
+				' a shorter str is first padded with spaces to a full record of characters.
 				Try
 
 					' Dimensions

@@ -79,8 +79,8 @@ Partial Public Class PERPAY
 
 			Dim iStructLength As Integer
 
-			' The match is exact and case-sensitive, so "MPE", "qdbi", an unknown name and
-			' Nothing all return the HP size.
+			' The name is trimmed and upper-cased first, so "qdbi" also selects QDBI, while
+			' "MPE", an unknown name and Nothing all return the HP size.
 			Select Case Trim(UCase(DataFormatString))
 
 				Case "QDBI"

@@ -27,8 +27,9 @@ Partial Public Class PERPAY
         Private Shared sHPInt As D_EMP_EVALUATION.HPStruct = New D_EMP_EVALUATION.HPStruct
         Private Shared sQDBIInt As D_EMP_EVALUATION.QDBIStruct = New D_EMP_EVALUATION.QDBIStruct
         ''' <summary>
-        ''' Returns the record length in bytes for a data format. Only "QDBI" selects the QDBI
-        ''' layout. Any other value, including an empty string or Nothing, gives the HP size.
+        ''' Returns the record length in bytes for a data format. Only "QDBI", after Trim and
+        ''' UCase, selects the QDBI layout. Any other value, including an empty string or
+        ''' Nothing, gives the HP size.
         ''' Errors are shown to the user and then raised again as ApplicationException.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer

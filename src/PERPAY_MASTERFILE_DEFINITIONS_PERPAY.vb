@@ -397,8 +397,8 @@ Partial Public Class PERPAY
                     Dim StrSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts str to the system ANSI code page and adds a
                     ' zero terminator. PtrToStructure then reads SizeOf(Me) bytes from that
-                    ' buffer, so str must hold at least the full HP record width: 54 characters
-                    ' across the fields.
+                    ' buffer, so a shorter str is first padded with spaces to the full HP record
+                    ' width: 54 characters across the fields.
                     Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StrSize)))
                     Dim result As PERPAY.M_CONTRACT_TYPE.HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), PERPAY.M_CONTRACT_TYPE.HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)

@@ -10,9 +10,8 @@ Partial Public Class PERPAY
 		Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
 
-			' Compared exactly as given, without the trimming and upper-casing that AsString
-			' applies, so "qdbi" or " QDBI" returns the HP size here while AsString builds the
-			' QDBI layout.
+			' Trimmed and upper-cased before the compare, as AsString does, so "qdbi" or
+			' " QDBI" returns the QDBI size here, matching the QDBI layout AsString builds.
 			Select Case Trim(UCase(DataFormatString))
 				Case "QDBI"
 					Try

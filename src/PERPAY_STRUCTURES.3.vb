@@ -185,9 +185,9 @@ Partial Public Class PERPAY
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts each char through the system ANSI code page and
                     ' adds a terminating zero byte. On a single-byte code page the buffer
-                    ' therefore holds str.Length + 1 bytes. PtrToStructure on the next line reads
-                    ' the full structure size from it, so str must be at least that long, 230
-                    ' chars for this layout.
+                    ' therefore holds the padded length + 1 bytes. PtrToStructure on the next line
+                    ' reads the full structure size from it, so a shorter str is first padded with
+                    ' spaces to that length, 230 chars for this layout.
                     ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' Me only supplies the target type here; none of this instance's field values
                     ' reach the result.

@@ -171,10 +171,11 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' str should hold at least a full record. PtrToStructure reads Marshal.SizeOf bytes
-            ''' from the buffer that StringToHGlobalAnsi allocates, and that buffer only holds the
-            ''' string's characters plus a terminator. The string is converted to the ANSI code page
-            ''' first, so characters that code page cannot represent do not survive the round trip.
+            ''' A shorter str is first padded with spaces to a full record. PtrToStructure reads
+            ''' Marshal.SizeOf bytes from the buffer that StringToHGlobalAnsi allocates, and that
+            ''' buffer only holds the padded string's characters plus a terminator. The string is
+            ''' converted to the ANSI code page first, so characters that code page cannot represent
+            ''' do not survive the round trip.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
                 Try
@@ -410,8 +411,9 @@ Partial Public Class PERPAY
         Private Shared sHPInt As HPStruct = Nothing
         Private Shared sQDBIInt As QDBIStruct = Nothing
         ''' <summary>
-        ''' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
-        ''' Nothing, returns the HP layout size. For QDBI the result is 1024.
+        ''' The string is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects
+        ''' the QDBI layout. Any other value, including Nothing, returns the HP layout size.
+        ''' For QDBI the result is 1024.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If (Trim(UCase(DataFormatString)) = "QDBI") Then

@@ -219,9 +219,9 @@ Partial Public Class PERPAY
 					' memory that must be released below.
 					Dim rawreturnData As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iTotalBytes)))
 					' PtrToStructure always reads Marshal.SizeOf bytes from the copied string, so
-					' str must supply at least that many single-byte characters; anything past
-					' that length is ignored. A shorter string leaves the tail of the record
-					' unfilled by str.
+					' a shorter str was padded with spaces to that many single-byte characters;
+					' anything past that length is ignored. The tail of a shorter record is
+					' therefore blank.
 					Dim _retStruct As D_EMP_POSITION.QDBIStruct = CType(Marshal.PtrToStructure(rawreturnData, Me.GetType), D_EMP_POSITION.QDBIStruct)
 					' The structure already holds its own copies of the field data, so the
 					' unmanaged copy can be released before returning.

@@ -413,9 +413,9 @@ Partial Public Class PERPAY
                     ' memory. This is the inverse of the one-byte-per-char layout that AsString
                     ' produces.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structsize)))
-                    ' PtrToStructure reads the full structure size from the buffer, whatever the
-                    ' length of str. Callers must pass at least 422 ANSI characters laid out in
-                    ' the field order above. Characters beyond byte 421 are ignored.
+                    ' PtrToStructure reads the full structure size from the buffer, so a shorter
+                    ' str is first padded with spaces to 422 ANSI characters, laid out in the field
+                    ' order above. Characters beyond byte 421 are ignored.
                     Dim s As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)
                     ' The parsed record is returned as a new value and Me is left unchanged, so

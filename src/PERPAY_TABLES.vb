@@ -23,8 +23,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the newer size. Unlike AsString there is no
-        ''' trimming or case folding, so "qdbi" returns the legacy size.
+        ''' As in AsString, the text is trimmed and case-folded first, so "qdbi" or
+        ''' " QDBI" also selects the newer size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -60,8 +60,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact, case-sensitive string "QDBI" selects the QDBI size. Any other value,
-        ''' including Nothing, "" or "qdbi", returns the HP size.
+        ''' Only a name that reads "QDBI" once trimmed and upper-cased, "qdbi" included, selects
+        ''' the QDBI size. Any other value, including Nothing or "", returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 

@@ -41,10 +41,9 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI layout here, without the trimming and case
-        ''' folding that AsString and FromString apply; any other value, including "qdbi", returns
-        ''' the HP size. HPStruct widths 2+1+9+1+1 add up to 14 characters and QDBIStruct widths
-        ''' 3+9+1+1+8+8+8 to 38.
+        ''' The name is trimmed and upper-cased first, as in AsString and FromString, so "qdbi"
+        ''' also selects the QDBI layout; any other value returns the HP size. HPStruct widths
+        ''' 2+1+9+1+1 add up to 14 characters and QDBIStruct widths 3+9+1+1+8+8+8 to 38.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -251,7 +250,7 @@ Partial Public Class PERPAY
                 End Try
             End Function
             ''' <summary>
-            ''' The input must hold at least as many characters as the layout, because
+            ''' Shorter input is first padded with spaces to the layout size, because
             ''' PtrToStructure reads that many bytes from the ANSI copy of str.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
@@ -338,8 +337,8 @@ Partial Public Class PERPAY
                 End Try
             End Function
             ''' <summary>
-            ''' The input must hold at least 38 characters; shorter text leaves PtrToStructure
-            ''' reading past the ANSI copy of str.
+            ''' Shorter input is first padded with spaces to 38 characters, so PtrToStructure
+            ''' does not read past the ANSI copy of str.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

@@ -35,8 +35,9 @@ Partial Public Class PERPAY
     Private Shared sHPInt As New HPStruct()                 ' a class level instance of both structures to allow the Marshal utils to determine the proper size
     Private Shared sQDBIInt As New QDBIStruct()
     ''' <summary>
-    ''' Returns the fixed record length in bytes for the chosen storage format. Only "QDBI" selects
-    ''' the QDBI layout; any other value, including Nothing, returns the HP size.
+    ''' Returns the fixed record length in bytes for the chosen storage format. After trimming
+    ''' and upper-casing, only "QDBI" selects the QDBI layout; any other value, including
+    ''' Nothing, returns the HP size.
     ''' </summary>
     Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
         If Trim(UCase(DataFormatString)) = "QDBI" Then           ' do this one for ToQDBI (called from QDBIDB) strings

@@ -57,9 +57,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' The format name is compared exactly here. Unlike AsString and FromString, it is not
-        ''' trimmed or uppercased, so "qdbi" returns the HP size. Any name other than QDBI returns
-        ''' the HP record size.
+        ''' As in AsString and FromString, the format name is trimmed and uppercased here, so
+        ''' "qdbi" returns the QDBI size. Any name other than QDBI returns the HP record size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

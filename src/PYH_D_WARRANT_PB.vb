@@ -44,8 +44,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Unlike AsString and FromString, this compares the argument as given. Only exactly "QDBI"
-        ''' returns the QDBI size; "qdbi", " QDBI" or Nothing return the HP size.
+        ''' Like AsString and FromString, this trims and upper-cases the argument first, so "qdbi"
+        ''' or " QDBI" returns the QDBI size; Nothing returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim oRetVal As Integer
@@ -235,8 +235,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' str should be at least as long as this record, because PtrToStructure reads
-            ''' Marshal.SizeOf(Me) bytes from the ANSI copy.
+            ''' A shorter str is first padded with spaces to the length of this record, because
+            ''' PtrToStructure reads Marshal.SizeOf(Me) bytes from the ANSI copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Dim oRetVal As HPStruct

@@ -35,8 +35,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI layout. Any other value, including Nothing
-        ''' or an empty string, returns the HP layout size.
+        ''' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI layout. Any
+        ''' other value, including Nothing or an empty string, returns the HP layout size.
         ''' </summary>
         Public Shared Shadows Function GetSize(ByVal DataFormatString As String) As Integer
             Dim i As Integer

@@ -150,8 +150,8 @@ Partial Public Class PERPAY
             End Function
         End Structure
         ''' <summary>
-        ''' Unlike AsString and FromString, this compares the format string exactly as given,
-        ''' without trimming or upper-casing. For example, "qdbi" or "QDBI " returns the HP size.
+        ''' Like AsString and FromString, this trims and upper-cases the format string before
+        ''' comparing it. For example, "qdbi" or "QDBI " returns the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

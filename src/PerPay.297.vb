@@ -260,8 +260,8 @@ Partial Public Class PERPAY
         ''' layout instances.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike M_JOB_CAT.FromString, this comparison is exact and case-sensitive. Only
-            ' "QDBI" verbatim returns the QDBI size; "qdbi" or "QDBI " returns the HP size.
+            ' Like M_JOB_CAT.FromString, this comparison trims and upper-cases first, so "QDBI",
+            ' "qdbi" or "QDBI " returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

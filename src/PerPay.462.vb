@@ -23,8 +23,8 @@ Partial Public Class PERPAY
         ''' anything else.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This test is exact and case sensitive, unlike AsString and FromString, which trim
-            ' and uppercase first. Here "qdbi" or " QDBI" gets the HP size.
+            ' This test trims and uppercases first, like AsString and FromString. Here "qdbi" or
+            ' " QDBI" gets the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

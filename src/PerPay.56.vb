@@ -265,8 +265,8 @@ Partial Public Class PERPAY
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The string becomes ANSI bytes, and the field sizes below are laid over
-                    ' those bytes in declaration order. The input should therefore be at least
-                    ' the structure's size (136 characters) to fill every field.
+                    ' those bytes in declaration order. A shorter input is therefore first padded
+                    ' with spaces to the structure's size (136 characters).
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim o As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     ' If PtrToStructure returns Nothing, the result is a default HPStruct

@@ -322,8 +322,8 @@ Partial Public Class PERPAY
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Only the exact string "QDBI" selects the QDBI size. Any other value, including Nothing
-        ''' or an empty string, returns the size of HPStruct.
+        ''' After trimming and upper-casing, only "QDBI" selects the QDBI size. Any other value,
+        ''' including Nothing or an empty string, returns the size of HPStruct.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

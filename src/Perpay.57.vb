@@ -95,8 +95,8 @@ Partial Public Class PERPAY
                     'Create a buffer large enough to hold our record
                     Dim strBufferPtr As IntPtr
                     ' The string becomes one ANSI byte per character. The structure is then read
-                    ' at its full record size from the start of this buffer, so the string is
-                    ' expected to hold at least one whole record.
+                    ' at its full record size from the start of this buffer, so a shorter string
+                    ' is first padded with spaces to one whole record.
                     strBufferPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me)))) 'Copy record into buffer
                     'Move buffer into structure
                     Dim recQDBIStruct As QDBIStruct = CType(Marshal.PtrToStructure(strBufferPtr, Me.GetType()), QDBIStruct)
@@ -189,8 +189,8 @@ Partial Public Class PERPAY
         ''' Returns the current instantiated size of a D_APP_POSITION structure
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Any value other than exactly "QDBI", including Nothing or an empty string, returns
-            ' the size of HPStruct.
+            ' The value is trimmed and upper-cased first. Any value other than "QDBI", including
+            ' Nothing or an empty string, returns the size of HPStruct.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)

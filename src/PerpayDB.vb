@@ -41,8 +41,8 @@ Partial Public Class PERPAY
                 Try
                     Dim length As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a trailing zero.
-                    ' PtrToStructure then reads SizeOf(Me) bytes from that buffer, so str must
-                    ' hold at least one full record's length of characters.
+                    ' PtrToStructure then reads SizeOf(Me) bytes from that buffer, so a
+                    ' shorter str is first padded with spaces to one full record's length.
                     Dim src As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
                     Dim obj = Marshal.PtrToStructure(src, Me.GetType)
                     ' If PtrToStructure returns Nothing, a default QDBIStruct is returned instead.

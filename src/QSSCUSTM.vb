@@ -50,9 +50,8 @@ Public Class QSSCUSTM
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim l_GetSize As Integer
-            ' The comparison is exact. A value such as "qdbi" or " QDBI" gets the HP size here,
-            ' while AsString and FromString trim and upper-case the same value and would use the
-            ' QDBI layout.
+            ' The name is trimmed and upper-cased first, as in AsString and FromString, so a value
+            ' such as "qdbi" or " QDBI" also gets the QDBI size here.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     l_GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
@@ -250,8 +249,8 @@ Public Class QSSCUSTM
                     l_Size = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi copies str as ANSI bytes plus a terminating zero.
                     ' PtrToStructure then reads SizeOf(Me) bytes from that copy, 80 for this
-                    ' layout, so str needs to hold at least a full record for the read to stay
-                    ' inside the block.
+                    ' layout, so a shorter str is first padded with spaces to a full record for
+                    ' the read to stay inside the block.
                     l_StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_StructPtr, Me.GetType)
                     ' Each Char array in the result has exactly its SizeConst length. For example,
@@ -343,8 +342,8 @@ Public Class QSSCUSTM
             End Function
 
             ''' <summary>
-            ''' As in the HP layout, str should hold at least the full record, 81 ANSI characters
-            ''' here, because PtrToStructure reads that many bytes from its copy.
+            ''' As in the HP layout, a shorter str is padded with spaces to the full record, 81
+            ''' ANSI characters here, because PtrToStructure reads that many bytes from its copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim l_Struct As QDBIStruct
@@ -558,7 +557,8 @@ Public Class QSSCUSTM
         Private Shared sQDBIInt As QDBIStruct
 
         ''' <summary>
-        ''' Returns 1024 for the HP layout. The format is compared exactly, as in DISTRICT.GetSize.
+        ''' Returns 1024 for the HP layout. The format is trimmed and upper-cased first, as in
+        ''' DISTRICT.GetSize.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim l_GetSize As Integer
@@ -680,7 +680,7 @@ Public Class QSSCUSTM
                 Dim temp As Object
                 Try
                     l_Size = Marshal.SizeOf(Me)
-                    ' str should carry at least 1024 ANSI characters for this read.
+                    ' A shorter str is padded with spaces to 1024 ANSI characters for this read.
                     l_StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_StructPtr, Me.GetType)
                     l_Struct = CType(temp, HPStruct)
@@ -951,7 +951,7 @@ Public Class QSSCUSTM
                 Dim temp As Object
                 Try
                     l_Size = Marshal.SizeOf(Me)
-                    ' str should carry at least 2048 ANSI characters for this read.
+                    ' A shorter str is padded with spaces to 2048 ANSI characters for this read.
                     l_StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_StructPtr, Me.GetType)
                     l_Struct = CType(temp, HPStruct)
@@ -1225,7 +1225,7 @@ Public Class QSSCUSTM
                 Dim temp As Object
                 Try
                     l_Size = Marshal.SizeOf(Me)
-                    ' str should carry at least 256 ANSI characters for this read.
+                    ' A shorter str is padded with spaces to 256 ANSI characters for this read.
                     l_StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(l_Size)))
                     temp = Marshal.PtrToStructure(l_StructPtr, Me.GetType)
                     l_Struct = CType(temp, HPStruct)

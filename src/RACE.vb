@@ -47,8 +47,8 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' PtrToStructure reads the full struct size from the buffer, so str is expected to
-            ''' hold at least 66 ANSI characters in the field order above.
+            ''' PtrToStructure reads the full struct size from the buffer, so a shorter str is
+            ''' padded with spaces to 66 ANSI characters. Its fields follow the field order above.
             ''' </summary>
             Friend Function FromString(str As String) As HPStruct
                 Try
@@ -232,9 +232,8 @@ Partial Public Class PERPAY
         End Sub
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim ReturnValue As Integer = 0
-            ' This test is exact and case-sensitive, while AsString and FromString trim and
-            ' uppercase the format first. Here, "qdbi" gets the HP size, which is the same 66
-            ' bytes.
+            ' This test trims and uppercases the format first, as AsString and FromString do. Here,
+            ' "qdbi" gets the QDBI size, which is the same 66 bytes as the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ReturnValue = Marshal.SizeOf(sQDBIInt)

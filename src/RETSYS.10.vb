@@ -227,9 +227,9 @@ Partial Public Class RETSYS
             End Try
          End Function
          ''' <summary>
-         ''' PtrToStructure reads Marshal.SizeOf bytes, 100, from the Ansi copy of str. The record
-         ''' text must therefore supply the whole record. Characters outside the ANSI code page are
-         ''' changed by the Ansi conversion before parsing.
+         ''' PtrToStructure reads Marshal.SizeOf bytes, 100, from the Ansi copy of str. Shorter
+         ''' record text is therefore first padded with spaces to the whole record. Characters
+         ''' outside the ANSI code page are changed by the Ansi conversion before parsing.
          ''' </summary>
          Friend Function FromString(str As String) As HPStruct
             Try

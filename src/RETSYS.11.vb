@@ -135,9 +135,9 @@ Partial Public Class RETSYS
                     ' The copy is in the system ANSI code page, one byte per char for single-byte
                     ' pages, plus a null terminator, and must be freed by hand.
                     Dim bArrayPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
-                    ' PtrToStructure reads a full record width from the copy, so str must hold at
-                    ' least one whole record (126 chars for this layout) or the read runs past the
-                    ' copied text.
+                    ' PtrToStructure reads a full record width from the copy, so a shorter str is
+                    ' first padded with spaces to one whole record (126 chars for this layout) and
+                    ' the read stays inside the copied text.
                     Dim tsWork As D_PERS_APPT.QDBIStruct = CType(Marshal.PtrToStructure(bArrayPtr, Me.GetType), D_PERS_APPT.QDBIStruct)
                     ' PtrToStructure has already copied the bytes into the struct's managed
                     ' arrays, so the unmanaged copy can go; Me itself is left unchanged.
@@ -240,8 +240,8 @@ Partial Public Class RETSYS
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
             Dim iBuffLen As Integer
-            ' Only the exact text "QDBI" selects the QDBI size; any other value, empty included,
-            ' gives the HP size.
+            ' The text is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the
+            ' QDBI size; any other value, empty included, gives the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then GoTo getSizeQDBI
             Try
                 iBuffLen = Marshal.SizeOf(sHPInt)

@@ -111,8 +111,8 @@ Partial Public Class RETSYS
 
             ''' <summary>
             ''' Returns a new HPStruct parsed from str. Only the type of Me is used, not its
-            ''' contents. PtrToStructure reads Marshal.SizeOf bytes from the ANSI copy, so str is
-            ''' expected to hold a complete 136-character record.
+            ''' contents. PtrToStructure reads Marshal.SizeOf bytes from the ANSI copy, so a shorter
+            ''' str is first padded with spaces to a complete 136-character record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

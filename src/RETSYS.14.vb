@@ -28,9 +28,9 @@ Partial Public Class RETSYS
 
 #Region " GetSize "
             ''' <summary>
-            ''' Unlike AsString and FromString, the format is compared without Trim or UCase, so
-            ''' only the exact text QDBI picks the QDBI size. Any other value, including "qdbi" or "
-            ''' QDBI", returns the HP size.
+            ''' Like AsString and FromString, the format is trimmed and upper-cased first, so the
+            ''' text QDBI in any case, "qdbi" or " QDBI" included, picks the QDBI size. Any other
+            ''' value returns the HP size.
             ''' </summary>
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
                 If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -237,8 +237,9 @@ Partial Public Class RETSYS
                         Dim ptrBuff As IntPtr = IntPtr.Zero
                         lSize = Marshal.SizeOf(Of QDBIStruct)(Me)
                         ' The string is copied as ANSI bytes, one per character, plus a
-                        ' terminating null. It must hold at least the full layout (43 characters),
-                        ' because PtrToStructure below reads that many bytes from this buffer.
+                        ' terminating null. A shorter string is first padded with spaces to the full
+                        ' layout (43 characters), because PtrToStructure below reads that many bytes
+                        ' from this buffer.
                         ptrBuff = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                         Dim retVal As QDBIStruct = CType(Marshal.PtrToStructure(ptrBuff, Me.GetType), QDBIStruct)
                         Marshal.FreeHGlobal(ptrBuff)
@@ -373,8 +374,9 @@ Partial Public Class RETSYS
                         Dim lSize As Integer
                         Dim ptrBuff As IntPtr = IntPtr.Zero
                         lSize = Marshal.SizeOf(Of HPStruct)(Me)
-                        ' The input must hold at least the 32 characters of the HP layout, because
-                        ' PtrToStructure reads that many bytes from the copied buffer.
+                        ' A shorter input is first padded with spaces to the 32 characters of the HP
+                        ' layout, because PtrToStructure reads that many bytes from the copied
+                        ' buffer.
                         ptrBuff = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                         Dim retVal As HPStruct = CType(Marshal.PtrToStructure(ptrBuff, Me.GetType), HPStruct)
                         Marshal.FreeHGlobal(ptrBuff)
@@ -560,8 +562,8 @@ Partial Public Class RETSYS
 
 #Region " GetSize "
             ''' <summary>
-            ''' Same exact-match rule as in D_STRS_ID_XREF: only the literal QDBI selects sQDBIInt.
-            ''' Every other value measures sHPInt.
+            ''' Same trimmed, upper-cased match as in D_STRS_ID_XREF: QDBI in any case selects
+            ''' sQDBIInt. Every other value measures sHPInt.
             ''' </summary>
             Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
                 If Trim(UCase(DataFormatString)) = "QDBI" Then

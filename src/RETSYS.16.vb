@@ -239,8 +239,8 @@ Partial Public Class RETSYS
                 Try
                     n = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts through the system ANSI code page.
-                    ' PtrToStructure then reads the whole HPStruct layout from that buffer, so str
-                    ' must supply at least one character per record byte.
+                    ' PtrToStructure then reads the whole HPStruct layout from that buffer, so a
+                    ' shorter str is first padded with spaces to one character per record byte.
                     iPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(n)))
                     tStruct = Marshal.PtrToStructure(iPtr, Me.GetType)
                     ' If PtrToStructure gives Nothing, an empty HPStruct is returned instead of

@@ -151,8 +151,8 @@ Partial Public Structure D_PERS_RATES
       Try
         Dim size As Integer = Marshal.SizeOf(Me)
         ' The string is written out as ANSI bytes, one per character, and PtrToStructure then
-        ' reads 259 bytes from that buffer. The string should hold at least one full record of 259
-        ' characters.
+        ' reads 259 bytes from that buffer. A shorter string is first padded with spaces to one
+        ' full record of 259 characters.
         Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If([str] Is Nothing, [str], [str].PadRight(size)))
         '
         Dim DummyValue As Object = Marshal.PtrToStructure(ptr, Me.GetType())
@@ -296,8 +296,8 @@ Partial Public Structure D_PERS_RATES_GRP
 
   Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-    ' Only the exact string "QDBI" selects the QDB layout, which is 259 bytes. Any other value,
-    ' including Nothing, returns the HP layout size.
+    ' Only a name that reads "QDBI" once trimmed and upper-cased selects the QDB layout,
+    ' which is 259 bytes. Any other value, including Nothing, returns the HP layout size.
     If Microsoft.VisualBasic.Trim(Microsoft.VisualBasic.UCase(DataFormatString)) = "QDBI" Then
       Try
         Return Marshal.SizeOf(sQDBIInt)

@@ -247,10 +247,10 @@ Partial Public Class RETSYS
 				Try
 					Dim Size As Integer = Marshal.SizeOf(Me)
 					' The string is copied out as ANSI bytes with a trailing null, and
-					' PtrToStructure then reads the full record width from it. str must therefore
-					' supply at least that many single-byte characters. Characters outside the
-					' system ANSI code page are replaced, so values only come back unchanged when
-					' they were written with the same code page.
+					' PtrToStructure then reads the full record width from it. A shorter str is
+					' therefore first padded with spaces to that many single-byte characters.
+					' Characters outside the system ANSI code page are replaced, so values only come
+					' back unchanged when they were written with the same code page.
 					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 					' Reading through Me.GetType maps the bytes onto this layout in field order.
 					Dim obj As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType),

@@ -75,8 +75,8 @@ Partial Public Class RETSYS
                 Try
                     Dim nSize As Integer = Marshal.SizeOf(Me)
                     ' The text is converted back to ANSI bytes, one per character, and
-                    ' PtrToStructure reads Marshal.SizeOf(Me) bytes from it, so str is expected to
-                    ' be at least as wide as this layout.
+                    ' PtrToStructure reads Marshal.SizeOf(Me) bytes from it, so a shorter str is
+                    ' first padded with spaces to the width of this layout.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nSize)))
                     Dim ss As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -166,8 +166,8 @@ Partial Public Class RETSYS
 #End Region
 #Region "Methods"
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This test is exact and case-sensitive, unlike AsString and FromString, so "qdbi" or
-            ' " QDBI" returns the HP size here.
+            ' This test trims and upper-cases first, like AsString and FromString, so "qdbi" or
+            ' " QDBI" returns the QDBI size here too.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

@@ -164,7 +164,7 @@ Partial Public Class RETSYS
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' The copy is a null-terminated ANSI string. PtrToStructure reads 106
-                    ' bytes from it, so str must hold at least 106 characters.
+                    ' bytes from it, so a shorter str is first padded with spaces to 106 characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     '    '//Copy the unmanaged memory to the struct.
                     Dim ret As QDBIStruct = Marshal.PtrToStructure(ptr, Me.GetType())
@@ -460,8 +460,8 @@ Partial Public Class RETSYS
             Friend Function FromString(str As String) As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads 145 bytes from this null-terminated ANSI copy, so
-                    ' str must hold at least 145 characters.
+                    ' PtrToStructure reads 145 bytes from this null-terminated ANSI copy, so a
+                    ' shorter str is first padded with spaces to 145 characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     '    '//Copy the unmanaged memory to the struct.
                     Dim ret As QDBIStruct = Marshal.PtrToStructure(ptr, Me.GetType())

@@ -96,8 +96,9 @@ Partial Public Class RETSYS
 
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero.
-                    ' PtrToStructure then reads Marshal.SizeOf(Me) bytes from that buffer, so str
-                    ' is expected to hold at least 38 characters laid out in field order.
+                    ' PtrToStructure then reads Marshal.SizeOf(Me) bytes from that buffer, so str,
+                    ' laid out in field order, is first padded with spaces to 38 characters if
+                    ' shorter.
                     Dim bufferPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim structObj As Object = Marshal.PtrToStructure(bufferPtr, Me.GetType)
                     ' If the marshaler returns Nothing, a default structure with every array left
@@ -265,8 +266,8 @@ Partial Public Class RETSYS
 
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' The same rule applies to the wider layout. StringToHGlobalAnsi writes one
-                    ' byte per character, and PtrToStructure reads 43 bytes, so str is expected to
-                    ' hold at least 43 characters in field order.
+                    ' byte per character, and PtrToStructure reads 43 bytes, so a shorter str is
+                    ' first padded with spaces to 43 characters.
                     Dim bufferPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim structObj As Object = Marshal.PtrToStructure(bufferPtr, Me.GetType)
                     Dim mystr As QDBIStruct = If((structObj IsNot Nothing), CType(structObj, QDBIStruct), New QDBIStruct)
@@ -417,8 +418,8 @@ Partial Public Class RETSYS
         End Sub
 
         ''' <summary>
-        ''' Only "QDBI" selects the wider layout. Any other value, including Nothing or an empty
-        ''' string, returns the size of the legacy HP layout.
+        ''' Only "QDBI", after trimming and upper-casing, selects the wider layout. Any other value,
+        ''' including Nothing or an empty string, returns the size of the legacy HP layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 

@@ -59,8 +59,8 @@ Partial Public Class RETSYS
             End Function
 
             ''' <summary>
-            ''' Builds a new HPStruct from an HP-formatted record string. The input must be at least
-            ''' one full record wide.
+            ''' Builds a new HPStruct from an HP-formatted record string. A shorter input is first
+            ''' padded with spaces to one full record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 '*******************************************************************************
@@ -230,8 +230,8 @@ Partial Public Class RETSYS
             End Function
 
             ''' <summary>
-            ''' Builds a new QDBIStruct from a QDBI-formatted record string. The input must be at
-            ''' least one full record wide.
+            ''' Builds a new QDBIStruct from a QDBI-formatted record string. A shorter input is
+            ''' first padded with spaces to one full record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 '*******************************************************************************
@@ -249,8 +249,8 @@ Partial Public Class RETSYS
                     'copy and convert the byte array to the Structure
                     Dim len As Integer = Marshal.SizeOf(Me)
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
-                    ' The same length rule as the HP FromString applies. At least
-                    ' Marshal.SizeOf(Me) characters are needed, and the result is returned rather
+                    ' The same length rule as the HP FromString applies. A shorter str is padded
+                    ' to Marshal.SizeOf(Me) characters, and the result is returned rather
                     ' than written into Me.
                     Dim ret As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -386,7 +386,7 @@ Partial Public Class RETSYS
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Only the exact, case-sensitive string "QDBI" selects the QDBI layout. Any other
+            ' Only "QDBI", after Trim and UCase, selects the QDBI layout. Any other
             ' value, including Nothing or an empty string, returns the HP (MPE) size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then   '3000
                 Try

@@ -248,7 +248,7 @@ Partial Public Class RETSYS
                 End Try
             End Function
             ''' <summary>
-            ''' str must hold at least one full HP record of 156 characters. StringToHGlobalAnsi
+            ''' str is space-padded to one full HP record of 156 characters. StringToHGlobalAnsi
             ''' turns each character into one byte in the system ANSI code page, and PtrToStructure
             ''' then cuts those bytes at the sizeconst widths. Packed fields only land where
             ''' expected when the text came from the same byte-to-character mapping.

@@ -36,8 +36,9 @@ Partial Public Class RETSYS
 					' The ANSI conversion gives one byte per character, matching
 					' ByteArrayToString, which maps each byte back to one character.
 					Dim strPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
-					' PtrToStructure reads the full record size from the ANSI buffer, so str is
-					' expected to hold at least that many single-byte characters.
+					' PtrToStructure reads the full record size from the ANSI buffer, so a
+					' shorter str is first padded with spaces to that many single-byte
+					' characters.
 					Dim retVal As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(strPtr, Me.GetType()), QDBIStruct)
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(strPtr)
 					Return retVal
@@ -131,8 +132,8 @@ Partial Public Class RETSYS
 
 		Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-			' Unlike AsString and FromString, this test neither trims nor uppercases, so only the
-			' exact text "QDBI" selects that size and anything else returns the HP size.
+			' As in AsString and FromString, this test trims and uppercases first, so "qdbi" or
+			' " QDBI" also selects that size and anything else returns the HP size.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

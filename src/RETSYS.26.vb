@@ -249,9 +249,9 @@ Partial Public Class RETSYS
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact and case-sensitive, unlike AsString, which trims and
-            ' upper-cases. "qdbi" therefore gets the HP size here but the QDBI string there. Every
-            ' other value, including an empty string, gets the HP size.
+            ' This comparison trims and upper-cases first, like AsString. "qdbi" therefore gets
+            ' the QDBI size here and the QDBI string there. Every other value, including an empty
+            ' string, gets the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

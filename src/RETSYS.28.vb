@@ -70,8 +70,8 @@ Partial Public Class RETSYS
 
 			''' <summary>
 			''' Builds a new instance from the text and leaves Me unchanged; Me only provides the
-			''' type. PtrToStructure reads the full record width, so str should be at least that
-			''' long.
+			''' type. PtrToStructure reads the full record width, so a shorter str is first padded
+			''' with spaces to that width.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As HPStruct
 				Try

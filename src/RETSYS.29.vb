@@ -113,8 +113,8 @@ Partial Public Class RETSYS
             End Function
             ''' <summary>
             ''' Me is used only for its type, and the result is a new structure. PtrToStructure
-            ''' reads a full record from the ANSI copy of str, so str should hold at least the
-            ''' layout size in characters.
+            ''' reads a full record from the ANSI copy of str, so a shorter str is first padded
+            ''' with spaces to the layout size in characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -242,8 +242,8 @@ Partial Public Class RETSYS
         End Sub
 
         ''' <summary>
-        ''' Compares the format name exactly, without the trimming and upper-casing that AsString
-        ''' applies. "qdbi" or " QDBI" therefore returns the HP size here.
+        ''' Compares the format name after the same trimming and upper-casing that AsString
+        ''' applies. "qdbi" or " QDBI" therefore returns the QDBI size here.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -53,7 +53,8 @@ Partial Public Class RETSYS
 
         ''' <summary>
         ''' The size comes from the shared layout structures, not this record's fields. Any string
-        ''' other than exactly "QDBI" (case-sensitive, Nothing included) selects the HP layout.
+        ''' that is not "QDBI" after trimming and upper-casing (Nothing included) selects the HP
+        ''' layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

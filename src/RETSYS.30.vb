@@ -91,9 +91,9 @@ Partial Public Class RETSYS
                 Try
                     Dim sz As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Each character becomes one byte through the system ANSI code page, and
-                    ' PtrToStructure reads the full record size from that buffer, so str is
-                    ' expected to hold at least 66 characters. Packed bytes above 127 come through
-                    ' only where the code page maps them back unchanged.
+                    ' PtrToStructure reads the full record size from that buffer, so a shorter str
+                    ' is first padded with spaces to 66 characters. Packed bytes above 127 come
+                    ' through only where the code page maps them back unchanged.
                     Dim strptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim retstruct As HPStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(strptr, Me.GetType()), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(strptr)
@@ -188,7 +188,7 @@ Partial Public Class RETSYS
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim sz As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' Same rule as the packed layout, with at least 72 characters expected.
+                    ' Same rule as the packed layout, with a shorter str padded to 72 characters.
                     Dim strptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
                     Dim retstruct As QDBIStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(strptr, Me.GetType()), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(strptr)
@@ -344,8 +344,8 @@ Partial Public Class RETSYS
         ''' </summary>
         Private Shared sQDBIInt As New QDBIStruct
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact value "QDBI" matches here. "qdbi" or " QDBI" gets the packed size,
-            ' although FromString would parse it as text.
+            ' The value is trimmed and upper-cased before the match, so "qdbi" or " QDBI" also
+            ' matches here, just as FromString would parse it as text.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -74,8 +74,8 @@ Partial Public Class RETSYS
                     ' null, one byte per character, matching the one-character-per-byte output of
                     ' ByteArrayToString.
                     Dim intPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    ' PtrToStructure reads SizeOf bytes (46 here) from the buffer, so str must be
-                    ' at least the full record length.
+                    ' PtrToStructure reads SizeOf bytes (46 here) from the buffer, so a shorter
+                    ' str was padded with spaces to the full record length.
                     Dim retStruct As HPStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(intPtr, [GetType]()), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(intPtr)
                     FromString = retStruct
@@ -172,8 +172,8 @@ Partial Public Class RETSYS
                     ' The string is copied out through the system ANSI code page with a trailing
                     ' null, one byte per character.
                     Dim intPtr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    ' PtrToStructure reads SizeOf bytes (58 here) from the buffer, so str must be
-                    ' at least the full record length.
+                    ' PtrToStructure reads SizeOf bytes (58 here) from the buffer, so a shorter
+                    ' str was padded with spaces to the full record length.
                     Dim retStruct As QDBIStruct = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(intPtr, [GetType]()), QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(intPtr)
                     FromString = retStruct

@@ -206,9 +206,9 @@ Partial Public Class RETSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim [Redim] As Integer = Marshal.SizeOf(Me)
-                    ' The input must hold at least 144 characters, the size of this layout. It is
-                    ' converted to ANSI bytes, one byte per character, so characters outside the
-                    ' ANSI code page do not survive the round trip.
+                    ' A shorter input is first padded with spaces to 144 characters, the size of
+                    ' this layout. It is converted to ANSI bytes, one byte per character, so
+                    ' characters outside the ANSI code page do not survive the round trip.
                     Dim handle As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Marshal.SizeOf(Me))))
                     Dim tmp As HPStruct = CType(Marshal.PtrToStructure(handle, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(handle)

@@ -17,9 +17,9 @@ Partial Public Class RETSYS
 
 					Dim sz As Integer = Marshal.SizeOf(Me)
 					Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sz)))
-					' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy, so str should hold
-					' at least that many characters. Each character becomes one byte plus a
-					' trailing null.
+					' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy, so str is first
+					' padded with spaces to that many characters. Each character becomes one byte
+					' plus a trailing null.
 					tRet = Marshal.PtrToStructure(strPtr, Me.GetType())
 					Dim recordData As QDBIStruct = CType(tRet, QDBIStruct)
 					' The buffer is freed only after PtrToStructure has copied its bytes into the
@@ -132,8 +132,8 @@ Partial Public Class RETSYS
 		Private Shared sHPInt As New HPStruct()
 		Private Shared sQDBIInt As New QDBIStruct()
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-			' The match is exact, so any other value, including Nothing or "qdbi", returns the HP
-			' size.
+			' The name is trimmed and upper-cased first, so "qdbi" also gets the QDBI size; any
+			' other value, including Nothing, returns the HP size.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Marshal.SizeOf(sQDBIInt)

@@ -132,8 +132,8 @@ Partial Public Class RETSYS
             ' This function populates a record structure with the data in the passed string.
             Friend Function FromString(ByVal str As String) As HPStruct
                 ' Returns a new HPStruct read from str and leaves this instance unchanged, so
-                ' callers must assign the result. str must supply at least the full record
-                ' width, because PtrToStructure reads that many bytes from the ANSI copy.
+                ' callers must assign the result. A shorter str is padded with spaces to the full
+                ' record width, because PtrToStructure reads that many bytes from the ANSI copy.
                 Try
                     Dim DataSize As Integer = Marshal.SizeOf(Me)
                     Dim pThis As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DataSize)))

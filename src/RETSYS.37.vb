@@ -25,8 +25,8 @@ Partial Public Class RETSYS
                     ' page, so character positions in the record line up with byte offsets in
                     ' the structure.
                     Dim tempstr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(rtnSize)))
-                    ' The text should be at least the marshaled size of QDBIStruct, because
-                    ' PtrToStructure reads that many bytes from the copy.
+                    ' The text is padded with spaces to at least the marshaled size of QDBIStruct,
+                    ' because PtrToStructure reads that many bytes from the copy.
                     Dim p As QDBIStruct = CType(Marshal.PtrToStructure(tempstr, Me.GetType()), QDBIStruct)
                     ' The buffer is freed only after PtrToStructure has copied the fields out
                     ' of it.
@@ -138,7 +138,7 @@ Partial Public Class RETSYS
         End Sub
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' This is a case-sensitive match on "QDBI". Any other value, including Nothing,
+            ' This is a match on "QDBI" after Trim and UCase. Any other value, including Nothing,
             ' returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

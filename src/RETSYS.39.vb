@@ -60,8 +60,8 @@ Partial Public Class RETSYS
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, arr, 0, StrLen)
-                        ' Memory from AllocHGlobal is freed only after the bytes have been copied into
-                        ' arr.
+                        ' Memory from AllocHGlobal is freed after the bytes have been copied into arr,
+                        ' or when either call throws.
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
@@ -76,7 +76,7 @@ Partial Public Class RETSYS
                     Dim StrLen As Integer = Marshal.SizeOf(Me)
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StrLen)))
                     ' PtrToStructure reads Marshal.SizeOf(Me) bytes, 104, from the ANSI copy of
-                    ' str, so str is expected to hold the whole record.
+                    ' str, so a shorter str is first padded with spaces to the whole record.
                     FromString = Marshal.PtrToStructure(ptr, Me.GetType)
                     ' The buffer is freed only after PtrToStructure has copied out of it.
                     Marshal.FreeHGlobal(ptr)

@@ -22,8 +22,8 @@ Partial Public Class RETSYS
                     Dim sizeOf As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me) ' check for defined struct
 
                     ' As in the HP layout, str is copied as ANSI bytes and PtrToStructure reads
-                    ' SizeOf(Me) bytes from it, so str must be at least that long and the rest is
-                    ' ignored.
+                    ' SizeOf(Me) bytes from it, so a shorter str is padded with spaces to that length
+                    ' and the rest is ignored.
                     Dim QDBIMemory As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizeOf))) ' copy str into unmanaged memory
                     Dim QDBIObject As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(QDBIMemory, Me.GetType()) ' Make object from unmanaged memory
 
@@ -175,8 +175,8 @@ Partial Public Class RETSYS
         '================================== For IMasterfileRetriever ================================================
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact. Only "QDBI" gives the 70-byte size, and any other string,
-            ' "qdbi" or " QDBI" included, gives the 58-byte MPE size.
+            ' This comparison trims and upper-cases first, so "QDBI", "qdbi" or " QDBI" gives the
+            ' 70-byte size, and any other string gives the 58-byte MPE size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
@@ -526,8 +526,8 @@ Partial Public Class RETSYS
                     Dim sizeOf As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me) ' check for defined struct
 
                     ' The string is copied as ANSI bytes, one per character plus a terminating
-                    ' null. PtrToStructure then reads SizeOf bytes, so str needs at least 58
-                    ' characters for this layout, and characters past that are ignored.
+                    ' null. PtrToStructure then reads SizeOf bytes, so a shorter str is padded with
+                    ' spaces to 58 characters for this layout, and characters past that are ignored.
                     Dim HPMemory As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizeOf))) ' copy str into unmanaged memory
                     Dim HPObject As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(HPMemory, Me.GetType()) ' Make object from unmanaged memory
 

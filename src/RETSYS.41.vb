@@ -148,8 +148,8 @@ Partial Public Class RETSYS
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
 
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing, returns the HP layout size.
+            ' The value is trimmed and upper-cased first, so "qdbi" also selects the QDBI
+            ' layout. Any other value, including Nothing, returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(D_WRH_HISTORY.sQDBIInt)

@@ -209,7 +209,8 @@ Partial Public Class RETSYS
             End Function
             ''' <summary>
             ''' Reads SizeOf(HPStruct) bytes from the start of the string's Ansi copy. Characters
-            ''' past 149 are ignored. The string is expected to hold the full record width.
+            ''' past 149 are ignored. A shorter string is first padded with spaces to the full
+            ''' record width.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As D_WRH_HISTORY.HPStruct
                 Try

@@ -74,9 +74,9 @@ Partial Public Class RETSYS
         End Sub
 
         ''' <summary>
-        ''' The format name is compared exactly here, while AsString and FromString trim and
-        ''' uppercase it first. So "qdbi" returns the HP size of 92 here, but selects the 104-byte
-        ''' QDBI layout there. Any other text, including Nothing, means HP.
+        ''' The format name is trimmed and uppercased here first, as in AsString and FromString.
+        ''' So "qdbi" returns the QDBI size of 104 here and selects the 104-byte QDBI layout
+        ''' there. Any other text, including Nothing, means HP.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -265,8 +265,8 @@ Partial Public Class RETSYS
                     ' reverse of Chr in ByteArrayToString.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     ' PtrToStructure reads SizeOf(Me) bytes from the start of the ANSI copy of
-                    ' str. So str is expected to hold at least the full layout length, 92 or 104
-                    ' characters, and anything past that is ignored.
+                    ' str. So a shorter str was first padded with spaces to the full layout length,
+                    ' 92 or 104 characters, and anything past that is ignored.
                     Dim newObj As HPStruct = CType(Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return newObj

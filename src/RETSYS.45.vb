@@ -10,9 +10,8 @@ Partial Public Class RETSYS
         Implements IMasterfileRetriever
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This test is exact. AsString and FromString trim and upper-case the format
-            ' first, but here only the text "QDBI" gives the QDBI size. Values such as "qdbi"
-            ' or " QDBI" get the HP size.
+            ' This test trims and upper-cases the format first, as AsString and FromString do, so
+            ' values such as "qdbi" or " QDBI" get the QDBI size as well.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf measures the declared layout of the buffer type, so the

@@ -150,10 +150,11 @@ Partial Public Class RETSYS
 
                 Try
                     Dim iSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' The string must hold at least one character per layout byte, as AsString
-                    ' produces, because PtrToStructure below reads the full layout size from this
-                    ' buffer. StringToHGlobalAnsi encodes with the system ANSI code page, so each
-                    ' character must map back to the byte it came from.
+                    ' The string should hold one character per layout byte, as AsString produces;
+                    ' a shorter one is first padded with spaces, because PtrToStructure below
+                    ' reads the full layout size from this buffer. StringToHGlobalAnsi encodes
+                    ' with the system ANSI code page, so each character must map back to the byte
+                    ' it came from.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
 
                     ' Me supplies only the type here; the decoded record comes back as a new value
@@ -507,9 +508,9 @@ Partial Public Class RETSYS
         End Sub
 
         ''' <summary>
-        ''' Returns the marshaled byte size of one record for a storage format. Only the exact
-        ''' string "QDBI" selects the QDBI layout; any other value, including Nothing or an empty
-        ''' string, gets the HP size.
+        ''' Returns the marshaled byte size of one record for a storage format. The name is
+        ''' trimmed and upper-cased, and then only "QDBI" selects the QDBI layout; any other
+        ''' value, including Nothing or an empty string, gets the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'Used by PQBMemMap.  Don't mess with this!

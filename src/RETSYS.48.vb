@@ -224,8 +224,8 @@ Partial Public Class RETSYS
 
                         'Copy from allocated memory to structure
                         Marshal.Copy(ptrItem, itmBuffer, 0, StringSize)
-                        ' The unmanaged block is freed only after Marshal.Copy has taken the bytes out
-                        ' of it.
+                        ' The unmanaged block is freed after Marshal.Copy has taken the bytes out of
+                        ' it, or by the Finally when marshalling throws.
                     Finally
                         Marshal.FreeHGlobal(ptrItem)
                     End Try
@@ -239,8 +239,9 @@ Partial Public Class RETSYS
             End Function      'AsString
 
             ''' <summary>
-            ''' Parses an HP row into a new HPStruct. str must be at least 114 characters, since
-            ''' PtrToStructure reads the full structure size from the converted buffer.
+            ''' Parses an HP row into a new HPStruct. A shorter str is first padded with spaces to
+            ''' 114 characters, since PtrToStructure reads the full structure size from the converted
+            ''' buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

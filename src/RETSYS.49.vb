@@ -128,8 +128,8 @@ Partial Public Class RETSYS
         Private Shared sQDBIInt As M_RCA_DI_GROUP.QDBIStruct = New M_RCA_DI_GROUP.QDBIStruct
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Only the exact, case-sensitive "QDBI" picks that layout; any other value, including
-            ' Nothing or "", returns the HP size.
+            ' The name is trimmed and upper-cased, and then only "QDBI" picks that layout; any
+            ' other value, including Nothing or "", returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

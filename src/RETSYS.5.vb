@@ -217,8 +217,8 @@ Partial Public Class RETSYS
                     Dim ByteLen As Integer
                     ByteLen = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' PtrToStructure reads ByteLen (232) bytes from this buffer, which holds
-                    ' one byte per character plus a terminator, so str must be at least
-                    ' ByteLen characters long. Characters outside the ANSI code page do not
+                    ' one byte per character plus a terminator, so a shorter str is first padded
+                    ' with spaces to ByteLen characters. Characters outside the ANSI code page do not
                     ' arrive unchanged.
                     Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ByteLen)))
                     Dim HPInt As D_MASTER_PERS.HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), D_MASTER_PERS.HPStruct)

@@ -75,8 +75,8 @@ Partial Public Class RETSYS
                     Try
                         Marshal.StructureToPtr(Me, start, True)
                         Marshal.Copy(start, myBytes, 0, len)
-                        ' The buffer is freed only after Marshal.Copy has taken all len bytes out of
-                        ' it.
+                        ' The buffer is freed after Marshal.Copy has taken all len bytes out of it,
+                        ' or when either call throws.
                     Finally
                         Marshal.FreeHGlobal(start)
                     End Try
@@ -113,8 +113,8 @@ Partial Public Class RETSYS
                     myStr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' PtrToStructure reads SizeOf(HPStruct) bytes, which is 116, from the start of
-                    ' the buffer, so str must hold at least 116 characters for every field to come
-                    ' from the record.
+                    ' the buffer, so a shorter str is first padded with spaces to 116 characters,
+                    ' and every field comes from that padded copy.
                     TempStruct = Marshal.PtrToStructure(myStr, Me.GetType)
                     ' A Nothing result falls back to a default HPStruct whose char arrays are all
                     ' Nothing.

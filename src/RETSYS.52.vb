@@ -127,8 +127,8 @@ Partial Public Class RETSYS
 
 #Region "Utilities"
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The match is exact and case-sensitive; every other value, including Nothing, returns
-            ' the HP layout size.
+            ' The name is trimmed and upper-cased before the match; every other value, including
+            ' Nothing, returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -121,9 +121,9 @@ Partial Public Class RETSYS
             End Function
 
             ''' <summary>
-            ''' Returns a new record parsed from str and leaves this instance unchanged. str must be
-            ''' at least as long as the record, because PtrToStructure reads the full marshaled size
-            ''' from the buffer.
+            ''' Returns a new record parsed from str and leaves this instance unchanged. A shorter
+            ''' str is first padded with spaces to the record length, because PtrToStructure reads
+            ''' the full marshaled size from the buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

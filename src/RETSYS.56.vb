@@ -196,8 +196,8 @@ Partial Public Class RETSYS
             End Function
 
             ''' <summary>
-            ''' str is expected to hold the whole 162-character record. Each character becomes one
-            ''' ANSI byte, and the structure is read back from that buffer.
+            ''' A shorter str is first padded with spaces to the whole 162-character record. Each
+            ''' character becomes one ANSI byte, and the structure is read back from that buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -305,8 +305,8 @@ Partial Public Class RETSYS
 
             ''' <summary>
             ''' Parses a raw record string into this layout. PtrToStructure reads Marshal.SizeOf
-            ''' bytes from the copied buffer, so str must be at least that long: 179 characters for
-            ''' the fields declared here.
+            ''' bytes from the copied buffer, so a shorter str is first padded with spaces to that
+            ''' length: 179 characters for the fields declared here.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As M_RCA_GLOB_GROUP.QDBIStruct
                 Try
@@ -416,8 +416,8 @@ Partial Public Class RETSYS
         End Sub
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI layout size. Any other value, including
-        ''' Nothing or an empty string, returns the HP layout size.
+        ''' Only "QDBI", after trimming and upper-casing, selects the QDBI layout size. Any other
+        ''' value, including Nothing or an empty string, returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

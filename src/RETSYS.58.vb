@@ -256,8 +256,8 @@ Partial Public Class RETSYS
 				Try
 					Dim Size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim tempStr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
-					' PtrToStructure reads the full record size from the ANSI copy of str, so str
-					' must hold at least the 36 characters of this layout.
+					' PtrToStructure reads the full record size from the ANSI copy of str, so a
+					' shorter str is first padded with spaces to the 36 characters of this layout.
 					Dim Answer As M_RCA_LIMIT.HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(tempStr, Me.GetType), M_RCA_LIMIT.HPStruct)
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(tempStr)
 					Return Answer

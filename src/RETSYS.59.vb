@@ -92,8 +92,8 @@ Partial Public Class RETSYS
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Only the exact text "QDBI" picks that layout. Any other value, including Nothing,
-            ' returns the HP layout size.
+            ' The value is trimmed and upper-cased first, so "qdbi" also picks that layout. Any
+            ' other value, including Nothing, returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -43,9 +43,9 @@ Partial Public Class RETSYS
                 Try
 
                     Dim sLen As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the full layout length from this copy, so str must be
-                    ' at least that many characters long. Each char is converted to one byte in
-                    ' the system ANSI code page.
+                    ' PtrToStructure reads the full layout length from this copy, so a shorter
+                    ' str is first padded with spaces to that many characters. Each char is
+                    ' converted to one byte in the system ANSI code page.
                     NextChunk = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sLen)))
                     objInst = Marshal.PtrToStructure(NextChunk, [GetType]())
                     qdbiOut = If((objInst Is Nothing), New QDBIStruct(), CType(objInst, QDBIStruct))
@@ -127,9 +127,9 @@ Partial Public Class RETSYS
         End Sub
 
         ''' <summary>
-        ''' Unlike AsString and FromString, the format is compared exactly as given, with no Trim or
-        ''' UCase. "qdbi" or " QDBI" therefore returns the HP size here, while the other methods use
-        ''' the QDBI layout.
+        ''' As in AsString and FromString, the format is trimmed and upper-cased before it is
+        ''' compared. "qdbi" or " QDBI" therefore returns the QDBI size here, matching the layout
+        ''' the other methods use.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -381,9 +381,9 @@ Partial Public Class RETSYS
                 Try
 
                     Dim sLen As Integer = Marshal.SizeOf(Me)
-                    ' PtrToStructure reads the full layout length from this copy, so str must be
-                    ' at least that many characters long. Each char is converted to one byte in
-                    ' the system ANSI code page.
+                    ' PtrToStructure reads the full layout length from this copy, so a shorter
+                    ' str is first padded with spaces to that many characters. Each char is
+                    ' converted to one byte in the system ANSI code page.
                     NextChunk = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sLen)))
                     objInst = Marshal.PtrToStructure(NextChunk, [GetType]())
                     ' If PtrToStructure yields Nothing, a default layout whose char arrays are

@@ -155,8 +155,9 @@ Partial Public Class RETSYS
                Dim ptrIn As IntPtr
 
                iStructSize = Marshal.SizeOf(Me)
-               ' The string is copied to unmanaged memory as single-byte ANSI text, so str
-               ' should be at least the structure's marshalled length to fill every field.
+               ' The string is copied to unmanaged memory as single-byte ANSI text, so a
+               ' shorter str is first padded with spaces to the structure's marshalled
+               ' length to fill every field.
                ptrIn = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructSize)))
                Dim v As Object = Marshal.PtrToStructure(ptrIn, Me.GetType)
                Dim t As QDBIStruct = If(v Is Nothing, New QDBIStruct, DirectCast(v, QDBIStruct))

@@ -160,8 +160,8 @@ Partial Public Class RETSYS
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts through the system ANSI code page.
                     ' PtrToStructure then reads Marshal.SizeOf bytes from that buffer, whatever
-                    ' the string's length. The input is therefore expected to hold at least the
-                    ' full 104 characters, and anything past that width is ignored.
+                    ' the string's length. A shorter input is therefore first padded with spaces
+                    ' to the full 104 characters, and anything past that width is ignored.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim o As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim q As HPStruct = If(o Is Nothing, Nothing, CType(o, HPStruct))
@@ -282,7 +282,7 @@ Partial Public Class RETSYS
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads Marshal.SizeOf bytes (131 for this layout) from the
-                    ' converted string, so the input is expected to be at least that long.
+                    ' converted string, so a shorter input is padded with spaces to that length.
                     ' Characters beyond it are ignored.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim o As Object = Marshal.PtrToStructure(ptr, Me.GetType())

@@ -24,7 +24,7 @@ Partial Public Class RETSYS
         ''' <remarks></remarks>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim size As Integer
-            ' Only the exact string "QDBI" selects the QDBI layout; any other value, including
+            ' Only "QDBI", after Trim and UCase, selects the QDBI layout; any other value, including
             ' Nothing or empty, sizes the HP/MPE layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

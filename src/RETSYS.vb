@@ -132,8 +132,8 @@ Partial Public Class RETSYS
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes the text as ANSI bytes plus a terminator, and
-                    ' PtrToStructure reads the full record size from it, so str is expected to
-                    ' hold at least 142 characters.
+                    ' PtrToStructure reads the full record size from it, so a shorter str is first
+                    ' padded with spaces to 142 characters.
                     Dim Pntr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim sint As QDBIStruct = CType(Marshal.PtrToStructure(Pntr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(Pntr)

@@ -147,8 +147,8 @@ Partial Public Class RETSYS
                     ' Allocate memory
                     Dim pStr As IntPtr
                     ' The text is converted to ANSI, one byte per character, and PtrToStructure
-                    ' then reads the full structure size from that buffer, so the string should be
-                    ' at least as long as the record.
+                    ' then reads the full structure size from that buffer, so a shorter string is
+                    ' first padded with spaces to the record length.
                     pStr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
 
                     ' Characters fill the fields in declared order: the first 9 go to RmpSsn, the
@@ -285,8 +285,8 @@ Partial Public Class RETSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim retVal As Integer
 
-            ' Any value other than exactly "QDBI", including Nothing or an empty string, gets the
-            ' MPE size from HPStruct.
+            ' Any value that is not "QDBI" after trimming and upper-casing, including Nothing or
+            ' an empty string, gets the MPE size from HPStruct.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     retVal = Marshal.SizeOf(sQDBIInt)

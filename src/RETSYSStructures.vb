@@ -102,9 +102,9 @@ Partial Public Class RETSYS
                     Dim datasize As Integer = Marshal.SizeOf(Me) ' supposed to be fixed length!!!????
                     Dim MyData As HPStruct
                     ' StringToHGlobalAnsi turns each character into one ANSI byte to match the
-                    ' layout. PtrToStructure then reads only Marshal.SizeOf(Me) bytes, 114
-                    ' here, so str should be at least that long and anything past that width
-                    ' is ignored.
+                    ' layout. PtrToStructure then reads only Marshal.SizeOf(Me) bytes, 114 here,
+                    ' so a shorter str is first padded with spaces to that length and anything
+                    ' past that width is ignored.
                     Dim SourcePtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(datasize)))
                     Dim Source As Object = Marshal.PtrToStructure(SourcePtr, Me.GetType)
                     MyData = If(Source Is Nothing, New HPStruct, CType(Source, HPStruct))
@@ -237,9 +237,9 @@ Partial Public Class RETSYS
                 Try
                     Dim datasize As Integer = Marshal.SizeOf(Me) ' supposed to be fixed length!!!????
                     Dim MyData As QDBIStruct
-                    ' As in HP, each character becomes one ANSI byte. Only the first 120 bytes
-                    ' are read, so str should be at least that long and anything longer is
-                    ' ignored.
+                    ' As in HP, each character becomes one ANSI byte. Only the first 120 bytes are
+                    ' read, so a shorter str is first padded with spaces to that length and
+                    ' anything longer is ignored.
                     Dim SourcePtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(datasize)))
                     Dim Source As Object = Marshal.PtrToStructure(SourcePtr, Me.GetType)
                     MyData = If(Source Is Nothing, New QDBIStruct, CType(Source, QDBIStruct))
@@ -308,8 +308,8 @@ Partial Public Class RETSYS
         End Sub
 
         ''' <summary>
-        ''' Only the exact string "QDBI" selects the QDBI width. Any other value, including
-        ''' Nothing or an empty string, returns the HP width.
+        ''' The name is trimmed and upper-cased, and then only "QDBI" selects the QDBI width. Any
+        ''' other value, including Nothing or an empty string, returns the HP width.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -34,9 +34,9 @@ Partial Public Class RETSYS
         End Sub
 
         ''' <summary>
-        ''' The format is compared exactly as given, without the Trim and UCase that AsString and
-        ''' FromString apply, so "qdbi" or " QDBI" returns the HP size. The HP layout declares four
-        ''' 2-char strings plus six 4-char fields, 8 + 24 = 32 chars in all.
+        ''' The format is trimmed and upper-cased first, as AsString and FromString do, so "qdbi"
+        ''' or " QDBI" returns the QDBI size. The HP layout declares four 2-char strings plus six
+        ''' 4-char fields, 8 + 24 = 32 chars in all.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
             If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -309,8 +309,8 @@ Partial Public Class RETSYS
                 Try
                     Dim size As Int32 = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi converts str to ANSI bytes, and PtrToStructure then
-                    ' reads one full record width from that buffer, so str is expected to be at
-                    ' least that long.
+                    ' reads one full record width from that buffer, so a shorter str is first padded
+                    ' with spaces to that length.
                     Dim iBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = _
                                   Marshal.PtrToStructure(iBuffer, Me.GetType())

@@ -101,9 +101,10 @@ Partial Public Class RETSYS
                 Try
                     Dim iStructSize As Integer = Marshal.SizeOf(Me)
                     Dim pstrg As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructSize)))
-                    ' PtrToStructure reads Marshal.SizeOf bytes (160) from the buffer, so str is
-                    ' expected to hold at least one full record. The result is a new structure and
-                    ' Me is not changed, so callers must assign it, as the public FromString does.
+                    ' PtrToStructure reads Marshal.SizeOf bytes (160) from the buffer, so a
+                    ' shorter str was padded with spaces to one full record. The result is a new
+                    ' structure and Me is not changed, so callers must assign it, as the public
+                    ' FromString does.
                     Dim structout As HPStruct = CType(Marshal.PtrToStructure(pstrg, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(pstrg)
                     Return structout

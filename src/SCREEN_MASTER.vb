@@ -202,8 +202,8 @@ Partial Public Class MENU
 
         End Sub
         ''' <summary>
-        ''' The match on "QDBI" is exact and case-sensitive, with no Trim or UCase. Anything else
-        ''' returns the 16-char HP size.
+        ''' The name goes through Trim and UCase before the match on "QDBI", so "qdbi" also
+        ''' matches. Anything else returns the 16-char HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

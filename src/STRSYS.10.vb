@@ -257,8 +257,8 @@ Partial Public Class STRSYS
                     StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arraySize)))
 
                     ' PtrToStructure reads exactly the 358-character HP layout from the start of
-                    ' the buffer. The string must therefore hold at least 358 characters, and
-                    ' anything after them is ignored.
+                    ' the buffer. A shorter string is therefore padded with spaces to 358
+                    ' characters, and anything after them is ignored.
                     tempStructure = CType(Marshal.PtrToStructure(StructPtr, Me.GetType), STRSYS.CREDIT.HPStruct)
 
                     Marshal.FreeHGlobal(StructPtr)
@@ -394,8 +394,8 @@ Partial Public Class STRSYS
 
                     StructPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arraySize)))
 
-                    ' The same rule applies to the QDBI layout: the string must hold at least 341
-                    ' characters, and anything past them is ignored.
+                    ' The same rule applies to the QDBI layout: a shorter string is padded with spaces
+                    ' to 341 characters, and anything past them is ignored.
                     tempStructure = CType(Marshal.PtrToStructure(StructPtr, Me.GetType), STRSYS.CREDIT.QDBIStruct)
 
                     Marshal.FreeHGlobal(StructPtr)

@@ -200,8 +200,8 @@ Partial Public Class STRSYS
 
             ''' <summary>
             ''' Returns a new value; Me is used only for its type and is not changed. The input
-            ''' should hold at least one record length, one character per byte, as AsString
-            ''' produces.
+            ''' should be laid out one character per byte, as AsString produces; a shorter one
+            ''' is first padded with spaces to one record length.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -351,8 +351,8 @@ Partial Public Class STRSYS
         ''' Returns the storage size of one ISSUE record in the chosen format.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact string "QDBI" selects the QDBI layout. Any other value, including an
-            ' empty string or Nothing, gets the HP size.
+            ' The value is trimmed and upper-cased first, so "qdbi" also selects the QDBI layout.
+            ' Any other value, including an empty string or Nothing, gets the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

@@ -219,9 +219,10 @@ Partial Public Class STRSYS
       Dim HPStructSize As Integer
       Dim ptrToHPStruct As System.IntPtr
 
-      ' str should hold at least SizeOf(Me) characters, because PtrToStructure reads that many
-      ' bytes from the block. Characters go through the system ANSI code page, one byte each, so
-      ' characters outside that page do not come back unchanged.
+      ' A shorter str is first padded with spaces to SizeOf(Me) characters, because
+      ' PtrToStructure reads that many bytes from the block. Characters go through the system
+      ' ANSI code page, one byte each, so characters outside that page do not come back
+      ' unchanged.
       Try
         'Get the size of an HP structure
         HPStructSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
@@ -420,8 +421,8 @@ Partial Public Class STRSYS
       Dim QDBIStructSize As Integer
       Dim ptrToStruct As System.IntPtr
 
-      ' str should hold at least SizeOf(Me) characters for the same reason as in the HP layout. It
-      ' is converted through the ANSI code page one byte per character.
+      ' A shorter str is first padded with spaces to SizeOf(Me) characters for the same reason as
+      ' in the HP layout. It is converted through the ANSI code page one byte per character.
       Try
         'Get the size of a QDBI structure
         QDBIStructSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)

@@ -77,8 +77,8 @@ Partial Public Class STRSYS
 			End Function
 
 			''' <summary>
-			''' str is expected to hold at least one full record; PtrToStructure reads the
-			''' structure's whole marshalled length from the ANSI copy of it.
+			''' A shorter str is first padded with spaces to one full record; PtrToStructure reads
+			''' the structure's whole marshalled length from the ANSI copy of it.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As HPStruct
 				Try
@@ -315,7 +315,7 @@ Partial Public Class STRSYS
 		''' <summary>
 		''' Return the record length of this structure for the given data format
 		''' </summary>
-		''' <param name="DataFormatString">"QDBI" for the QDBI layout; any other value for the HP layout</param>
+		''' <param name="DataFormatString">"QDBI" (trimmed, any case) for the QDBI layout; any other value for the HP layout</param>
 		Public Shared Function GetSize(DataFormatString As String) As Integer
 			' Any other value, including Nothing or an empty string, selects the HP length.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -82,7 +82,7 @@ Partial Public Class STRSYS
 
                     Dim MySize As Integer
                     MySize = Marshal.SizeOf(Me)
-                    ' The input must hold at least the record size in characters (16 for this
+                    ' Shorter input is first padded with spaces to the record size (16 for this
                     ' structure), because PtrToStructure reads the full record from this buffer.
                     ' Characters past the record are ignored.
                     Dim XdBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
@@ -278,8 +278,8 @@ Partial Public Class STRSYS
 
 #Region "Shared Methods"
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike AsString and FromString, this test is case-sensitive and does not trim. Any
-            ' other text, including "qdbi" or " QDBI", gets the HP record size.
+            ' As in AsString and FromString, the name is trimmed and upper-cased first, so
+            ' "qdbi" or " QDBI" also matches. Any other text gets the HP record size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)
@@ -528,8 +528,8 @@ Partial Public Class STRSYS
 
 #Region "Shared Methods"
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This is the same case-sensitive, untrimmed test as ISSUE_MASTER.GetSize. Anything
-            ' other than exactly "QDBI" gets the HP size.
+            ' This is the same trimmed, upper-cased test as ISSUE_MASTER.GetSize. Anything
+            ' other than "QDBI" after that gets the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

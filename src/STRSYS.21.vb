@@ -51,7 +51,7 @@ Partial Public Class STRSYS
                 Try
                     Dim iStructSize As Integer = Marshal.SizeOf(Me)
 
-                    ' The input must be at least as long as the record, 12 characters here,
+                    ' A shorter input is padded with spaces to the record length, 12 characters here,
                     ' because PtrToStructure reads the full structure width from this ANSI copy of
                     ' the string.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructSize)))
@@ -141,7 +141,7 @@ Partial Public Class STRSYS
                 Try
                     Dim iStructSize As Integer = Marshal.SizeOf(Me)
 
-                    ' The input must be at least as long as the record, 15 characters here,
+                    ' A shorter input is padded with spaces to the record length, 15 characters here,
                     ' because PtrToStructure reads the full structure width from this ANSI copy of
                     ' the string.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStructSize)))
@@ -382,8 +382,8 @@ Partial Public Class STRSYS
         End Sub
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' The comparison is exact, without Trim or UCase, so "qdbi" or " QDBI" returns the
-            ' other layout's size. ODOMETER's format selection behaves differently.
+            ' The comparison applies Trim and UCase, as ODOMETER's format selection does, so "qdbi"
+            ' or " QDBI" returns the QDBI layout's size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' SizeOf depends only on the structure layout, so the shared copy's content,

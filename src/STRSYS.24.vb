@@ -89,7 +89,7 @@ Partial Public Class STRSYS
                 End Try
             End Function
             ''' <summary>
-            ''' The caller must pass at least SizeOf(Me) characters (106 here), because
+            ''' A shorter str is padded with spaces to SizeOf(Me) characters (106 here), because
             ''' PtrToStructure reads that many bytes from the copy made by StringToHGlobalAnsi.
             ''' Characters past the record are ignored, and Me is not changed.
             ''' </summary>
@@ -200,8 +200,8 @@ Partial Public Class STRSYS
                 End Try
             End Function
             ''' <summary>
-            ''' The caller must pass at least 85 characters. PtrToStructure reads SizeOf(Me) bytes
-            ''' from the ANSI copy of str.
+            ''' A shorter str is padded with spaces to 85 characters. PtrToStructure reads SizeOf(Me)
+            ''' bytes from the ANSI copy of str.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As SITE.QDBIStruct
                 Try
@@ -231,9 +231,9 @@ Partial Public Class STRSYS
         Private Shared sHPInt As SITE.HPStruct
 
         ''' <summary>
-        ''' Only the exact text "QDBI" returns the QDBI size (85). There is no trimming or case
-        ''' folding here, unlike AsString and FromString, so "qdbi" or " QDBI " returns the HP size
-        ''' (106).
+        ''' "QDBI" returns the QDBI size (85). The name is trimmed and case folded first, as in
+        ''' AsString and FromString, so "qdbi" or " QDBI " also returns the QDBI size. Anything
+        ''' else returns the HP size (106).
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -193,8 +193,8 @@ Partial Public Class STRSYS
 
 #Region "AR05HP-STRSYS--FILE-DECLARATION--SAME"
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only "QDBI" selects the QDBI layout. Every other value, including Nothing, returns
-            ' the HP size.
+            ' After trimming and upper-casing, only "QDBI" selects the QDBI layout. Every other
+            ' value, including Nothing, returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf throws if the structure cannot be marshalled. That failure is

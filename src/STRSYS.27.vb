@@ -251,10 +251,10 @@ Partial Public Class STRSYS
                     ' The string is copied as one ANSI byte per character plus a trailing zero.
                     Dim objPointer As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
                     Dim objStr As New HPStruct
-                    ' PtrToStructure reads one full record width from the start of the buffer. The
-                    ' string must therefore hold at least that many characters; any characters
-                    ' past the record width are ignored. The result comes back as Object and is
-                    ' unboxed on assignment.
+                    ' PtrToStructure reads one full record width from the start of the buffer. A
+                    ' shorter string is therefore first padded with spaces to that many
+                    ' characters; any characters past the record width are ignored. The result
+                    ' comes back as Object and is unboxed on assignment.
                     objStr = Runtime.InteropServices.Marshal.PtrToStructure(objPointer, Me.GetType)
                     Runtime.InteropServices.Marshal.FreeHGlobal(objPointer)
                     Return objStr

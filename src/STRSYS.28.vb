@@ -130,9 +130,9 @@ Partial Public Class STRSYS
                     ' Each character becomes one byte in the system ANSI code page, with a null
                     ' added at the end. This matches the one-byte-per-Char layout.
                     Dim tmpPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
-                    ' The read always takes the full record size from the block. The string
-                    ' therefore needs at least as many characters as the record has bytes, and
-                    ' characters past that are ignored.
+                    ' The read always takes the full record size from the block. A shorter
+                    ' string is therefore first padded with spaces to as many characters as
+                    ' the record has bytes, and characters past that are ignored.
                     Dim x = DirectCast(Marshal.PtrToStructure(tmpPtr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(tmpPtr)
                     Return x
@@ -230,8 +230,8 @@ Partial Public Class STRSYS
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Only the exact, case-sensitive value "QDBI" selects the QDBI size. Any other value,
-        ''' including an empty string or Nothing, gets the HP size.
+        ''' The value is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the
+        ''' QDBI size. Any other value, including an empty string or Nothing, gets the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -417,7 +417,8 @@ Partial Public Class STRSYS
                     Dim strLngth As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is copied as ANSI, one byte per character plus a terminating
                     ' null. PtrToStructure then reads SizeOf(HPStruct) bytes from that copy
-                    ' whatever the string's length, so callers must pass a full-length record.
+                    ' whatever the string's length, so a shorter str is first padded with
+                    ' spaces to a full-length record.
                     Dim pMem As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strLngth)))
                     ' PtrToStructure builds a fresh HPStruct and allocates each Char array at its
                     ' SizeConst length from the unmanaged bytes.

@@ -160,9 +160,9 @@ Partial Public Class STRSYS
         ''' (3+2+6+30+4) and 42 for HP (2+2+6+30+2), with one byte per character as marshalled.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Only the exact string "QDBI" selects the QDBI size. Unlike AsString and FromString,
-            ' there is no Trim or UCase here, so " qdbi" gets the HP size. Every other value falls
-            ' through to the HP layout.
+            ' Only "QDBI" selects the QDBI size, after the same Trim and UCase as in AsString and
+            ' FromString, so " qdbi" gets the QDBI size too. Every other value falls through to the
+            ' HP layout.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)

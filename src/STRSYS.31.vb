@@ -160,8 +160,8 @@ Partial Public Class STRSYS
             ReDim AddWlNo(29)
         End Sub
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The comparison is exact and case-sensitive. Any other value returns the HP layout
-            ' size.
+            ' The name is trimmed and upper-cased before the comparison. Any other value returns
+            ' the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

@@ -243,8 +243,8 @@ Partial Public Class STRSYS
                 Try
                     Dim nStructSize As Integer = Marshal.SizeOf(Me)
                     ' Each character is converted to one byte in the ANSI code page, plus a
-                    ' terminating zero. PtrToStructure then reads 306 bytes, so str must hold
-                    ' at least 306 characters.
+                    ' terminating zero. PtrToStructure then reads 306 bytes, so a shorter str is
+                    ' first padded with spaces to 306 characters.
                     Dim ptrBuf As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nStructSize)))
                     ' PtrToStructure copies the bytes into new managed Char arrays, so the
                     ' result no longer refers to ptrBuf.

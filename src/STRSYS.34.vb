@@ -91,8 +91,8 @@ Partial Public Class STRSYS
                Try
                   Marshal.StructureToPtr(Me, HoldBuffer, True)
                   Marshal.Copy(HoldBuffer, b, 0, ASize)
-                  ' The buffer is freed only after Marshal.Copy, because b holds the only copy of
-                  ' the bytes.
+                  ' The buffer is freed after Marshal.Copy, because b holds the only copy of the
+                  ' bytes, and also when either call throws.
                Finally
                   Marshal.FreeHGlobal(HoldBuffer)
                End Try
@@ -110,8 +110,8 @@ Partial Public Class STRSYS
          Friend Function FromString(ByVal str As String) As QDBIStruct
             Try
                Dim ASize As Integer = Marshal.SizeOf(Me)
-               ' str should be at least 283 characters, each mapping to one ANSI byte, because
-               ' PtrToStructure reads the full record length from this buffer.
+               ' A shorter str is first padded with spaces to 283 characters, each mapping to one
+               ' ANSI byte, because PtrToStructure reads the full record length from this buffer.
                Dim HoldBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(ASize)))
                Dim r As Object = Marshal.PtrToStructure(HoldBuffer, Me.GetType)
                ' If no object comes back, a default struct with unset arrays is returned
@@ -248,8 +248,8 @@ Partial Public Class STRSYS
       End Sub
       Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-         ' The match is exact and case-sensitive. Any other value, including Nothing or an
-         ' empty string, returns the HP size.
+         ' The name is trimmed and upper-cased before the match. Any other value, including
+         ' Nothing or an empty string, returns the HP size.
          If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                Return Marshal.SizeOf(sQDBIInt)

@@ -124,8 +124,9 @@ Partial Public Class STRSYS
 
             ''' <summary>
             ''' Reads str as ANSI bytes from its first character. PtrToStructure reads a full record
-            ''' whatever the string length, so str should hold at least 118 characters. The calling
-            ''' instance only supplies its type and size, and its own fields are not read.
+            ''' whatever the string length, so a shorter str is first padded with spaces to 118
+            ''' characters. The calling instance only supplies its type and size, and its own fields
+            ''' are not read.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As STOCK_SITE.HPStruct
                 Dim result As STOCK_SITE.HPStruct
@@ -289,7 +290,8 @@ Partial Public Class STRSYS
             End Function
 
             ''' <summary>
-            ''' PtrToStructure reads 115 bytes here, so str should hold at least 115 characters.
+            ''' PtrToStructure reads 115 bytes here, so a shorter str is first padded with spaces
+            ''' to 115 characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As STOCK_SITE.QDBIStruct
                 Dim result As STOCK_SITE.QDBIStruct
@@ -375,8 +377,8 @@ Partial Public Class STRSYS
         End Sub
 
         ''' <summary>
-        ''' Only the exact string "QDBI" selects the QDBI size. Any other value, including Nothing,
-        ''' gives the HP size.
+        ''' After trimming and upper-casing, only "QDBI" selects the QDBI size. Any other value,
+        ''' including Nothing, gives the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim result As Integer

@@ -60,8 +60,8 @@ Partial Public Class STRSYS
                     Try
                         Marshal.StructureToPtr(Me, pnt, True)
                         Marshal.Copy(pnt, bytArray, 0, sZ)
-                        ' The block is freed only after Marshal.Copy has read it; freeing it
-                        ' earlier would copy released memory.
+                        ' The block is freed after Marshal.Copy has read it, or when either
+                        ' call throws; freeing it earlier would copy released memory.
                     Finally
                         Marshal.FreeHGlobal(pnt)
                     End Try
@@ -96,8 +96,8 @@ Partial Public Class STRSYS
                     'Populate structure with string
                     ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sZ)))
                     ' PtrToStructure reads a full record from the ANSI copy of str, one byte
-                    ' per char, so str is expected to be at least the record length with each
-                    ' field at its offset.
+                    ' per char, so str is expected to hold each field at its offset; a
+                    ' shorter str is first padded with spaces to the record length.
                     obj = Marshal.PtrToStructure(ptr, Me.GetType)
                     ' Falls back to a default struct, whose char arrays are Nothing.
                     ret = If(obj Is Nothing, New HPStruct, CType(obj, HPStruct))
@@ -355,10 +355,10 @@ Partial Public Class STRSYS
         End Sub
 
         ''' <summary>
-        ''' Returns the marshalled record length for a layout. Only the exact string "QDBI"
-        ''' selects the QDBI layout; any other value, Nothing included, gives the HP size. With
-        ''' one byte per Char the sizes are the sums of the SizeConst widths: 163 for QDBI and
-        ''' 156 for HP.
+        ''' Returns the marshalled record length for a layout. Only "QDBI", after Trim and
+        ''' UCase, selects the QDBI layout; any other value, Nothing included, gives the HP
+        ''' size. With one byte per Char the sizes are the sums of the SizeConst widths: 163
+        ''' for QDBI and 156 for HP.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 

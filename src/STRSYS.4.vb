@@ -249,8 +249,9 @@ Partial Public Class STRSYS
                     Dim iLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ptr As System.IntPtr
                     ' StringToHGlobalAnsi writes one ANSI byte per character plus a terminator.
-                    ' PtrToStructure then reads 242 bytes from that buffer, so str must hold at
-                    ' least 242 characters or the read runs past the end.
+                    ' PtrToStructure then reads 242 bytes from that buffer, so a shorter str is
+                    ' first padded with spaces to 242 characters and the read stays inside the
+                    ' buffer.
                     ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
                     Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     ' If PtrToStructure returns Nothing, the result falls back to an all-default

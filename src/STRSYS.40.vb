@@ -81,8 +81,9 @@ Partial Public Class STRSYS
 
             ''' <summary>
             ''' The string is converted to ANSI and PtrToStructure reads SizeOf(Me) bytes from it,
-            ''' so it must hold at least the full record length. Characters outside the ANSI code
-            ''' page do not come back unchanged. A new value is returned and Me is left as it was.
+            ''' so a shorter string is first padded with spaces to the full record length.
+            ''' Characters outside the ANSI code page do not come back unchanged. A new value is
+            ''' returned and Me is left as it was.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -177,8 +178,8 @@ Partial Public Class STRSYS
                 End Try
             End Function
             ''' <summary>
-            ''' As in the HP layout, the string must be at least the record length, because
-            ''' PtrToStructure reads the full structure size from the converted buffer.
+            ''' As in the HP layout, a shorter string is padded with spaces to the record length,
+            ''' because PtrToStructure reads the full structure size from the converted buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -278,8 +279,8 @@ Partial Public Class STRSYS
         End Sub
 
         ''' <summary>
-        ''' Only the exact string "QDBI" selects the QDBI layout. Any other value, including Nothing
-        ''' or an empty string, returns the HP layout size.
+        ''' The name is trimmed and upper-cased, and then only "QDBI" selects the QDBI layout. Any
+        ''' other value, including Nothing or an empty string, returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

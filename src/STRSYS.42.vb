@@ -194,8 +194,8 @@ Partial Public Class STRSYS
 					Dim tmpHP As Object
 					iLen = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' StringToHGlobalAnsi writes str as ANSI followed by a null, and
-					' PtrToStructure reads the full layout width from that block, so str should
-					' hold at least the 136 characters of this layout.
+					' PtrToStructure reads the full layout width from that block, so a shorter str
+					' is first padded with spaces to the 136 characters of this layout.
 					pHP = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
 					tmpHP = System.Runtime.InteropServices.Marshal.PtrToStructure(pHP, Me.GetType)
 					Result = If(tmpHP Is Nothing, Nothing, CType(tmpHP, STORES_RECEIPT.HPStruct))
@@ -297,8 +297,8 @@ Partial Public Class STRSYS
 					Dim pHP As IntPtr
 					Dim tmpHP As Object
 					iLen = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-					' As in the HP layout, str should hold at least the 123 characters this layout
-					' reads.
+					' As in the HP layout, a shorter str is first padded with spaces to the 123
+					' characters this layout reads.
 					pHP = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
 					tmpHP = System.Runtime.InteropServices.Marshal.PtrToStructure(pHP, Me.GetType)
 					Result = If(tmpHP Is Nothing, Nothing, CType(tmpHP, STORES_RECEIPT.QDBIStruct))

@@ -326,7 +326,8 @@ Partial Public Class STRSYS
                 Try
                     iStringSize = Marshal.SizeOf(Me)
                     ' str is converted to ANSI and the structure is read from the start of that
-                    ' buffer. str is expected to hold at least the full 88-character layout.
+                    ' buffer. A shorter str is first padded with spaces to the full 88-character
+                    ' layout.
                     iPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iStringSize)))
                     obj = Marshal.PtrToStructure(iPtr, Me.GetType())
                     FromString = CType(obj, HPStruct)

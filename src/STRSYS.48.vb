@@ -57,7 +57,7 @@ Partial Public Class STRSYS
 
                     ' Each character becomes one ANSI byte and a terminating zero is added.
                     ' PtrToStructure then reads Marshal.SizeOf(Me) bytes from this buffer, so
-                    ' str should be at least that many characters long.
+                    ' a shorter str is first padded with spaces to that many characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
 
                     Dim tmp = Marshal.PtrToStructure(ptr, Me.GetType)
@@ -179,8 +179,8 @@ Partial Public Class STRSYS
 
 
         ''' <summary>
-        ''' The format name is compared exactly here, so "qdbi" or " QDBI" returns the HP size,
-        ''' while AsString and FromString trim and uppercase the name before comparing.
+        ''' The format name is trimmed and uppercased here before comparing, as in AsString and
+        ''' FromString, so "qdbi" or " QDBI" returns the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
@@ -505,8 +505,9 @@ Partial Public Class STRSYS
                     Dim len As Integer
                     len = Marshal.SizeOf(Me)
 
-                    ' PtrToStructure reads 104 bytes from this buffer, so str should be at
-                    ' least 104 characters long, the length produced by AsString.
+                    ' PtrToStructure reads 104 bytes from this buffer, so a shorter str is
+                    ' first padded with spaces to 104 characters, the length produced by
+                    ' AsString.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
 
                     Dim tmp = Marshal.PtrToStructure(ptr, Me.GetType)

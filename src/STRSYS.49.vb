@@ -48,8 +48,8 @@ Partial Public Class STRSYS
                     ' create the byte array to put the data in and send it back
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     Dim barr(Marshal.SizeOf(Me) - 1) As Byte
-                    ' The unmanaged block must stay allocated until Marshal.Copy has read it, and
-                    ' is freed only after that.
+                    ' The unmanaged block must stay allocated until Marshal.Copy has read it. The
+                    ' Finally below frees it after that, or when marshalling throws.
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(iSize)
 
                     ' copy the structure to the byte array
@@ -77,8 +77,8 @@ Partial Public Class STRSYS
 
             ''' <summary>
             ''' The string is converted to ANSI bytes and the structure is read from the start of
-            ''' that buffer, so str should hold a full record (83 characters for this layout). Any
-            ''' characters after the record are ignored.
+            ''' that buffer, so a shorter str is padded with spaces to a full record (83 characters
+            ''' for this layout). Any characters after the record are ignored.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
                 Try
@@ -185,9 +185,8 @@ Partial Public Class STRSYS
         End Sub
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' Unlike AsString and FromString, the format is matched exactly here, without trimming
-            ' or case folding. Any other value, including "qdbi", returns the HP layout size of
-            ' 112 bytes.
+            ' As in AsString and FromString, the format is trimmed and case-folded here. Any other
+            ' value returns the HP layout size of 112 bytes, while "qdbi" gets the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

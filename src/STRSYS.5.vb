@@ -14,8 +14,8 @@ Partial Public Class STRSYS
 
             Friend Overloads Function FromString(ByVal str As String) As STRSYS.BACK_ISSUE.QDBIStruct
                 Try
-                    ' The whole record is read from the string, so the string is expected to hold
-                    ' one full record of this size.
+                    ' The whole record is read from the string, so a shorter string is first
+                    ' padded with spaces to one full record of this size.
                     Dim StructSize As Integer = Marshal.SizeOf(Me)
                     'String to Globally Allocated Native Memory at ptr
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(StructSize)))
@@ -123,8 +123,8 @@ Partial Public Class STRSYS
         Private Shared sQDBIInt As QDBIStruct
 
         ''' <summary>
-        ''' Unlike AsString, the name is compared exactly as given. "qdbi" or " QDBI" returns the HP
-        ''' size, not the QDBI size.
+        ''' As in AsString, the name is trimmed and upper-cased before it is compared. "qdbi" or
+        ''' " QDBI" returns the QDBI size, not the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -12,9 +12,9 @@ Partial Public Class STRSYS
          Friend Function FromString(ByVal str As String) As HPStruct
 
             Try
-               ' The string must be at least as long as the record: StringToHGlobalAnsi allocates
-               ' only the string's length plus a terminator, but PtrToStructure reads a full
-               ' record's size from that buffer.
+               ' A shorter string is first padded with spaces to the record length, because
+               ' StringToHGlobalAnsi allocates only the string's length plus a terminator, and
+               ' PtrToStructure reads a full record's size from that buffer.
                Dim NewSize As Integer = Marshal.SizeOf(Me)
                Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NewSize)))
                ' PtrToStructure copies the bytes into new managed arrays, so the buffer can be
@@ -111,7 +111,7 @@ Partial Public Class STRSYS
             Try
                Dim NewSize As Integer = Marshal.SizeOf(Me)
                ' The same length rule as HPStruct.FromString applies here: a string shorter than
-               ' the record is read past its end.
+               ' the record is first padded with spaces to the record length.
                Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NewSize)))
                Dim temp As QDBIStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
                Marshal.FreeHGlobal(ptr)
@@ -208,8 +208,8 @@ Partial Public Class STRSYS
       Private Shared sHPInt As New WHOUSE_SITE.HPStruct
       Private Shared sQDBIInt As New WHOUSE_SITE.QDBIStruct
       Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-         ' Only the exact string "QDBI" selects the QDBI size. Any other value, including Nothing,
-         ' returns the HP size.
+         ' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI size. Any
+         ' other value, including Nothing, returns the HP size.
          If Trim(UCase(DataFormatString)) = "QDBI" Then
             Try
                Return Marshal.SizeOf(sQDBIInt)

@@ -154,8 +154,8 @@ Partial Public Class STRSYS
                 Try
                     Dim DbgTestSize As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads a fixed 156 bytes from this buffer, one byte per field
-                    ' character in declaration order. The input should be at least that long; a
-                    ' short record leaves the later fields without their own text.
+                    ' character in declaration order. A shorter input is first padded with spaces to
+                    ' that length; a short record leaves the later fields without their own text.
                     ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DbgTestSize)))
                     t = Me.GetType()
                     Dim o As Object = Marshal.PtrToStructure(ptr, t)
@@ -307,7 +307,7 @@ Partial Public Class STRSYS
                 Try
                     Dim DbgTestSize As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads a fixed 133 bytes from this buffer, one byte per field
-                    ' character. The input should be at least that long.
+                    ' character. A shorter input is first padded with spaces to that length.
                     ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DbgTestSize)))
                     t = Me.GetType()
                     Dim o As Object = Marshal.PtrToStructure(ptr, t)

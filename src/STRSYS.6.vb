@@ -192,9 +192,9 @@ Partial Public Class STRSYS
 			Friend Function FromString(ByVal str As String) As HPStruct
 				Try
 					Dim myStructSize As Integer = Marshal.SizeOf(Me)
-					' str must hold at least Marshal.SizeOf(Me) characters, 158 here.
-					' PtrToStructure reads that many bytes, but the ANSI copy is only Len(str) + 1
-					' bytes long.
+					' A shorter str is padded with spaces to Marshal.SizeOf(Me) characters, 158
+					' here, because PtrToStructure reads that many bytes and the ANSI copy is only
+					' as long as the string plus 1 byte.
 					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myStructSize)))
 					Dim myStruct As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
 					Marshal.FreeHGlobal(ptr)
@@ -294,7 +294,7 @@ Partial Public Class STRSYS
 			Friend Function FromString(ByVal str As String) As QDBIStruct
 				Try
 					Dim myStructSize As Integer = Marshal.SizeOf(Me)
-					' Same rule for the QDBI layout: str needs at least 129 characters.
+					' Same rule for the QDBI layout: a shorter str is padded to 129 characters.
 					Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(myStructSize)))
 					Dim myStruct As QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
 					Marshal.FreeHGlobal(ptr)

@@ -10,9 +10,9 @@ Partial Public Class STRSYS
 
 
         ''' <summary>
-        ''' Returns the byte size of the shared layout structure. The format string is compared
-        ''' exactly, without the trim and uppercase that AsString applies, so "qdbi" or " QDBI"
-        ''' returns the HP size here.
+        ''' Returns the byte size of the shared layout structure. The format string is trimmed and
+        ''' uppercased before it is compared, as AsString does, so "qdbi" or " QDBI" returns the
+        ''' QDBI size here.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             'return the size of the structure in bytes

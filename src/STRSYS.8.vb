@@ -94,8 +94,8 @@ Partial Public Class STRSYS
 				Try
 					Dim lStructSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' StringToHGlobalAnsi writes one byte per character, and PtrToStructure
-					' then reads the full record size from that buffer, so str must hold at
-					' least a whole HP record of characters.
+					' then reads the full record size from that buffer, so a shorter str is
+					' first padded with spaces to a whole HP record of characters.
 					Dim bytes As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lStructSize)))
 					Dim struc As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(bytes, Me.GetType), HPStruct)
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(bytes)
@@ -194,8 +194,8 @@ Partial Public Class STRSYS
 				Try
 					Dim lStructSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' StringToHGlobalAnsi writes one byte per character, and PtrToStructure
-					' then reads the full record size from that buffer, so str must hold at
-					' least a whole QDBI record of characters.
+					' then reads the full record size from that buffer, so a shorter str is
+					' first padded with spaces to a whole QDBI record of characters.
 					Dim bytes As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lStructSize)))
 					Dim struc As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(bytes, Me.GetType), QDBIStruct)
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(bytes)

@@ -9,10 +9,9 @@ Partial Public Class STRSYS
         Implements TELTANORNetBase.IMasterfileRetriever
 
         ''' <summary>
-        ''' Returns the marshaled size of the chosen layout's buffer. The test is an exact,
-        ''' case-sensitive match on "QDBI", while AsString trims and upper-cases. So " qdbi"
-        ''' gives the default layout's size here but builds a QDBI record in AsString. Nothing
-        ''' also gives the default size.
+        ''' Returns the marshaled size of the chosen layout's buffer. The test trims and
+        ''' upper-cases before matching "QDBI", as AsString does. So " qdbi" gives the QDBI
+        ''' size here and builds a QDBI record in AsString. Nothing gives the default size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

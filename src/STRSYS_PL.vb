@@ -68,10 +68,10 @@ Partial Public Class STRSYS
             End Function
 
             ''' <summary>
-            ''' Decodes a record and returns a new structure; this instance is left unchanged. The
-            ''' input should be at least the full record length, because PtrToStructure reads that
-            ''' many bytes from the ANSI copy. Characters that have no ANSI form can be altered
-            ''' during that copy.
+            ''' Decodes a record and returns a new structure; this instance is left unchanged.
+            ''' Shorter input is first padded with spaces to the full record length, because
+            ''' PtrToStructure reads that many bytes from the ANSI copy. Characters that have no
+            ''' ANSI form can be altered during that copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As PL_ITEM.QDBIStruct
                 Try

@@ -55,8 +55,8 @@ Partial Public Class STRSYS
             End Function
 
             ''' <summary>
-            ''' Returns a new structure. The input should be at least 58 characters, because the
-            ''' full record is read from its ANSI copy.
+            ''' Returns a new structure. A shorter input is first padded with spaces to 58
+            ''' characters, because the full record is read from its ANSI copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As PROGRAM_OPTION.HPStruct
                 Try
@@ -200,8 +200,8 @@ Partial Public Class STRSYS
         ''' the layout, not on the shared instance's contents.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This match is exact and case-sensitive. AsString and FromString trim and upper-case
-            ' first, so "qdbi" gets the QDBI layout there but the 58-byte HP size here.
+            ' Like AsString and FromString, this match trims and upper-cases first, so "qdbi"
+            ' gets the QDBI layout and size here too.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

@@ -14,9 +14,9 @@ Partial Public Class SYSCTL
 
         Partial Private Structure QDBIStruct
             ''' <summary>
-            ''' Reads a record from the string's ANSI bytes, taken from the start of the string. The
-            ''' string must hold at least a full record, because PtrToStructure reads the whole
-            ''' layout from the buffer.
+            ''' Reads a record from the string's ANSI bytes, taken from the start of the string. A
+            ''' shorter string is first padded with spaces to a full record, because PtrToStructure
+            ''' reads the whole layout from the buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As SYSCTL.D_CTL_OPTION.QDBIStruct
                 Try
@@ -134,9 +134,9 @@ Partial Public Class SYSCTL
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This is an exact, case-sensitive match, while AsString trims and uppercases its
-            ' argument. "qdbi" therefore gets the HP size here but the QDBI layout from AsString.
-            ' Any other value, including Nothing, gives the HP size.
+            ' The argument is trimmed and uppercased first, as AsString does. "qdbi" therefore
+            ' gets the QDBI size here and the QDBI layout from AsString. Any other value,
+            ' including Nothing, gives the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

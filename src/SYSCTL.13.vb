@@ -159,8 +159,8 @@ Partial Public Class SYSCTL
                     Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim buffer As IntPtr
                     buffer = System.Runtime.InteropServices.Marshal.AllocHGlobal(bufferSize)
-                    ' The buffer is freed only after the bytes are copied out. Freeing it earlier
-                    ' would leave nothing to copy.
+                    ' The buffer is freed after the bytes are copied out. Freeing it earlier
+                    ' would leave nothing to copy. The Finally also frees it if marshalling throws.
                     Try
                         System.Runtime.InteropServices.Marshal.StructureToPtr(Me, buffer, True)
                         System.Runtime.InteropServices.Marshal.Copy(buffer, byteArray, 0, bufferSize)
@@ -179,8 +179,8 @@ Partial Public Class SYSCTL
 
             ''' <summary>
             ''' The string is converted to ANSI, and the structure is read from the start of that
-            ''' buffer at its full marshalled size. str therefore has to hold at least one whole
-            ''' record, laid out in this field order.
+            ''' buffer at its full marshalled size. str is therefore expected in this field order, and
+            ''' a shorter str is first padded with spaces to one whole record.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -314,8 +314,8 @@ Partial Public Class SYSCTL
                     Dim buffer As IntPtr
                     buffer = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(bufferSize)))
 
-                    ' As with MPE, str has to cover the full record, because the structure is read
-                    ' from the start of the ANSI buffer at its full size.
+                    ' As with MPE, a shorter str is padded with spaces to the full record, because the
+                    ' structure is read from the start of the ANSI buffer at its full size.
                     Dim retvalAsObject As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(buffer, Me.GetType)
                     Dim retval As QDBIStruct = If(retvalAsObject Is Nothing, New QDBIStruct, CType(retvalAsObject, QDBIStruct))
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(buffer)
@@ -401,8 +401,8 @@ Partial Public Class SYSCTL
         ''' marshalled size of the matching structure.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This test is exact and case-sensitive, without trimming. "qdbi" or " QDBI" returns
-            ' the MPE size, whereas D_MENU.FromString would accept them as QDBI.
+            ' This test trims and upper-cases first, so "qdbi" or " QDBI" returns the QDBI size,
+            ' and D_MENU.FromString would also accept them as QDBI.
             If (Trim(UCase(DataFormatString)) = "QDBI") Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -52,8 +52,8 @@ Partial Public Class SYSCTL
             End Function
 
             ''' <summary>
-            ''' The string must hold at least the full record length, because PtrToStructure reads
-            ''' SizeOf(Me) bytes from the ANSI copy whatever the string's length.
+            ''' A shorter string is first padded with spaces to the full record length, because
+            ''' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -343,8 +343,8 @@ Partial Public Class SYSCTL
         End Sub
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike D_MESSAGE_DET, this comparison is exact. "qdbi" or " QDBI" returns the HP
-            ' size.
+            ' Like D_MESSAGE_DET, this comparison trims and upper-cases. "qdbi" or " QDBI" returns
+            ' the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

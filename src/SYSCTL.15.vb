@@ -158,8 +158,9 @@ Partial Public Class SYSCTL
             Friend Rfu() As Char
 
             ''' <summary>
-            ''' Serializes through unmanaged memory. The buffer is freed only after Marshal.Copy has
-            ''' taken the bytes, so moving FreeHGlobal earlier would copy from released memory.
+            ''' Serializes through unmanaged memory. The buffer is freed after Marshal.Copy has
+            ''' taken the bytes, or when either marshalling call throws, so moving FreeHGlobal
+            ''' earlier would copy from released memory.
             ''' </summary>
             Friend Function AsString() As String
                 Try
@@ -203,8 +204,9 @@ Partial Public Class SYSCTL
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' PtrToStructure reads Marshal.SizeOf bytes, 138 here, from a buffer that
-                    ' holds only the ANSI bytes of str plus a terminator. So str must be at least
-                    ' 138 characters long, and characters past that are ignored.
+                    ' holds only the ANSI bytes of the padded str plus a terminator. So a shorter
+                    ' str is first padded with spaces to 138 characters, and characters past that
+                    ' are ignored.
                     Dim rec As HPStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.[GetType]()), HPStruct)
 
                     Marshal.FreeHGlobal(ptr)
@@ -326,8 +328,8 @@ Partial Public Class SYSCTL
 
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
-                    ' Reads 90 bytes, so str must be at least 90 characters long. Characters past
-                    ' that are ignored.
+                    ' Reads 90 bytes, so a shorter str is first padded with spaces to 90
+                    ' characters. Characters past that are ignored.
                     Dim rec As QDBIStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.[GetType]()), QDBIStruct)
 
                     Marshal.FreeHGlobal(ptr)

@@ -214,7 +214,7 @@ Partial Public Class SYSCTL
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' The format name is compared exactly here, without Trim or UCase.
+            ' The format name is trimmed and upper-cased here before it is compared.
             Select Case Trim(UCase(DataFormatString))
                 Case "QDBI"
                     Try

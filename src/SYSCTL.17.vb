@@ -90,8 +90,8 @@ Partial Public Class SYSCTL
 
                     ' copy the unmanaged memory to the structure
                     Dim oneHP As HPStruct
-                    ' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy of str, so str must
-                    ' hold the whole record for this layout.
+                    ' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy of str, so a
+                    ' shorter str is first padded with spaces to the whole record for this layout.
                     oneHP = Runtime.InteropServices.Marshal.PtrToStructure(hn, Me.GetType)
 
                     ' unmanaged memory must be freed.
@@ -217,7 +217,8 @@ Partial Public Class SYSCTL
             End Function
 
             ''' <summary>
-            ''' Same rules as HPStruct.FromString: str must carry at least this layout's full width.
+            ''' Same rules as HPStruct.FromString: a shorter str is first padded with spaces to this
+            ''' layout's full width.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
 
@@ -441,8 +442,8 @@ Partial Public Class SYSCTL
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Unlike FromString, this match is exact. It is not trimmed or upper-cased, so "qdbi"
-            ' or "QDBI " reports the HP width.
+            ' As in FromString, the name is trimmed and upper-cased, so "qdbi" or "QDBI " reports
+            ' the QDBI width.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

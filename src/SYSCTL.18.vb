@@ -209,8 +209,9 @@ Partial Public Class SYSCTL
                 Try
                     Dim arrSize As Integer = SizeOf(Me)
                     ' StringToHGlobalAnsi copies str into unmanaged memory as ANSI bytes plus a
-                    ' terminator. PtrToStructure then reads SizeOf(Me) bytes from it, so str must
-                    ' be at least the full record length, which is 252 characters for this layout.
+                    ' terminator. PtrToStructure then reads SizeOf(Me) bytes from it, so a shorter
+                    ' str is first padded with spaces to the full record length, which is 252
+                    ' characters for this layout.
                     Dim ptr As IntPtr = StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(arrSize)))
                     Dim oResult As HPStruct = PtrToStructure(ptr, Me.GetType())
                     FreeHGlobal(ptr)

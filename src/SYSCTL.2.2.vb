@@ -54,9 +54,8 @@ Partial Public Class SYSCTL
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Only an exact, case-sensitive "QDBI" selects the QDBI size. Any other text, including
-        ''' "qdbi" or " QDBI", returns the HP layout size. AsString and FromString differ here: they
-        ''' trim and upper-case the format first.
+        ''' The format is trimmed and upper-cased first, as in AsString and FromString, so "qdbi"
+        ''' or " QDBI" also selects the QDBI size. Any other text returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -69,9 +69,9 @@ Partial Public Class SYSCTL
 
 				Try
 					i = Marshal.SizeOf(Me)
-					' StringToHGlobalAnsi copies the text as ANSI with a terminating null. str
-					' must hold at least as many characters as the structure size, or
-					' PtrToStructure reads past the copied text.
+					' StringToHGlobalAnsi copies the text as ANSI with a terminating null. A
+					' shorter str is first padded with spaces to the structure size, so
+					' PtrToStructure does not read past the copied text.
 					pnt = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(i)))
 
 					FromString = CType(Marshal.PtrToStructure(pnt, Me.GetType), D_ACC_MODULE.QDBIStruct)
@@ -181,9 +181,8 @@ Partial Public Class SYSCTL
 		End Sub
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			Dim sTmp As String
-			' Only the exact text "QDBI" picks the QDBI size here, whereas AsString and FromString
-			' trim and uppercase the format first. So " qdbi" gives the HP size here but the QDBI
-			' record there.
+			' The format is trimmed and uppercased first here, as in AsString and FromString. So
+			' " qdbi" gives the QDBI size here and the QDBI record there.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					'get size of structure to create byte array to return from function

@@ -103,8 +103,8 @@ Partial Public Class SYSCTL
             End Function
 
             ''' <summary>
-            ''' The input must supply at least the record length in ANSI bytes. PtrToStructure reads
-            ''' that many bytes from the buffer whatever the string's length.
+            ''' A shorter input is first padded with spaces to the record length. PtrToStructure
+            ''' reads that many bytes from the buffer whatever the string's length.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -39,8 +39,8 @@ Partial Public Class SYSCTL
                 Try
                     Dim structsize As Integer = Marshal.SizeOf(Me)
                     Dim tempHandle As IntPtr
-                    ' PtrToStructure reads Marshal.SizeOf bytes from this buffer, so the string
-                    ' should supply at least that many characters.
+                    ' PtrToStructure reads Marshal.SizeOf bytes from this buffer, so a shorter
+                    ' string is first padded with spaces to that many characters.
                     tempHandle = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structsize)))
                     Dim obj_of_struct_type As Object
                     obj_of_struct_type = Marshal.PtrToStructure(tempHandle, Me.GetType())
@@ -131,8 +131,8 @@ Partial Public Class SYSCTL
         Private Shared sQDBIInt As QDBIStruct = Nothing
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' The comparison is exact; any other value, including Nothing, returns the HP layout
-            ' size.
+            ' The name is trimmed and upper-cased before the comparison, so "qdbi" also matches;
+            ' any other value, including Nothing, returns the HP layout size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

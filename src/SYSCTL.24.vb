@@ -23,8 +23,8 @@ Partial Public Class SYSCTL
 #End Region
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only an exact "QDBI" selects the QDBI size; any other value, including Nothing,
-            ' falls through to the HP size.
+            ' Only a name that reads "QDBI" once trimmed and upper-cased selects the QDBI size;
+            ' any other value, including Nothing, falls through to the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

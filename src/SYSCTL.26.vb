@@ -203,8 +203,8 @@ Partial Public Class SYSCTL
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, arr, 0, stlen)
-                        ' Freed only after Marshal.Copy has taken the bytes out of the unmanaged
-                        ' block.
+                        ' Freed after Marshal.Copy has taken the bytes out of the unmanaged
+                        ' block, or when either call throws.
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
@@ -223,9 +223,9 @@ Partial Public Class SYSCTL
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim stlen As Integer = Marshal.SizeOf(Me)
-                    ' str must hold at least 182 characters, because PtrToStructure reads the full
-                    ' marshaled size from this ANSI copy. Each character becomes one byte in the
-                    ' system ANSI code page.
+                    ' A shorter str is first padded with spaces to 182 characters, because
+                    ' PtrToStructure reads the full marshaled size from this ANSI copy. Each
+                    ' character becomes one byte in the system ANSI code page.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(stlen)))
                     Dim ret As HPStruct
                     ret = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
@@ -344,8 +344,8 @@ Partial Public Class SYSCTL
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
                         Marshal.Copy(ptr, arr, 0, stlen)
-                        ' Freed only after Marshal.Copy has taken the bytes out of the unmanaged
-                        ' block.
+                        ' Freed after Marshal.Copy has taken the bytes out of the unmanaged
+                        ' block, or when either call throws.
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
@@ -364,8 +364,8 @@ Partial Public Class SYSCTL
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim stlen As Integer = Marshal.SizeOf(Me)
-                    ' str must hold at least 194 characters, because PtrToStructure reads the full
-                    ' marshaled size from this ANSI copy.
+                    ' A shorter str is first padded with spaces to 194 characters, because
+                    ' PtrToStructure reads the full marshaled size from this ANSI copy.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(stlen)))
                     Dim ret As QDBIStruct
                     ret = CType(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)

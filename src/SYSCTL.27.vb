@@ -71,8 +71,8 @@ Partial Public Class SYSCTL
         ''' than QDBI gives the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Unlike AsString and FromString, this comparison is not trimmed or upper-cased.
-            ' Only the exact text "QDBI" selects the QDBI size, and " qdbi" gets the HP size.
+            ' As in AsString and FromString, this comparison is trimmed and upper-cased, so
+            ' " qdbi" also selects the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
@@ -350,8 +350,8 @@ Partial Public Class SYSCTL
             End Function
 
             ''' <summary>
-            ''' str must hold at least a full HP record. PtrToStructure reads the whole
-            ''' structure size from the ANSI copy of str.
+            ''' A shorter str is first padded with spaces to a full HP record. PtrToStructure reads
+            ''' the whole structure size from the ANSI copy of str.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try

@@ -27,9 +27,9 @@ Partial Public Class SYSCTL
             ''' <summary>
             ''' Fills a new HPStruct from a record string. The string is copied to unmanaged memory
             ''' as ANSI, one byte per character plus a trailing null. PtrToStructure then reads
-            ''' Marshal.SizeOf(Me) bytes from that copy, so str must hold at least that many
-            ''' characters. The answer holds its own copy of the data, which is why the block can be
-            ''' freed right after it is read.
+            ''' Marshal.SizeOf(Me) bytes from that copy, so a shorter str is first padded with
+            ''' spaces to that many characters. The answer holds its own copy of the data, which is
+            ''' why the block can be freed right after it is read.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As SYSCTL.D_PRINTER.HPStruct
                 Try
@@ -224,8 +224,9 @@ Partial Public Class SYSCTL
 
             End Function
             ''' <summary>
-            ''' Same contract as HPStruct.FromString. str needs at least 180 characters, one per
-            ''' byte of this layout, because that many bytes are read from its ANSI copy.
+            ''' Same contract as HPStruct.FromString. A shorter str is padded with spaces to 180
+            ''' characters, one per byte of this layout, because that many bytes are read from its
+            ''' ANSI copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As SYSCTL.D_PRINTER.QDBIStruct
                 Try
@@ -359,9 +360,9 @@ Partial Public Class SYSCTL
 
         End Sub
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size. Unlike AsString and FromString there
-        ''' is no Trim or UCase here, so "qdbi" or " QDBI" returns the MPE size while those methods
-        ''' would use QDBI. Nothing also gives the MPE size.
+        ''' The text is trimmed and upper-cased before it is compared with "QDBI", as in AsString
+        ''' and FromString, so "qdbi" or " QDBI" also returns the QDBI size. Nothing gives the MPE
+        ''' size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

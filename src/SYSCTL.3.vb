@@ -66,7 +66,8 @@ Partial Public Class SYSCTL
 				Try
 					Dim MySize As Integer = Marshal.SizeOf(Me)
 					' The ANSI copy gives one byte per character. PtrToStructure reads MySize
-					' bytes from it, so str is expected to hold at least that many characters.
+					' bytes from it, so a shorter str is first padded with spaces to that many
+					' characters.
 					Dim native As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
 					Dim retVal As HPStruct = CType(Marshal.PtrToStructure(native, Me.GetType()), HPStruct)
 					Marshal.FreeHGlobal(native)
@@ -153,8 +154,8 @@ Partial Public Class SYSCTL
 			Friend Function FromString(ByVal str As String) As QDBIStruct
 				Try
 					Dim MySize As Integer = Marshal.SizeOf(Me)
-					' Same precondition as the HP version: str must cover the full record length
-					' read by PtrToStructure.
+					' As in the HP version, a shorter str is first padded with spaces to the full
+					' record length read by PtrToStructure.
 					Dim native As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
 					Dim retVal As QDBIStruct = CType(Marshal.PtrToStructure(native, Me.GetType()), QDBIStruct)
 					Marshal.FreeHGlobal(native)
@@ -255,8 +256,8 @@ Partial Public Class SYSCTL
 #Region " Methods "
 
 		''' <summary>
-		''' Only the exact, case-sensitive text "QDBI" selects the QDBI size. Any other value,
-		''' including Nothing or an empty string, returns the HP size.
+		''' Only a name that reads "QDBI" once trimmed and upper-cased selects the QDBI size. Any
+		''' other value, including Nothing or an empty string, returns the HP size.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			If Trim(UCase(DataFormatString)) = "QDBI" Then

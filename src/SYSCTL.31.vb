@@ -152,9 +152,9 @@ Partial Public Class SYSCTL
             ''' <returns>Returns the structure read from the string.</returns>
             ''' <example>Dim structure As stcStruct = struct.FromString(str)</example>
             Friend Function FromString(ByVal str As String) As HPStruct
-                ' The string should hold at least the full record width (174 characters here).
-                ' PtrToStructure reads the whole structure size from the ANSI copy, which is only
-                ' as long as the string plus its terminator.
+                ' A shorter string is first padded with spaces to the full record width (174
+                ' characters here). PtrToStructure reads the whole structure size from the ANSI
+                ' copy, which is only as long as the string plus its terminator.
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
 
@@ -327,8 +327,9 @@ Partial Public Class SYSCTL
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
 
-                    ' The string should hold at least 244 characters, the full width of this
-                    ' layout, because PtrToStructure reads that many bytes from the copied buffer.
+                    ' A shorter string is padded with spaces to 244 characters, the full width of
+                    ' this layout, because PtrToStructure reads that many bytes from the copied
+                    ' buffer.
                     Dim buffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim s As QDBIStruct = DirectCast(Marshal.PtrToStructure(buffer, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(buffer)

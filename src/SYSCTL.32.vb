@@ -132,8 +132,8 @@ Partial Public Class SYSCTL
 		''' </remarks>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-			' This is an exact, case-sensitive comparison with no trim, unlike AsString and
-			' FromString. Any other value, including "qdbi" or " QDBI", returns the HP size.
+			' This comparison trims and upper-cases first, as AsString and FromString do, so
+			' "qdbi" or " QDBI" also matches. Any other value returns the HP size.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					Return Marshal.SizeOf(sQDBIInt)

@@ -16,9 +16,9 @@ Partial Public Class SYSCTL
                 Try
                     Dim iSize As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi copies the text as ANSI with a trailing null, and
-                    ' PtrToStructure then reads the full structure size from that block. The
-                    ' string needs at least that many characters, 202 for QDBI, for every field to
-                    ' come from the input.
+                    ' PtrToStructure then reads the full structure size from that block. A
+                    ' shorter string is first padded with spaces to that many characters, 202 for
+                    ' QDBI.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iSize)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType())
                     Dim result As HPStruct = CType(obj, HPStruct)
@@ -312,9 +312,9 @@ Partial Public Class SYSCTL
         End Sub
 
         ''' <summary>
-        ''' The format is compared exactly here, without the Trim and UCase that AsString and
-        ''' FromString apply. So "qdbi" gets the HP size here but the QDBI layout there, and any
-        ''' other value, including Nothing, returns the HP size.
+        ''' The format is trimmed and upper-cased here, as AsString and FromString do. So "qdbi"
+        ''' gets the QDBI size here as well as the QDBI layout there, and any other value, including
+        ''' Nothing, returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -34,8 +34,9 @@ Partial Public Class SYSCTL
                     Dim byteArray As System.IntPtr = Marshal.AllocHGlobal(lenInt)
                     Try
                         Marshal.StructureToPtr(Me, byteArray, True)
-                        ' The buffer is freed only after its bytes are copied out, so the returned
-                        ' string does not depend on unmanaged memory.
+                        ' The buffer is freed after its bytes are copied out, so the returned
+                        ' string does not depend on unmanaged memory. The Finally also frees it if
+                        ' marshalling throws.
                         Marshal.Copy(byteArray, RtnValue, 0, lenInt)
                     Finally
                         Marshal.FreeHGlobal(byteArray)
@@ -51,8 +52,8 @@ Partial Public Class SYSCTL
             End Function
             ''' <summary>
             ''' Reads a record from its text form. PtrToStructure reads Marshal.SizeOf bytes from
-            ''' the ANSI copy of str, so str must be at least that long (92 characters here). Me is
-            ''' left unchanged and a new value is returned.
+            ''' the ANSI copy of str, so a shorter str is first padded with spaces to that length (92
+            ''' characters here). Me is left unchanged and a new value is returned.
             ''' </summary>
             Friend Function FromString(str As String) As QDBIStruct
                 Try
@@ -206,8 +207,8 @@ Partial Public Class SYSCTL
         End Sub
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI layout. Any other value, including Nothing,
-        ''' returns the HP size.
+        ''' After trimming and upper-casing, only "QDBI" selects the QDBI layout. Any other value,
+        ''' including Nothing, returns the HP size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -234,8 +234,9 @@ Partial Public Class SYSCTL
                     ' terminating zero. The buffer is freed right after the copy into tmp, which
                     ' holds its own managed arrays.
                     structPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    ' PtrToStructure reads the full structure width from the buffer, so str must
-                    ' be at least that wide, 656 characters for this layout.
+                    ' PtrToStructure reads the full structure width from the buffer, so a
+                    ' shorter str is first padded with spaces to that width, 656 characters for
+                    ' this layout.
                     Dim tmp As HPStruct = CType(Marshal.PtrToStructure(structPtr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(structPtr)
 

@@ -81,9 +81,9 @@ Partial Public Class SYSCTL
             ''' <param name="str">A specially constructed string that is formatted as this structure expects</param>
             ''' <returns>This structure</returns>
             Friend Function FromString(ByVal str As String) As HPStruct
-                ' The string must hold at least SizeOf(Me) characters in field order.
-                ' PtrToStructure reads that many bytes from the ANSI copy no matter how long the
-                ' string is.
+                ' The string holds the fields in order; a shorter one is first padded with
+                ' spaces to SizeOf(Me) characters. PtrToStructure reads that many bytes from the
+                ' ANSI copy no matter how long the string is.
                 Try
                     ' Get the size of the corresponding Io structure
                     Dim mySize As Integer = Marshal.SizeOf(Me)
@@ -224,8 +224,8 @@ Partial Public Class SYSCTL
             ''' <param name="str">A specially constructed string that is formatted as this structure expects</param>
             ''' <returns>This structure</returns>
             Friend Function FromString(ByVal str As String) As QDBIStruct
-                ' The same precondition as the HP layout: at least 220 characters in field order,
-                ' one byte each after the ANSI conversion.
+                ' The same rule as the HP layout: fields in order, one byte each after the ANSI
+                ' conversion, and a shorter string is first padded with spaces to 220 characters.
                 Try
                     ' Get the size of the corresponding Io structure
                     Dim mySize As Integer = Marshal.SizeOf(Me)
@@ -385,9 +385,9 @@ Partial Public Class SYSCTL
         ''' <param name="DataFormatString">A string value that is either QDBI or any other value that represents the MPE structure.</param>
         ''' <returns>Size in bytes</returns>
         Public Shared Shadows Function GetSize(DataFormatString As String) As Integer
-            ' Only an exact "QDBI" match picks the QDBI layout. Any other value, including Nothing
-            ' or an empty string, returns the HP size. For example, "QDBI" gives 220 and anything
-            ' else gives 306.
+            ' The value is trimmed and upper-cased first, so "qdbi" also picks the QDBI layout.
+            ' Any other value, including Nothing or an empty string, returns the HP size. For
+            ' example, "QDBI" gives 220 and anything else gives 306.
             Dim Size As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try

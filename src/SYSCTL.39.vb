@@ -146,10 +146,11 @@ Partial Public Class SYSCTL
             End Function
 
             ''' <summary>
-            ''' Precondition: str must be at least as long as the record, 778 characters, and each
-            ''' character must become one ANSI byte. PtrToStructure reads the full record width from
-            ''' a buffer sized only to the converted string plus its terminator. A character that
-            ''' converts to more than one byte shifts every later field.
+            ''' Precondition: each character of str must become one ANSI byte. A shorter str is
+            ''' first padded with spaces to the record length, 778 characters, because
+            ''' PtrToStructure reads the full record width from a buffer sized only to the converted
+            ''' string plus its terminator. A character that converts to more than one byte shifts
+            ''' every later field.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Dim s As HPStruct
@@ -332,8 +333,9 @@ Partial Public Class SYSCTL
             End Function
 
             ''' <summary>
-            ''' Precondition: str must hold at least 900 characters, each converting to one ANSI
-            ''' byte. PtrToStructure reads the full 900-byte width from the buffer.
+            ''' Precondition: each character of str must convert to one ANSI byte. A shorter str
+            ''' is first padded with spaces to 900 characters. PtrToStructure reads the full
+            ''' 900-byte width from the buffer.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim s As QDBIStruct

@@ -171,9 +171,9 @@ Partial Public Class SYSCTL
         Public Shared Function GetSize(ByVal DataFormatString As String) As Int32
             Dim value As System.Int32
 
-            ' This is an exact, case-sensitive match, unlike AsString, so "qdbi" or " QDBI" here
-            ' selects the other layout. Any other value, including Nothing, returns the sHPInt
-            ' size.
+            ' The name is trimmed and upper-cased first, as in AsString, so "qdbi" or " QDBI"
+            ' here also selects the QDBI layout. Any other value, including Nothing, returns the
+            ' sHPInt size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     value = Marshal.SizeOf(sQDBIInt)

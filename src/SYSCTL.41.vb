@@ -94,8 +94,9 @@ Partial Public Class SYSCTL
                 Dim rtn As HPStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' str must hold one whole record. PtrToStructure reads Marshal.SizeOf
-                    ' bytes from this ANSI copy (186 for HP), one byte per character.
+                    ' A shorter str is first padded with spaces to one whole record. PtrToStructure
+                    ' reads Marshal.SizeOf bytes from this ANSI copy (186 for HP), one byte per
+                    ' character.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, (Me.GetType))
                     Dim rtn0 As HPStruct
@@ -242,7 +243,7 @@ Partial Public Class SYSCTL
                 Dim rtn As QDBIStruct
                 Try
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    ' Same precondition as the HP version: str must supply the full 142 bytes
+                    ' Same padding as the HP version: a shorter str is padded to the full 142 bytes
                     ' of a QDBI record.
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim obj As Object = Marshal.PtrToStructure(ptr, (Me.GetType))
@@ -434,8 +435,8 @@ Partial Public Class SYSCTL
         End Sub
 
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' This test is exact and case-sensitive, unlike D_USER_CLASS.FromString, so "qdbi"
-            ' or " QDBI" returns the HP size.
+            ' This test trims and upper-cases, as D_USER_CLASS.FromString does, so "qdbi" or " QDBI"
+            ' returns the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = Marshal.SizeOf(sQDBIInt)

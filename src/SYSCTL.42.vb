@@ -55,8 +55,8 @@ Partial Public Class SYSCTL
 			End Function
 
 			''' <summary>
-			''' PtrToStructure reads the full 92-byte structure from the ANSI copy of str, so
-			''' str is expected to carry at least 92 characters.
+			''' PtrToStructure reads the full 92-byte structure from the ANSI copy of str, so a
+			''' shorter str is first padded with spaces to 92 characters.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As D_USER_PRT_CLASS.HPStruct
 				Try
@@ -163,8 +163,8 @@ Partial Public Class SYSCTL
 			End Function
 
 			''' <summary>
-			''' PtrToStructure reads the full 104-byte structure from the ANSI copy of str, so
-			''' str is expected to carry at least 104 characters.
+			''' PtrToStructure reads the full 104-byte structure from the ANSI copy of str, so a
+			''' shorter str is first padded with spaces to 104 characters.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As D_USER_PRT_CLASS.QDBIStruct
 				Try
@@ -394,8 +394,8 @@ Partial Public Class SYSCTL
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
 
-			' The format is compared as given, with no Trim or UCase. So "qdbi" or " QDBI"
-			' returns the HP size here, while AsString would treat the same value as QDBI.
+			' The format is trimmed and upper-cased before the comparison, as in AsString. So
+			' "qdbi" or " QDBI" returns the QDBI size here too.
 			If Trim(UCase(DataFormatString)) = "QDBI" Then
 				Try
 					GetSize = Marshal.SizeOf(sQDBIInt)

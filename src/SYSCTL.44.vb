@@ -14,9 +14,8 @@ Partial Public Class SYSCTL
         ''' not depend on any field values of an M_CLASS record.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
-            ' This test is exact and case-sensitive, unlike AsString, which trims and uppercases
-            ' first. "qdbi" or " QDBI" here returns the HP size, while AsString would build the
-            ' QDBI layout for the same string.
+            ' This test trims and uppercases first, as AsString does. "qdbi" or " QDBI" here returns
+            ' the QDBI size, matching the QDBI layout AsString would build for the same string.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Return Marshal.SizeOf(sQDBIInt)

@@ -186,8 +186,9 @@ Partial Public Class SYSCTL
             Try
                Dim len As Integer = Marshal.SizeOf(Me)
                ' Each character is narrowed to one byte and a terminating zero is added.
-               ' PtrToStructure then reads the full structure size from this block, so str needs
-               ' at least as many characters as the record: 162 here, 176 for QDBIStruct.
+               ' PtrToStructure then reads the full structure size from this block, so a shorter
+               ' str is first padded with spaces to the record size: 162 here, 176 for
+               ' QDBIStruct.
                Dim ptrMem As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
                Dim temp As HPStruct = Marshal.PtrToStructure(ptrMem, Me.GetType())
                ' The structure returned by PtrToStructure holds its own managed arrays, so the

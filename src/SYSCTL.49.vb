@@ -113,9 +113,9 @@ Partial Public Class SYSCTL
 
             ''' <summary>
             ''' Returns a new structure and leaves this instance unchanged, so the caller must
-            ''' use the return value. PtrToStructure reads the full 466-byte layout from the
-            ''' buffer, so str should hold at least 466 characters. The ANSI conversion adds
-            ''' only one terminating zero.
+            ''' use the return value. PtrToStructure reads the full 466-byte layout from the buffer,
+            ''' so a shorter str is first padded with spaces to 466 characters. The ANSI conversion
+            ''' adds only one terminating zero.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -266,7 +266,8 @@ Partial Public Class SYSCTL
 
             ''' <summary>
             ''' Returns a new structure and leaves this instance unchanged. The buffer is read
-            ''' for the full 428-byte layout, so str should hold at least 428 characters.
+            ''' for the full 428-byte layout, so a shorter str is padded with spaces to 428
+            ''' characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

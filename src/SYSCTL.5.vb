@@ -18,8 +18,8 @@ Partial Public Class SYSCTL
 					' and Me is left unchanged.
 					Dim size As Integer = Marshal.SizeOf(Me)
 					' The string is copied to unmanaged memory as ANSI, one byte per
-					' character, so str should hold one record of the layout's marshalled
-					' size.
+					' character, and a shorter str is first padded with spaces to one record of
+					' the layout's marshalled size.
 					Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 					Dim retStruct As D_ACC_USER_MOD.QDBIStruct = CType(Marshal.PtrToStructure(strPtr, Me.GetType()), D_ACC_USER_MOD.QDBIStruct)
 					Marshal.FreeHGlobal(strPtr)
@@ -149,8 +149,8 @@ Partial Public Class SYSCTL
 		Private Shared sQDBIInt As QDBIStruct = New QDBIStruct
 
 		''' <summary>
-		''' Only the exact, case-sensitive "QDBI" selects the QDBI size here. Unlike AsString
-		''' and FromString, "qdbi" or " QDBI" returns the HP size.
+		''' "QDBI" selects the QDBI size here after Trim and UCase. As in AsString
+		''' and FromString, "qdbi" or " QDBI" returns the QDBI size.
 		''' </summary>
 		Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 			If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -92,8 +92,8 @@ Partial Public Class SYSCTL
         ''' Returns the byte width of one record in the chosen layout.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This compares against "QDBI" exactly, with no trimming or case folding, unlike
-            ' AsString and FromString. So " qdbi" returns the HP size here but selects the QDBI
+            ' This trims and upper-cases the name before comparing against "QDBI", as AsString
+            ' and FromString do. So " qdbi" returns the QDBI size here and selects the QDBI
             ' layout there.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
@@ -254,7 +254,8 @@ Partial Public Class SYSCTL
                 Try
                     Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The string is copied to unmanaged memory as ANSI, one byte per char plus a
-                    ' terminating zero. str is expected to carry the full record width.
+                    ' terminating zero. A shorter str is first padded with spaces to the full
+                    ' record width.
                     Dim ip As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim nstruct As HPStruct
 
@@ -433,7 +434,8 @@ Partial Public Class SYSCTL
         End Sub
 
         ''' <summary>
-        ''' As with M_ODOMETER, only the exact string "QDBI" selects the QDBI size.
+        ''' As with M_ODOMETER, the name is trimmed and upper-cased first, so "qdbi" also
+        ''' selects the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

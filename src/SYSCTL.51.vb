@@ -51,8 +51,8 @@ Partial Public Class SYSCTL
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
-                    ' PtrToStructure reads a full record width from the copied text, so str should
-                    ' hold at least 52 characters.
+                    ' PtrToStructure reads a full record width from the copied text, so a shorter
+                    ' str is padded with spaces to 52 characters first.
                     Dim iStruct As HPStruct = CType(Marshal.PtrToStructure(pStr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(pStr)
                     Return iStruct
@@ -135,8 +135,8 @@ Partial Public Class SYSCTL
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(Me)
                     Dim pStr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structSize)))
-                    ' PtrToStructure reads a full record width from the copied text, so str should
-                    ' hold at least 116 characters.
+                    ' PtrToStructure reads a full record width from the copied text, so a shorter
+                    ' str is padded with spaces to 116 characters first.
                     Dim iStruct As QDBIStruct = CType(Marshal.PtrToStructure(pStr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(pStr)
                     Return iStruct
@@ -301,8 +301,8 @@ Partial Public Class SYSCTL
 
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' This comparison is exact, unlike the one in AsString and FromString, so "qdbi" or "
-            ' QDBI" gets the size of the other layout.
+            ' This comparison trims and upper-cases, like the one in AsString and FromString, so
+            ' "qdbi" or " QDBI" gets the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(sQDBIInt)

@@ -215,8 +215,9 @@ Partial Public Class SYSCTL
             End Function 'AsString
 
             ''' <summary>
-            ''' Lays a row over this structure. str is expected to hold at least one full row. Only
-            ''' the first row-length characters are used, and anything after them is ignored.
+            ''' Lays a row over this structure. A shorter str is first padded with spaces to one
+            ''' full row. Only the first row-length characters are used, and anything after them is
+            ''' ignored.
             ''' </summary>
             Friend Function FromString(str As String) As HPStruct
                 Try

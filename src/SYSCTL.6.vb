@@ -40,7 +40,7 @@ Partial Public Class SYSCTL
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
                     Dim sizer As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' The string should hold at least a full record's worth of characters, because
+                    ' A shorter string is first padded with spaces to a full record, because
                     ' PtrToStructure reads a full record from this buffer. The buffer is freed
                     ' only after PtrToStructure has copied the fields into managed arrays.
                     Dim p As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizer)))
@@ -147,7 +147,7 @@ Partial Public Class SYSCTL
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
                     Dim sizer As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    ' The string should hold at least a full record's worth of characters, because
+                    ' A shorter string is first padded with spaces to a full record, because
                     ' PtrToStructure reads a full record from this buffer. The buffer is freed
                     ' only after PtrToStructure has copied the fields into managed arrays.
                     Dim p As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sizer)))
@@ -259,8 +259,8 @@ Partial Public Class SYSCTL
         Private Shared sQDBIInt As QDBIStruct
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" selects the QDBI layout. Any other value, including
-            ' Nothing, returns the HP size.
+            ' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI layout.
+            ' Any other value, including Nothing, returns the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     GetSize = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)

@@ -107,9 +107,9 @@ Partial Public Class SYSCTL
 				End Try
 			End Function
 			''' <summary>
-			''' Precondition: str must hold at least SizeOf(Me) characters after Ansi conversion,
-			''' which is 116 for this layout. PtrToStructure reads that many bytes from the start of
-			''' the converted buffer, so any extra characters are ignored.
+			''' A str shorter than SizeOf(Me), which is 116 for this layout, is first padded with
+			''' spaces to that length. PtrToStructure reads that many bytes from the start of the
+			''' converted buffer, so any extra characters are ignored.
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As HPStruct
 				Try

@@ -45,8 +45,8 @@ Partial Public Class SYSCTL
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             Dim intReturn As Integer
-            ' Only an exact "QDBI" match takes this branch; any other value, including Nothing, is
-            ' sized as HP.
+            ' Only "QDBI", after trimming and upper-casing, takes this branch; any other value,
+            ' including Nothing, is sized as HP.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' The shared instance is never assigned, so the size comes from the structure

@@ -44,8 +44,8 @@ Partial Public Class SYSCTL
             End Function
             ''' <summary>
             ''' The string becomes one ANSI byte per character, and the structure is read from those
-            ''' bytes. For the fields to line up, the string should be exactly the record length
-            ''' that AsString produces for this layout.
+            ''' bytes. A shorter string is first padded with spaces to the record length that
+            ''' AsString produces for this layout, so the fields still line up.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
@@ -175,9 +175,8 @@ Partial Public Class SYSCTL
             ExtraData = New Dictionary(Of String, Object)
         End Sub
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size. Unlike AsString and FromString, there
-        ''' is no trimming or upper-casing here, so " qdbi" returns the HP size while those methods
-        ''' treat it as QDBI.
+        ''' The name is trimmed and upper-cased first, as in AsString and FromString, so " qdbi"
+        ''' returns the QDBI size here just as those methods treat it as QDBI.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

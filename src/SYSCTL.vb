@@ -56,8 +56,8 @@ Partial Public Class SYSCTL
 
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Unlike AsString and FromString, this match is exact and case-sensitive, so "qdbi" or
-            ' " QDBI" returns the HP size while those methods would use the QDBI layout.
+            ' Like AsString and FromString, this match trims and upper-cases first, so "qdbi" or
+            ' " QDBI" returns the QDBI size here as well.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 'QDBI format default
                 Try
@@ -400,8 +400,8 @@ Partial Public Class SYSCTL
                     objSize = Marshal.SizeOf(Me)
 
                     Dim buff As IntPtr
-                    ' str must hold at least the full layout width, because PtrToStructure reads
-                    ' that many bytes from the copied buffer.
+                    ' A shorter str is first padded with spaces to the full layout width, because
+                    ' PtrToStructure reads that many bytes from the copied buffer.
                     buff = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
 
                     Dim result As HPStruct = DirectCast(Marshal.PtrToStructure(buff, Me.GetType), HPStruct)

@@ -7,7 +7,7 @@ Partial Public Class SYSCTL
 #Region " mpe "
         Partial Private Structure HPStruct
             ''' <summary>
-            ''' Precondition: str should be at least Marshal.SizeOf(HPStruct) characters long.
+            ''' A shorter str is first padded with spaces to Marshal.SizeOf(HPStruct) characters.
             ''' PtrToStructure reads that many bytes from the ANSI copy no matter how long str is.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
@@ -131,8 +131,8 @@ Partial Public Class SYSCTL
                 End Try
             End Function
             ''' <summary>
-            ''' Precondition: str should be at least 214 characters, because PtrToStructure reads
-            ''' the full record from the ANSI copy.
+            ''' A shorter str is first padded with spaces to 214 characters, because PtrToStructure
+            ''' reads the full record from the ANSI copy.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

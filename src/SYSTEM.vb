@@ -205,8 +205,8 @@ Partial Public Class MENU
 
         End Sub
         ''' <summary>
-        ''' Exact, case-sensitive match on "QDBI" with no Trim or UCase. Anything else returns the
-        ''' 18-char HP size.
+        ''' Match on "QDBI" after Trim and UCase, so "qdbi" or " QDBI" match too. Anything else
+        ''' returns the 18-char HP size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -53,7 +53,8 @@ Partial Public Class STRSYS
                     Dim tempAssetMasterStruct As STORES_SYSTEM.HPStruct
 
                     ' Each character becomes one ANSI byte. PtrToStructure then reads the full
-                    ' HPStruct width from that buffer, so str should be at least that long.
+                    ' HPStruct width from that buffer, so a shorter str is first padded with
+                    ' spaces to that width.
                     ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(intSize)))
                     tempAssetMasterStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), STORES_SYSTEM.HPStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -277,9 +278,9 @@ Partial Public Class STRSYS
 
             ''' <summary>
             ''' Builds a new record from text. Me supplies only the type, and its own fields are
-            ''' left unchanged. str should hold at least the full record width (737 characters for
-            ''' this layout), because PtrToStructure reads that many bytes from the ANSI copy.
-            ''' Characters past that width are ignored.
+            ''' left unchanged. A shorter str is first padded with spaces to the full record width
+            ''' (737 characters for this layout), because PtrToStructure reads that many bytes
+            ''' from the ANSI copy. Characters past that width are ignored.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As STORES_SYSTEM.QDBIStruct
                 Try
@@ -394,8 +395,8 @@ Partial Public Class STRSYS
         ''' <remarks></remarks>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 
-            ' Any value other than "QDBI", including Nothing or an empty string, falls through to
-            ' the HPStruct size.
+            ' Any value that is not "QDBI" after trimming and upper-casing, including Nothing or
+            ' an empty string, falls through to the HPStruct size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' 737 bytes for the QDBIStruct layout.

@@ -59,7 +59,7 @@ Partial Public Class SYSCTL
                 Try
                     Dim structsize As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads the full record width from this buffer whatever the
-                    ' string's length, so str must hold at least a whole record.
+                    ' string's length, so a shorter str is first padded with spaces to a whole record.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(structsize)))
                     Dim objout As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                     Marshal.FreeHGlobal(ptr)

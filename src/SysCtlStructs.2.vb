@@ -78,8 +78,8 @@ Partial Public Class SYSCTL
                 End Try
             End Function
             ''' <summary>
-            ''' Reads one record from the start of str by the layout widths. Input is expected to be
-            ''' at least 92 characters, matching this layout.
+            ''' Reads one record from the start of str by the layout widths. Shorter input is first
+            ''' padded with spaces to 92 characters, matching this layout.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
@@ -181,7 +181,8 @@ Partial Public Class SYSCTL
                 End Try
             End Function
             ''' <summary>
-            ''' Input is expected to be at least 104 characters, matching this layout.
+            ''' Shorter input is first padded with spaces to 104 characters, matching
+            ''' this layout.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try

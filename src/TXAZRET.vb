@@ -101,9 +101,9 @@ Partial Public Class PERPAY
                     Dim structPtr As IntPtr
                     Dim thestruct As HPStruct
                     Dim leng As Integer = Marshal.SizeOf(Me)
-                    ' The string must hold at least SizeOf(Me) characters, because PtrToStructure
-                    ' reads that many bytes from the ANSI copy. Characters outside the system code
-                    ' page are replaced during that conversion.
+                    ' A shorter string is first padded with spaces to SizeOf(Me) characters, because
+                    ' PtrToStructure reads that many bytes from the ANSI copy. Characters outside
+                    ' the system code page are replaced during that conversion.
                     structPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(leng)))
                     thestruct = CType(Marshal.PtrToStructure(structPtr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(structPtr)
@@ -173,8 +173,8 @@ Partial Public Class PERPAY
                     Dim structPtr As IntPtr
                     Dim thestruct As QDBIStruct
                     Dim leng As Integer = Marshal.SizeOf(Me)
-                    ' The string must hold at least SizeOf(Me) characters, 84 for this layout,
-                    ' because PtrToStructure reads that many bytes from the ANSI copy.
+                    ' A shorter string is first padded with spaces to SizeOf(Me) characters, 84 for
+                    ' this layout, because PtrToStructure reads that many bytes from the ANSI copy.
                     structPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(leng)))
                     thestruct = CType(Marshal.PtrToStructure(structPtr, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(structPtr)
@@ -215,9 +215,9 @@ Partial Public Class PERPAY
             ExtraData = New Dictionary(Of String, Object)()
         End Sub
         ''' <summary>
-        ''' This compares the argument exactly, without the trimming and upper-casing that AsString
-        ''' and FromString apply. A value such as " qdbi " gets the compact size here but the long
-        ''' layout there. Any value other than QDBI means the compact size.
+        ''' This trims and upper-cases the argument first, as AsString and FromString do. A value
+        ''' such as " qdbi " gets the long size here and the long layout there. Any other value
+        ''' means the compact size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 

@@ -326,7 +326,8 @@ Partial Public Class PERPAY
 
                     Dim hpStrucLen As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi copies str as ANSI text, and PtrToStructure then reads
-                    ' one full record from that buffer, so str must be at least the record length.
+                    ' one full record from that buffer, so a shorter str is first padded with
+                    ' spaces to the record length.
                     Dim pStruc As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(hpStrucLen)))
                     hpStruc = CType(Marshal.PtrToStructure(pStruc, Me.GetType), HPStruct)
 

@@ -187,10 +187,11 @@ Partial Public Class MENU
 
 
             ''' <summary>
-            ''' str is expected to hold one whole HP record of GetSize characters.
-            ''' StringToHGlobalAnsi converts it to the ANSI code page at one byte per char, and
-            ''' PtrToStructure reads SizeOf(Me) bytes into the fields in declaration order.
-            ''' Characters with no ANSI equivalent do not come back unchanged.
+            ''' A shorter str is first padded with spaces to one whole HP record of GetSize
+            ''' characters. StringToHGlobalAnsi converts it to the ANSI code page at one byte
+            ''' per char, and PtrToStructure reads SizeOf(Me) bytes into the fields in
+            ''' declaration order. Characters with no ANSI equivalent do not come back
+            ''' unchanged.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As USERS.HPStruct
                 Try
@@ -448,9 +449,8 @@ Partial Public Class MENU
 
         End Sub
         ''' <summary>
-        ''' Returns 191 for exactly "QDBI" and 142 for anything else. Unlike AsString and
-        ''' FromString, it neither trims nor upper-cases its argument, so "qdbi" or " QDBI" gets the
-        ''' HP size.
+        ''' Returns 191 for "QDBI" and 142 for anything else. As in AsString and FromString, it
+        ''' trims and upper-cases its argument first, so "qdbi" or " QDBI" gets the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -107,8 +107,8 @@ Partial Public Class PERPAY
         End Sub
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI layout; any other value, including Nothing,
-        ''' returns the HP layout size.
+        ''' The name is trimmed and upper-cased first, so "qdbi" also selects the QDBI layout; any
+        ''' other value, including Nothing, returns the HP layout size.
         ''' </summary>
         Public Shared Function GetSize(DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -398,8 +398,8 @@ Partial Public Structure W2REC15
 
         ''' <summary>
         ''' Returns a new HPStruct filled from str. Me supplies only the type and size and is not
-        ''' changed. PtrToStructure reads SizeOf bytes, 1024, from the copy of str, so str should
-        ''' hold at least that many characters.
+        ''' changed. PtrToStructure reads SizeOf bytes, 1024, from the copy of str, so a shorter str
+        ''' is first padded with spaces to that many characters.
         ''' </summary>
         Friend Function FromString(ByVal str As String) As HPStruct
             Try

@@ -287,8 +287,8 @@ Partial Public Class PERPAY
 
 
         ''' <summary>
-        ''' Only the exact text "QDBI" selects the QDBI size. Unlike AsString and FromString, no
-        ''' trimming or upper-casing is done here, so "qdbi" or " QDBI" returns the HP size.
+        ''' The text is trimmed and upper-cased first, as in AsString and FromString, so "QDBI",
+        ''' "qdbi" or " QDBI" selects the QDBI size.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then

@@ -114,8 +114,8 @@ Partial Public Class PERPAY
         ''' two fixed layouts and does not depend on any field value of PCAREC.
         ''' </summary>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' Only the exact text "QDBI" picks the QDBI layout. Nothing, an empty string or any
-            ' other value gets the HP size.
+            ' The name is trimmed and upper-cased, and then only "QDBI" picks the QDBI layout.
+            ' Nothing, an empty string or any other value gets the HP size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
                     ' Marshal.SizeOf measures the marshalled layout of the shared sample instance.
