@@ -97,6 +97,30 @@ Public Class AllRecordsTests
             If whole Then Assert.Equal(text, again)
         Next
     End Sub
+
+    ''' <summary>
+    ''' A format name in lower case with blanks round it gets the QDBI size from GetSize, as it
+    ''' gets the QDBI layout from AsString, and a record whose trailing blanks were cut off reads
+    ''' back as the whole record.
+    ''' </summary>
+    <Theory>
+    <MemberData(NameOf(RecordTypes))>
+    Public Sub LowerCaseFormatNameAndTrimmedRecordReadAsTheWhole(ByVal typeName As String)
+        Dim t As Type = GetType(ArraySizeAttribute).Assembly.GetType(typeName)
+        For Each fmt As String In {"HP", " qdbi "}
+            Dim text As String
+            Try
+                text = FilledRecord(t).AsString(fmt)
+            Catch ex As ApplicationException When ex.Message.Contains("is not yet supported")
+                Continue For
+            End Try
+            Dim whole As Boolean
+            CheckBuffer(t, If(fmt = "HP", "sHPInt", "sQDBIInt"), whole)
+            Dim getSize As MethodInfo = t.GetMethod("GetSize")
+            If getSize.GetParameters().Length = 1 Then Assert.Equal(text.Length, CInt(getSize.Invoke(Nothing, New Object() {fmt})))
+            If whole Then Assert.Equal(text, NewRecord(t).StringToObject(text.TrimEnd(" "c), fmt).AsString(fmt))
+        Next
+    End Sub
 End Class
 
 ''' <summary>Test helpers shared by the record tests.</summary>

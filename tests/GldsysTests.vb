@@ -197,4 +197,18 @@ Public Class GldsysTests
             Assert.Equal(If(f.Name = "TnmaAmount", 19, 5), size.ArraySize)
         Next
     End Sub
+
+    ''' <summary>
+    ''' D_ACCOUNT_SUM reads MSSQL, like QDBI, as its zoned layout, so it writes and sizes that
+    ''' layout under the same name.
+    ''' </summary>
+    <Fact>
+    Public Sub AccountSumWritesAndSizesTheLayoutItReadsUnderEachName()
+        Dim sum As New GLDSYS.D_ACCOUNT_SUM(Nothing)
+        sum.AcsApp = 12345.67
+        Dim text As String = sum.AsString("MSSQL")
+        Assert.Equal(sum.AsString("QDBI"), text)
+        Assert.Equal(GLDSYS.D_ACCOUNT_SUM.GetSize("MSSQL"), text.Length)
+        Assert.Equal(12345.67, sum.FromString(text, "MSSQL").AcsApp)
+    End Sub
 End Class

@@ -172,4 +172,19 @@ Public Class PerpayBTests
         Assert.Equal("W", back.Race(2))
         Assert.Equal(0.75, back.Fte)
     End Sub
+
+    ''' <summary>
+    ''' QDBI holds no second key of the audit log, so the record read from it copies the first key
+    ''' into the second, the district number narrowed to two digits in both.
+    ''' </summary>
+    <Fact>
+    Public Sub AuditLogReadFromQdbiCopiesItsFirstKeyIntoTheSecond()
+        Dim log As New PERPAY.D_AUDIT_LOG(Nothing)
+        log.DlogDiNo = "5"
+        log.DlogSsn = 123456789
+        Dim back As PERPAY.D_AUDIT_LOG = log.FromString(log.AsString("QDBI"), "QDBI")
+        Assert.Equal("05", back.DlogDiNo)
+        Assert.Equal("05", back.DlogDiNo2)
+        Assert.Equal(123456789, back.DlogSsn2)
+    End Sub
 End Class
