@@ -7,7 +7,8 @@ Imports System.Runtime.InteropServices
 ''' <summary>
 ''' Every record type in the build: AsString in each layout is GetSize long, StringToObject reads
 ''' it back, and the record read back writes the same string again, for a record with every field
-''' set. Under Mono a char array is
+''' set; also under a format name in lower case with blanks round it, and from a string whose
+''' trailing blanks were cut off. Under Mono a char array is
 ''' marshaled only up to its first NUL and as UTF-8, so the string is compared whole only when no
 ''' field of the layout's buffer holds a NUL or a char of &amp;H80 or more (see README).
 ''' </summary>
@@ -80,7 +81,7 @@ Public Class AllRecordsTests
     <MemberData(NameOf(RecordTypes))>
     Public Sub EachLayoutHasItsSizeAndReadsBack(ByVal typeName As String)
         Dim t As Type = GetType(ArraySizeAttribute).Assembly.GetType(typeName)
-        For Each fmt As String In {"HP", "QDBI"}
+        For Each fmt As String In {"HP", "QDBI", " qdbi "}
             Dim text As String
             Try
                 text = FilledRecord(t).AsString(fmt)
@@ -88,37 +89,16 @@ Public Class AllRecordsTests
                 Continue For
             End Try
             Dim whole As Boolean
-            Assert.Empty(CheckBuffer(t, If(fmt = "QDBI", "sQDBIInt", "sHPInt"), whole))
+            Assert.Empty(CheckBuffer(t, If(fmt = "HP", "sHPInt", "sQDBIInt"), whole))
             Dim getSize As MethodInfo = t.GetMethod("GetSize")
             Dim size As Integer = CInt(getSize.Invoke(Nothing, If(getSize.GetParameters().Length = 0, Nothing, New Object() {fmt})))
             Assert.Equal(size, text.Length)
             Dim again As String = NewRecord(t).StringToObject(text, fmt).AsString(fmt)
             Assert.Equal(size, again.Length)
-            If whole Then Assert.Equal(text, again)
-        Next
-    End Sub
-
-    ''' <summary>
-    ''' A format name in lower case with blanks round it gets the QDBI size from GetSize, as it
-    ''' gets the QDBI layout from AsString, and a record whose trailing blanks were cut off reads
-    ''' back as the whole record.
-    ''' </summary>
-    <Theory>
-    <MemberData(NameOf(RecordTypes))>
-    Public Sub LowerCaseFormatNameAndTrimmedRecordReadAsTheWhole(ByVal typeName As String)
-        Dim t As Type = GetType(ArraySizeAttribute).Assembly.GetType(typeName)
-        For Each fmt As String In {"HP", " qdbi "}
-            Dim text As String
-            Try
-                text = FilledRecord(t).AsString(fmt)
-            Catch ex As ApplicationException When ex.Message.Contains("is not yet supported")
-                Continue For
-            End Try
-            Dim whole As Boolean
-            CheckBuffer(t, If(fmt = "HP", "sHPInt", "sQDBIInt"), whole)
-            Dim getSize As MethodInfo = t.GetMethod("GetSize")
-            If getSize.GetParameters().Length = 1 Then Assert.Equal(text.Length, CInt(getSize.Invoke(Nothing, New Object() {fmt})))
-            If whole Then Assert.Equal(text, NewRecord(t).StringToObject(text.TrimEnd(" "c), fmt).AsString(fmt))
+            If whole Then
+                Assert.Equal(text, again)
+                Assert.Equal(text, NewRecord(t).StringToObject(text.TrimEnd(" "c), fmt).AsString(fmt))
+            End If
         Next
     End Sub
 End Class
