@@ -30,10 +30,10 @@ Partial Public Class PERPAY
                         ' 2,147,483,647, so CInt cannot overflow on all-digit input. The 6-digit
                         ' position fields have even more room.
                         cTempVar.DSsn = CInt(HPUnsignedNumToVar(New String(sQDBIInt.DSsn), 0))
-                        ' Here the key is converted as text rather than as an unsigned number.
-                        ' CInt raises an error when that text is not a number, and the Catch below
-                        ' turns it into an ApplicationException.
-                        cTempVar.DPoskeyDist = CInt(HPStrToVBStr(New String(sQDBIInt.DDiSsn)))
+                        ' Here the key is converted as an unsigned number, as in the HP layout.
+                        ' Any conversion error is turned into an ApplicationException by the
+                        ' Catch below.
+                        cTempVar.DPoskeyDist = CInt(HPUnsignedNumToVar(New String(sQDBIInt.DDiSsn), 0))
                         cTempVar.DPoskeySsn = CInt(HPUnsignedNumToVar(New String(sQDBIInt.DSsn), 0))
                         cTempVar.DPoskeyYear = QDBIYearToVBStr(New String(sQDBIInt.DPoskeyYear), "XX")
                         cTempVar.DPoskeyPos = CInt(HPUnsignedNumToVar(New String(sQDBIInt.DPoskeyPos), 0))
