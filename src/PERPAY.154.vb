@@ -137,11 +137,11 @@ Partial Public Class PERPAY
                                 .EPaySchedule = QSSHPNET.VBStrToHPStr(Space(6), 6).ToCharArray
                             End If
                             If EPayrollBegN IsNot Nothing Then
-                                ' The pad character is "0" and it goes on the right. So a
-                                ' one-character value "5" becomes "50", not "05", and a
+                                ' The pad character is "0" and it goes on the left. So a
+                                ' one-character value "5" becomes "05", and a
                                 ' two-character value passes through unchanged. The legacy
                                 ' branch pads this field with spaces, giving "5 ".
-                                .EPayrollBegN = QSSHPNET.VBStrToHPStr(EPayrollBegN.PadRight(2, "0"c), 2).ToCharArray
+                                .EPayrollBegN = QSSHPNET.VBStrToHPStr(EPayrollBegN.PadLeft(2, "0"c), 2).ToCharArray
                             Else
                                 ' In this layout a missing value is written as "00". The
                                 ' legacy layout writes two spaces for the same case, so a
@@ -149,9 +149,9 @@ Partial Public Class PERPAY
                                 .EPayrollBegN = QSSHPNET.VBStrToHPStr("00", 2).ToCharArray
                             End If
                             If EPayrollEndN IsNot Nothing Then
-                                ' This uses the same right-side zero padding as EPayrollBegN,
-                                ' so "7" becomes "70" and Nothing becomes "00".
-                                .EPayrollEndN = QSSHPNET.VBStrToHPStr(EPayrollEndN.PadRight(2, "0"c), 2).ToCharArray
+                                ' This uses the same left-side zero padding as EPayrollBegN,
+                                ' so "7" becomes "07" and Nothing becomes "00".
+                                .EPayrollEndN = QSSHPNET.VBStrToHPStr(EPayrollEndN.PadLeft(2, "0"c), 2).ToCharArray
                             Else
                                 .EPayrollEndN = QSSHPNET.VBStrToHPStr("00", 2).ToCharArray
                             End If
@@ -620,7 +620,7 @@ Partial Public Class PERPAY
                             End If
                             If EPayrollBegN IsNot Nothing Then
                                 ' This field is padded with spaces. "5" becomes "5 " and
-                                ' Nothing becomes two spaces, unlike the "50" and "00" of the
+                                ' Nothing becomes two spaces, unlike the "05" and "00" of the
                                 ' newer layout.
                                 .EPayrollBegN = QSSHPNET.VBStrToHPStr(EPayrollBegN.PadRight(2), 2).ToCharArray
                             Else
