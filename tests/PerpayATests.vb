@@ -173,4 +173,20 @@ Public Class PerpayATests
         Assert.Equal(#12/31/1998#, back.Date2)
         Assert.Equal(Date.MinValue, back.Date3)
     End Sub
+
+    ''' <summary>
+    ''' In QDBI, a contract distribution written without a district reads back with its key at zero,
+    ''' and a contract event's one-digit payroll numbers are zero-filled on the left.
+    ''' </summary>
+    <Fact>
+    Public Sub ContractRecordsKeepTheirNumbersInQdbi()
+        Dim distribution As New PERPAY.D_PAY_CONT_DIST(Nothing)
+        distribution.DSsn = 123456789
+        Dim distributionBack As PERPAY.D_PAY_CONT_DIST = distribution.FromString(distribution.AsString("QDBI"), "QDBI")
+        Assert.Equal({0, 123456789}, {distributionBack.DPoskeyDist, distributionBack.DPoskeySsn})
+        Dim contractEvent As New PERPAY.D_PAY_CONT_EVENT(Nothing)
+        contractEvent.EPayrollBegN = "5" : contractEvent.EPayrollEndN = "7"
+        Dim eventBack As PERPAY.D_PAY_CONT_EVENT = contractEvent.FromString(contractEvent.AsString("QDBI"), "QDBI")
+        Assert.Equal({"05", "07"}, {eventBack.EPayrollBegN, eventBack.EPayrollEndN})
+    End Sub
 End Class
