@@ -308,8 +308,8 @@ Partial Public Class PERPAY
                   .StatSttDiNo = QSSHPNET.DeflateString(New String(sQDBIInt.StatSttDiNo), 2, "0", True)
                   .StatSttType = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.StatSttType))
                   ' The QDBI record carries no StatTeltanorDiNo, so it is read from the same 3
-                  ' bytes as StatSttDiNo, without the deflate step.
-                  .StatTeltanorDiNo = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.StatSttDiNo))
+                  ' bytes as StatSttDiNo, deflated the same way to the 2-char HP width.
+                  .StatTeltanorDiNo = QSSHPNET.DeflateString(New String(sQDBIInt.StatSttDiNo), 2, "0", True)
                   .StatTeltanorType = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.StatTeltanorType))
                   .StatAbsSttDesc = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.StatAbsSttDesc))
                   ' Only the decimal count is given on read, 2 here, to match the 5,2 used when
