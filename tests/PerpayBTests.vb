@@ -187,4 +187,17 @@ Public Class PerpayBTests
         Assert.Equal("05", back.DlogDiNo2)
         Assert.Equal(123456789, back.DlogSsn2)
     End Sub
+
+    ''' <summary>
+    ''' QDBI holds no Teltanor district of an absence type either, so it is copied from the
+    ''' district that QDBI does hold, narrowed to two digits, and an HP record written next keeps it.
+    ''' </summary>
+    <Fact>
+    Public Sub AbsenceTypeReadFromQdbiKeepsItsDistrictInTheHpLayout()
+        Dim absence As New PERPAY.STT_D_ABSENCE_TYPE(Nothing)
+        absence.StatSttDiNo = "05"
+        Dim back As PERPAY.STT_D_ABSENCE_TYPE = absence.FromString(absence.AsString("QDBI"), "QDBI")
+        Assert.Equal("05", back.StatTeltanorDiNo)
+        Assert.Equal("05", back.FromString(back.AsString("HP"), "HP").StatTeltanorDiNo)
+    End Sub
 End Class
