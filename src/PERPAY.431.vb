@@ -307,9 +307,9 @@ Partial Public Class PERPAY
                   ' to a 2-char district number, using the same "0" fill.
                   .StatSttDiNo = QSSHPNET.DeflateString(New String(sQDBIInt.StatSttDiNo), 2, "0", True)
                   .StatSttType = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.StatSttType))
-                  ' The QDBI record carries no StatTeltanorDiNo, so it is read from the same 3
-                  ' bytes as StatSttDiNo, deflated the same way to the 2-char HP width.
-                  .StatTeltanorDiNo = QSSHPNET.DeflateString(New String(sQDBIInt.StatSttDiNo), 2, "0", True)
+                  ' The QDBI record carries no StatTeltanorDiNo, so it takes the 2-char
+                  ' StatSttDiNo just read.
+                  .StatTeltanorDiNo = .StatSttDiNo
                   .StatTeltanorType = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.StatTeltanorType))
                   .StatAbsSttDesc = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.StatAbsSttDesc))
                   ' Only the decimal count is given on read, 2 here, to match the 5,2 used when
