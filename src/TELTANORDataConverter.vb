@@ -34,10 +34,9 @@ Public Class TELTANORDataConverter(Of T)
                         ' ArraySize is read late-bound. The bound is inclusive, so an
                         ' ArraySize of 3 gives four columns, Name_0 through Name_3.
                         For c As Integer = 0 To CType(attributes(i).ArraySize, Integer)
-                            ' The column takes the field's declared type, the array type
-                            ' itself. The filling overloads map it through GetTypeForArray
-                            ' instead.
-                            dt.Columns.Add(fi.Name & "_" & c.ToString(), fi.FieldType)
+                            ' The column takes the element type, mapped through
+                            ' GetTypeForArray as in the filling overloads.
+                            dt.Columns.Add(fi.Name & "_" & c.ToString(), GetTypeForArray(fi.FieldType))
                         Next
                     End If
                 Next
@@ -95,9 +94,8 @@ Public Class TELTANORDataConverter(Of T)
         'At this point we have an empty dataset.  Now let's Fill it with data
         Dim ArraySize As Integer
         Dim x As Object
-        ' Activator.CreateInstance needs a public parameterless constructor on that type,
-        ' otherwise this throws before any row is filled.
-        Dim xValue As Object = Activator.CreateInstance(classType)
+        ' xValue takes each element of the array in turn.
+        Dim xValue As Object = Nothing
         For Each xValue In classToReflect
 
             Dim dr As DataRow = dt.NewRow()
@@ -108,10 +106,10 @@ Public Class TELTANORDataConverter(Of T)
             'Loop thro each public field of the class
             For Each fi As Reflection.FieldInfo In classType.GetFields()
 
-                ' A result of 0 is read as "no ArraySize attribute" and takes the scalar path.
+                ' A result of -1 is read as "no ArraySize attribute" and takes the scalar path.
                 ArraySize = IsThisAnArray(fi)
 
-                If ArraySize = 0 Then
+                If ArraySize < 0 Then
 
                     x = fi.GetValue(xValue)
                     If x IsNot Nothing Then
@@ -127,10 +125,10 @@ Public Class TELTANORDataConverter(Of T)
                                 End Try
                             Case "System.DateTime"
                                 Try
-                                    ' CDate parses the text with the current culture.
-                                    ' Unparsable text raises InvalidCastException and the cell
+                                    ' CDate converts the boxed value directly. A failed
+                                    ' conversion raises InvalidCastException and the cell
                                     ' stays DBNull. Any other exception propagates.
-                                    dr((fi.Name)) = CDate(x.ToString())
+                                    dr((fi.Name)) = CDate(x)
                                 Catch ex As InvalidCastException
                                 End Try
                             Case "System.Decimal"
@@ -146,9 +144,8 @@ Public Class TELTANORDataConverter(Of T)
                     x = fi.GetValue(xValue)
                     ' Uses the same inclusive bound as the schema, so the field's array needs
                     ' at least ArraySize + 1 elements. A shorter array throws
-                    ' IndexOutOfRangeException, and a Nothing array throws as soon as it is
-                    ' indexed.
-                    For i As Integer = 0 To ArraySize
+                    ' IndexOutOfRangeException, and a Nothing array leaves its columns DBNull.
+                    For i As Integer = 0 To If(x Is Nothing, -1, ArraySize)
                         If x(i) IsNot Nothing Then
                             Select Case fi.FieldType.ToString
                                 ' Array fields are matched by their type name with the
@@ -160,7 +157,7 @@ Public Class TELTANORDataConverter(Of T)
                                     End Try
                                 Case "System.DateTime[]"
                                     Try
-                                        dr((fi.Name & "_" & i.ToString())) = CDate(x(i).ToString())
+                                        dr((fi.Name & "_" & i.ToString())) = CDate(x(i))
                                     Catch ex As InvalidCastException
                                     End Try
                                 Case "System.Decimal[]"
@@ -208,7 +205,7 @@ Public Class TELTANORDataConverter(Of T)
                     If attributes(i).ToString = "LorroZo.Databases.ArraySizeAttribute" Then
                         isArray = True
                         For c As Integer = 0 To CType(attributes(i).ArraySize, Integer)
-                            dt.Columns.Add(fi.Name & "_" & c.ToString(), fi.FieldType)
+                            dt.Columns.Add(fi.Name & "_" & c.ToString(), GetTypeForArray(fi.FieldType))
                         Next
                     End If
                 Next
@@ -285,7 +282,7 @@ Public Class TELTANORDataConverter(Of T)
         'At this point we have an empty dataset.  Now let's Fill it with data
         Dim ArraySize As Integer
         Dim x As Object
-        Dim xValue As Object = Activator.CreateInstance(classType)
+        Dim xValue As Object = Nothing
         For Each xValue In classToReflect
 
             Dim dr As DataRow = dt.NewRow()
@@ -296,7 +293,7 @@ Public Class TELTANORDataConverter(Of T)
 
                 ArraySize = IsThisAnArray(fi)
 
-                If ArraySize = 0 Then
+                If ArraySize < 0 Then
 
                     x = fi.GetValue(xValue)
                     If x IsNot Nothing Then
@@ -308,7 +305,7 @@ Public Class TELTANORDataConverter(Of T)
                                 End Try
                             Case "System.DateTime"
                                 Try
-                                    dr((fi.Name)) = CDate(x.ToString())
+                                    dr((fi.Name)) = CDate(x)
                                 Catch ex As InvalidCastException
                                 End Try
                             Case "System.Decimal"
@@ -320,7 +317,7 @@ Public Class TELTANORDataConverter(Of T)
                     End If
                 Else
                     x = fi.GetValue(xValue)
-                    For i As Integer = 0 To ArraySize
+                    For i As Integer = 0 To If(x Is Nothing, -1, ArraySize)
                         If x(i) IsNot Nothing Then
                             Select Case fi.FieldType.ToString
                                 Case "System.String[]"
@@ -330,7 +327,7 @@ Public Class TELTANORDataConverter(Of T)
                                     End Try
                                 Case "System.DateTime[]"
                                     Try
-                                        dr((fi.Name & "_" & i.ToString())) = CDate(x(i).ToString())
+                                        dr((fi.Name & "_" & i.ToString())) = CDate(x(i))
                                     Catch ex As InvalidCastException
                                     End Try
                                 Case "System.Decimal[]"
@@ -370,7 +367,7 @@ Public Class TELTANORDataConverter(Of T)
     Private Shared Function IsThisAnArray(ByRef fiInfo As System.Reflection.FieldInfo) As Integer
 
 
-        ' Returns the size from the first matching attribute, or 0 when the field has none.
+        ' Returns the size from the first matching attribute, or -1 when the field has none.
         Dim attributes As Array = System.Attribute.GetCustomAttributes(fiInfo, False)
         If attributes.Length > 0 Then
             For i As Integer = 0 To attributes.Length - 1
@@ -381,7 +378,7 @@ Public Class TELTANORDataConverter(Of T)
             Next
         End If
 
-        Return 0
+        Return -1
 
 
     End Function
