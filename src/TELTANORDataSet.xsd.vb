@@ -43,7 +43,7 @@ Public Class TELTANORDataSet
     Public Sub New(ByRef teltanorObj As TELTANORNetBase.IMasterfileRetriever)
         MyBase.New()
         InitializeComponent()
-        teltanorObj = teltanorObj
+        _teltanorDataObject = teltanorObj
     End Sub
 
     Public Sub New()
