@@ -21,7 +21,7 @@ Partial Public Class [PERPAY]
         ' ACCOUNT NAME CHAR 30
         ' ABBREVIATED NAME CHAR 8
         ' ROLL CODE CHAR 2
-        ' (the fields are declared in PERPAY.234.vb)
+        ' (the fields are declared in PERPAY.M_ABT_AC_RULES.M_ABT_AC_SCHED.vb)
 
         Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As M_ABT_AC_SCHED
             Try

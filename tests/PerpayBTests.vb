@@ -1,5 +1,5 @@
 ''' <summary>
-''' PERPAY records of the second half (PERPAY.301 on and the odd-named files beside them), written
+''' PERPAY records of the second half (M_LANGUAGE on, and the odd-named files beside them), written
 ''' and read back as a caller does. HP binary values are picked so that every byte stays within
 ''' 1..&amp;H7F, which is all that Mono marshals whole.
 ''' </summary>
