@@ -1,9 +1,8 @@
 ''' <summary>
-''' PERPAY.RATE and PERPAY.TXFIT00, the two PERPAY records whose layouts were completed last,
-''' and the rates of the tax table TXAZRET, written and read back as a caller does. HP binary
-''' values are picked so that every byte stays within 1..&amp;H7F, which is all that Mono marshals
-''' whole; an HP string is read only up to its first NUL here, so the HP records are filled in
-''' every numeric field.
+''' PERPAY.RATE and PERPAY.TXFIT00, and the rates of the tax table TXAZRET, written and read back
+''' as a caller does. HP binary values are picked so that every byte stays within 1..&amp;H7F,
+''' which is all that Mono marshals whole; an HP string is read only up to its first NUL here, so
+''' the HP records are filled in every numeric field.
 ''' </summary>
 Public Class PerpayRateTests
 

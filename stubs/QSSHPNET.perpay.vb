@@ -1,6 +1,6 @@
 ' Part of the stand-in for the maker's base library, which can't be had: the members that the
-' PERPAY records of the second half call and stubs/QSSHPNET.vb lacks, worked out from those
-' callers and the widths of the fields they read.
+' PERPAY records call and stubs/QSSHPNET.vb lacks, worked out from those callers and the widths
+' of the fields they read.
 Imports System.Runtime.CompilerServices
 
 Namespace LorroZo.TELTANORNetBase

@@ -1,9 +1,9 @@
 ''' <summary>
-''' PERPAY records of the first half (record types up to M_JOB_CODE): written and read back as a caller
+''' PERPAY records of the types up to M_JOB_CODE: written and read back as a caller
 ''' would, and the layout rules they rest on. Binary test values keep every byte below &amp;H80 and
 ''' above 0, since Mono marshals these Ansi char arrays as UTF-8 and stops a field at a NUL.
 ''' </summary>
-Public Class PerpayATests
+Public Class PerpayUpToJobCodeTests
 
     Private Shared Function Bonus() As PERPAY.M_BONUS_CODE
         Dim b As New PERPAY.M_BONUS_CODE(Nothing)

@@ -1,9 +1,9 @@
 ''' <summary>
-''' PERPAY records of the second half (M_LANGUAGE on, and the odd-named files beside them), written
+''' PERPAY records of the types from M_LANGUAGE on, and of the odd-named files beside them, written
 ''' and read back as a caller does. HP binary values are picked so that every byte stays within
 ''' 1..&amp;H7F, which is all that Mono marshals whole.
 ''' </summary>
-Public Class PerpayBTests
+Public Class PerpayFromLanguageTests
 
     Private Const Amount As Double = 12345.67            ' S9(5)V99 COMP-3: 12 34 56 7C
     Private Const AuditTime As Integer = 16909060        ' S9(8) COMP: 01 02 03 04
