@@ -96,11 +96,11 @@ Partial Public Class BDEVOL
             ''' </summary>
             Private Shared Function ByteArrayToString(ByVal byteArray() As Byte) As String
                 Try
-                    Dim Sise As Integer = Runtime.InteropServices.Marshal.SizeOf(sHPInt)
+                    Dim Size As Integer = Runtime.InteropServices.Marshal.SizeOf(sHPInt)
                     If byteArray Is Nothing Then
                         ' With no bytes, this returns spaces as long as the marshalled size of
                         ' sHPInt, so callers still get a full-width blank record.
-                        Return New String(CType(Space(1), Char), Sise)
+                        Return New String(CType(Space(1), Char), Size)
                     Else
                         Dim myBuilder As New System.Text.StringBuilder()
                         For Each b As Byte In byteArray
@@ -197,9 +197,9 @@ Partial Public Class BDEVOL
 
             Private Shared Function ByteArrayToString(ByVal byteArray() As Byte) As String
                 Try
-                    Dim Sise As Integer = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
+                    Dim Size As Integer = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                     If byteArray Is Nothing Then
-                        Return New String(CType(Space(1), Char), Sise)
+                        Return New String(CType(Space(1), Char), Size)
                     Else
                         Dim myBuilder As New System.Text.StringBuilder()
                         For Each b As Byte In byteArray

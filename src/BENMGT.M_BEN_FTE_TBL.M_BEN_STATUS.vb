@@ -461,8 +461,8 @@ Partial Public Class BENMGT
 
         '''<sum>Returns the size of the structure.</sum>
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
-            ' mInt is set in whichever branch runs, and each branch throws on failure.
-            Dim mInt As Integer
+            ' size is set in whichever branch runs, and each branch throws on failure.
+            Dim size As Integer
             ' The name is trimmed and upper-cased first, so "qdbi" or " QDBI" also selects the
             ' QDBI layout. Any other value, including Nothing or an empty string, selects the
             ' HP layout.
@@ -470,7 +470,7 @@ Partial Public Class BENMGT
                 Try
                     ' Marshal.SizeOf reports the unmanaged marshaled size, which is the record
                     ' width. It is not the managed memory size of the instance.
-                    mInt = Marshal.SizeOf(sQDBIInt)
+                    size = Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception
                     MsgBox("Error in GetSizeQDBI.  Class>BENMGT and structure>M_BEN_STATUS.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
                     Throw New ApplicationException("Error in GetSizeQDBI.  Class>BENMGT and structure>M_BEN_STATUS.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
@@ -479,14 +479,14 @@ Partial Public Class BENMGT
                 Try
                     ' This is the width of the HP record layout, which can differ from the QDBI
                     ' width.
-                    mInt = Marshal.SizeOf(sHPInt)
+                    size = Marshal.SizeOf(sHPInt)
                 Catch e As Exception
                     MsgBox("Error in GetSizeMPE.  Class>BENMGT and structure>M_BEN_STATUS.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
                     Throw New ApplicationException("Error in GetSizeMPE.  Class>BENMGT and structure>M_BEN_STATUS.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
                 End Try
             End If
             ' This is reached only when SizeOf succeeds, because both branches throw on failure.
-            Return mInt
+            Return size
         End Function
 
         ''' <summary>

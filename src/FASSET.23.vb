@@ -385,19 +385,19 @@ Partial Public Class FASSET
 
 				Const mstrMETHOD_NAME As String = "Internal AsString"
 
-				Dim lix As Integer
+				Dim lsize As Integer
 				Dim larr() As Byte
 
 				Try
 					' Both the buffer and the byte array are sized from the same marshalled
 					' size, so the copy moves the whole record and no more.
-					lix = System.Runtime.InteropServices.Marshal.SizeOf(Me)
+					lsize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					ReDim larr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
 
-					Dim lptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(lix)
+					Dim lptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(lsize)
 					Try
 						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, lptr, True)
-						System.Runtime.InteropServices.Marshal.Copy(lptr, larr, 0, lix)
+						System.Runtime.InteropServices.Marshal.Copy(lptr, larr, 0, lsize)
 					Finally
 						System.Runtime.InteropServices.Marshal.FreeHGlobal(lptr)
 					End Try
@@ -421,9 +421,9 @@ Partial Public Class FASSET
 				Const mstrMETHOD_NAME As String = "Internal FromString"
 
 				Try
-					Dim lix As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
+					Dim lsize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' Allocate an unmanaged memory buffer 
-					Dim lptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lix)))
+					Dim lptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(lsize)))
 					' This value is replaced by the PtrToStructure result. The New only
 					' declares the type.
 					Dim lobj As New HPStruct

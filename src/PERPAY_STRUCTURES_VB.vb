@@ -203,13 +203,13 @@ Partial Public Class PERPAY
             ''' </summary>
             Private Shared Function ByteArrayToString(byteArray() As Byte) As String
                 Try
-                    Dim SizeOfMne As Integer
-                    SizeOfMne = Marshal.SizeOf(sQDBIInt)
+                    Dim size As Integer
+                    size = Marshal.SizeOf(sQDBIInt)
                     ' With no bytes to convert, this returns a blank record as wide as the QDBI
                     ' layout instead of an empty string.
                     If byteArray Is Nothing Then
                         Dim str As String
-                        str = New String(CChar(Space(1)), SizeOfMne)
+                        str = New String(CChar(Space(1)), size)
                         Return str
                     End If
                     Dim reportString As String
