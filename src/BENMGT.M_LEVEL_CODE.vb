@@ -335,8 +335,8 @@ Partial Public Class BENMGT
                         Return ReturnString
                     Else
                         Dim sb As New StringBuilder()
-                        For Each s1 As Byte In byteArray
-                            sb.Append(Chr(s1))
+                        For Each b As Byte In byteArray
+                            sb.Append(Chr(b))
                         Next
                         ReturnString = sb.ToString
                     End If

@@ -178,11 +178,11 @@ Partial Public Class PERPAY
                     Dim i As IntPtr = Marshal.StringToHGlobalAnsi(str.PadRight(size))
                     ' Passing Me.GetType makes the unmanaged bytes be read back with this same
                     ' HPStruct layout.
-                    Dim npd As HPStruct = CType(Marshal.PtrToStructure(i, Me.GetType), HPStruct)
+                    Dim result As HPStruct = CType(Marshal.PtrToStructure(i, Me.GetType), HPStruct)
                     ' The buffer is released only after PtrToStructure has copied the bytes into
-                    ' npd.
+                    ' result.
                     Marshal.FreeHGlobal(i)
-                    Return npd
+                    Return result
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>D_PAY_HISTORY.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in Internal FromString.  Class>PERPAY and structure>D_PAY_HISTORY.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

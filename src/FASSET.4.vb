@@ -26,14 +26,14 @@ Partial Public Class FASSET
                         Dim NumBytes As Integer = Marshal.SizeOf(Me)
                         Dim bytehp(Marshal.SizeOf(Me) - 1) As Byte
 
-                        Dim nohp As IntPtr = Marshal.AllocHGlobal(NumBytes)
+                        Dim ptr As IntPtr = Marshal.AllocHGlobal(NumBytes)
                         ' The unmanaged block exists only to copy the marshalled layout into
                         ' bytehp. It is freed right after the copy.
                         Try
-                            Marshal.StructureToPtr(Me, nohp, True)
-                            Marshal.Copy(nohp, bytehp, 0, NumBytes)
+                            Marshal.StructureToPtr(Me, ptr, True)
+                            Marshal.Copy(ptr, bytehp, 0, NumBytes)
                         Finally
-                            Marshal.FreeHGlobal(nohp)
+                            Marshal.FreeHGlobal(ptr)
                         End Try
 
                         Return ByteArrayToString(bytehp)
@@ -58,13 +58,13 @@ Partial Public Class FASSET
                         ' A shorter string is first padded with spaces to the record length.
                         ' PtrToStructure reads a record-sized block from the start of the ANSI copy,
                         ' and characters past that block are ignored.
-                        Dim nohp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NumBytes)))
-                        Dim dummy As HPStruct = CType _
-                            (Marshal.PtrToStructure(nohp, Me.GetType), HPStruct)
+                        Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NumBytes)))
+                        Dim result As HPStruct = CType _
+                            (Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
 
-                        Marshal.FreeHGlobal(nohp)
+                        Marshal.FreeHGlobal(ptr)
 
-                        Return dummy
+                        Return result
                     Catch ex As Exception
                         MsgBox("Error in Internal FromString.  Class>FASSET and structure>ACQ_REASON.  message>" _
                             & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -142,12 +142,12 @@ Partial Public Class FASSET
                         Dim NumBytes As Integer = Marshal.SizeOf(Me)
                         Dim bytehp(Marshal.SizeOf(Me) - 1) As Byte
 
-                        Dim nohp As IntPtr = Marshal.AllocHGlobal(NumBytes)
+                        Dim ptr As IntPtr = Marshal.AllocHGlobal(NumBytes)
                         Try
-                            Marshal.StructureToPtr(Me, nohp, True)
-                            Marshal.Copy(nohp, bytehp, 0, NumBytes)
+                            Marshal.StructureToPtr(Me, ptr, True)
+                            Marshal.Copy(ptr, bytehp, 0, NumBytes)
                         Finally
-                            Marshal.FreeHGlobal(nohp)
+                            Marshal.FreeHGlobal(ptr)
                         End Try
 
                         Return ByteArrayToString(bytehp)
@@ -164,13 +164,13 @@ Partial Public Class FASSET
                     Try
                         Dim NumBytes As Integer = Marshal.SizeOf(Me)
 
-                        Dim nohp As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NumBytes)))
-                        Dim dummy As QDBIStruct = CType _
-                            (Marshal.PtrToStructure(nohp, Me.GetType), QDBIStruct)
+                        Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(NumBytes)))
+                        Dim result As QDBIStruct = CType _
+                            (Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
 
-                        Marshal.FreeHGlobal(nohp)
+                        Marshal.FreeHGlobal(ptr)
 
-                        Return dummy
+                        Return result
                     Catch ex As Exception
                         MsgBox("Error in Internal FromString.  Class>FASSET and structure>ACQ_REASON.  message>" _
                             & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

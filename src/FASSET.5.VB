@@ -53,9 +53,9 @@ Partial Public Class FASSET
 					Dim iLen As Integer = Marshal.SizeOf(Me)
 					Dim pMem As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
 					Dim obj As Object = Marshal.PtrToStructure(pMem, Me.GetType)
-					Dim cst As HPStruct = If(obj Is Nothing, CType(Nothing, HPStruct), CType(obj, HPStruct))
+					Dim result As HPStruct = If(obj Is Nothing, CType(Nothing, HPStruct), CType(obj, HPStruct))
 					Marshal.FreeHGlobal(pMem)
-					Return cst
+					Return result
 				Catch ex As Exception
 					MsgBox("Error in Internal FromString.  Class>FASSET and structure>ASSET_TYPE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
 					Throw New ApplicationException("Error in Internal FromString.  Class>FASSET and structure>ASSET_TYPE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -126,9 +126,9 @@ Partial Public Class FASSET
 					Dim iLen As Integer = Marshal.SizeOf(Me)
 					Dim pMem As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(iLen)))
 					Dim obj As Object = Marshal.PtrToStructure(pMem, Me.GetType)
-					Dim cst As QDBIStruct = If(obj Is Nothing, CType(Nothing, QDBIStruct), CType(obj, QDBIStruct))
+					Dim result As QDBIStruct = If(obj Is Nothing, CType(Nothing, QDBIStruct), CType(obj, QDBIStruct))
 					Marshal.FreeHGlobal(pMem)
-					Return cst
+					Return result
 				Catch ex As Exception
 					MsgBox("Error in Internal FromString.  Class>FASSET and structure>ASSET_TYPE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
 					Throw New ApplicationException("Error in Internal FromString.  Class>FASSET and structure>ASSET_TYPE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

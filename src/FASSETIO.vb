@@ -214,10 +214,10 @@ Partial Public Class FASSET
                     If byteArray Is Nothing Then Return New String(CChar(Space(1)), numOfChars)
                     Dim myStrBuilder As New System.Text.StringBuilder
 
-                    For Each pos As Byte In byteArray
+                    For Each b As Byte In byteArray
                         ' Each byte maps to exactly one character, so the string length equals the
                         ' marshaled record size.
-                        myStrBuilder.Append(Chr(pos))
+                        myStrBuilder.Append(Chr(b))
                     Next
                     Return myStrBuilder.ToString
                 Catch ex As Exception
@@ -304,8 +304,8 @@ Partial Public Class FASSET
                     If byteArray Is Nothing Then Return New String(CChar(Space(1)), numOfChars)
                     Dim myStrBuilder As New System.Text.StringBuilder
 
-                    For Each pos As Byte In byteArray
-                        myStrBuilder.Append(Chr(pos))
+                    For Each b As Byte In byteArray
+                        myStrBuilder.Append(Chr(b))
                     Next
                     Return myStrBuilder.ToString
                 Catch ex As Exception

@@ -316,12 +316,12 @@ Partial Public Class PERPAY
             Return i
         End Function
         Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
-            Dim rdi As String
+            Dim dataFormat As String
             ' Any value other than QDBI after trimming and upper-casing, including Nothing or
             ' empty, selects the HP layout below.
-            rdi = Trim(UCase(DataFormatString))
+            dataFormat = Trim(UCase(DataFormatString))
 
-            If rdi = "QDBI" Then
+            If dataFormat = "QDBI" Then
                 Try
                     With sQDBIInt
                         'Dist is binary

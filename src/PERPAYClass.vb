@@ -15,9 +15,9 @@ Partial Public Class PERPAY
 
             ' Trimming and upper-casing make " qdbi " and "QDBI" choose the same layout. A
             ' misspelt name does not fail; it quietly falls through to the second layout.
-            Dim OneChoice As String = Trim(UCase(DataFormatString))
+            Dim dataFormat As String = Trim(UCase(DataFormatString))
 
-            Select Case OneChoice
+            Select Case dataFormat
                 ' This layout has no Ssn0, DiNo or Rfu fields. DiSsn, AuditId and YrNo are
                 ' also wider here than in the second layout (3, 8 and 4 against 2, 4 and 2).
                 Case "QDBI"

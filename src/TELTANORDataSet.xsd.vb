@@ -83,7 +83,7 @@ Public Class TELTANORDataSet
     ''' This way we can have a generic way of defining our data type.
     ''' </summary>
     Private Sub CreateTableFromString(ByVal objectName As String)
-        Dim Read1 As Boolean
+        Dim found As Boolean
         Try
 
             Dim Types() As Type
@@ -108,7 +108,7 @@ Public Class TELTANORDataSet
                             ' Overwrite is True, so setting the same name again replaces the
                             ' table named after the type.
                             TELTANORDataConverter(Of LorroZo.TELTANORNetBase.IMasterfileRetriever).GetEmptyDataSet(rsObject, who.Name, Me, True)
-                            Read1 = True
+                            found = True
                             Exit For
                         End If
                     End If
@@ -122,7 +122,7 @@ Public Class TELTANORDataSet
         End Try
 
         ' Raised outside the Try, so this exception is not wrapped a second time.
-        If TELTANORDataObjectName <> "" And Read1 = False Then
+        If TELTANORDataObjectName <> "" And found = False Then
             Throw New LorroZo.TELTANORExceptions.TELTANORInvalidDataObjectException("TELTANORDataType: " & TELTANORDataObjectName & " not found")
         End If
     End Sub
@@ -130,7 +130,7 @@ Public Class TELTANORDataSet
     ''' Make sure an instance of the DataObject that implements the interface is geneated here.
     ''' </summary>
     Private Sub CreateTableFromString(ByVal objectIN As Object)
-        Dim Read1 As Boolean
+        Dim found As Boolean
         Try
 
             ' A Nothing argument throws NullReferenceException, which is wrapped below.
@@ -141,7 +141,7 @@ Public Class TELTANORDataSet
                 If Not t.ReflectedType Is Nothing Then
 
                     TELTANORDataConverter(Of LorroZo.TELTANORNetBase.IMasterfileRetriever).GetEmptyDataSet(CType(objectIN, LorroZo.TELTANORNetBase.IMasterfileRetriever), t.Name, Me, True)
-                    Read1 = True
+                    found = True
                 End If
             End If
         Catch ex As Exception
@@ -149,7 +149,7 @@ Public Class TELTANORDataSet
             Throw New LorroZo.TELTANORExceptions.TELTANORInvalidDataObjectException(ex)
 
         End Try
-        If TELTANORDataObjectName <> "" And Read1 = False Then
+        If TELTANORDataObjectName <> "" And found = False Then
             Throw New LorroZo.TELTANORExceptions.TELTANORInvalidDataObjectException("TELTANORDataType: " & TELTANORDataObjectName & " not found")
         End If
     End Sub
