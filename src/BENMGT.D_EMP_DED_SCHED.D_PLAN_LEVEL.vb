@@ -197,7 +197,7 @@ Partial Public Class BENMGT
                     For Each code As Byte In byteArray
                         strmessage.Append(Chr(code))
                     Next
-                    strValueOfByteArray = CStr(strmessage.ToString)
+                    strValueOfByteArray = strmessage.ToString
                 Catch ex As Exception
                     MsgBox(String.Concat("Error in ByteArrayToString.  Class>BENMGT and structure>D_EMP_DED_SCHED.  ", "message>", ex.Message.ToString, "<stacktrace>", ex.StackTrace.ToString))
                     Throw New ApplicationException(String.Concat("Error in ByteArrayToString.  Class>BENMGT and structure>D_EMP_DED_SCHED.  ", "message>", ex.Message.ToString, "<stacktrace>", ex.StackTrace.ToString))

@@ -285,7 +285,7 @@ Partial Public Class BDEVOL
                     If byteArray Is Nothing Then
                         ' With no bytes, a blank string of width SizeOf(sHPInt) is returned
                         ' instead of Nothing, so the caller still receives a fixed-width value.
-                        Return New String(CChar(Space(1)), CInt(len))
+                        Return New String(CChar(Space(1)), len)
                     End If
                     Dim sb As New StringBuilder
                     For Each b As Byte In byteArray

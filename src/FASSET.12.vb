@@ -273,7 +273,7 @@ Partial Public Class FASSET
                 Try
                     Dim ptr As IntPtr
                     Dim size = Marshal.SizeOf(Me)
-                    ptr = Marshal.StringToHGlobalAnsi(str.PadRight(CInt(size)))
+                    ptr = Marshal.StringToHGlobalAnsi(str.PadRight(size))
                     hStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
 

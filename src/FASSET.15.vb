@@ -210,7 +210,7 @@ Partial Public Class FASSET
                         ' skipped. This keeps later columns at their fixed offsets. The same rule
                         ' applies to every string field below.
                         If Not BcLocn Is Nothing Then
-                            .BcLocn = QSSHPNET.VBStrToHPStr(CStr(BcLocn).PadRight(8), 8)
+                            .BcLocn = QSSHPNET.VBStrToHPStr(BcLocn.PadRight(8), 8)
                         Else
                             .BcLocn = QSSHPNET.VBStrToHPStr(Space(8), 8)
                         End If
@@ -218,37 +218,37 @@ Partial Public Class FASSET
                             ' DiNo is widened from the 2-character HP form to 3 characters with
                             ' "0" as the fill character. FromString narrows it back to 2 with the
                             ' same fill.
-                            .DiNo = QSSHPNET.InflateString(CStr(DiNo).PadRight(3), 3, "0", False)
+                            .DiNo = QSSHPNET.InflateString(DiNo.PadRight(3), 3, "0", False)
                         Else
                             .DiNo = QSSHPNET.InflateString(Space(3), 3, "0", False)
                         End If
                         If Not SiNo Is Nothing Then
-                            .SiNo = QSSHPNET.VBStrToHPStr(CStr(SiNo).PadRight(4), 4)
+                            .SiNo = QSSHPNET.VBStrToHPStr(SiNo.PadRight(4), 4)
                         Else
                             .SiNo = QSSHPNET.VBStrToHPStr(Space(4), 4)
                         End If
                         If Not Department Is Nothing Then
-                            .Department = QSSHPNET.VBStrToHPStr(CStr(Department).PadRight(8), 8)
+                            .Department = QSSHPNET.VBStrToHPStr(Department.PadRight(8), 8)
                         Else
                             .Department = QSSHPNET.VBStrToHPStr(Space(8), 8)
                         End If
                         If Not Building Is Nothing Then
-                            .Building = QSSHPNET.VBStrToHPStr(CStr(Building).PadRight(8), 8)
+                            .Building = QSSHPNET.VBStrToHPStr(Building.PadRight(8), 8)
                         Else
                             .Building = QSSHPNET.VBStrToHPStr(Space(8), 8)
                         End If
                         If Not Floor Is Nothing Then
-                            .Floor = QSSHPNET.VBStrToHPStr(CStr(Floor).PadRight(8), 8)
+                            .Floor = QSSHPNET.VBStrToHPStr(Floor.PadRight(8), 8)
                         Else
                             .Floor = QSSHPNET.VBStrToHPStr(Space(8), 8)
                         End If
                         If Not Room Is Nothing Then
-                            .Room = QSSHPNET.VBStrToHPStr(CStr(Room).PadRight(8), 8)
+                            .Room = QSSHPNET.VBStrToHPStr(Room.PadRight(8), 8)
                         Else
                             .Room = QSSHPNET.VBStrToHPStr(Space(8), 8)
                         End If
                         If Not Descriptor Is Nothing Then
-                            .Descriptor = QSSHPNET.VBStrToHPStr(CStr(Descriptor).PadRight(30), 30)
+                            .Descriptor = QSSHPNET.VBStrToHPStr(Descriptor.PadRight(30), 30)
                         Else
                             .Descriptor = QSSHPNET.VBStrToHPStr(Space(30), 30)
                         End If
@@ -270,42 +270,42 @@ Partial Public Class FASSET
                     ' dropped when writing this format.
                     With sHPInt
                         If Not BcLocn Is Nothing Then
-                            .BcLocn = QSSHPNET.VBStrToHPStr(CStr(BcLocn).PadRight(8), 8)
+                            .BcLocn = QSSHPNET.VBStrToHPStr(BcLocn.PadRight(8), 8)
                         Else
                             .BcLocn = QSSHPNET.VBStrToHPStr(Space(8), 8)
                         End If
                         If Not DiNo Is Nothing Then
-                            .DiNo = QSSHPNET.VBStrToHPStr(CStr(DiNo).PadRight(2), 2)
+                            .DiNo = QSSHPNET.VBStrToHPStr(DiNo.PadRight(2), 2)
                         Else
                             .DiNo = QSSHPNET.VBStrToHPStr(Space(2), 2)
                         End If
                         If Not SiNo Is Nothing Then
-                            .SiNo = QSSHPNET.VBStrToHPStr(CStr(SiNo).PadRight(4), 4)
+                            .SiNo = QSSHPNET.VBStrToHPStr(SiNo.PadRight(4), 4)
                         Else
                             .SiNo = QSSHPNET.VBStrToHPStr(Space(4), 4)
                         End If
                         If Not Department Is Nothing Then
-                            .Department = QSSHPNET.VBStrToHPStr(CStr(Department).PadRight(8), 8)
+                            .Department = QSSHPNET.VBStrToHPStr(Department.PadRight(8), 8)
                         Else
                             .Department = QSSHPNET.VBStrToHPStr(Space(8), 8)
                         End If
                         If Not Building Is Nothing Then
-                            .Building = QSSHPNET.VBStrToHPStr(CStr(Building).PadRight(8), 8)
+                            .Building = QSSHPNET.VBStrToHPStr(Building.PadRight(8), 8)
                         Else
                             .Building = QSSHPNET.VBStrToHPStr(Space(8), 8)
                         End If
                         If Not Floor Is Nothing Then
-                            .Floor = QSSHPNET.VBStrToHPStr(CStr(Floor).PadRight(8), 8)
+                            .Floor = QSSHPNET.VBStrToHPStr(Floor.PadRight(8), 8)
                         Else
                             .Floor = QSSHPNET.VBStrToHPStr(Space(8), 8)
                         End If
                         If Not Room Is Nothing Then
-                            .Room = QSSHPNET.VBStrToHPStr(CStr(Room).PadRight(8), 8)
+                            .Room = QSSHPNET.VBStrToHPStr(Room.PadRight(8), 8)
                         Else
                             .Room = QSSHPNET.VBStrToHPStr(Space(8), 8)
                         End If
                         If Not Descriptor Is Nothing Then
-                            .Descriptor = QSSHPNET.VBStrToHPStr(CStr(Descriptor).PadRight(30), 30)
+                            .Descriptor = QSSHPNET.VBStrToHPStr(Descriptor.PadRight(30), 30)
                         Else
                             .Descriptor = QSSHPNET.VBStrToHPStr(Space(30), 30)
                         End If

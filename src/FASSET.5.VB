@@ -172,38 +172,38 @@ Partial Public Class FASSET
 				Try
 
 					If Me.DiNo IsNot Nothing Then
-						sQDBIInt.DiNo = CType(QSSHPNET.InflateString(Me.DiNo.PadRight(3), CInt(3), "0", False), Char())
+						sQDBIInt.DiNo = CType(QSSHPNET.InflateString(Me.DiNo.PadRight(3), 3, "0", False), Char())
 					Else
-						sQDBIInt.DiNo = CType(QSSHPNET.InflateString(Space(3), CInt(3), "0", False), Char())
+						sQDBIInt.DiNo = CType(QSSHPNET.InflateString(Space(3), 3, "0", False), Char())
 					End If
 					If Me.CaNo IsNot Nothing Then
-						sQDBIInt.CaNo = CType(QSSHPNET.VBStrToHPStr(Me.CaNo.PadRight(2), CInt(2)), Char())
+						sQDBIInt.CaNo = CType(QSSHPNET.VBStrToHPStr(Me.CaNo.PadRight(2), 2), Char())
 					Else
-						sQDBIInt.CaNo = CType(QSSHPNET.VBStrToHPStr(Space(2), CInt(2)), Char())
+						sQDBIInt.CaNo = CType(QSSHPNET.VBStrToHPStr(Space(2), 2), Char())
 					End If
 					If Me.No IsNot Nothing Then
-						sQDBIInt.No = CType(QSSHPNET.VBStrToHPStr(Me.No.PadRight(3), CInt(4)), Char())
+						sQDBIInt.No = CType(QSSHPNET.VBStrToHPStr(Me.No.PadRight(3), 4), Char())
 					Else
-						sQDBIInt.No = CType(QSSHPNET.VBStrToHPStr(Space(3), CInt(4)), Char())
+						sQDBIInt.No = CType(QSSHPNET.VBStrToHPStr(Space(3), 4), Char())
 					End If
 					If Me.Name IsNot Nothing Then
-						sQDBIInt.Name = CType(QSSHPNET.VBStrToHPStr(Me.Name.PadRight(30), CInt(30)), Char())
+						sQDBIInt.Name = CType(QSSHPNET.VBStrToHPStr(Me.Name.PadRight(30), 30), Char())
 					Else
-						sQDBIInt.Name = CType(QSSHPNET.VBStrToHPStr(Space(30), CInt(30)), Char())
+						sQDBIInt.Name = CType(QSSHPNET.VBStrToHPStr(Space(30), 30), Char())
 					End If
 					If Me.NameAbbr IsNot Nothing Then
-						sQDBIInt.NameAbbr = CType(QSSHPNET.VBStrToHPStr(Me.NameAbbr.PadRight(8), CInt(8)), Char())
+						sQDBIInt.NameAbbr = CType(QSSHPNET.VBStrToHPStr(Me.NameAbbr.PadRight(8), 8), Char())
 					Else
-						sQDBIInt.NameAbbr = CType(QSSHPNET.VBStrToHPStr(Space(8), CInt(8)), Char())
+						sQDBIInt.NameAbbr = CType(QSSHPNET.VBStrToHPStr(Space(8), 8), Char())
 					End If
 
-					sQDBIInt.Life = CType(QSSHPNET.VarToHPUnsignedNum(CObj(CInt(Me.Life)), CInt(2), CInt(0)), Char())
+					sQDBIInt.Life = CType(QSSHPNET.VarToHPUnsignedNum(CObj(Me.Life), 2, 0), Char())
 
-					sQDBIInt.SalvageRate = CType(QSSHPNET.VarToHPUnsignedNum(CObj(CInt(Me.SalvageRate)), CInt(2), CInt(0)), Char())
+					sQDBIInt.SalvageRate = CType(QSSHPNET.VarToHPUnsignedNum(CObj(Me.SalvageRate), 2, 0), Char())
 					sQDBIInt.AuditDate = CType(QSSHPNET.VBDateToHPUnsignedNum(Me.AuditDate), Char())
 
-					sQDBIInt.AuditTime = CType(QSSHPNET.VarToHPUnsignedNum(CObj(CInt(Me.AuditTime)), CInt(8), CInt(0)), Char())
-					sQDBIInt.AuditId = CType(QSSHPNET.VarToHPUnsignedNum(CObj(CInt(Me.AuditId)), CInt(8), CInt(0)), Char())
+					sQDBIInt.AuditTime = CType(QSSHPNET.VarToHPUnsignedNum(CObj(Me.AuditTime), 8, 0), Char())
+					sQDBIInt.AuditId = CType(QSSHPNET.VarToHPUnsignedNum(CObj(Me.AuditId), 8, 0), Char())
 					sHold = sQDBIInt.AsString
 				Catch ex As Exception
 					MsgBox("Error in public AsString.  Class>FASSET and structure>ASSET_TYPE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -213,34 +213,34 @@ Partial Public Class FASSET
 				Try
 
 					If Me.DiNo IsNot Nothing Then
-						sHPInt.DiNo = CType(QSSHPNET.VBStrToHPStr(Me.DiNo.PadRight(2), CInt(2)), Char())
+						sHPInt.DiNo = CType(QSSHPNET.VBStrToHPStr(Me.DiNo.PadRight(2), 2), Char())
 					Else
-						sHPInt.DiNo = CType(QSSHPNET.VBStrToHPStr(Space(2), CInt(2)), Char())
+						sHPInt.DiNo = CType(QSSHPNET.VBStrToHPStr(Space(2), 2), Char())
 					End If
 					If Me.CaNo IsNot Nothing Then
-						sHPInt.CaNo = CType(QSSHPNET.VBStrToHPStr(Me.CaNo.PadRight(2), CInt(2)), Char())
+						sHPInt.CaNo = CType(QSSHPNET.VBStrToHPStr(Me.CaNo.PadRight(2), 2), Char())
 					Else
-						sHPInt.CaNo = CType(QSSHPNET.VBStrToHPStr(Space(2), CInt(2)), Char())
+						sHPInt.CaNo = CType(QSSHPNET.VBStrToHPStr(Space(2), 2), Char())
 					End If
 					If Me.No IsNot Nothing Then
-						sHPInt.No = CType(QSSHPNET.VBStrToHPStr(Me.No.PadRight(4), CInt(4)), Char())
+						sHPInt.No = CType(QSSHPNET.VBStrToHPStr(Me.No.PadRight(4), 4), Char())
 					Else
-						sHPInt.No = CType(QSSHPNET.VBStrToHPStr(Space(4), CInt(4)), Char())
+						sHPInt.No = CType(QSSHPNET.VBStrToHPStr(Space(4), 4), Char())
 					End If
 					If Me.Name IsNot Nothing Then
-						sHPInt.Name = CType(QSSHPNET.VBStrToHPStr(Me.Name.PadRight(30), CInt(30)), Char())
+						sHPInt.Name = CType(QSSHPNET.VBStrToHPStr(Me.Name.PadRight(30), 30), Char())
 					Else
-						sHPInt.Name = CType(QSSHPNET.VBStrToHPStr(Space(30), CInt(30)), Char())
+						sHPInt.Name = CType(QSSHPNET.VBStrToHPStr(Space(30), 30), Char())
 					End If
 					If Me.NameAbbr IsNot Nothing Then
-						sHPInt.NameAbbr = CType(QSSHPNET.VBStrToHPStr(Me.NameAbbr.PadRight(8), CInt(8)), Char())
+						sHPInt.NameAbbr = CType(QSSHPNET.VBStrToHPStr(Me.NameAbbr.PadRight(8), 8), Char())
 					Else
-						sHPInt.NameAbbr = CType(QSSHPNET.VBStrToHPStr(Space(8), CInt(8)), Char())
+						sHPInt.NameAbbr = CType(QSSHPNET.VBStrToHPStr(Space(8), 8), Char())
 					End If
 
-					sHPInt.Life = CType(QSSHPNET.VarToHPSignedNum(CObj(CInt(Me.Life)), CInt(2), CInt(0)), Char())
+					sHPInt.Life = CType(QSSHPNET.VarToHPSignedNum(CObj(Me.Life), 2, 0), Char())
 
-					sHPInt.SalvageRate = CType(QSSHPNET.VarToHPSignedNum(CObj(CInt(Me.SalvageRate)), CInt(2), CInt(0)), Char())
+					sHPInt.SalvageRate = CType(QSSHPNET.VarToHPSignedNum(CObj(Me.SalvageRate), 2, 0), Char())
 
 					sHold = sHPInt.AsString
 				Catch ex As Exception
@@ -265,11 +265,11 @@ Partial Public Class FASSET
 					sHold.No = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.No))
 					sHold.Name = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.Name))
 					sHold.NameAbbr = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.NameAbbr))
-					sHold.Life = CType(QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.Life), CInt(0)), Integer)
-					sHold.SalvageRate = CType(QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.SalvageRate), CInt(0)), Integer)
+					sHold.Life = CType(QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.Life), 0), Integer)
+					sHold.SalvageRate = CType(QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.SalvageRate), 0), Integer)
 					sHold.AuditDate = CType(QSSHPNET.HPUnsignedNumToVBDate(New String(sQDBIInt.AuditDate)), Date)
-					sHold.AuditTime = CType(QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.AuditTime), CInt(0)), Integer)
-					sHold.AuditId = CType(QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.AuditId), CInt(0)), Integer)
+					sHold.AuditTime = CType(QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.AuditTime), 0), Integer)
+					sHold.AuditId = CType(QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.AuditId), 0), Integer)
 				Else
 					sHPInt = sHPInt.FromString(str)
 					sHold.DiNo = QSSHPNET.HPStrToVBStr(New String(sHPInt.DiNo))
@@ -277,8 +277,8 @@ Partial Public Class FASSET
 					sHold.No = QSSHPNET.HPStrToVBStr(New String(sHPInt.No))
 					sHold.Name = QSSHPNET.HPStrToVBStr(New String(sHPInt.Name))
 					sHold.NameAbbr = QSSHPNET.HPStrToVBStr(New String(sHPInt.NameAbbr))
-					sHold.Life = CType(QSSHPNET.HPSignedNumToVar(New String(sHPInt.Life), CInt(0)), Integer)
-					sHold.SalvageRate = CType(QSSHPNET.HPSignedNumToVar(New String(sHPInt.SalvageRate), CInt(0)), Integer)
+					sHold.Life = CType(QSSHPNET.HPSignedNumToVar(New String(sHPInt.Life), 0), Integer)
+					sHold.SalvageRate = CType(QSSHPNET.HPSignedNumToVar(New String(sHPInt.SalvageRate), 0), Integer)
 				End If
 				Return sHold
 			Catch ex As Exception
