@@ -33,55 +33,55 @@ Partial Public Class BDEVOL
                         ' "0" fill. The HP layout stores DiNo as two characters of plain text.
                         With sQDBIInt
                             ' Key
-                            If DiNo IsNot Nothing Then .DiNo = LorroZo.TELTANORNetBase.QSSHPNET.InflateString(CType(DiNo.PadRight(3), String), 3, "0", False) Else .DiNo = LorroZo.TELTANORNetBase.QSSHPNET.InflateString(CType(Space(3), String), 3, "0", False)
+                            If DiNo IsNot Nothing Then .DiNo = LorroZo.TELTANORNetBase.QSSHPNET.InflateString(DiNo.PadRight(3), 3, "0", False) Else .DiNo = LorroZo.TELTANORNetBase.QSSHPNET.InflateString(Space(3), 3, "0", False)
                             ' In this layout the year goes through VBStrToQDBIYear at four
                             ' characters. The HP branch keeps YrNo as two characters of plain
                             ' text, so a caller must not expect the same bytes from both
                             ' formats.
-                            If YrNo IsNot Nothing Then .YrNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToQDBIYear(CType(YrNo.PadRight(4), String), "XXXX") Else .YrNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToQDBIYear(CType(Space(4), String), "XXXX")
-                            If Model IsNot Nothing Then .Model = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Model.PadRight(1), String), 2) Else .Model = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 2)
+                            If YrNo IsNot Nothing Then .YrNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToQDBIYear(YrNo.PadRight(4), "XXXX") Else .YrNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToQDBIYear(Space(4), "XXXX")
+                            If Model IsNot Nothing Then .Model = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Model.PadRight(1), 2) Else .Model = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 2)
                             ' Text fields all follow one rule. Nothing becomes spaces of the
                             ' field width; otherwise the value is right-padded to that width.
                             ' An empty string and Nothing therefore produce the same record.
                             ' PadRight never shortens, so a longer value is handed to the
                             ' converter unshortened.
-                            If ModelType IsNot Nothing Then .ModelType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(ModelType.PadRight(2), String), 2) Else .ModelType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2)
+                            If ModelType IsNot Nothing Then .ModelType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(ModelType.PadRight(2), 2) Else .ModelType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(2), 2)
                             ' Desc must supply entries at indexes 0 to 9. A missing index or
                             ' an unset Desc raises an exception that ends in the Catch below.
                             ' A Nothing entry is written as thirty spaces.
-                            If Desc(0) IsNot Nothing Then .Desc_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(0).PadRight(30), String), 30) Else .Desc_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(1) IsNot Nothing Then .Desc_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(1).PadRight(30), String), 30) Else .Desc_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(2) IsNot Nothing Then .Desc_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(2).PadRight(30), String), 30) Else .Desc_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(3) IsNot Nothing Then .Desc_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(3).PadRight(30), String), 30) Else .Desc_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(4) IsNot Nothing Then .Desc_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(4).PadRight(30), String), 30) Else .Desc_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(5) IsNot Nothing Then .Desc_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(5).PadRight(30), String), 30) Else .Desc_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(6) IsNot Nothing Then .Desc_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(6).PadRight(30), String), 30) Else .Desc_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(7) IsNot Nothing Then .Desc_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(7).PadRight(30), String), 30) Else .Desc_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(8) IsNot Nothing Then .Desc_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(8).PadRight(30), String), 30) Else .Desc_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(9) IsNot Nothing Then .Desc_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(9).PadRight(30), String), 30) Else .Desc_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
+                            If Desc(0) IsNot Nothing Then .Desc_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(0).PadRight(30), 30) Else .Desc_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(1) IsNot Nothing Then .Desc_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(1).PadRight(30), 30) Else .Desc_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(2) IsNot Nothing Then .Desc_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(2).PadRight(30), 30) Else .Desc_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(3) IsNot Nothing Then .Desc_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(3).PadRight(30), 30) Else .Desc_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(4) IsNot Nothing Then .Desc_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(4).PadRight(30), 30) Else .Desc_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(5) IsNot Nothing Then .Desc_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(5).PadRight(30), 30) Else .Desc_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(6) IsNot Nothing Then .Desc_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(6).PadRight(30), 30) Else .Desc_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(7) IsNot Nothing Then .Desc_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(7).PadRight(30), 30) Else .Desc_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(8) IsNot Nothing Then .Desc_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(8).PadRight(30), 30) Else .Desc_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(9) IsNot Nothing Then .Desc_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(9).PadRight(30), 30) Else .Desc_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
                             ' Each of the twenty status flags is one character wide. A Nothing
                             ' flag becomes a single space, so an unset flag cannot be told
                             ' apart from a flag set to a space once the record is built.
-                            If Status11 IsNot Nothing Then .Status11 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status11.PadRight(1), String), 1) Else .Status11 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status21 IsNot Nothing Then .Status21 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status21.PadRight(1), String), 1) Else .Status21 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status12 IsNot Nothing Then .Status12 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status12.PadRight(1), String), 1) Else .Status12 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status22 IsNot Nothing Then .Status22 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status22.PadRight(1), String), 1) Else .Status22 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status13 IsNot Nothing Then .Status13 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status13.PadRight(1), String), 1) Else .Status13 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status23 IsNot Nothing Then .Status23 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status23.PadRight(1), String), 1) Else .Status23 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status14 IsNot Nothing Then .Status14 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status14.PadRight(1), String), 1) Else .Status14 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status24 IsNot Nothing Then .Status24 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status24.PadRight(1), String), 1) Else .Status24 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status15 IsNot Nothing Then .Status15 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status15.PadRight(1), String), 1) Else .Status15 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status25 IsNot Nothing Then .Status25 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status25.PadRight(1), String), 1) Else .Status25 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status16 IsNot Nothing Then .Status16 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status16.PadRight(1), String), 1) Else .Status16 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status26 IsNot Nothing Then .Status26 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status26.PadRight(1), String), 1) Else .Status26 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status17 IsNot Nothing Then .Status17 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status17.PadRight(1), String), 1) Else .Status17 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status27 IsNot Nothing Then .Status27 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status27.PadRight(1), String), 1) Else .Status27 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status18 IsNot Nothing Then .Status18 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status18.PadRight(1), String), 1) Else .Status18 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status28 IsNot Nothing Then .Status28 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status28.PadRight(1), String), 1) Else .Status28 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status19 IsNot Nothing Then .Status19 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status19.PadRight(1), String), 1) Else .Status19 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status29 IsNot Nothing Then .Status29 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status29.PadRight(1), String), 1) Else .Status29 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status110 IsNot Nothing Then .Status110 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status110.PadRight(1), String), 1) Else .Status110 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status210 IsNot Nothing Then .Status210 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status210.PadRight(1), String), 1) Else .Status210 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
+                            If Status11 IsNot Nothing Then .Status11 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status11.PadRight(1), 1) Else .Status11 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status21 IsNot Nothing Then .Status21 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status21.PadRight(1), 1) Else .Status21 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status12 IsNot Nothing Then .Status12 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status12.PadRight(1), 1) Else .Status12 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status22 IsNot Nothing Then .Status22 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status22.PadRight(1), 1) Else .Status22 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status13 IsNot Nothing Then .Status13 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status13.PadRight(1), 1) Else .Status13 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status23 IsNot Nothing Then .Status23 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status23.PadRight(1), 1) Else .Status23 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status14 IsNot Nothing Then .Status14 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status14.PadRight(1), 1) Else .Status14 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status24 IsNot Nothing Then .Status24 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status24.PadRight(1), 1) Else .Status24 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status15 IsNot Nothing Then .Status15 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status15.PadRight(1), 1) Else .Status15 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status25 IsNot Nothing Then .Status25 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status25.PadRight(1), 1) Else .Status25 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status16 IsNot Nothing Then .Status16 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status16.PadRight(1), 1) Else .Status16 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status26 IsNot Nothing Then .Status26 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status26.PadRight(1), 1) Else .Status26 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status17 IsNot Nothing Then .Status17 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status17.PadRight(1), 1) Else .Status17 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status27 IsNot Nothing Then .Status27 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status27.PadRight(1), 1) Else .Status27 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status18 IsNot Nothing Then .Status18 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status18.PadRight(1), 1) Else .Status18 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status28 IsNot Nothing Then .Status28 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status28.PadRight(1), 1) Else .Status28 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status19 IsNot Nothing Then .Status19 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status19.PadRight(1), 1) Else .Status19 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status29 IsNot Nothing Then .Status29 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status29.PadRight(1), 1) Else .Status29 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status110 IsNot Nothing Then .Status110 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status110.PadRight(1), 1) Else .Status110 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status210 IsNot Nothing Then .Status210 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status210.PadRight(1), 1) Else .Status210 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
                             ' Counters are passed to the converter without the Nothing check
                             ' the text fields get, so an unset counter is handled only by
                             ' VarToHPUnsignedNum. Counters use the unsigned converter, while
@@ -98,28 +98,28 @@ Partial Public Class BDEVOL
                             .Counter_10 = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(Counter(9), 4, 0)
                             ' SourceId is eight characters in both layouts, and a Nothing
                             ' entry becomes eight spaces. Indexes 0 to 9 must all exist.
-                            If SourceId(0) IsNot Nothing Then .SourceId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(0).PadRight(8), String), 8) Else .SourceId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(1) IsNot Nothing Then .SourceId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(1).PadRight(8), String), 8) Else .SourceId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(2) IsNot Nothing Then .SourceId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(2).PadRight(8), String), 8) Else .SourceId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(3) IsNot Nothing Then .SourceId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(3).PadRight(8), String), 8) Else .SourceId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(4) IsNot Nothing Then .SourceId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(4).PadRight(8), String), 8) Else .SourceId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(5) IsNot Nothing Then .SourceId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(5).PadRight(8), String), 8) Else .SourceId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(6) IsNot Nothing Then .SourceId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(6).PadRight(8), String), 8) Else .SourceId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(7) IsNot Nothing Then .SourceId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(7).PadRight(8), String), 8) Else .SourceId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(8) IsNot Nothing Then .SourceId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(8).PadRight(8), String), 8) Else .SourceId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(9) IsNot Nothing Then .SourceId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(9).PadRight(8), String), 8) Else .SourceId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
+                            If SourceId(0) IsNot Nothing Then .SourceId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(0).PadRight(8), 8) Else .SourceId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(1) IsNot Nothing Then .SourceId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(1).PadRight(8), 8) Else .SourceId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(2) IsNot Nothing Then .SourceId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(2).PadRight(8), 8) Else .SourceId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(3) IsNot Nothing Then .SourceId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(3).PadRight(8), 8) Else .SourceId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(4) IsNot Nothing Then .SourceId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(4).PadRight(8), 8) Else .SourceId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(5) IsNot Nothing Then .SourceId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(5).PadRight(8), 8) Else .SourceId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(6) IsNot Nothing Then .SourceId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(6).PadRight(8), 8) Else .SourceId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(7) IsNot Nothing Then .SourceId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(7).PadRight(8), 8) Else .SourceId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(8) IsNot Nothing Then .SourceId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(8).PadRight(8), 8) Else .SourceId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(9) IsNot Nothing Then .SourceId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(9).PadRight(8), 8) Else .SourceId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
                             ' AuditId is eight characters here and four in the HP layout. Keep
                             ' both widths in mind when the id length changes.
-                            If AuditId(0) IsNot Nothing Then .AuditId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(0).PadRight(8), String), 8) Else .AuditId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If AuditId(1) IsNot Nothing Then .AuditId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(1).PadRight(8), String), 8) Else .AuditId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If AuditId(2) IsNot Nothing Then .AuditId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(2).PadRight(8), String), 8) Else .AuditId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If AuditId(3) IsNot Nothing Then .AuditId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(3).PadRight(8), String), 8) Else .AuditId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If AuditId(4) IsNot Nothing Then .AuditId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(4).PadRight(8), String), 8) Else .AuditId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If AuditId(5) IsNot Nothing Then .AuditId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(5).PadRight(8), String), 8) Else .AuditId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If AuditId(6) IsNot Nothing Then .AuditId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(6).PadRight(8), String), 8) Else .AuditId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If AuditId(7) IsNot Nothing Then .AuditId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(7).PadRight(8), String), 8) Else .AuditId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If AuditId(8) IsNot Nothing Then .AuditId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(8).PadRight(8), String), 8) Else .AuditId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If AuditId(9) IsNot Nothing Then .AuditId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(9).PadRight(8), String), 8) Else .AuditId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
+                            If AuditId(0) IsNot Nothing Then .AuditId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(0).PadRight(8), 8) Else .AuditId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If AuditId(1) IsNot Nothing Then .AuditId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(1).PadRight(8), 8) Else .AuditId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If AuditId(2) IsNot Nothing Then .AuditId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(2).PadRight(8), 8) Else .AuditId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If AuditId(3) IsNot Nothing Then .AuditId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(3).PadRight(8), 8) Else .AuditId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If AuditId(4) IsNot Nothing Then .AuditId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(4).PadRight(8), 8) Else .AuditId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If AuditId(5) IsNot Nothing Then .AuditId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(5).PadRight(8), 8) Else .AuditId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If AuditId(6) IsNot Nothing Then .AuditId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(6).PadRight(8), 8) Else .AuditId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If AuditId(7) IsNot Nothing Then .AuditId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(7).PadRight(8), 8) Else .AuditId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If AuditId(8) IsNot Nothing Then .AuditId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(8).PadRight(8), 8) Else .AuditId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If AuditId(9) IsNot Nothing Then .AuditId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(9).PadRight(8), 8) Else .AuditId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
                             ' No width is passed for dates, so the size of each date field
                             ' comes from VBDateToHPUnsignedNum, not from this code. The HP
                             ' branch uses VBDateToCOMP for the same values.
@@ -157,7 +157,7 @@ Partial Public Class BDEVOL
                             ' LinkedToModel is two characters in both layouts, and Nothing
                             ' gives two spaces. It is the last field set before the record
                             ' image is taken.
-                            If LinkedToModel IsNot Nothing Then .LinkedToModel = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(LinkedToModel.PadRight(2), String), 2) Else .LinkedToModel = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2)
+                            If LinkedToModel IsNot Nothing Then .LinkedToModel = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(LinkedToModel.PadRight(2), 2) Else .LinkedToModel = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(2), 2)
 
                             ' Return structure...
                             AsString = .AsString
@@ -185,53 +185,53 @@ Partial Public Class BDEVOL
                         ' assigned below.
                         With sHPInt
                             ' Key
-                            If DiNo IsNot Nothing Then .DiNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(DiNo.PadRight(2), String), 2) Else .DiNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2)
+                            If DiNo IsNot Nothing Then .DiNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(DiNo.PadRight(2), 2) Else .DiNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(2), 2)
                             ' In this layout YrNo is two characters of plain text. The QDBI
                             ' branch instead builds a four-character year with
                             ' VBStrToQDBIYear, so the same YrNo string is encoded differently
                             ' depending on the format requested.
-                            If YrNo IsNot Nothing Then .YrNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(YrNo.PadRight(2), String), 2) Else .YrNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2)
-                            If Model IsNot Nothing Then .Model = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Model.PadRight(2), String), 2) Else .Model = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2)
+                            If YrNo IsNot Nothing Then .YrNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(YrNo.PadRight(2), 2) Else .YrNo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(2), 2)
+                            If Model IsNot Nothing Then .Model = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Model.PadRight(2), 2) Else .Model = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(2), 2)
                             ' DiNo2 and YrNo2 are written only in the HP layout. The QDBI
                             ' branch has no counterpart for them, so their values never appear
                             ' in a QDBI record.
-                            If DiNo2 IsNot Nothing Then .DiNo2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(DiNo2.PadRight(2), String), 2) Else .DiNo2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2)
-                            If YrNo2 IsNot Nothing Then .YrNo2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(YrNo2.PadRight(2), String), 2) Else .YrNo2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2)
-                            If ModelType IsNot Nothing Then .ModelType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(ModelType.PadRight(2), String), 2) Else .ModelType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2)
+                            If DiNo2 IsNot Nothing Then .DiNo2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(DiNo2.PadRight(2), 2) Else .DiNo2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(2), 2)
+                            If YrNo2 IsNot Nothing Then .YrNo2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(YrNo2.PadRight(2), 2) Else .YrNo2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(2), 2)
+                            If ModelType IsNot Nothing Then .ModelType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(ModelType.PadRight(2), 2) Else .ModelType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(2), 2)
                             ' Descriptions are thirty characters in both layouts. They follow
                             ' the same Nothing-to-spaces rule and need the same ten entries.
-                            If Desc(0) IsNot Nothing Then .Desc_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(0).PadRight(30), String), 30) Else .Desc_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(1) IsNot Nothing Then .Desc_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(1).PadRight(30), String), 30) Else .Desc_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(2) IsNot Nothing Then .Desc_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(2).PadRight(30), String), 30) Else .Desc_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(3) IsNot Nothing Then .Desc_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(3).PadRight(30), String), 30) Else .Desc_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(4) IsNot Nothing Then .Desc_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(4).PadRight(30), String), 30) Else .Desc_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(5) IsNot Nothing Then .Desc_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(5).PadRight(30), String), 30) Else .Desc_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(6) IsNot Nothing Then .Desc_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(6).PadRight(30), String), 30) Else .Desc_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(7) IsNot Nothing Then .Desc_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(7).PadRight(30), String), 30) Else .Desc_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(8) IsNot Nothing Then .Desc_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(8).PadRight(30), String), 30) Else .Desc_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
-                            If Desc(9) IsNot Nothing Then .Desc_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Desc(9).PadRight(30), String), 30) Else .Desc_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(30), String), 30)
+                            If Desc(0) IsNot Nothing Then .Desc_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(0).PadRight(30), 30) Else .Desc_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(1) IsNot Nothing Then .Desc_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(1).PadRight(30), 30) Else .Desc_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(2) IsNot Nothing Then .Desc_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(2).PadRight(30), 30) Else .Desc_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(3) IsNot Nothing Then .Desc_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(3).PadRight(30), 30) Else .Desc_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(4) IsNot Nothing Then .Desc_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(4).PadRight(30), 30) Else .Desc_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(5) IsNot Nothing Then .Desc_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(5).PadRight(30), 30) Else .Desc_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(6) IsNot Nothing Then .Desc_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(6).PadRight(30), 30) Else .Desc_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(7) IsNot Nothing Then .Desc_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(7).PadRight(30), 30) Else .Desc_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(8) IsNot Nothing Then .Desc_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(8).PadRight(30), 30) Else .Desc_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
+                            If Desc(9) IsNot Nothing Then .Desc_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Desc(9).PadRight(30), 30) Else .Desc_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(30), 30)
                             ' The status flags match the QDBI branch exactly: one character
                             ' each, with a single space for Nothing.
-                            If Status11 IsNot Nothing Then .Status11 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status11.PadRight(1), String), 1) Else .Status11 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status21 IsNot Nothing Then .Status21 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status21.PadRight(1), String), 1) Else .Status21 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status12 IsNot Nothing Then .Status12 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status12.PadRight(1), String), 1) Else .Status12 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status22 IsNot Nothing Then .Status22 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status22.PadRight(1), String), 1) Else .Status22 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status13 IsNot Nothing Then .Status13 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status13.PadRight(1), String), 1) Else .Status13 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status23 IsNot Nothing Then .Status23 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status23.PadRight(1), String), 1) Else .Status23 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status14 IsNot Nothing Then .Status14 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status14.PadRight(1), String), 1) Else .Status14 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status24 IsNot Nothing Then .Status24 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status24.PadRight(1), String), 1) Else .Status24 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status15 IsNot Nothing Then .Status15 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status15.PadRight(1), String), 1) Else .Status15 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status25 IsNot Nothing Then .Status25 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status25.PadRight(1), String), 1) Else .Status25 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status16 IsNot Nothing Then .Status16 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status16.PadRight(1), String), 1) Else .Status16 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status26 IsNot Nothing Then .Status26 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status26.PadRight(1), String), 1) Else .Status26 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status17 IsNot Nothing Then .Status17 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status17.PadRight(1), String), 1) Else .Status17 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status27 IsNot Nothing Then .Status27 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status27.PadRight(1), String), 1) Else .Status27 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status18 IsNot Nothing Then .Status18 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status18.PadRight(1), String), 1) Else .Status18 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status28 IsNot Nothing Then .Status28 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status28.PadRight(1), String), 1) Else .Status28 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status19 IsNot Nothing Then .Status19 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status19.PadRight(1), String), 1) Else .Status19 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status29 IsNot Nothing Then .Status29 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status29.PadRight(1), String), 1) Else .Status29 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status110 IsNot Nothing Then .Status110 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status110.PadRight(1), String), 1) Else .Status110 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
-                            If Status210 IsNot Nothing Then .Status210 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Status210.PadRight(1), String), 1) Else .Status210 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(1), String), 1)
+                            If Status11 IsNot Nothing Then .Status11 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status11.PadRight(1), 1) Else .Status11 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status21 IsNot Nothing Then .Status21 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status21.PadRight(1), 1) Else .Status21 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status12 IsNot Nothing Then .Status12 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status12.PadRight(1), 1) Else .Status12 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status22 IsNot Nothing Then .Status22 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status22.PadRight(1), 1) Else .Status22 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status13 IsNot Nothing Then .Status13 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status13.PadRight(1), 1) Else .Status13 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status23 IsNot Nothing Then .Status23 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status23.PadRight(1), 1) Else .Status23 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status14 IsNot Nothing Then .Status14 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status14.PadRight(1), 1) Else .Status14 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status24 IsNot Nothing Then .Status24 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status24.PadRight(1), 1) Else .Status24 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status15 IsNot Nothing Then .Status15 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status15.PadRight(1), 1) Else .Status15 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status25 IsNot Nothing Then .Status25 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status25.PadRight(1), 1) Else .Status25 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status16 IsNot Nothing Then .Status16 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status16.PadRight(1), 1) Else .Status16 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status26 IsNot Nothing Then .Status26 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status26.PadRight(1), 1) Else .Status26 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status17 IsNot Nothing Then .Status17 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status17.PadRight(1), 1) Else .Status17 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status27 IsNot Nothing Then .Status27 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status27.PadRight(1), 1) Else .Status27 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status18 IsNot Nothing Then .Status18 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status18.PadRight(1), 1) Else .Status18 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status28 IsNot Nothing Then .Status28 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status28.PadRight(1), 1) Else .Status28 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status19 IsNot Nothing Then .Status19 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status19.PadRight(1), 1) Else .Status19 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status29 IsNot Nothing Then .Status29 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status29.PadRight(1), 1) Else .Status29 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status110 IsNot Nothing Then .Status110 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status110.PadRight(1), 1) Else .Status110 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                            If Status210 IsNot Nothing Then .Status210 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Status210.PadRight(1), 1) Else .Status210 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
                             ' Counters here go through VarToCOMP with the same (4, 0) pair
                             ' that the QDBI branch gives the digit-text converter.
                             .Counter_1 = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(Counter(0), 4, 0)
@@ -246,30 +246,30 @@ Partial Public Class BDEVOL
                             .Counter_10 = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(Counter(9), 4, 0)
                             ' SourceId keeps the same eight-character width and the same space
                             ' fallback as the QDBI branch.
-                            If SourceId(0) IsNot Nothing Then .SourceId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(0).PadRight(8), String), 8) Else .SourceId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(1) IsNot Nothing Then .SourceId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(1).PadRight(8), String), 8) Else .SourceId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(2) IsNot Nothing Then .SourceId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(2).PadRight(8), String), 8) Else .SourceId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(3) IsNot Nothing Then .SourceId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(3).PadRight(8), String), 8) Else .SourceId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(4) IsNot Nothing Then .SourceId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(4).PadRight(8), String), 8) Else .SourceId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(5) IsNot Nothing Then .SourceId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(5).PadRight(8), String), 8) Else .SourceId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(6) IsNot Nothing Then .SourceId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(6).PadRight(8), String), 8) Else .SourceId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(7) IsNot Nothing Then .SourceId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(7).PadRight(8), String), 8) Else .SourceId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(8) IsNot Nothing Then .SourceId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(8).PadRight(8), String), 8) Else .SourceId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
-                            If SourceId(9) IsNot Nothing Then .SourceId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(SourceId(9).PadRight(8), String), 8) Else .SourceId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8)
+                            If SourceId(0) IsNot Nothing Then .SourceId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(0).PadRight(8), 8) Else .SourceId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(1) IsNot Nothing Then .SourceId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(1).PadRight(8), 8) Else .SourceId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(2) IsNot Nothing Then .SourceId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(2).PadRight(8), 8) Else .SourceId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(3) IsNot Nothing Then .SourceId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(3).PadRight(8), 8) Else .SourceId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(4) IsNot Nothing Then .SourceId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(4).PadRight(8), 8) Else .SourceId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(5) IsNot Nothing Then .SourceId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(5).PadRight(8), 8) Else .SourceId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(6) IsNot Nothing Then .SourceId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(6).PadRight(8), 8) Else .SourceId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(7) IsNot Nothing Then .SourceId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(7).PadRight(8), 8) Else .SourceId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(8) IsNot Nothing Then .SourceId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(8).PadRight(8), 8) Else .SourceId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
+                            If SourceId(9) IsNot Nothing Then .SourceId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(SourceId(9).PadRight(8), 8) Else .SourceId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(8), 8)
                             ' AuditId is four characters wide in this layout but eight in the
                             ' QDBI layout. An id that fits the QDBI field can be longer than
                             ' this one, and because PadRight never shortens a string, such an
                             ' id reaches VBStrToHPStr at its full length.
-                            If AuditId(0) IsNot Nothing Then .AuditId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(0).PadRight(4), String), 4) Else .AuditId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(4), String), 4)
-                            If AuditId(1) IsNot Nothing Then .AuditId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(1).PadRight(4), String), 4) Else .AuditId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(4), String), 4)
-                            If AuditId(2) IsNot Nothing Then .AuditId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(2).PadRight(4), String), 4) Else .AuditId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(4), String), 4)
-                            If AuditId(3) IsNot Nothing Then .AuditId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(3).PadRight(4), String), 4) Else .AuditId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(4), String), 4)
-                            If AuditId(4) IsNot Nothing Then .AuditId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(4).PadRight(4), String), 4) Else .AuditId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(4), String), 4)
-                            If AuditId(5) IsNot Nothing Then .AuditId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(5).PadRight(4), String), 4) Else .AuditId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(4), String), 4)
-                            If AuditId(6) IsNot Nothing Then .AuditId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(6).PadRight(4), String), 4) Else .AuditId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(4), String), 4)
-                            If AuditId(7) IsNot Nothing Then .AuditId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(7).PadRight(4), String), 4) Else .AuditId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(4), String), 4)
-                            If AuditId(8) IsNot Nothing Then .AuditId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(8).PadRight(4), String), 4) Else .AuditId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(4), String), 4)
-                            If AuditId(9) IsNot Nothing Then .AuditId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(AuditId(9).PadRight(4), String), 4) Else .AuditId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(4), String), 4)
+                            If AuditId(0) IsNot Nothing Then .AuditId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(0).PadRight(4), 4) Else .AuditId_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(4), 4)
+                            If AuditId(1) IsNot Nothing Then .AuditId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(1).PadRight(4), 4) Else .AuditId_2 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(4), 4)
+                            If AuditId(2) IsNot Nothing Then .AuditId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(2).PadRight(4), 4) Else .AuditId_3 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(4), 4)
+                            If AuditId(3) IsNot Nothing Then .AuditId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(3).PadRight(4), 4) Else .AuditId_4 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(4), 4)
+                            If AuditId(4) IsNot Nothing Then .AuditId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(4).PadRight(4), 4) Else .AuditId_5 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(4), 4)
+                            If AuditId(5) IsNot Nothing Then .AuditId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(5).PadRight(4), 4) Else .AuditId_6 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(4), 4)
+                            If AuditId(6) IsNot Nothing Then .AuditId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(6).PadRight(4), 4) Else .AuditId_7 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(4), 4)
+                            If AuditId(7) IsNot Nothing Then .AuditId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(7).PadRight(4), 4) Else .AuditId_8 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(4), 4)
+                            If AuditId(8) IsNot Nothing Then .AuditId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(8).PadRight(4), 4) Else .AuditId_9 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(4), 4)
+                            If AuditId(9) IsNot Nothing Then .AuditId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(AuditId(9).PadRight(4), 4) Else .AuditId_10 = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(4), 4)
                             ' VBDateToCOMP takes no width argument, so the date field size
                             ' comes from the converter. No Nothing check is applied here.
                             .AuditDate_1 = LorroZo.TELTANORNetBase.QSSHPNET.VBDateToCOMP(AuditDate(0))
@@ -304,7 +304,7 @@ Partial Public Class BDEVOL
                             .AcCount = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(AcCount, 8, 0)
                             ' LinkedToModel matches the QDBI branch: two characters, with two
                             ' spaces for Nothing.
-                            If LinkedToModel IsNot Nothing Then .LinkedToModel = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(LinkedToModel.PadRight(2), String), 2) Else .LinkedToModel = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2)
+                            If LinkedToModel IsNot Nothing Then .LinkedToModel = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(LinkedToModel.PadRight(2), 2) Else .LinkedToModel = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(2), 2)
 
                             ' Return structure...
                             AsString = .AsString
