@@ -500,8 +500,7 @@ Partial Public Class ECOMRC
                 Try
                     ' Here DataFormatString is trimmed and upper-cased before the match, as in
                     ' FromString, so "qdbi" also reports the QDBI size.
-                    Dim i As Integer = Marshal.SizeOf(sQDBIInt)
-                    Return i
+                    Return Marshal.SizeOf(sQDBIInt)
                 Catch e As Exception
                     MsgBox("Error in GetSizeQDBI.  Class>ECOMRC and structure>M_ECOM_ID_MASTER.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
                     Throw New ApplicationException("Error in GetSizeQDBI.  Class>ECOMRC and structure>M_ECOM_ID_MASTER.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
@@ -511,8 +510,7 @@ Partial Public Class ECOMRC
                 Try
                     ' Any value other than "QDBI" after trimming and upper-casing, including
                     ' Nothing or an empty string, gets the HP record size.
-                    Dim i As Integer = Marshal.SizeOf(sHPInt)
-                    Return i
+                    Return Marshal.SizeOf(sHPInt)
                 Catch e As Exception
                     MsgBox("Error in GetSizeMPE.  Class>ECOMRC and structure>M_ECOM_ID_MASTER.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
                     Throw New ApplicationException("Error in GetSizeMPE.  Class>ECOMRC and structure>M_ECOM_ID_MASTER.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

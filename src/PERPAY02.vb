@@ -43,16 +43,14 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
-                    Dim structSize As Integer = Marshal.SizeOf(sQDBIInt)
-                    Return structSize
+                    Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeQDBI.  Class>PERPAY and structure>TXSUI05.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in GetSizeQDBI.  Class>PERPAY and structure>TXSUI05.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                 End Try
             Else
                 Try
-                    Dim structSize As Integer = Marshal.SizeOf(sHPInt)
-                    Return structSize
+                    Return Marshal.SizeOf(sHPInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeMPE.  Class>PERPAY and structure>TXSUI05.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in GetSizeMPE.  Class>PERPAY and structure>TXSUI05.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

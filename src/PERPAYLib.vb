@@ -36,9 +36,7 @@ Partial Public Class PERPAY
                         buffer.Append(Chr(currentByte))
                     Next
                     Return buffer.ToString()
-                Catch generatedExceptionName As System.Exception
-                    Dim ex As Exception
-                    ex = generatedExceptionName
+                Catch ex As System.Exception
                     ' The message box appears before the exception is thrown, so the caller gets
                     ' the exception only after the box is dismissed. The new ApplicationException
                     ' carries the original message and stack trace as text only; the original
@@ -57,9 +55,7 @@ Partial Public Class PERPAY
             Private Shared Function StringToByteArray(ByVal str As String) As System.Byte()
                 Try
                     Return New Text.UnicodeEncoding().GetBytes(str)
-                Catch generatedExceptionName As System.Exception
-                    Dim ex As Exception
-                    ex = generatedExceptionName
+                Catch ex As System.Exception
                     MsgBox("Error in StringToByteArray.  Class>PERPAY and structure>BENEFIT_DEF.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New System.ApplicationException("Error in StringToByteArray.  Class>PERPAY and structure>BENEFIT_DEF.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                 End Try
@@ -315,9 +311,7 @@ Partial Public Class PERPAY
                     End Try
 
                     AsString = ByteArrayToString(byteArray)
-                Catch generatedExceptionName As System.Exception
-                    Dim ex As Exception
-                    ex = generatedExceptionName
+                Catch ex As System.Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>BENEFIT_DEF.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New System.ApplicationException("Error in Internal AsString.  Class>PERPAY and structure>BENEFIT_DEF.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                 End Try
@@ -349,9 +343,7 @@ Partial Public Class PERPAY
                     Runtime.InteropServices.Marshal.FreeHGlobal(p)
                     FromString = result
 
-                Catch generatedExceptionName As System.Exception
-                    Dim ex As Exception
-                    ex = generatedExceptionName
+                Catch ex As System.Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>BENEFIT_DEF.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New System.ApplicationException("Error in Internal FromString.  Class>PERPAY and structure>BENEFIT_DEF.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                 End Try
@@ -382,9 +374,7 @@ Partial Public Class PERPAY
                     Next
                     Return buffer.ToString()
 
-                Catch generatedExceptionName As System.Exception
-                    Dim ex As Exception
-                    ex = generatedExceptionName
+                Catch ex As System.Exception
                     MsgBox("Error in ByteArrayToString.  Class>PERPAY and structure>BENEFIT_DEF.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New System.ApplicationException("Error in ByteArrayToString.  Class>PERPAY and structure>BENEFIT_DEF.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                 End Try
@@ -397,9 +387,7 @@ Partial Public Class PERPAY
             Private Shared Function StringToByteArray(ByVal str As String) As System.Byte()
                 Try
                     Return New Text.UnicodeEncoding().GetBytes(str)
-                Catch generatedExceptionName As System.Exception
-                    Dim ex As Exception
-                    ex = generatedExceptionName
+                Catch ex As System.Exception
                     MsgBox("Error in StringToByteArray.  Class>PERPAY and structure>BENEFIT_DEF.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New System.ApplicationException("Error in StringToByteArray.  Class>PERPAY and structure>BENEFIT_DEF.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                 End Try

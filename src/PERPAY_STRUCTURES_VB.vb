@@ -208,9 +208,7 @@ Partial Public Class PERPAY
                     ' With no bytes to convert, this returns a blank record as wide as the QDBI
                     ' layout instead of an empty string.
                     If byteArray Is Nothing Then
-                        Dim str As String
-                        str = New String(CChar(Space(1)), size)
-                        Return str
+                        Return New String(CChar(Space(1)), size)
                     End If
                     Dim reportString As String
                     reportString = ""

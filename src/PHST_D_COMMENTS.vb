@@ -69,8 +69,7 @@ Partial Public Class PERPAY
                 Try
                     ' The result is the same on every call, so callers may cache it as the record
                     ' length read from disk.
-                    Dim intStructSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
-                    Return intStructSize
+                    Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeQDBI.  Class>PERPAY and structure>PHST_D_COMMENTS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString, MsgBoxStyle.OkOnly)
                     Throw New System.ApplicationException("Error in GetSizeQDBI.  Class>PERPAY and structure>PHST_D_COMMENTS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -79,9 +78,7 @@ Partial Public Class PERPAY
             Else
 
                 Try
-                    Dim intStructSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
-
-                    Return intStructSize
+                    Return System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeMPE.  Class>PERPAY and structure>PHST_D_COMMENTS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString, MsgBoxStyle.OkOnly)
                     Throw New System.ApplicationException("Error in GetSizeMPE.  Class>PERPAY and structure>PHST_D_COMMENTS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
