@@ -299,7 +299,7 @@ Partial Public Class PERPAY
         Public StateGrossIsValid As String
         Public SuffixIsValid As String
         Public SuppressW2Print As String '--> Only for MI produce Federal W-2 alone letter (H), exclude from W-2 printing.
-        Public SsnChgFlag As String '--> This box's value is from the remarks file and bug #22181009.  non-blank means it is from SSN change to U.
+        Public SsnChgFlag As String '--> This box's value is from the remarks file.  non-blank means it is from SSN change to U.
         Public FlagRfu As String
         ''' <summary>
         ''' The amounts are held as Double here. In the QDBI layout each one is a ten-character text
