@@ -25,15 +25,15 @@ Partial Public Class PERPAY
                     Dim intSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The upper bound is size minus one, giving an array of exactly intSize bytes.
                     Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
-                    Dim prt As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(intSize)
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(intSize)
                     ' Marshaling to unmanaged memory produces the fixed-width byte layout. The
                     ' bytes are then copied into byteArray, so the unmanaged buffer can be freed
                     ' right after.
                     Try
-                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, prt, True)
-                        System.Runtime.InteropServices.Marshal.Copy(prt, byteArray, 0, intSize)
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, byteArray, 0, intSize)
                     Finally
-                        System.Runtime.InteropServices.Marshal.FreeHGlobal(prt)
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     End Try
                     ' Each byte becomes one character through Chr, so the string has as many
                     ' characters as the structure has marshaled bytes.

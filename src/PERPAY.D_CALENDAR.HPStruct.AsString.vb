@@ -37,16 +37,16 @@ Partial Public Class PERPAY
                 Try
                     Dim int32StructSize As Integer = Marshal.SizeOf(Me)
 
-                    Dim pwcsBuffer As IntPtr
+                    Dim ptr As IntPtr
                     ' The string is written as ANSI bytes and the record is read back from them,
                     ' so a shorter one is first padded with spaces to the structure's size, as
                     ' AsString produces.
-                    pwcsBuffer = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(int32StructSize)))
-                    Dim oHP = Marshal.PtrToStructure(pwcsBuffer, Me.GetType())
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(int32StructSize)))
+                    Dim oHP = Marshal.PtrToStructure(ptr, Me.GetType())
                     ' If nothing is returned, the result is a default HPStruct.
                     Dim retVal As HPStruct = If(oHP Is Nothing, Nothing, CType(oHP, HPStruct))
 
-                    Marshal.FreeHGlobal(pwcsBuffer)
+                    Marshal.FreeHGlobal(ptr)
 
                     Return retVal
 

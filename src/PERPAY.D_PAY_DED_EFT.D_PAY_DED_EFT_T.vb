@@ -83,9 +83,9 @@ Partial Public Class PERPAY
                     ' page.
                     Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(A)))
                     ' Me is left unchanged; the caller must use the returned value.
-                    Dim bob As HPStruct = Marshal.PtrToStructure(Ptr, Me.GetType)
+                    Dim result As HPStruct = Marshal.PtrToStructure(Ptr, Me.GetType)
                     Marshal.FreeHGlobal(Ptr)
-                    Return bob
+                    Return result
                 Catch EX As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>D_PAY_DED_EFT." + " message>" + EX.Message.ToString + "<stacktrace>" + EX.StackTrace.ToString)
                     Throw New ApplicationException("Error in Internal FromString.  Class>PERPAY and structure>D_PAY_DED_EFT." + " message>" + EX.Message.ToString + "<stacktrace>" + EX.StackTrace.ToString)
@@ -183,9 +183,9 @@ Partial Public Class PERPAY
                     Dim Ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(A)))
                     ' A shorter str was padded with spaces to 210 characters, since PtrToStructure
                     ' reads that many bytes. Me is left unchanged; use the returned value.
-                    Dim bob As QDBIStruct = Marshal.PtrToStructure(Ptr, Me.GetType)
+                    Dim result As QDBIStruct = Marshal.PtrToStructure(Ptr, Me.GetType)
                     Marshal.FreeHGlobal(Ptr)
-                    Return bob
+                    Return result
                 Catch EX As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>D_PAY_DED_EFT." + " message>" + EX.Message.ToString + "<stacktrace>" + EX.StackTrace.ToString)
                     Throw New ApplicationException("Error in Internal FromString.  Class>PERPAY and structure>D_PAY_DED_EFT." + " message>" + EX.Message.ToString + "<stacktrace>" + EX.StackTrace.ToString)

@@ -130,22 +130,22 @@ Partial Public Class PERPAY
                 Dim strContent As String
                 Dim bytes As Byte()
                 Dim size As Integer
-                Dim stuff As IntPtr
+                Dim ptr As IntPtr
 
                 Try
                     ' This is the marshaled width, which is the sum of the SizeConst values, not
                     ' the managed size of the structure.
                     size = Marshal.SizeOf(Me)
                     ReDim bytes(Marshal.SizeOf(Me) - 1)
-                    stuff = Marshal.AllocHGlobal(size)
+                    ptr = Marshal.AllocHGlobal(size)
                     ' Each field is written in declaration order into exactly SizeConst bytes.
                     Try
-                        Marshal.StructureToPtr(Me, stuff, True)
-                        Marshal.Copy(stuff, bytes, 0, size)
+                        Marshal.StructureToPtr(Me, ptr, True)
+                        Marshal.Copy(ptr, bytes, 0, size)
                         ' From here the bytes array holds the only copy of the record, so the
                         ' unmanaged block can be released.
                     Finally
-                        Marshal.FreeHGlobal(stuff)
+                        Marshal.FreeHGlobal(ptr)
                     End Try
 
                     ' Each byte becomes one character, so the string length equals the record
@@ -165,18 +165,18 @@ Partial Public Class PERPAY
 
             Friend Function FromString(str As String) As HPStruct
                 Dim pstruct As HPStruct, size As Integer
-                Dim stuff As IntPtr
+                Dim ptr As IntPtr
 
                 Try
                     size = Marshal.SizeOf(Me)
                     ' Each character becomes one byte in the system ANSI code page, followed by a
                     ' terminating null.
-                    stuff = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' PtrToStructure reads the full record width from the buffer, so a shorter str
                     ' was padded with spaces to that many characters above. A new value is
                     ' returned, and this instance only supplies the type.
-                    pstruct = CType(Marshal.PtrToStructure(stuff, Me.GetType), HPStruct)
-                    Marshal.FreeHGlobal(stuff)
+                    pstruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
+                    Marshal.FreeHGlobal(ptr)
 
                     FromString = pstruct
                     Return FromString

@@ -193,15 +193,15 @@ Partial Public Class PERPAY
                     ' The input is padded with spaces to 104 characters, the HP record width, because
                     ' PtrToStructure reads a full record from this buffer. Each character becomes
                     ' one ANSI byte, so characters outside the ANSI code page do not round-trip.
-                    Dim UniSrc As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(length)))
 
                     ' PtrToStructure builds a new boxed HPStruct from the buffer, and localstr is
                     ' that copy. The buffer is not referenced after this, so it can be freed on
                     ' the next step.
-                    Dim value As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(UniSrc, Me.GetType)
+                    Dim value As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
 
                     localstr = CType(value, HPStruct)
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(UniSrc)
+                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Return localstr
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>M_DED_RATE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

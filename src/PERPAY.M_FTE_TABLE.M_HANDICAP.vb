@@ -16,10 +16,10 @@ Partial Public Class PERPAY
             ' Length of Table FTE_TABLE
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
-                    Dim tqdbi As Integer = Marshal.SizeOf(Me)
+                    Dim size As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads the full size of this layout from the ANSI copy, so a
                     ' shorter str is first padded with spaces to that many characters.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tqdbi)))
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim retval As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim m_qdbi As QDBIStruct = CType(retval, QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
@@ -363,12 +363,12 @@ Partial Public Class PERPAY
 
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
-                    Dim tqdbi As Integer = Marshal.SizeOf(Me)
+                    Dim size As Integer = Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating zero,
                     ' and PtrToStructure then reads SizeOf(HPStruct) bytes, 56 here. So a shorter
                     ' str is first padded with spaces to 56 characters. Characters beyond 56 are
                     ' ignored.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tqdbi)))
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim retval As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim m_hp As HPStruct = CType(retval, HPStruct)
                     ' The buffer is freed only after PtrToStructure has copied its bytes into the
@@ -474,11 +474,11 @@ Partial Public Class PERPAY
 
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
-                    Dim tqdbi As Integer = Marshal.SizeOf(Me)
+                    Dim size As Integer = Marshal.SizeOf(Me)
                     ' As in the HP layout, PtrToStructure reads SizeOf(QDBIStruct) bytes, 69 here,
                     ' so a shorter str is first padded with spaces to 69 characters. Characters beyond
                     ' 69 are ignored.
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(tqdbi)))
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim retval As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim m_qdbi As QDBIStruct = CType(retval, QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
