@@ -271,7 +271,7 @@ Partial Public Class PERPAY
 
         Public Function StringToObject(ByVal str As String, ByVal DataFormatString As String) As LorroZo.TELTANORNetBase.IMasterfileRetriever Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.StringToObject
             ' Returns a new boxed record. This instance's fields are left as they were.
-            Return DirectCast(Me.FromString(str, DataFormatString), DISTRICT_OPTION)
+            Return Me.FromString(str, DataFormatString)
         End Function
 
     End Structure

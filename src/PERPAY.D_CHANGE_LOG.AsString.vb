@@ -33,111 +33,111 @@ Partial Public Class PERPAY
                         If Not PpchDiNo Is Nothing Then
                             ' This is the only field that goes through InflateString, with "0" as
                             ' its fill. Its width here is 3, while the HP layout uses 2.
-                            .PpchDiNo = InflateString(CStr(PpchDiNo.PadRight(3)), 3, "0", False)
+                            .PpchDiNo = InflateString(PpchDiNo.PadRight(3), 3, "0", False)
                         Else
                             .PpchDiNo = InflateString(Space(3), 3, "0", False)
                         End If
                         If Not PpchLogType Is Nothing Then
                             ' PadRight only lengthens a string. A value longer than the width,
                             ' such as a 5-character log type here, reaches the converter uncut.
-                            .PpchLogType = VBStrToHPStr(CStr(PpchLogType.PadRight(4)), 4)
+                            .PpchLogType = VBStrToHPStr(PpchLogType.PadRight(4), 4)
                         Else
                             .PpchLogType = VBStrToHPStr(Space(4), 4)
                         End If
                         If Not PpchLogValue Is Nothing Then
-                            .PpchLogValue = VBStrToHPStr(CStr(PpchLogValue.PadRight(20)), 20)
+                            .PpchLogValue = VBStrToHPStr(PpchLogValue.PadRight(20), 20)
                         Else
                             .PpchLogValue = VBStrToHPStr(Space(20), 20)
                         End If
                         If Not PpchSource Is Nothing Then
-                            .PpchSource = VBStrToHPStr(CStr(PpchSource.PadRight(8)), 8)
+                            .PpchSource = VBStrToHPStr(PpchSource.PadRight(8), 8)
                         Else
                             .PpchSource = VBStrToHPStr(Space(8), 8)
                         End If
                         If Not PpchEvent Is Nothing Then
-                            .PpchEvent = VBStrToHPStr(CStr(PpchEvent.PadRight(10)), 10)
+                            .PpchEvent = VBStrToHPStr(PpchEvent.PadRight(10), 10)
                         Else
                             .PpchEvent = VBStrToHPStr(Space(10), 10)
                         End If
                         ' Each of the four sequence parts is 2 wide, giving 8 characters in all.
                         ' For example, "1" becomes "1 " and Nothing becomes two blanks.
                         If Not PpchChgSeq(0) Is Nothing Then
-                            .PpchChgSeq_1 = VBStrToHPStr(CStr(PpchChgSeq(0).PadRight(2)), 2)
+                            .PpchChgSeq_1 = VBStrToHPStr(PpchChgSeq(0).PadRight(2), 2)
                         Else
                             .PpchChgSeq_1 = VBStrToHPStr(Space(2), 2)
                         End If
                         If Not PpchChgSeq(1) Is Nothing Then
-                            .PpchChgSeq_2 = VBStrToHPStr(CStr(PpchChgSeq(1).PadRight(2)), 2)
+                            .PpchChgSeq_2 = VBStrToHPStr(PpchChgSeq(1).PadRight(2), 2)
                         Else
                             .PpchChgSeq_2 = VBStrToHPStr(Space(2), 2)
                         End If
                         If Not PpchChgSeq(2) Is Nothing Then
-                            .PpchChgSeq_3 = VBStrToHPStr(CStr(PpchChgSeq(2).PadRight(2)), 2)
+                            .PpchChgSeq_3 = VBStrToHPStr(PpchChgSeq(2).PadRight(2), 2)
                         Else
                             .PpchChgSeq_3 = VBStrToHPStr(Space(2), 2)
                         End If
                         If Not PpchChgSeq(3) Is Nothing Then
-                            .PpchChgSeq_4 = VBStrToHPStr(CStr(PpchChgSeq(3).PadRight(2)), 2)
+                            .PpchChgSeq_4 = VBStrToHPStr(PpchChgSeq(3).PadRight(2), 2)
                         Else
                             .PpchChgSeq_4 = VBStrToHPStr(Space(2), 2)
                         End If
                         If Not PpchFromVal Is Nothing Then
-                            .PpchFromVal = VBStrToHPStr(CStr(PpchFromVal.PadRight(40)), 40)
+                            .PpchFromVal = VBStrToHPStr(PpchFromVal.PadRight(40), 40)
                         Else
                             .PpchFromVal = VBStrToHPStr(Space(40), 40)
                         End If
                         If Not PpchToVal Is Nothing Then
-                            .PpchToVal = VBStrToHPStr(CStr(PpchToVal.PadRight(40)), 40)
+                            .PpchToVal = VBStrToHPStr(PpchToVal.PadRight(40), 40)
                         Else
                             .PpchToVal = VBStrToHPStr(Space(40), 40)
                         End If
                         If Not PpchMiscFlag1 Is Nothing Then
-                            .PpchMiscFlag1 = VBStrToHPStr(CStr(PpchMiscFlag1.PadRight(1)), 1)
+                            .PpchMiscFlag1 = VBStrToHPStr(PpchMiscFlag1.PadRight(1), 1)
                         Else
                             .PpchMiscFlag1 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag2 Is Nothing Then
-                            .PpchMiscFlag2 = VBStrToHPStr(CStr(PpchMiscFlag2.PadRight(1)), 1)
+                            .PpchMiscFlag2 = VBStrToHPStr(PpchMiscFlag2.PadRight(1), 1)
                         Else
                             .PpchMiscFlag2 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag3 Is Nothing Then
-                            .PpchMiscFlag3 = VBStrToHPStr(CStr(PpchMiscFlag3.PadRight(1)), 1)
+                            .PpchMiscFlag3 = VBStrToHPStr(PpchMiscFlag3.PadRight(1), 1)
                         Else
                             .PpchMiscFlag3 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag4 Is Nothing Then
-                            .PpchMiscFlag4 = VBStrToHPStr(CStr(PpchMiscFlag4.PadRight(1)), 1)
+                            .PpchMiscFlag4 = VBStrToHPStr(PpchMiscFlag4.PadRight(1), 1)
                         Else
                             .PpchMiscFlag4 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag5 Is Nothing Then
-                            .PpchMiscFlag5 = VBStrToHPStr(CStr(PpchMiscFlag5.PadRight(1)), 1)
+                            .PpchMiscFlag5 = VBStrToHPStr(PpchMiscFlag5.PadRight(1), 1)
                         Else
                             .PpchMiscFlag5 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag6 Is Nothing Then
-                            .PpchMiscFlag6 = VBStrToHPStr(CStr(PpchMiscFlag6.PadRight(1)), 1)
+                            .PpchMiscFlag6 = VBStrToHPStr(PpchMiscFlag6.PadRight(1), 1)
                         Else
                             .PpchMiscFlag6 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag7 Is Nothing Then
-                            .PpchMiscFlag7 = VBStrToHPStr(CStr(PpchMiscFlag7.PadRight(1)), 1)
+                            .PpchMiscFlag7 = VBStrToHPStr(PpchMiscFlag7.PadRight(1), 1)
                         Else
                             .PpchMiscFlag7 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag8 Is Nothing Then
-                            .PpchMiscFlag8 = VBStrToHPStr(CStr(PpchMiscFlag8.PadRight(1)), 1)
+                            .PpchMiscFlag8 = VBStrToHPStr(PpchMiscFlag8.PadRight(1), 1)
                         Else
                             .PpchMiscFlag8 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag9 Is Nothing Then
-                            .PpchMiscFlag9 = VBStrToHPStr(CStr(PpchMiscFlag9.PadRight(1)), 1)
+                            .PpchMiscFlag9 = VBStrToHPStr(PpchMiscFlag9.PadRight(1), 1)
                         Else
                             .PpchMiscFlag9 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag10 Is Nothing Then
-                            .PpchMiscFlag10 = VBStrToHPStr(CStr(PpchMiscFlag10.PadRight(1)), 1)
+                            .PpchMiscFlag10 = VBStrToHPStr(PpchMiscFlag10.PadRight(1), 1)
                         Else
                             .PpchMiscFlag10 = VBStrToHPStr(Space(1), 1)
                         End If
@@ -146,14 +146,14 @@ Partial Public Class PERPAY
                         ' passed to the converter as is.
                         .PpchMiscDate = VBDateToHPUnsignedNum(PpchMiscDate)
                         If Not PpchComment Is Nothing Then
-                            .PpchComment = VBStrToHPStr(CStr(PpchComment.PadRight(30)), 30)
+                            .PpchComment = VBStrToHPStr(PpchComment.PadRight(30), 30)
                         Else
                             .PpchComment = VBStrToHPStr(Space(30), 30)
                         End If
                         If Not PpchAuditId Is Nothing Then
                             ' The audit id is 8 wide in this layout and only 4 wide in the HP
                             ' layout.
-                            .PpchAuditId = VBStrToHPStr(CStr(PpchAuditId.PadRight(8)), 8)
+                            .PpchAuditId = VBStrToHPStr(PpchAuditId.PadRight(8), 8)
                         Else
                             .PpchAuditId = VBStrToHPStr(Space(8), 8)
                         End If
@@ -184,117 +184,117 @@ Partial Public Class PERPAY
                         If Not PpchDiNo Is Nothing Then
                             ' Unlike the QDBI layout, this field is 2 wide and is not passed
                             ' through InflateString.
-                            .PpchDiNo = VBStrToHPStr(CStr(PpchDiNo.PadRight(2)), 2)
+                            .PpchDiNo = VBStrToHPStr(PpchDiNo.PadRight(2), 2)
                         Else
                             .PpchDiNo = VBStrToHPStr(Space(2), 2)
                         End If
                         If Not PpchLogType Is Nothing Then
-                            .PpchLogType = VBStrToHPStr(CStr(PpchLogType.PadRight(4)), 4)
+                            .PpchLogType = VBStrToHPStr(PpchLogType.PadRight(4), 4)
                         Else
                             .PpchLogType = VBStrToHPStr(Space(4), 4)
                         End If
                         If Not PpchLogValue Is Nothing Then
-                            .PpchLogValue = VBStrToHPStr(CStr(PpchLogValue.PadRight(20)), 20)
+                            .PpchLogValue = VBStrToHPStr(PpchLogValue.PadRight(20), 20)
                         Else
                             .PpchLogValue = VBStrToHPStr(Space(20), 20)
                         End If
                         If Not PpchDiNo2 Is Nothing Then
-                            .PpchDiNo2 = VBStrToHPStr(CStr(PpchDiNo2.PadRight(2)), 2)
+                            .PpchDiNo2 = VBStrToHPStr(PpchDiNo2.PadRight(2), 2)
                         Else
                             .PpchDiNo2 = VBStrToHPStr(Space(2), 2)
                         End If
                         If Not PpchLogType2 Is Nothing Then
-                            .PpchLogType2 = VBStrToHPStr(CStr(PpchLogType2.PadRight(4)), 4)
+                            .PpchLogType2 = VBStrToHPStr(PpchLogType2.PadRight(4), 4)
                         Else
                             .PpchLogType2 = VBStrToHPStr(Space(4), 4)
                         End If
                         If Not PpchSource Is Nothing Then
-                            .PpchSource = VBStrToHPStr(CStr(PpchSource.PadRight(8)), 8)
+                            .PpchSource = VBStrToHPStr(PpchSource.PadRight(8), 8)
                         Else
                             .PpchSource = VBStrToHPStr(Space(8), 8)
                         End If
                         If Not PpchEvent Is Nothing Then
-                            .PpchEvent = VBStrToHPStr(CStr(PpchEvent.PadRight(10)), 10)
+                            .PpchEvent = VBStrToHPStr(PpchEvent.PadRight(10), 10)
                         Else
                             .PpchEvent = VBStrToHPStr(Space(10), 10)
                         End If
                         If Not PpchChgSeq(0) Is Nothing Then
-                            .PpchChgSeq_1 = VBStrToHPStr(CStr(PpchChgSeq(0).PadRight(2)), 2)
+                            .PpchChgSeq_1 = VBStrToHPStr(PpchChgSeq(0).PadRight(2), 2)
                         Else
                             .PpchChgSeq_1 = VBStrToHPStr(Space(2), 2)
                         End If
                         If Not PpchChgSeq(1) Is Nothing Then
-                            .PpchChgSeq_2 = VBStrToHPStr(CStr(PpchChgSeq(1).PadRight(2)), 2)
+                            .PpchChgSeq_2 = VBStrToHPStr(PpchChgSeq(1).PadRight(2), 2)
                         Else
                             .PpchChgSeq_2 = VBStrToHPStr(Space(2), 2)
                         End If
                         If Not PpchChgSeq(2) Is Nothing Then
-                            .PpchChgSeq_3 = VBStrToHPStr(CStr(PpchChgSeq(2).PadRight(2)), 2)
+                            .PpchChgSeq_3 = VBStrToHPStr(PpchChgSeq(2).PadRight(2), 2)
                         Else
                             .PpchChgSeq_3 = VBStrToHPStr(Space(2), 2)
                         End If
                         If Not PpchChgSeq(3) Is Nothing Then
-                            .PpchChgSeq_4 = VBStrToHPStr(CStr(PpchChgSeq(3).PadRight(2)), 2)
+                            .PpchChgSeq_4 = VBStrToHPStr(PpchChgSeq(3).PadRight(2), 2)
                         Else
                             .PpchChgSeq_4 = VBStrToHPStr(Space(2), 2)
                         End If
                         If Not PpchFromVal Is Nothing Then
-                            .PpchFromVal = VBStrToHPStr(CStr(PpchFromVal.PadRight(40)), 40)
+                            .PpchFromVal = VBStrToHPStr(PpchFromVal.PadRight(40), 40)
                         Else
                             .PpchFromVal = VBStrToHPStr(Space(40), 40)
                         End If
                         If Not PpchToVal Is Nothing Then
-                            .PpchToVal = VBStrToHPStr(CStr(PpchToVal.PadRight(40)), 40)
+                            .PpchToVal = VBStrToHPStr(PpchToVal.PadRight(40), 40)
                         Else
                             .PpchToVal = VBStrToHPStr(Space(40), 40)
                         End If
                         If Not PpchMiscFlag1 Is Nothing Then
-                            .PpchMiscFlag1 = VBStrToHPStr(CStr(PpchMiscFlag1.PadRight(1)), 1)
+                            .PpchMiscFlag1 = VBStrToHPStr(PpchMiscFlag1.PadRight(1), 1)
                         Else
                             .PpchMiscFlag1 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag2 Is Nothing Then
-                            .PpchMiscFlag2 = VBStrToHPStr(CStr(PpchMiscFlag2.PadRight(1)), 1)
+                            .PpchMiscFlag2 = VBStrToHPStr(PpchMiscFlag2.PadRight(1), 1)
                         Else
                             .PpchMiscFlag2 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag3 Is Nothing Then
-                            .PpchMiscFlag3 = VBStrToHPStr(CStr(PpchMiscFlag3.PadRight(1)), 1)
+                            .PpchMiscFlag3 = VBStrToHPStr(PpchMiscFlag3.PadRight(1), 1)
                         Else
                             .PpchMiscFlag3 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag4 Is Nothing Then
-                            .PpchMiscFlag4 = VBStrToHPStr(CStr(PpchMiscFlag4.PadRight(1)), 1)
+                            .PpchMiscFlag4 = VBStrToHPStr(PpchMiscFlag4.PadRight(1), 1)
                         Else
                             .PpchMiscFlag4 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag5 Is Nothing Then
-                            .PpchMiscFlag5 = VBStrToHPStr(CStr(PpchMiscFlag5.PadRight(1)), 1)
+                            .PpchMiscFlag5 = VBStrToHPStr(PpchMiscFlag5.PadRight(1), 1)
                         Else
                             .PpchMiscFlag5 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag6 Is Nothing Then
-                            .PpchMiscFlag6 = VBStrToHPStr(CStr(PpchMiscFlag6.PadRight(1)), 1)
+                            .PpchMiscFlag6 = VBStrToHPStr(PpchMiscFlag6.PadRight(1), 1)
                         Else
                             .PpchMiscFlag6 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag7 Is Nothing Then
-                            .PpchMiscFlag7 = VBStrToHPStr(CStr(PpchMiscFlag7.PadRight(1)), 1)
+                            .PpchMiscFlag7 = VBStrToHPStr(PpchMiscFlag7.PadRight(1), 1)
                         Else
                             .PpchMiscFlag7 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag8 Is Nothing Then
-                            .PpchMiscFlag8 = VBStrToHPStr(CStr(PpchMiscFlag8.PadRight(1)), 1)
+                            .PpchMiscFlag8 = VBStrToHPStr(PpchMiscFlag8.PadRight(1), 1)
                         Else
                             .PpchMiscFlag8 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag9 Is Nothing Then
-                            .PpchMiscFlag9 = VBStrToHPStr(CStr(PpchMiscFlag9.PadRight(1)), 1)
+                            .PpchMiscFlag9 = VBStrToHPStr(PpchMiscFlag9.PadRight(1), 1)
                         Else
                             .PpchMiscFlag9 = VBStrToHPStr(Space(1), 1)
                         End If
                         If Not PpchMiscFlag10 Is Nothing Then
-                            .PpchMiscFlag10 = VBStrToHPStr(CStr(PpchMiscFlag10.PadRight(1)), 1)
+                            .PpchMiscFlag10 = VBStrToHPStr(PpchMiscFlag10.PadRight(1), 1)
                         Else
                             .PpchMiscFlag10 = VBStrToHPStr(Space(1), 1)
                         End If
@@ -304,14 +304,14 @@ Partial Public Class PERPAY
                         ' interchangeable.
                         .PpchMiscDate = VBDateToCOMP(PpchMiscDate)
                         If Not PpchComment Is Nothing Then
-                            .PpchComment = VBStrToHPStr(CStr(PpchComment.PadRight(30)), 30)
+                            .PpchComment = VBStrToHPStr(PpchComment.PadRight(30), 30)
                         Else
                             .PpchComment = VBStrToHPStr(Space(30), 30)
                         End If
                         If Not PpchAuditId Is Nothing Then
                             ' An audit id longer than 4 characters is padded by nothing here and
                             ' is passed on whole.
-                            .PpchAuditId = VBStrToHPStr(CStr(PpchAuditId.PadRight(4)), 4)
+                            .PpchAuditId = VBStrToHPStr(PpchAuditId.PadRight(4), 4)
                         Else
                             .PpchAuditId = VBStrToHPStr(Space(4), 4)
                         End If

@@ -259,7 +259,7 @@ Partial Public Class PERPAY
                                 ' 2.
                                 .EcrcDiNo = CType(QSSHPNET.InflateString(EcrcDiNo.PadRight(3), 3, "0", False), Char())
                             Else
-                                .EcrcDiNo = CType(QSSHPNET.InflateString(CType(Space(3), String), 3, "0", False), Char())
+                                .EcrcDiNo = CType(QSSHPNET.InflateString(Space(3), 3, "0", False), Char())
                             End If
                             ' Nine digits: the largest value, 999,999,999, still fits in an
                             ' Integer (maximum 2,147,483,647).
@@ -267,7 +267,7 @@ Partial Public Class PERPAY
                             If EcrcSeqNo IsNot Nothing Then
                                 .EcrcSeqNo = CType(QSSHPNET.VBStrToHPStr(EcrcSeqNo.PadRight(2), 2), Char())
                             Else
-                                .EcrcSeqNo = CType(QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2), Char())
+                                .EcrcSeqNo = CType(QSSHPNET.VBStrToHPStr(Space(2), 2), Char())
                             End If
                             ' QDBI stores the date as 8 plain digits. The HP branch packs it into
                             ' 4 binary characters with VBDateToCOMP instead.
@@ -275,27 +275,27 @@ Partial Public Class PERPAY
                             If EcrcComment IsNot Nothing Then
                                 .EcrcComment = CType(QSSHPNET.VBStrToHPStr(EcrcComment.PadRight(50), 50), Char())
                             Else
-                                .EcrcComment = CType(QSSHPNET.VBStrToHPStr(CType(Space(50), String), 50), Char())
+                                .EcrcComment = CType(QSSHPNET.VBStrToHPStr(Space(50), 50), Char())
                             End If
                             If EcrcLine IsNot Nothing Then
                                 .EcrcLine = CType(QSSHPNET.VBStrToHPStr(EcrcLine.PadRight(4), 4), Char())
                             Else
-                                .EcrcLine = CType(QSSHPNET.VBStrToHPStr(CType(Space(4), String), 4), Char())
+                                .EcrcLine = CType(QSSHPNET.VBStrToHPStr(Space(4), 4), Char())
                             End If
                             If EcrcAutoLoadFlag IsNot Nothing Then
                                 .EcrcAutoLoadFlag = CType(QSSHPNET.VBStrToHPStr(EcrcAutoLoadFlag.PadRight(2), 2), Char())
                             Else
-                                .EcrcAutoLoadFlag = CType(QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2), Char())
+                                .EcrcAutoLoadFlag = CType(QSSHPNET.VBStrToHPStr(Space(2), 2), Char())
                             End If
                             If EcrcRfuFlag1 IsNot Nothing Then
                                 .EcrcRfuFlag1 = CType(QSSHPNET.VBStrToHPStr(EcrcRfuFlag1.PadRight(2), 2), Char())
                             Else
-                                .EcrcRfuFlag1 = CType(QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2), Char())
+                                .EcrcRfuFlag1 = CType(QSSHPNET.VBStrToHPStr(Space(2), 2), Char())
                             End If
                             If EcrcAuditId IsNot Nothing Then
                                 .EcrcAuditId = CType(QSSHPNET.VBStrToHPStr(EcrcAuditId.PadRight(8), 8), Char())
                             Else
-                                .EcrcAuditId = CType(QSSHPNET.VBStrToHPStr(CType(Space(8), String), 8), Char())
+                                .EcrcAuditId = CType(QSSHPNET.VBStrToHPStr(Space(8), 8), Char())
                             End If
                             .EcrcAuditDate = CType(QSSHPNET.VBDateToHPUnsignedNum(EcrcAuditDate), Char())
                             ' Audit time takes 8 characters here but only 4 in the HP layout,
@@ -316,7 +316,7 @@ Partial Public Class PERPAY
                             If EcrcDiNo IsNot Nothing Then
                                 .EcrcDiNo = CType(QSSHPNET.VBStrToHPStr(EcrcDiNo.PadRight(2), 2), Char())
                             Else
-                                .EcrcDiNo = CType(QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2), Char())
+                                .EcrcDiNo = CType(QSSHPNET.VBStrToHPStr(Space(2), 2), Char())
                             End If
                             ' EcrcSsn0 exists only in the HP layout, as a single character.
                             .EcrcSsn0 = CType(QSSHPNET.VarToHPUnsignedNum(EcrcSsn0, 1, 0), Char())
@@ -324,36 +324,36 @@ Partial Public Class PERPAY
                             If EcrcSeqNo IsNot Nothing Then
                                 .EcrcSeqNo = CType(QSSHPNET.VBStrToHPStr(EcrcSeqNo.PadRight(2), 2), Char())
                             Else
-                                .EcrcSeqNo = CType(QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2), Char())
+                                .EcrcSeqNo = CType(QSSHPNET.VBStrToHPStr(Space(2), 2), Char())
                             End If
                             ' Binary date form, 4 characters wide, against 8 digits in QDBI.
                             .EcrcDate = CType(QSSHPNET.VBDateToCOMP(EcrcDate), Char())
                             If EcrcComment IsNot Nothing Then
                                 .EcrcComment = CType(QSSHPNET.VBStrToHPStr(EcrcComment.PadRight(50), 50), Char())
                             Else
-                                .EcrcComment = CType(QSSHPNET.VBStrToHPStr(CType(Space(50), String), 50), Char())
+                                .EcrcComment = CType(QSSHPNET.VBStrToHPStr(Space(50), 50), Char())
                             End If
                             If EcrcLine IsNot Nothing Then
                                 .EcrcLine = CType(QSSHPNET.VBStrToHPStr(EcrcLine.PadRight(4), 4), Char())
                             Else
-                                .EcrcLine = CType(QSSHPNET.VBStrToHPStr(CType(Space(4), String), 4), Char())
+                                .EcrcLine = CType(QSSHPNET.VBStrToHPStr(Space(4), 4), Char())
                             End If
                             If EcrcAutoLoadFlag IsNot Nothing Then
                                 .EcrcAutoLoadFlag = CType(QSSHPNET.VBStrToHPStr(EcrcAutoLoadFlag.PadRight(2), 2), Char())
                             Else
-                                .EcrcAutoLoadFlag = CType(QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2), Char())
+                                .EcrcAutoLoadFlag = CType(QSSHPNET.VBStrToHPStr(Space(2), 2), Char())
                             End If
                             If EcrcRfuFlag1 IsNot Nothing Then
                                 .EcrcRfuFlag1 = CType(QSSHPNET.VBStrToHPStr(EcrcRfuFlag1.PadRight(2), 2), Char())
                             Else
-                                .EcrcRfuFlag1 = CType(QSSHPNET.VBStrToHPStr(CType(Space(2), String), 2), Char())
+                                .EcrcRfuFlag1 = CType(QSSHPNET.VBStrToHPStr(Space(2), 2), Char())
                             End If
                             If EcrcAuditId IsNot Nothing Then
                                 ' Padded to 4 for the 4-character HP field. QDBI gives the audit
                                 ' id 8 characters.
                                 .EcrcAuditId = CType(QSSHPNET.VBStrToHPStr(EcrcAuditId.PadRight(4), 4), Char())
                             Else
-                                .EcrcAuditId = CType(QSSHPNET.VBStrToHPStr(CType(Space(4), String), 4), Char())
+                                .EcrcAuditId = CType(QSSHPNET.VBStrToHPStr(Space(4), 4), Char())
                             End If
                             .EcrcAuditDate = CType(QSSHPNET.VBDateToCOMP(EcrcAuditDate), Char())
                             .EcrcAuditTime = CType(QSSHPNET.VarToCOMP(EcrcAuditTime, 8, 0), Char())

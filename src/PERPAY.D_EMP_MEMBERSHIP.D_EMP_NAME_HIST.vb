@@ -186,7 +186,7 @@ Partial Public Class PERPAY
             Friend Function AsString() As String
                 Try
                     Dim lintSize As Integer = Marshal.SizeOf(Me)
-                    Dim byteArray(0 To CInt(Marshal.SizeOf(Me) - 1)) As Byte
+                    Dim byteArray(0 To Marshal.SizeOf(Me) - 1) As Byte
                     Dim pstr As IntPtr = Marshal.AllocHGlobal(lintSize)
                     Try
                         Marshal.StructureToPtr(Me, pstr, True)
@@ -310,7 +310,7 @@ Partial Public Class PERPAY
             Friend Function AsString() As String
                 Try
                     Dim lintSize As Integer = Marshal.SizeOf(Me)
-                    Dim byteArray(0 To CInt(Marshal.SizeOf(Me) - 1)) As Byte
+                    Dim byteArray(0 To Marshal.SizeOf(Me) - 1) As Byte
                     Dim pstr As IntPtr = Marshal.AllocHGlobal(lintSize)
                     Try
                         Marshal.StructureToPtr(Me, pstr, True)

@@ -235,7 +235,7 @@ Partial Public Class PERPAY
                     Else
                         ' With no bytes, a blank record is returned: 108 spaces for this
                         ' layout.
-                        ByteArrayToString = New String(CChar(Space(1)), CInt(totalSize))
+                        ByteArrayToString = New String(CChar(Space(1)), totalSize)
                     End If
 
                 Catch objException As Exception
@@ -374,7 +374,7 @@ Partial Public Class PERPAY
                     Else
                         ' With no bytes, a blank record is returned: 150 spaces for this
                         ' layout.
-                        ByteArrayToString = New String(CChar(Space(1)), CInt(totalSize))
+                        ByteArrayToString = New String(CChar(Space(1)), totalSize)
                     End If
 
                 Catch objException As Exception

@@ -42,7 +42,7 @@ Partial Public Class PERPAY
             Private Shared Function ByteArrayToString(ByVal byteArray() As Byte) As String
                 Try
                     Dim binaryDataLength As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
-                    If byteArray Is Nothing Then Return New String(CChar(Space(1)), CInt(binaryDataLength))
+                    If byteArray Is Nothing Then Return New String(CChar(Space(1)), binaryDataLength)
                     Dim s As New StringBuilder
 
                     ' iterate through the received bytes, appending a character for each.
@@ -152,7 +152,7 @@ Partial Public Class PERPAY
                     Dim binaryDataLength As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
                     ' A missing byte array yields a blank record of the full layout width instead
                     ' of an empty string.
-                    If byteArray Is Nothing Then Return New String(CChar(Space(1)), CInt(binaryDataLength))
+                    If byteArray Is Nothing Then Return New String(CChar(Space(1)), binaryDataLength)
                     Dim s As New StringBuilder
 
                     ' iterate through the received bytes, appending a character for each.

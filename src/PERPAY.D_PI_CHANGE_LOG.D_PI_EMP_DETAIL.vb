@@ -147,7 +147,7 @@ Partial Public Class PERPAY
                     ' A new encoder per call; UnicodeEncoding with no arguments is little-endian
                     ' UTF-16 without a byte-order mark in GetBytes.
                     Dim encoding As System.Text.UnicodeEncoding = New System.Text.UnicodeEncoding()
-                    Return CType(encoding.GetBytes(str), Byte())
+                    Return encoding.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>PERPAY and structure>D_PI_CHANGE_LOG.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New System.ApplicationException("Error in StringToByteArray.  Class>PERPAY and structure>D_PI_CHANGE_LOG.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

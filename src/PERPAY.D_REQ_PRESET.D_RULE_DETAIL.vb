@@ -248,7 +248,7 @@ Partial Public Class PERPAY
                     'get length of variable, NOTE - assumes byte array length is the correct size!
                     Dim lVarLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
                     'just in case we'll guard against a null array being passed in!
-                    If byteArray Is Nothing Then Return New String(CStr(Space(1)), lVarLen)
+                    If byteArray Is Nothing Then Return New String(Space(1), lVarLen)
                     'build the string
                     Dim sReturn As New System.Text.StringBuilder
                     ' The loop keeps every byte, including zeros, so trailing padding stays in the
@@ -413,7 +413,7 @@ Partial Public Class PERPAY
                     'get length of variable, NOTE - assumes byte array length is the correct size!
                     Dim lVarLen As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                     'just in case we'll guard against a null array being passed in!
-                    If byteArray Is Nothing Then Return New String(CStr(Space(1)), lVarLen)
+                    If byteArray Is Nothing Then Return New String(Space(1), lVarLen)
                     'build the string
                     Dim sReturn As New System.Text.StringBuilder
                     For Each bt As Byte In byteArray

@@ -95,7 +95,7 @@ Partial Public Class PERPAY
                     Dim I As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(asize)))
                     Dim retStruct As QDBIStruct = CType(Marshal.PtrToStructure(I, Me.GetType), QDBIStruct)
                     Marshal.FreeHGlobal(I)
-                    Return CType(retStruct, QDBIStruct)
+                    Return retStruct
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>M_CONTRACT_TYPE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in Internal FromString.  Class>PERPAY and structure>M_CONTRACT_TYPE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -383,7 +383,7 @@ Partial Public Class PERPAY
                     ' PtrToStructure has already copied the fields into managed arrays, so the
                     ' block can be freed before the result is returned.
                     Marshal.FreeHGlobal(I)
-                    Return CType(retStruct, HPStruct)
+                    Return retStruct
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>M_CONTROL_GROUP.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in Internal FromString.  Class>PERPAY and structure>M_CONTROL_GROUP.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

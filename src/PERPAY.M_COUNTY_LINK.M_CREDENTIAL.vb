@@ -196,7 +196,7 @@ Partial Public Class PERPAY
                             End If
                             .AuditDate = VBDateToHPUnsignedNum(Me.AuditDate)
                             ' AuditTime is written as an 8-digit unsigned number with no decimals.
-                            .AuditTime = VarToHPUnsignedNum(CType(Me.AuditTime, Integer), 8, 0)
+                            .AuditTime = VarToHPUnsignedNum(Me.AuditTime, 8, 0)
                         End With
                         ' The returned text is read from the shared layout just filled, so it
                         ' reflects only this call's values if no other call writes it in between.
@@ -265,7 +265,7 @@ Partial Public Class PERPAY
                             ' them as unsigned numbers, so the two record strings differ in these
                             ' fields even for the same data.
                             .AuditDate = VBDateToCOMP(Me.AuditDate)
-                            .AuditTime = VarToCOMP(CType(Me.AuditTime, Integer), 8, 0)
+                            .AuditTime = VarToCOMP(Me.AuditTime, 8, 0)
                         End With
                         Return sHPInt.AsString()
                     Catch exc As Exception

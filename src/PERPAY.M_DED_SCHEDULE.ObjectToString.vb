@@ -311,7 +311,7 @@ Partial Public Class PERPAY
                     ' of an empty string, so the fixed width holds.
                     If byteArray Is Nothing Then
                         '|  Null variable paased in.  Make it the fixed length of the structure.
-                        Return New String(CType(Space(1), Char), CInt(defSize))
+                        Return New String(CType(Space(1), Char), defSize)
                     End If
                     '|  Normal processing.
                     Dim buff As New Text.StringBuilder

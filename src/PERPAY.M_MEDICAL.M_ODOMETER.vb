@@ -409,7 +409,7 @@ Partial Public Class PERPAY
                             .AuditTime = QSSHPNET.COMPToVar(New String(CType(sHPInt.AuditTime, Char())), 0)
                         End With
                 End Select
-                Return CType(temp, M_ODOMETER)
+                Return temp
             Catch x As Exception
                 MsgBox("Error in Public FromString.  Class>PERPAY and structure>M_ODOMETER.  " & "message>" & x.Message.ToString & "<stacktrace>" & x.StackTrace.ToString)
                 Throw New ApplicationException("Error in Public FromString.  Class>PERPAY and structure>M_ODOMETER.  " & "message>" & x.Message.ToString & "<stacktrace>" & x.StackTrace.ToString)
