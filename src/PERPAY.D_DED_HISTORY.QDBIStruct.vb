@@ -175,13 +175,11 @@ Partial Public Class PERPAY
             ''' </summary>
             Private Shared Function ByteArrayToString(ByVal byteArray As Byte()) As String
                 Try
-                    Dim strOut As String = ""
                     Dim recLen As Integer = Marshal.SizeOf(sQDBIInt)
                     ' A Nothing array gives a blank record: as many spaces as
                     ' Marshal.SizeOf(sQDBIInt).
                     If byteArray Is Nothing Then
-                        strOut = New String(CChar(Space(1)), recLen)
-                        Return strOut
+                        Return New String(CChar(Space(1)), recLen)
                     End If
                     Dim stringBuilder As New StringBuilder()
                     For Each byteAsInt As Byte In byteArray

@@ -177,7 +177,6 @@ Partial Public Class PERPAY
 			''' <returns>Values as string</returns>
 			Friend Function AsString() As String
 				Try
-					Dim sValue As String
 					' The unmanaged buffer and the managed array are both sized from the
 					' marshalled layout, not from the managed field arrays, so every field
 					' occupies its declared width.
@@ -197,8 +196,7 @@ Partial Public Class PERPAY
 					Finally
 						Marshal.FreeHGlobal(rawreturnData)
 					End Try
-					sValue = ByteArrayToString(rawDatas)
-					Return sValue
+					Return ByteArrayToString(rawDatas)
 				Catch ex As Exception
 					' MsgBox blocks until the user dismisses it, so this path needs an interactive
 					' session. The caller then gets an ApplicationException whose text carries the

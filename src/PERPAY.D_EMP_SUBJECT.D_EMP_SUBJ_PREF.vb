@@ -118,7 +118,6 @@ Partial Public Class PERPAY
                 '             Returns the string made from the structure QDBIStruct.
                 ' --------------------------------------------------------------------
                 Dim byteArray As Byte()
-                Dim tempStr As String
 
                 Try
                     Dim lStructSize As Integer = Marshal.SizeOf(Me)
@@ -135,8 +134,7 @@ Partial Public Class PERPAY
                         Marshal.FreeHGlobal(ptr)
                     End Try
 
-                    tempStr = ByteArrayToString(byteArray)
-                    Return tempStr
+                    Return ByteArrayToString(byteArray)
 
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>PERPAY and structure>D_EMP_SUBJECT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -61,8 +61,7 @@ Partial Public Class PERPAY
                     ' UnicodeEncoding is UTF-16 little-endian, two bytes per character. For
                     ' example, "AB" gives 41 00 42 00.
                     Dim enc As New System.Text.UnicodeEncoding
-                    Dim x As Byte() = enc.GetBytes(str)
-                    Return x
+                    Return enc.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>PERPAY and structure>D_PC_SCHEDULE.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in StringToByteArray.  Class>PERPAY and structure>D_PC_SCHEDULE.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

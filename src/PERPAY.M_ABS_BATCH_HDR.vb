@@ -302,10 +302,7 @@ Partial Public Class PERPAY
         ''' Serialises this record in the format named by DataFormatString.
         ''' </summary>
         Public Function ObjectToString(ByVal obj As IMasterfileRetriever, ByVal DataFormatString As String) As String Implements IMasterfileRetriever.ObjectToString
-            Dim wStr As String
-
-            wStr = AsString(DataFormatString)
-            Return wStr
+            Return AsString(DataFormatString)
         End Function
 
         ''' <summary>

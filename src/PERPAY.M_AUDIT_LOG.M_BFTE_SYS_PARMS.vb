@@ -296,12 +296,10 @@ Partial Public Class PERPAY
 
             Private Shared Function StringToByteArray(str As String) As Byte()
                 Try
-                    Dim buff() As Byte
                     ' UnicodeEncoding writes UTF-16 little-endian, two bytes per character, so a
                     ' 734-character record yields 1468 bytes. This is not the
                     ' one-byte-per-character form that ByteArrayToString reads.
-                    buff = New System.Text.UnicodeEncoding().GetBytes(str)
-                    Return buff
+                    Return New System.Text.UnicodeEncoding().GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>PERPAY and structure>M_AUDIT_LOG.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New System.ApplicationException("Error in StringToByteArray.  Class>PERPAY and structure>M_AUDIT_LOG.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

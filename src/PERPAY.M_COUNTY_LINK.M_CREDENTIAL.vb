@@ -113,8 +113,7 @@ Partial Public Class PERPAY
             'Default format is Hp data format
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
-                    Dim structSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
-                    Return structSize
+                    Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch exc As Exception
                     MsgBox("Error in GetSizeQDBI.  Class>PERPAY and structure>M_CREDENTIAL.  message>" + exc.Message.ToString + "<stacktrace>" + exc.StackTrace.ToString)
                     Throw New ApplicationException("Error in GetSizeQDBI.  Class>PERPAY and structure>M_CREDENTIAL.  message>" + exc.Message.ToString + "<stacktrace>" + exc.StackTrace.ToString)
@@ -122,8 +121,7 @@ Partial Public Class PERPAY
             Else
                 'Bring back the HP data
                 Try
-                    Dim structSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
-                    Return structSize
+                    Return System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
                 Catch exc As Exception
                     MsgBox("Error in GetSizeMPE.  Class>PERPAY and structure>M_CREDENTIAL.  message>" + exc.Message.ToString + "<stacktrace>" + exc.StackTrace.ToString)
                     Throw New ApplicationException("Error in GetSizeMPE.  Class>PERPAY and structure>M_CREDENTIAL.  message>" + exc.Message.ToString + "<stacktrace>" + exc.StackTrace.ToString)

@@ -327,9 +327,7 @@ Partial Public Class PERPAY
 
             Private Shared Function StringToByteArray(ByVal str As String) As Byte()
                 Try
-                    Dim temp As Byte()
-                    temp = New UnicodeEncoding().GetBytes(str)
-                    Return temp
+                    Return New UnicodeEncoding().GetBytes(str)
                 Catch objException As Exception
                     MsgBox("Error in StringToByteArray.  Class>PERPAY and structure>M_CREDENTIAL.  message>" & objException.Message.ToString() & "<stacktrace>" & objException.StackTrace.ToString())
                     Throw New ApplicationException("Error in StringToByteArray.  Class>PERPAY and structure>M_CREDENTIAL.  message>" & objException.Message.ToString() & "<stacktrace>" & objException.StackTrace.ToString())
