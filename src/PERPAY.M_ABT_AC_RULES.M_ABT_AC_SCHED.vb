@@ -73,7 +73,7 @@ Partial Public Class PERPAY
                         ' Chr maps each byte through the current ANSI code page, so every byte
                         ' from 0 to 255 gives exactly one character and the string keeps the
                         ' record length.
-                        buf.Append(CChar(Chr(b)))
+                        buf.Append(Chr(b))
                     Next
                     Return buf.ToString
                 Catch ex As Exception

@@ -232,7 +232,7 @@ Partial Public Class PERPAY
                     ' thread culture's ANSI code page, so text only round-trips with FromString
                     ' when that matches the system ANSI code page.
                     For Each b As Byte In byteArray
-                        s.Append(CType(Chr(b), Char))
+                        s.Append(Chr(b))
                     Next
 
                     result = s.ToString
