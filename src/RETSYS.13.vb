@@ -137,9 +137,9 @@ Partial Public Class RETSYS
             Private Shared Function ByteArrayToString(ByVal byteArray() As Byte) As String
                 Dim ret As String
                 Try
-                    Dim lengthOfStreamer As Integer = Marshal.SizeOf(sHPInt)
+                    Dim recordSize As Integer = Marshal.SizeOf(sHPInt)
                     If byteArray Is Nothing Then
-                        ret = New String(CChar(Space(1)), lengthOfStreamer)
+                        ret = New String(CChar(Space(1)), recordSize)
                     Else
                         ret = ""
                         ' Each byte is mapped to one character, so one byte of the record equals
@@ -266,9 +266,9 @@ Partial Public Class RETSYS
             Private Shared Function ByteArrayToString(ByVal byteArray() As Byte) As String
                 Dim ret As String
                 Try
-                    Dim lengthOfStreamer As Integer = Marshal.SizeOf(sQDBIInt)
+                    Dim recordSize As Integer = Marshal.SizeOf(sQDBIInt)
                     If byteArray Is Nothing Then
-                        ret = New String(CChar(Space(1)), lengthOfStreamer)
+                        ret = New String(CChar(Space(1)), recordSize)
                     Else
                         ret = ""
                         For Each b As Byte In byteArray

@@ -155,8 +155,8 @@ Partial Public Structure D_PERS_RATES
         ' full record of 259 characters.
         Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If([str] Is Nothing, [str], [str].PadRight(size)))
         '
-        Dim DummyValue As Object = Marshal.PtrToStructure(ptr, Me.GetType())
-        Dim [data] As QDBIStruct = If(DummyValue Is Nothing, New QDBIStruct(), CType(DummyValue, QDBIStruct))
+        Dim boxed As Object = Marshal.PtrToStructure(ptr, Me.GetType())
+        Dim [data] As QDBIStruct = If(boxed Is Nothing, New QDBIStruct(), CType(boxed, QDBIStruct))
         '
         Marshal.FreeHGlobal(ptr)
         Return [data]

@@ -92,15 +92,15 @@ Partial Public Class RETSYS
                     ' A missing array yields a blank string of full record length, so callers
                     ' still get a fixed-width record.
                     If byteArray Is Nothing Then Return New String(CType(Space(1), Char), Len)
-                    Dim foo As String = ""
+                    Dim result As String = ""
                     ' Each byte becomes exactly one character, so the result length equals the
                     ' byte count (46 for a full record). Chr maps bytes above 127 through the
                     ' current ANSI code page.
-                    For Each bar As Byte In byteArray
-                        foo += Chr(bar).ToString
+                    For Each b As Byte In byteArray
+                        result += Chr(b).ToString
 
                     Next
-                    Return foo
+                    Return result
                 Catch ex As Exception
                     MsgBox("Error in ByteArrayToString.  Class>" & NameOf(RETSYS) & " and structure>" & NameOf(D_RET_MASTER) & ".  message>" & ex.Message.ToString &
                            "<stacktrace>" & ex.StackTrace.ToString)
@@ -189,14 +189,14 @@ Partial Public Class RETSYS
                     Dim Len As Integer = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                     ' A missing array yields a blank string of full record length (58).
                     If byteArray Is Nothing Then Return New String(CType(Space(1), Char), Len)
-                    Dim foo As String = ""
+                    Dim result As String = ""
                     ' Each byte becomes exactly one character, so the result length equals the
                     ' byte count.
-                    For Each bar As Byte In byteArray
-                        foo += Chr(bar).ToString
+                    For Each b As Byte In byteArray
+                        result += Chr(b).ToString
 
                     Next
-                    Return foo
+                    Return result
                 Catch ex As Exception
                     MsgBox("Error in ByteArrayToString.  Class>" & NameOf(RETSYS) & " and structure>" & NameOf(D_RET_MASTER) & ".  message>" & ex.Message.ToString &
                            "<stacktrace>" & ex.StackTrace.ToString)

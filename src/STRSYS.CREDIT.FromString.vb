@@ -278,12 +278,12 @@ Partial Public Class STRSYS
                 '----------------------------------------------------------------------------------------
                 Try
                     ' The size always comes from the HP layout, whichever structure calls this.
-                    Dim hexsize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
+                    Dim recordSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
 
                     If (byteArray Is Nothing) Then
                         ' A Nothing array yields a blank record of the HP layout's full length,
                         ' 358 spaces.
-                        Return New String(CChar(Space(1)), hexsize)
+                        Return New String(CChar(Space(1)), recordSize)
                     Else
                         Dim stringBuilder As New System.Text.StringBuilder()
                         For Each singleByte As Byte In byteArray

@@ -78,26 +78,26 @@ Partial Public Class STRSYS
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
-                    Dim Myself As New HPStruct
+                    Dim result As New HPStruct
 
                     Dim MySize As Integer
                     MySize = Marshal.SizeOf(Me)
                     ' Shorter input is first padded with spaces to the record size (16 for this
                     ' structure), because PtrToStructure reads the full record from this buffer.
                     ' Characters past the record are ignored.
-                    Dim XdBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
+                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
                     Dim tHolder As Object
                     ' Me is used only for its type and size. The result is a new value, so callers
                     ' must assign it, as the public FromString does.
-                    tHolder = Marshal.PtrToStructure(XdBuffer, Me.GetType)
+                    tHolder = Marshal.PtrToStructure(strPtr, Me.GetType)
                     If tHolder Is Nothing Then
-                        Myself = New HPStruct
+                        result = New HPStruct
                     Else
-                        Myself = DirectCast(tHolder, HPStruct)
+                        result = DirectCast(tHolder, HPStruct)
                     End If
-                    Marshal.FreeHGlobal(XdBuffer)
+                    Marshal.FreeHGlobal(strPtr)
 
-                    Return Myself
+                    Return result
                 Catch e As Exception
                     MsgBox("Error in Internal FromString.  Class>STRSYS and structure>ISSUE_MASTER.  message>" _
                                   + e.Message.ToString + "<stacktrace>" + e.StackTrace.ToString)
@@ -187,19 +187,19 @@ Partial Public Class STRSYS
 
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
-                    Dim Myself As New QDBIStruct
+                    Dim result As New QDBIStruct
                     Dim MySize As Integer
                     MySize = Marshal.SizeOf(Me)
-                    Dim XdBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
+                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
                     Dim tHolder As Object
-                    tHolder = Marshal.PtrToStructure(XdBuffer, Me.GetType)
+                    tHolder = Marshal.PtrToStructure(strPtr, Me.GetType)
                     If tHolder Is Nothing Then
-                        Myself = New QDBIStruct
+                        result = New QDBIStruct
                     Else
-                        Myself = DirectCast(tHolder, QDBIStruct)
+                        result = DirectCast(tHolder, QDBIStruct)
                     End If
-                    Marshal.FreeHGlobal(XdBuffer)
-                    Return Myself
+                    Marshal.FreeHGlobal(strPtr)
+                    Return result
                 Catch e As Exception
                     MsgBox("Error in Internal FromString.  Class>STRSYS and structure>ISSUE_MASTER.  message>" _
                                   + e.Message.ToString + "<stacktrace>" + e.StackTrace.ToString)
@@ -423,19 +423,19 @@ Partial Public Class STRSYS
 
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
-                    Dim Myself As New QDBIStruct
+                    Dim result As New QDBIStruct
                     Dim MySize As Integer
                     MySize = Marshal.SizeOf(Me)
-                    Dim XdBuffer As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
+                    Dim strPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(MySize)))
                     Dim tHolder As Object
-                    tHolder = Marshal.PtrToStructure(XdBuffer, Me.GetType)
+                    tHolder = Marshal.PtrToStructure(strPtr, Me.GetType)
                     If tHolder Is Nothing Then
-                        Myself = New QDBIStruct
+                        result = New QDBIStruct
                     Else
-                        Myself = DirectCast(tHolder, QDBIStruct)
+                        result = DirectCast(tHolder, QDBIStruct)
                     End If
-                    Marshal.FreeHGlobal(XdBuffer)
-                    Return Myself
+                    Marshal.FreeHGlobal(strPtr)
+                    Return result
                 Catch e As Exception
                     MsgBox("Error in Internal FromString.  Class>STRSYS and structure>ISSUE_ITEM.  message>" _
                                   + e.Message.ToString + "<stacktrace>" + e.StackTrace.ToString)

@@ -72,12 +72,12 @@ Partial Public Class STRSYS
             ''' </summary>
             Friend Function AsString() As String
                 Try
-                    Dim INTMAXLEN As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
+                    Dim recordSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ByteStruct(0 To Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
-                    Dim StructPtr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(INTMAXLEN)
+                    Dim StructPtr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(recordSize)
                     Try
                         Runtime.InteropServices.Marshal.StructureToPtr(Me, StructPtr, True)
-                        Runtime.InteropServices.Marshal.Copy(StructPtr, ByteStruct, 0, INTMAXLEN)
+                        Runtime.InteropServices.Marshal.Copy(StructPtr, ByteStruct, 0, recordSize)
                     Finally
                         Runtime.InteropServices.Marshal.FreeHGlobal(StructPtr)
                     End Try
@@ -183,12 +183,12 @@ Partial Public Class STRSYS
             ''' </summary>
             Friend Function AsString() As String
                 Try
-                    Dim INTMAXLEN As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
+                    Dim recordSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim ByteStruct(0 To Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
-                    Dim StructPtr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(INTMAXLEN)
+                    Dim StructPtr As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(recordSize)
                     Try
                         Runtime.InteropServices.Marshal.StructureToPtr(Me, StructPtr, True)
-                        Runtime.InteropServices.Marshal.Copy(StructPtr, ByteStruct, 0, INTMAXLEN)
+                        Runtime.InteropServices.Marshal.Copy(StructPtr, ByteStruct, 0, recordSize)
                     Finally
                         Runtime.InteropServices.Marshal.FreeHGlobal(StructPtr)
                     End Try

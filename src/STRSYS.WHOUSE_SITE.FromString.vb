@@ -152,11 +152,11 @@ Partial Public Class STRSYS
                 Dim t As Type
                 Dim rslt As HPStruct
                 Try
-                    Dim DbgTestSize As Integer = Marshal.SizeOf(Me)
+                    Dim recordSize As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads a fixed 156 bytes from this buffer, one byte per field
                     ' character in declaration order. A shorter input is first padded with spaces to
                     ' that length; a short record leaves the later fields without their own text.
-                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DbgTestSize)))
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(recordSize)))
                     t = Me.GetType()
                     Dim o As Object = Marshal.PtrToStructure(ptr, t)
                     rslt = CType(o, HPStruct)
@@ -305,10 +305,10 @@ Partial Public Class STRSYS
                 Dim t As Type
                 Dim rslt As QDBIStruct
                 Try
-                    Dim DbgTestSize As Integer = Marshal.SizeOf(Me)
+                    Dim recordSize As Integer = Marshal.SizeOf(Me)
                     ' PtrToStructure reads a fixed 133 bytes from this buffer, one byte per field
                     ' character. A shorter input is first padded with spaces to that length.
-                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DbgTestSize)))
+                    ptr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(recordSize)))
                     t = Me.GetType()
                     Dim o As Object = Marshal.PtrToStructure(ptr, t)
                     rslt = CType(o, QDBIStruct)

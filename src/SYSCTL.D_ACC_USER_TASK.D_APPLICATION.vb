@@ -69,15 +69,15 @@ Partial Public Class SYSCTL
                         ByteArrayToString = New String(Space(1), sizer)
                         Exit Function
                     End If
-                    Dim kk As New System.Text.StringBuilder
-                    Dim jj As Byte
-                    For Each jj In byteArray
+                    Dim sb As New System.Text.StringBuilder
+                    Dim b As Byte
+                    For Each b In byteArray
                         ' Each byte becomes exactly one character, so the string length equals the
                         ' marshaled size in bytes. That lets FromString read the string back one
                         ' byte per character.
-                        kk.Append(Chr(jj))
+                        sb.Append(Chr(b))
                     Next
-                    ByteArrayToString = kk.ToString
+                    ByteArrayToString = sb.ToString
 
                 Catch ex As Exception
                     MsgBox("Error in ByteArrayToString.  Class>SYSCTL and structure>D_ACC_USER_TASK." & "  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -177,15 +177,15 @@ Partial Public Class SYSCTL
                         ByteArrayToString = New String(Space(1), sizer)
                         Exit Function
                     End If
-                    Dim kk As New System.Text.StringBuilder
-                    Dim jj As Byte
-                    For Each jj In byteArray
+                    Dim sb As New System.Text.StringBuilder
+                    Dim b As Byte
+                    For Each b In byteArray
                         ' Each byte becomes exactly one character, so the string length equals the
                         ' marshaled size in bytes. That lets FromString read the string back one
                         ' byte per character.
-                        kk.Append(Chr(jj))
+                        sb.Append(Chr(b))
                     Next
-                    ByteArrayToString = kk.ToString
+                    ByteArrayToString = sb.ToString
 
                 Catch ex As Exception
                     MsgBox("Error in ByteArrayToString.  Class>SYSCTL and structure>D_ACC_USER_TASK." & "  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -25,12 +25,12 @@ Partial Public Class SYSCTL
 
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(strRecSize)))
                     'Type of structure
-                    Dim SystemRestoreEventInfo As SYSCTL.D_CTL_OPTION.QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
+                    Dim result As SYSCTL.D_CTL_OPTION.QDBIStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
 
                     ' PtrToStructure has already copied the fields into a managed value, so the
                     ' unmanaged buffer can be released before returning.
                     Marshal.FreeHGlobal(ptr)
-                    Return SystemRestoreEventInfo
+                    Return result
                 Catch e As System.Exception
                     ' The error is shown to the user first and then rethrown. The original
                     ' exception goes on only as text inside the new message, not as an inner

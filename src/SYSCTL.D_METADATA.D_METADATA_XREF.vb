@@ -49,20 +49,20 @@ Partial Public Class SYSCTL
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' copy the Structure to memory 
 
-                    Dim ho(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
-                    Dim hn As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
+                    Dim bytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
                     ' The unmanaged block is sized from SizeOf(Me), so it fits this structure
                     ' exactly.
                     Try
-                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, hn, True)
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
                         ' The bytes must be copied out before FreeHGlobal below, because the block is
                         ' gone once it is freed.
-                        System.Runtime.InteropServices.Marshal.Copy(hn, ho, 0, size)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, size)
                     Finally
-                        System.Runtime.InteropServices.Marshal.FreeHGlobal(hn)
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     End Try
                     ' copy the memory to the string
-                    AsString = ByteArrayToString(ho)
+                    AsString = ByteArrayToString(bytes)
                 Catch ex As Exception
                     ' The error is shown to the user and then thrown again. Callers that also
                     ' catch show their own box, so one failure can show several. The original
@@ -86,17 +86,17 @@ Partial Public Class SYSCTL
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
                     ' allocate unmanaged memory to hold stru
-                    Dim hn As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
+                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' copy the unmanaged memory to the structure
-                    Dim oneHP As HPStruct
+                    Dim result As HPStruct
                     ' PtrToStructure reads SizeOf(Me) bytes from the ANSI copy of str, so a
                     ' shorter str is first padded with spaces to the whole record for this layout.
-                    oneHP = Runtime.InteropServices.Marshal.PtrToStructure(hn, Me.GetType)
+                    result = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
 
                     ' unmanaged memory must be freed.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(hn)
-                    FromString = oneHP
+                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    FromString = result
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>" & GetType(SYSCTL).Name & " and structure>" & GetType(D_METADATA).Name & ".  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())
                     'throw a new exception
@@ -197,16 +197,16 @@ Partial Public Class SYSCTL
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' copy the Structure to memory 
 
-                    Dim ho(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
-                    Dim hn As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
+                    Dim bytes(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
+                    Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
                     Try
-                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, hn, True)
-                        System.Runtime.InteropServices.Marshal.Copy(hn, ho, 0, size)
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, size)
                     Finally
-                        System.Runtime.InteropServices.Marshal.FreeHGlobal(hn)
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     End Try
                     ' copy the memory to the string
-                    AsString = ByteArrayToString(ho)
+                    AsString = ByteArrayToString(bytes)
                 Catch ex As Exception
                     MsgBox("Error in Internal AsString.  Class>" & GetType(SYSCTL).Name & " and structure>" & GetType(D_METADATA).Name & ".  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())
                     'throw a new exception
@@ -227,15 +227,15 @@ Partial Public Class SYSCTL
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 
                     ' allocate unmanaged memory to hold stru
-                    Dim hn As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
+                    Dim ptr As System.IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
 
                     ' copy the unmanaged memory to the structure
-                    Dim oneHP As QDBIStruct
-                    oneHP = Runtime.InteropServices.Marshal.PtrToStructure(hn, Me.GetType)
+                    Dim result As QDBIStruct
+                    result = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
 
                     ' unmanaged memory must be freed.
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(hn)
-                    FromString = oneHP
+                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
+                    FromString = result
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>" & GetType(SYSCTL).Name & " and structure>" & GetType(D_METADATA).Name & ".  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())
                     'throw a new exception

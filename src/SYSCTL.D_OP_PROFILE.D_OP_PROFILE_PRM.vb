@@ -104,9 +104,9 @@ Partial Public Class SYSCTL
             ''' </summary>
             Private Shared Function ByteArrayToString(ByVal byteArray() As Byte) As String
                 Try
-                    Dim i2CLen As Integer = Marshal.SizeOf(sHPInt)
+                    Dim recordSize As Integer = Marshal.SizeOf(sHPInt)
                     ' A missing array yields a blank record as wide as the layout, 92 spaces.
-                    If byteArray Is Nothing Then Return New String(CChar(Space(1)), i2CLen)
+                    If byteArray Is Nothing Then Return New String(CChar(Space(1)), recordSize)
                     Dim sb As New System.Text.StringBuilder()
                     For Each b As Byte In byteArray
                         ' Chr maps the byte through the current ANSI code page, so bytes above 127
@@ -200,9 +200,9 @@ Partial Public Class SYSCTL
             End Function
             Private Shared Function ByteArrayToString(ByVal byteArray() As Byte) As String
                 Try
-                    Dim i2CLen As Integer = Marshal.SizeOf(sQDBIInt)
+                    Dim recordSize As Integer = Marshal.SizeOf(sQDBIInt)
                     ' A missing array yields 104 spaces, the QDBI width.
-                    If byteArray Is Nothing Then Return New String(CChar(Space(1)), i2CLen)
+                    If byteArray Is Nothing Then Return New String(CChar(Space(1)), recordSize)
                     Dim sb As New System.Text.StringBuilder()
                     For Each b As Byte In byteArray
                         sb.Append(Chr(b))

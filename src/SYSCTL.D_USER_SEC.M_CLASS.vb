@@ -51,7 +51,7 @@ Partial Public Class SYSCTL
           Dim len As Integer = Marshal.SizeOf(Me)
 
           ' put the in rec in a byte array
-          Dim Stunpacked(len - 1) As Byte
+          Dim recordBytes(len - 1) As Byte
 
           ' create an IntPtr and allocate memory for the structure
           Dim pstruct As IntPtr = Marshal.AllocHGlobal(len)
@@ -59,7 +59,7 @@ Partial Public Class SYSCTL
           ' Copy the struct to unmanaged memory.
           Try
             Marshal.StructureToPtr(Me, pstruct, True)
-            Marshal.Copy(pstruct, Stunpacked, 0, len)
+            Marshal.Copy(pstruct, recordBytes, 0, len)
 
           Finally
             Marshal.FreeHGlobal(pstruct)
@@ -67,7 +67,7 @@ Partial Public Class SYSCTL
 
           ' Each byte becomes one char through Chr, so the string has exactly one char per record
           ' byte.
-          retval = ByteArrayToString(Stunpacked)
+          retval = ByteArrayToString(recordBytes)
         Catch ex As Exception
           ' Every failure here shows a message box and then raises ApplicationException. That
           ' exception carries the original message and stack trace as text, not as InnerException.
@@ -86,11 +86,11 @@ Partial Public Class SYSCTL
           ' convert the string to a pointer
           Dim pstruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
           ' create a structure
-          Dim Sin As HPStruct = CType(Marshal.PtrToStructure(pstruct, Me.GetType), HPStruct)
+          Dim result As HPStruct = CType(Marshal.PtrToStructure(pstruct, Me.GetType), HPStruct)
           ' free the pointer
           Marshal.FreeHGlobal(pstruct)
 
-          Return Sin
+          Return result
 
         Catch ex As Exception
           MsgBox("Error in Internal FromString.  Class>SYSCTL and structure>D_USER_SEC.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -167,7 +167,7 @@ Partial Public Class SYSCTL
           Dim len As Integer = Marshal.SizeOf(Me)
 
           ' put the in rec in a byte array
-          Dim Stunpacked(len - 1) As Byte
+          Dim recordBytes(len - 1) As Byte
 
           ' create an IntPtr and allocate memory for the structure
           Dim pstruct As IntPtr = Marshal.AllocHGlobal(len)
@@ -175,13 +175,13 @@ Partial Public Class SYSCTL
           ' Copy the struct to unmanaged memory.
           Try
             Marshal.StructureToPtr(Me, pstruct, True)
-            Marshal.Copy(pstruct, Stunpacked, 0, len)
+            Marshal.Copy(pstruct, recordBytes, 0, len)
 
           Finally
             Marshal.FreeHGlobal(pstruct)
           End Try
 
-          retval = ByteArrayToString(Stunpacked)
+          retval = ByteArrayToString(recordBytes)
         Catch ex As Exception
           MsgBox("Error in Internal AsString.  Class>SYSCTL and structure>D_USER_SEC.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
           Throw New ApplicationException("Error in Internal AsString.  Class>SYSCTL and structure>D_USER_SEC.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -198,11 +198,11 @@ Partial Public Class SYSCTL
           ' convert the string to a pointer
           Dim pstruct As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(len)))
           ' create a structure
-          Dim Sin As QDBIStruct = CType(Marshal.PtrToStructure(pstruct, Me.GetType), QDBIStruct)
+          Dim result As QDBIStruct = CType(Marshal.PtrToStructure(pstruct, Me.GetType), QDBIStruct)
           ' free the pointer
           Marshal.FreeHGlobal(pstruct)
 
-          Return Sin
+          Return result
 
         Catch ex As Exception
           MsgBox("Error in Internal FromString.  Class>SYSCTL and structure>D_USER_SEC.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -16,26 +16,26 @@ Partial Public Structure M_MASTERFILES
 	Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 		'patterned after GetSize of SYSCTL.Prim_Rptg.HOME_PROGRAM
 		If Trim(UCase(DataFormatString)) = "QDBI" Then
-			Dim HPL As Integer
+			Dim size As Integer
 			Try
 				' SizeOf reports the unmanaged marshaled size, which follows the structure's
 				' layout attributes; the shared field only supplies the type.
-				HPL = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
+				size = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
 			Catch ex As Exception
                 MsgBox("Error in GetSizeQDBI.  Class>SYSCTL and structure>M_MASTERFILES.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                 ' The caller still receives an exception once the message box is dismissed.
                 Throw New ApplicationException("Error in GetSizeQDBI.  Class>SYSCTL and structure>M_MASTERFILES.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
 			End Try
-			Return HPL
+			Return size
 		Else
-			Dim HPL As Integer
+			Dim size As Integer
 			Try
-				HPL = Runtime.InteropServices.Marshal.SizeOf(sHPInt)
+				size = Runtime.InteropServices.Marshal.SizeOf(sHPInt)
 			Catch ex As Exception
                 MsgBox("Error in GetSizeMPE.  Class>SYSCTL and structure>M_MASTERFILES.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                 Throw New ApplicationException("Error in GetSizeMPE.  Class>SYSCTL and structure>M_MASTERFILES.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
 			End Try
-			Return HPL
+			Return size
 		End If
 
 	End Function
