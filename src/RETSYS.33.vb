@@ -184,7 +184,7 @@ Partial Public Class RETSYS
                 Try
                     Dim [Redim] As Integer = Marshal.SizeOf(Me)
                     ' The upper bound is size minus one, so the array has exactly 144 elements.
-                    Dim byteArray(CInt(Marshal.SizeOf(Me) - 1)) As Byte
+                    Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim handle As IntPtr = Marshal.AllocHGlobal([Redim])
 
                     ' The bytes are copied into the managed array before the block is freed,
@@ -300,7 +300,7 @@ Partial Public Class RETSYS
                 Try
                     Dim [Redim] As Integer = Marshal.SizeOf(Me)
                     ' The upper bound is size minus one, so the array has exactly 235 elements.
-                    Dim byteArray(CInt(Marshal.SizeOf(Me) - 1)) As Byte
+                    Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim handle As IntPtr = Marshal.AllocHGlobal([Redim])
 
                     Try

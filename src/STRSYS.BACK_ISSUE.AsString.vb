@@ -43,9 +43,9 @@ Partial Public Class STRSYS
                                 ' The QDBI year is 4 wide and goes through VBStrToQDBIYear with
                                 ' "XXXX" as its second argument. The HP layout keeps RefYrNo as
                                 ' plain 2-character text.
-                                .RefYrNo = TELTANORNetBase.QSSHPNET.VBStrToQDBIYear(RefYrNo.PadRight(4), CStr("XXXX"))
+                                .RefYrNo = TELTANORNetBase.QSSHPNET.VBStrToQDBIYear(RefYrNo.PadRight(4), "XXXX")
                             Else
-                                .RefYrNo = TELTANORNetBase.QSSHPNET.VBStrToQDBIYear(Space(4), CStr("XXXX"))
+                                .RefYrNo = TELTANORNetBase.QSSHPNET.VBStrToQDBIYear(Space(4), "XXXX")
                             End If
                             If Not IsNo Is Nothing Then
                                 .IsNo = TELTANORNetBase.QSSHPNET.VBStrToHPStr(IsNo.PadRight(6), 6)

@@ -175,7 +175,7 @@ Partial Public Class STRSYS
                     Dim encoding As New  _
                          System.Text.UnicodeEncoding
 
-                    Return encoding.GetBytes(CStr(str))
+                    Return encoding.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  " & _
    "Class>STRSYS and structure>" & _

@@ -107,7 +107,7 @@ Partial Public Class STRSYS
                         ' Chr maps bytes above 127 through the current ANSI code page.
                         str.Append(Chr(ub))
                     Next
-                    ByteArrayToString = CType(str.ToString(), String)
+                    ByteArrayToString = str.ToString()
                 Catch e As Exception
                     MsgBox("Error in ByteArrayToString.  Class>STRSYS and structure>PL_ITEM.  message>" & e.Message.ToString() & "<stacktrace>" & e.StackTrace.ToString())
                     Throw New ApplicationException("Error in ByteArrayToString.  Class>STRSYS and structure>PL_ITEM.  message>" & e.Message.ToString() & "<stacktrace>" & e.StackTrace.ToString())

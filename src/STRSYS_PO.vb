@@ -91,7 +91,7 @@ Partial Public Class STRSYS
                     For Each ub As Byte In byteArray
                         str.Append(Chr(ub))
                     Next
-                    ByteArrayToString = CType(str.ToString(), String)
+                    ByteArrayToString = str.ToString()
                 Catch e As Exception
                     MsgBox("Error in ByteArrayToString.  Class>STRSYS and structure>PROGRAM_OPTION.  message>" & e.Message.ToString() & "<stacktrace>" & e.StackTrace.ToString())
                     Throw New ApplicationException("Error in ByteArrayToString.  Class>STRSYS and structure>PROGRAM_OPTION.  message>" & e.Message.ToString() & "<stacktrace>" & e.StackTrace.ToString())
@@ -169,7 +169,7 @@ Partial Public Class STRSYS
                     For Each ub As Byte In byteArray
                         str.Append(Chr(ub))
                     Next
-                    ByteArrayToString = CType(str.ToString(), String)
+                    ByteArrayToString = str.ToString()
                 Catch e As Exception
                     MsgBox("Error in ByteArrayToString.  Class>STRSYS and structure>PROGRAM_OPTION.  message>" & e.Message.ToString() & "<stacktrace>" & e.StackTrace.ToString())
                     Throw New ApplicationException("Error in ByteArrayToString.  Class>STRSYS and structure>PROGRAM_OPTION.  message>" & e.Message.ToString() & "<stacktrace>" & e.StackTrace.ToString())

@@ -14,17 +14,17 @@ Partial Public Class SYSCTL
             ''' of these fields define the HP record layout, so changing either shifts every later
             ''' field.
             ''' </summary>
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=CINT(2))>
+            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=2)>
             Friend MessageIdType() As Char
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=CINT(6))>
+            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=6)>
             Friend MessageIdTo() As Char
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=CINT(9))>
+            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=9)>
             Friend MessageIdOdo() As Char
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=CINT(1))>
+            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=1)>
             Friend MessageIdSpace() As Char
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=CINT(2))>
+            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=2)>
             Friend Seq() As Char
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=CINT(254))>
+            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=254)>
             Friend Message() As Char
 
             ' marshal array to HP struct 
@@ -117,17 +117,17 @@ Partial Public Class SYSCTL
         ''' </summary>
         Private Structure QDBIStruct
 
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=CInt(2))>
+            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=2)>
             Friend MessageIdType() As Char
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=CInt(6))>
+            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=6)>
             Friend MessageIdTo() As Char
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=CInt(9))>
+            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=9)>
             Friend MessageIdOdo() As Char
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=CInt(1))>
+            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=1)>
             Friend MessageIdSpace() As Char
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=CInt(4))>
+            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=4)>
             Friend Seq() As Char
-            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=CInt(254))>
+            <MarshalAs(UnmanagedType.ByValArray, SizeConst:=254)>
             Friend Message() As Char
 
             ' marshal array to HP struct 

@@ -68,7 +68,7 @@ Partial Public Class SYSCTL
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(sHPInt)
                     ' A null array yields a string of spaces as wide as the whole layout.
-                    If byteArray Is Nothing Then Return New String(CStr(Space(1)), structSize)
+                    If byteArray Is Nothing Then Return New String(Space(1), structSize)
                     Dim charret As String = ""
                     ' Chr maps each byte through the current ANSI code page, so each byte becomes
                     ' one character and the string length equals the record size.
@@ -151,7 +151,7 @@ Partial Public Class SYSCTL
             Private Shared Function ByteArrayToString(ByVal byteArray() As Byte) As String
                 Try
                     Dim structSize As Integer = Marshal.SizeOf(sQDBIInt)
-                    If byteArray Is Nothing Then Return New String(CStr(Space(1)), structSize)
+                    If byteArray Is Nothing Then Return New String(Space(1), structSize)
                     Dim charret As String = ""
                     For Each thisByte As Byte In byteArray
                         charret += Chr(thisByte).ToString
