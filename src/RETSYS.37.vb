@@ -67,8 +67,7 @@ Partial Public Class RETSYS
                     ' example "AB" becomes 41 00 42 00. A Nothing string throws and is
                     ' reported below.
                     Dim encoding As New System.Text.UnicodeEncoding()
-                    Dim bytes As Byte() = encoding.GetBytes(str)
-                    Return bytes
+                    Return encoding.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>RETSYS and structure>D_STRS_TRANS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New System.ApplicationException("Error in StringToByteArray.  Class>RETSYS and structure>D_STRS_TRANS.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -79,8 +79,7 @@ Partial Public Class RETSYS
                 Try
                     size = Marshal.SizeOf(sQDBIInt)
                     If byteArray Is Nothing Then
-                        Dim retString As String = New String(Space(1), size)
-                        Return retString
+                        Return New String(Space(1), size)
                     End If
                     sBuilder = New StringBuilder
                     For Each b As Byte In byteArray

@@ -43,7 +43,6 @@ Partial Public Class STRSYS
             ''' </summary>
             Friend Function AsString() As String
                 Try
-                    Dim stuff As String
                     Dim BArray() As Byte
                     Dim MySize As Integer
                     Dim bufferPtr As IntPtr
@@ -58,8 +57,7 @@ Partial Public Class STRSYS
                     Finally
                         Marshal.FreeHGlobal(bufferPtr)
                     End Try
-                    stuff = ByteArrayToString(BArray)
-                    Return stuff
+                    Return ByteArrayToString(BArray)
                 Catch e As Exception
                     ' Each layer shows its own message box before rethrowing, so one failure in
                     ' here also shows a second box from the public AsString or FromString. The new
@@ -116,8 +114,7 @@ Partial Public Class STRSYS
                     If byteArray Is Nothing Then
                         ' With no bytes the result is a blank record of the full size, for example
                         ' 16 spaces for HPStruct.
-                        Dim str As String = New String(CType(Space(1), Char), MySize)
-                        Return str
+                        Return New String(CType(Space(1), Char), MySize)
                     Else
                         Dim buff As New StringBuilder()
                         For Each b As Byte In byteArray
@@ -162,7 +159,6 @@ Partial Public Class STRSYS
             Private Dummy As String
             Friend Function AsString() As String
                 Try
-                    Dim stuff As String
                     Dim BArray() As [Byte]
                     Dim MySize As Integer
                     Dim bufferPtr As IntPtr
@@ -175,8 +171,7 @@ Partial Public Class STRSYS
                     Finally
                         Marshal.FreeHGlobal(bufferPtr)
                     End Try
-                    stuff = ByteArrayToString(BArray)
-                    Return stuff
+                    Return ByteArrayToString(BArray)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>STRSYS and structure>ISSUE_MASTER.  message>" _
                                   + e.Message.ToString + "<stacktrace>" + e.StackTrace.ToString)
@@ -215,8 +210,7 @@ Partial Public Class STRSYS
                     Dim Temp As QDBIStruct = sQDBIInt
                     MySize = Marshal.SizeOf(Temp)
                     If byteArray Is Nothing Then
-                        Dim str As String = New String(CType(Space(1), Char), MySize)
-                        Return str
+                        Return New String(CType(Space(1), Char), MySize)
                     Else
 
                         Dim buff As New StringBuilder()
@@ -398,7 +392,6 @@ Partial Public Class STRSYS
             ''' </summary>
             Friend Function AsString() As String
                 Try
-                    Dim stuff As String
                     Dim BArray() As [Byte]
                     Dim MySize As Integer
                     Dim bufferPtr As IntPtr
@@ -411,8 +404,7 @@ Partial Public Class STRSYS
                     Finally
                         Marshal.FreeHGlobal(bufferPtr)
                     End Try
-                    stuff = ByteArrayToString(BArray)
-                    Return stuff
+                    Return ByteArrayToString(BArray)
                 Catch e As Exception
                     MsgBox("Error in Internal AsString.  Class>STRSYS and structure>ISSUE_ITEM.  message>" _
                                   + e.Message.ToString + "<stacktrace>" + e.StackTrace.ToString)
@@ -454,8 +446,7 @@ Partial Public Class STRSYS
                     Dim Temp As QDBIStruct = sQDBIInt
                     MySize = Marshal.SizeOf(Temp)
                     If byteArray Is Nothing Then
-                        Dim str As String = New String(CType(Space(1), Char), MySize)
-                        Return str
+                        Return New String(CType(Space(1), Char), MySize)
                     Else
 
                         Dim buff As New StringBuilder()

@@ -388,16 +388,14 @@ Partial Public Class STRSYS
                 Try
                     ' SizeOf depends only on the structure layout, so the shared copy's content,
                     ' even its default, does not affect the result.
-                    Dim RetVal As Integer = Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
-                    Return RetVal
+                    Return Marshal.SizeOf(Of QDBIStruct)(sQDBIInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeQDBI.  Class>STRSYS and structure>PL_ITEM.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in GetSizeQDBI.  Class>STRSYS and structure>PL_ITEM.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
                 End Try
             Else
                 Try
-                    Dim RetVal As Integer = Marshal.SizeOf(Of HPStruct)(sHPInt)
-                    Return RetVal
+                    Return Marshal.SizeOf(Of HPStruct)(sHPInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeMPE.  Class>STRSYS and structure>PL_ITEM.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in GetSizeMPE.  Class>STRSYS and structure>PL_ITEM.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

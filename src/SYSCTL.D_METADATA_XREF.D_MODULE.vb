@@ -256,8 +256,7 @@ Partial Public Class SYSCTL
             Private Shared Function StringToByteArray(ByVal str As String) As Byte()
                 Try
                     Dim enc As New UnicodeEncoding
-                    Dim bt As Byte() = enc.GetBytes(str)
-                    Return bt
+                    Return enc.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  " & _
                         "Class>SYSCTL and structure>D_METADATA_XREF.  " & _
@@ -363,8 +362,7 @@ Partial Public Class SYSCTL
             Private Shared Function StringToByteArray(ByVal str As String) As Byte()
                 Try
                     Dim enc As New UnicodeEncoding
-                    Dim bt As Byte() = enc.GetBytes(str)
-                    Return bt
+                    Return enc.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  " & _
                         "Class>SYSCTL and structure>D_METADATA_XREF.  " & _

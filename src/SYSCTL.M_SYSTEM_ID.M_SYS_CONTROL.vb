@@ -305,16 +305,14 @@ Partial Public Class SYSCTL
             ' "qdbi" or " QDBI" gets the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
-                    Dim structSize As Integer = Marshal.SizeOf(sQDBIInt)
-                    Return structSize
+                    Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeQDBI.  Class>SYSCTL and structure>M_SYS_CONTROL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in GetSizeQDBI.  Class>SYSCTL and structure>M_SYS_CONTROL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                 End Try
             Else
                 Try
-                    Dim structSize As Integer = Marshal.SizeOf(sHPInt)
-                    Return structSize
+                    Return Marshal.SizeOf(sHPInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeMPE.  Class>SYSCTL and structure>M_SYS_CONTROL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in GetSizeMPE.  Class>SYSCTL and structure>M_SYS_CONTROL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -270,8 +270,7 @@ Partial Public Class SYSCTL
             Private Shared Function StringToByteArray(str As String) As Byte()
                 Try
                     Dim enc As New System.Text.UnicodeEncoding()
-                    Dim data As Byte() = enc.GetBytes(str)
-                    Return data
+                    Return enc.GetBytes(str)
                 Catch ex As System.Exception
                     MsgBox("Error in StringToByteArray.  Class>SYSCTL and structure>M_SYS_CONTROL.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())
                     Throw New System.ApplicationException("Error in StringToByteArray.  Class>SYSCTL and structure>M_SYS_CONTROL.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())
@@ -411,8 +410,7 @@ Partial Public Class SYSCTL
             Private Shared Function StringToByteArray(str As String) As Byte()
                 Try
                     Dim enc As New System.Text.UnicodeEncoding()
-                    Dim data As Byte() = enc.GetBytes(str)
-                    Return data
+                    Return enc.GetBytes(str)
                 Catch ex As System.Exception
                     MsgBox("Error in StringToByteArray.  Class>SYSCTL and structure>M_SYS_CONTROL.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())
                     Throw New System.ApplicationException("Error in StringToByteArray.  Class>SYSCTL and structure>M_SYS_CONTROL.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString())
