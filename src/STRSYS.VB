@@ -36,13 +36,13 @@ Partial Public Class STRSYS
         Public TimeStamp As Integer
         <ArraySize(2)> Public AdjDescription() As String
         Public OffsetWh As String
-        'Sri-470 -  Increased the Source Property Length from 1 to 2  
+        'Increased the Source Property Length from 1 to 2  
         Public Source As String
         '***********************************************************
-        'Task 509 - LordaVo - Buffering of Adjustments Weekly
+        'LordaVo - Buffering of Adjustments Weekly
         Public TfrToNew As String
         Public Filler As String
-        'Sri-470 Date - 02/28/12 - Check for QHS Source
+        'Date - 02/28/12 - Check for QHS Source
         '***********************************************************
 
         Private Shared sHPInt As HPStruct = New HPStruct
@@ -137,14 +137,14 @@ Partial Public Class STRSYS
                         Else
                             .OffsetWh = QSSHPNET.VBStrToHPStr(Space(2), 2)
                         End If
-                        'Sri-470 - Check for QHS Source - 02/28/12
-                        'Sri-470 - Increasing Source Length from 1 to 2 - 07/30/2012
+                        'Check for QHS Source - 02/28/12
+                        'Increasing Source Length from 1 to 2 - 07/30/2012
                         If Not Source Is Nothing Then
                             .Source = QSSHPNET.VBStrToHPStr(Source.PadRight(2), 2)
                         Else
                             .Source = QSSHPNET.VBStrToHPStr(Space(2), 2)
                         End If
-                        'Task 509 - LordaVo - Buffering of Adjustments Weekly
+                        'LordaVo - Buffering of Adjustments Weekly
                         If Not TfrToNew Is Nothing Then
                             .TfrToNew = QSSHPNET.VBStrToHPStr(TfrToNew.PadRight(1), 1)
                         Else
@@ -234,14 +234,14 @@ Partial Public Class STRSYS
                         Else
                             .OffsetWh = QSSHPNET.VBStrToHPStr(Space(2), 2)
                         End If
-                        'Sri-470 - Check for QHS Source - 02/28/12
-                        'Sri-470 - Increasing Source Length from 1 to 2 - 07/30/2012
+                        'Check for QHS Source - 02/28/12
+                        'Increasing Source Length from 1 to 2 - 07/30/2012
                         If Not Source Is Nothing Then
                             .Source = QSSHPNET.VBStrToHPStr(Source.PadRight(2), 2)
                         Else
                             .Source = QSSHPNET.VBStrToHPStr(Space(2), 2)
                         End If
-                        ' Sri-476 - Task 509 - LordaVo - Buffering of Adjustments Weekly
+                        ' LordaVo - Buffering of Adjustments Weekly
                         If Not TfrToNew Is Nothing Then
                             .TfrToNew = QSSHPNET.VBStrToHPStr(TfrToNew.PadRight(1), 1)
                         Else
