@@ -182,16 +182,16 @@ Partial Public Class RETSYS
             ''' </summary>
             Friend Function AsString() As String
                 Try
-                    Dim [Redim] As Integer = Marshal.SizeOf(Me)
+                    Dim recordSize As Integer = Marshal.SizeOf(Me)
                     ' The upper bound is size minus one, so the array has exactly 144 elements.
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
-                    Dim handle As IntPtr = Marshal.AllocHGlobal([Redim])
+                    Dim handle As IntPtr = Marshal.AllocHGlobal(recordSize)
 
                     ' The bytes are copied into the managed array before the block is freed,
                     ' because the handle cannot be read after FreeHGlobal.
                     Try
                         Marshal.StructureToPtr(Me, handle, True)
-                        Marshal.Copy(handle, byteArray, 0, [Redim])
+                        Marshal.Copy(handle, byteArray, 0, recordSize)
                     Finally
                         Marshal.FreeHGlobal(handle)
                     End Try
@@ -205,7 +205,7 @@ Partial Public Class RETSYS
 
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
-                    Dim [Redim] As Integer = Marshal.SizeOf(Me)
+                    Dim recordSize As Integer = Marshal.SizeOf(Me)
                     ' A shorter input is first padded with spaces to 144 characters, the size of
                     ' this layout. It is converted to ANSI bytes, one byte per character, so
                     ' characters outside the ANSI code page do not survive the round trip.
@@ -224,19 +224,19 @@ Partial Public Class RETSYS
             ''' </summary>
             Private Shared Function ByteArrayToString(ByVal byteArray() As Byte) As String
                 Try
-                    Dim [Redim] As Integer = Marshal.SizeOf(sHPInt)
+                    Dim recordSize As Integer = Marshal.SizeOf(sHPInt)
                     If byteArray Is Nothing Then
                         ' A missing array gives a blank record of 144 spaces, so callers always
                         ' get a string the width of the layout.
-                        ByteArrayToString = New String(CChar(Space(1)), [Redim])
+                        ByteArrayToString = New String(CChar(Space(1)), recordSize)
                         Exit Function
                     End If
-                    Dim ctr As Byte, tmp As String
+                    Dim b As Byte, tmp As String
                     tmp = ""
-                    For Each ctr In byteArray
+                    For Each b In byteArray
                         ' Chr maps each byte to one character, so the string length equals the
                         ' byte count.
-                        tmp = tmp & Chr(ctr).ToString
+                        tmp = tmp & Chr(b).ToString
                     Next
                     ByteArrayToString = tmp
                 Catch ex As Exception
@@ -298,14 +298,14 @@ Partial Public Class RETSYS
             ''' </summary>
             Friend Function AsString() As String
                 Try
-                    Dim [Redim] As Integer = Marshal.SizeOf(Me)
+                    Dim recordSize As Integer = Marshal.SizeOf(Me)
                     ' The upper bound is size minus one, so the array has exactly 235 elements.
                     Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
-                    Dim handle As IntPtr = Marshal.AllocHGlobal([Redim])
+                    Dim handle As IntPtr = Marshal.AllocHGlobal(recordSize)
 
                     Try
                         Marshal.StructureToPtr(Me, handle, True)
-                        Marshal.Copy(handle, byteArray, 0, [Redim])
+                        Marshal.Copy(handle, byteArray, 0, recordSize)
                     Finally
                         Marshal.FreeHGlobal(handle)
                     End Try

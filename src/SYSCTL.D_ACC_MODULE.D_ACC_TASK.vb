@@ -103,9 +103,9 @@ Partial Public Class SYSCTL
 					Dim myString As StringBuilder = New StringBuilder()
 					' Each byte becomes one character, so the string length equals the byte count,
 					' which is the structure size.
-					For Each bytes As Byte In byteArray
-						myString.Append(Microsoft.VisualBasic.Chr(bytes))
-					Next bytes
+					For Each byteValue As Byte In byteArray
+						myString.Append(Microsoft.VisualBasic.Chr(byteValue))
+					Next byteValue
 					Return myString.ToString()
 				Catch excp As Exception
 					sTmp = "Error in ByteArrayToString.  Class>SYSCTL and structure>D_ACC_MODULE.  " & "message>" & _

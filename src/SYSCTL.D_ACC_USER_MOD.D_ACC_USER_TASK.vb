@@ -46,10 +46,10 @@ Partial Public Class SYSCTL
 						Return New String(Space(1), total)
 					End If
 					Dim objStrBuf As New StringBuilder
-					For Each objByteArr As Byte In byteArray
+					For Each b As Byte In byteArray
 						' Each byte becomes one character, so the result has exactly as many
 						' characters as the input has bytes.
-						objStrBuf.Append(Chr(objByteArr))
+						objStrBuf.Append(Chr(b))
 					Next
 					Return objStrBuf.ToString
 				Catch e As Exception

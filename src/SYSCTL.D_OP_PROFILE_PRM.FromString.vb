@@ -247,13 +247,13 @@ Partial Public Class SYSCTL
                         Return New String(CChar(Space(1)), strLen)
                     End If
                     Dim str As New StringBuilder()
-                    For Each bytes In byteArray
+                    For Each b In byteArray
                         ' Chr maps bytes 0 to 127 straight to characters. Bytes 128 to 255 go
                         ' through the current ANSI code page, which must match the one
                         ' StringToHGlobalAnsi uses for the string to decode back to the same
                         ' bytes.
-                        str.Append(Chr(bytes))
-                    Next bytes
+                        str.Append(Chr(b))
+                    Next b
                     Return str.ToString()
                 Catch e As Exception
                     MsgBox("Error in ByteArrayToString.  Class>SYSCTL and structure>D_OP_PROFILE_PRM.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
@@ -387,11 +387,11 @@ Partial Public Class SYSCTL
                         Return New String(CChar(Space(1)), strLen)
                     End If
                     Dim str As New StringBuilder()
-                    For Each bytes In byteArray
+                    For Each b In byteArray
                         ' Each byte becomes one character, so the string is as long as the record.
                         ' Bytes above 127 depend on the current ANSI code page.
-                        str.Append(Chr(bytes))
-                    Next bytes
+                        str.Append(Chr(b))
+                    Next b
                     Return str.ToString()
                 Catch e As Exception
                     MsgBox("Error in ByteArrayToString.  Class>SYSCTL and structure>D_OP_PROFILE_PRM.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

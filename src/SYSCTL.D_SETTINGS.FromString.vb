@@ -265,10 +265,10 @@ Partial Public Class SYSCTL
                     End If
 
                     Dim sb As New StringBuilder
-                    For Each [char] In byteArray
+                    For Each b In byteArray
                         ' Chr maps each byte to one character, so the result has one character per
                         ' byte. Values above 127 go through the current ANSI code page.
-                        sb.Append(Chr([char]))
+                        sb.Append(Chr(b))
                     Next
                     ByteArrayToString = sb.ToString
 

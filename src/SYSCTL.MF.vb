@@ -77,12 +77,12 @@ Partial Public Class SYSCTL
                     End If
 
                     Dim sb As New System.Text.StringBuilder
-                    For Each Chr As Byte In byteArray
+                    For Each b As Byte In byteArray
                         ' Each byte becomes one character through the current ANSI code page. This
                         ' mirrors the ANSI conversion in FromString, so a string from AsString can
                         ' be read back byte for byte.
-                        sb.Append(Microsoft.VisualBasic.Chr(Chr))
-                    Next Chr
+                        sb.Append(Microsoft.VisualBasic.Chr(b))
+                    Next b
 
                     Return sb.ToString
                 Catch ex As Exception
