@@ -30,12 +30,12 @@ Partial Public Class GLDSYS
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
 
-                    Dim myInt As Integer = Marshal.SizeOf(Me)
+                    Dim size As Integer = Marshal.SizeOf(Me)
                     Dim myString As String = str
                     ' The ANSI buffer must hold at least Marshal.SizeOf(Me) bytes, because
                     ' PtrToStructure reads that many. So a shorter str is first padded with spaces
                     ' to that many characters.
-                    Dim bar As IntPtr = Marshal.StringToHGlobalAnsi(If(myString Is Nothing, myString, myString.PadRight(myInt)))
+                    Dim bar As IntPtr = Marshal.StringToHGlobalAnsi(If(myString Is Nothing, myString, myString.PadRight(size)))
                     ' PtrToStructure builds a new copy, so Me is left unchanged and callers must
                     ' use the returned value.
                     Dim st2 As HPStruct = DirectCast(Marshal.PtrToStructure(bar, Me.[GetType]()), HPStruct)
@@ -50,11 +50,11 @@ Partial Public Class GLDSYS
             Private Shared Function ByteArrayToString(ByVal byteArray As Byte()) As String
                 Try
 
-                    Dim myUtf As Integer = Marshal.SizeOf(sHPInt)
+                    Dim size As Integer = Marshal.SizeOf(sHPInt)
                     If byteArray Is Nothing Then
                         ' When there are no bytes, a string of spaces is returned, as long as the
                         ' marshalled size of sHPInt.
-                        Return New String(CChar(Space(1)), myUtf)
+                        Return New String(CChar(Space(1)), size)
                     End If
                     Dim str As New System.Text.StringBuilder()
                     For Each s As Byte In byteArray

@@ -131,21 +131,21 @@ Partial Public Class GLDSYS
                 'Comments:
                 ' History: 8/27/93     Created routine
                 '***************************************************************
-                Dim sng As Int32
+                Dim size As Int32
                 Dim bteBuf() As Byte
                 Dim ptr As IntPtr
 
                 Try
-                    sng = Marshal.SizeOf(Me)
+                    size = Marshal.SizeOf(Me)
                     ' The upper bound is the size minus one, so the buffer holds exactly SizeOf
                     ' bytes, indexes 0 to 165.
                     ReDim bteBuf(Marshal.SizeOf(Me) - 1)
-                    ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(sng)
+                    ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
                     ' Each Char array is written as single ANSI bytes into the unmanaged block at
                     ' its layout offset. Copy then moves the whole block into the managed buffer
                     ' before the block is freed.
                     System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                    System.Runtime.InteropServices.Marshal.Copy(ptr, bteBuf, 0, sng)
+                    System.Runtime.InteropServices.Marshal.Copy(ptr, bteBuf, 0, size)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     ptr = IntPtr.Zero
 
@@ -185,14 +185,14 @@ Partial Public Class GLDSYS
                 '                   reason multithreading makes the New allocations
                 '                   of the byte arrays get corrupted.
                 '***************************************************************
-                Dim sng As Int32
+                Dim size As Int32
                 Dim ptr As IntPtr
                 Dim tasktype As HPStruct
                 Try
-                    sng = System.Runtime.InteropServices.Marshal.SizeOf(Me)
+                    size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Converts str to ANSI bytes with a trailing null in unmanaged memory. This
                     ' matches the one-byte-per-character layout that AsString produces.
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sng)))
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' [GetType]() is the type of Me, so the block is read back as the same
                     ' structure type and cast to it.
                     tasktype = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr,
@@ -230,12 +230,12 @@ Partial Public Class GLDSYS
 
                 Try
                     Dim ndx As Byte
-                    Dim sng As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
+                    Dim size As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
 
                     ' A missing buffer yields a record of blanks that is the width of the shared
                     ' sHPInt instance, not an empty string.
                     If byteArray Is Nothing Then
-                        ByteArrayToString = New String(Space(1), sng)
+                        ByteArrayToString = New String(Space(1), size)
                     Else
                         Dim result As New Text.StringBuilder
                         For Each ndx In byteArray
@@ -398,17 +398,17 @@ Partial Public Class GLDSYS
                 ' History: 8/27/93     Created routine
                 '	05/06/99	don't need "VAR" prefix on arrays since only one occurence
                 '***************************************************************
-                Dim sng As Integer
+                Dim size As Integer
                 Dim bteBuf() As Byte
                 Dim ptr As IntPtr
 
                 Try
-                    sng = Marshal.SizeOf(Me)
+                    size = Marshal.SizeOf(Me)
                     ReDim bteBuf(Marshal.SizeOf(Me) - 1)
-                    ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(sng)
+                    ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(size)
                     Try
                         System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
-                        System.Runtime.InteropServices.Marshal.Copy(ptr, bteBuf, 0, sng)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, bteBuf, 0, size)
                     Finally
                         System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     End Try
@@ -440,14 +440,14 @@ Partial Public Class GLDSYS
                 '                   reason multithreading makes the New allocations
                 '                   of the byte arrays get corrupted.
                 '***************************************************************
-                Dim sng As Integer
+                Dim size As Integer
                 Dim ptr As IntPtr
                 Dim tasktype As QDBIStruct
                 Try
-                    sng = System.Runtime.InteropServices.Marshal.SizeOf(Me)
+                    size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The one-byte ANSI conversion here is what lets a string from AsString come
                     ' back with the same field offsets.
-                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sng)))
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     tasktype = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr,
                                                                                            [GetType]()), 
                                      QDBIStruct)
@@ -478,12 +478,12 @@ Partial Public Class GLDSYS
 
                 Try
                     Dim ndx As Byte
-                    Dim sng As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
+                    Dim size As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
 
                     If byteArray Is Nothing Then
                         ' A missing buffer yields blanks that are the width of sQDBIInt, which is
                         ' 243 characters if that is this layout.
-                        ByteArrayToString = New String(Space(1), sng)
+                        ByteArrayToString = New String(Space(1), size)
                     Else
                         Dim result As New Text.StringBuilder
                         For Each ndx In byteArray

@@ -54,10 +54,10 @@ Partial Public Class GLDSYS
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Dim thingy As New QDBIStruct
-                Dim sti As Integer
+                Dim size As Integer
                 Try
-                    sti = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sti)))
+                    size = Marshal.SizeOf(Me)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim stuff = Marshal.PtrToStructure(ptr, thingy.[GetType]())
                     Dim s = If(stuff Is Nothing, New QDBIStruct(), DirectCast(stuff, QDBIStruct))
                     Dim thingy2 As QDBIStruct = s
@@ -145,11 +145,11 @@ Partial Public Class GLDSYS
             ''' </summary>
             Friend Function FromString(ByVal str As String) As HPStruct
                 Dim TMPStruct As New HPStruct
-                Dim sti As Integer
+                Dim size As Integer
 
                 Try
-                    sti = Marshal.SizeOf(Me)
-                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(sti)))
+                    size = Marshal.SizeOf(Me)
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim stuff = Marshal.PtrToStructure(ptr, TMPStruct.[GetType]())
                     Dim s = If(stuff Is Nothing, New HPStruct(), DirectCast(stuff, HPStruct))
                     Dim TMPStruct2 As HPStruct = s

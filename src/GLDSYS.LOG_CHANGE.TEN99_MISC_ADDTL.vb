@@ -170,13 +170,13 @@ Partial Public Class GLDSYS
             ''' </summary>
             Friend Function AsString() As String
                 Try
-                    Dim DriverSize As Integer
-                    DriverSize = Marshal.SizeOf(Me)
+                    Dim size As Integer
+                    size = Marshal.SizeOf(Me)
                     Dim TmpArray(Marshal.SizeOf(Me) - 1) As Byte
-                    Dim pTmp As IntPtr = Marshal.AllocHGlobal(DriverSize)
+                    Dim pTmp As IntPtr = Marshal.AllocHGlobal(size)
                     Try
                         Marshal.StructureToPtr(Me, pTmp, True)
-                        Marshal.Copy(pTmp, TmpArray, 0, DriverSize)
+                        Marshal.Copy(pTmp, TmpArray, 0, size)
                     Finally
                         Marshal.FreeHGlobal(pTmp)
                     End Try
@@ -192,11 +192,11 @@ Partial Public Class GLDSYS
 
             Friend Function FromString(ByVal str As String) As HPStruct
                 Try
-                    Dim DriverSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
+                    Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Each character becomes one ANSI byte, followed by a terminator.
                     ' PtrToStructure then reads the struct's full marshalled size from this
                     ' buffer, so str is padded with spaces to at least a whole record.
-                    Dim TmpPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DriverSize)))
+                    Dim TmpPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim Tmp As Object
                     Dim ReturnStruct As HPStruct
                     Tmp = Marshal.PtrToStructure(TmpPtr, Me.GetType)
@@ -304,13 +304,13 @@ Partial Public Class GLDSYS
             Friend LgchAuditTime() As Char
             Friend Function AsString() As String
                 Try
-                    Dim DriverSize As Integer
-                    DriverSize = Marshal.SizeOf(Me)
+                    Dim size As Integer
+                    size = Marshal.SizeOf(Me)
                     Dim TmpArray(Marshal.SizeOf(Me) - 1) As Byte
-                    Dim pTmp As IntPtr = Marshal.AllocHGlobal(DriverSize)
+                    Dim pTmp As IntPtr = Marshal.AllocHGlobal(size)
                     Try
                         Marshal.StructureToPtr(Me, pTmp, True)
-                        Marshal.Copy(pTmp, TmpArray, 0, DriverSize)
+                        Marshal.Copy(pTmp, TmpArray, 0, size)
                     Finally
                         Marshal.FreeHGlobal(pTmp)
                     End Try
@@ -325,8 +325,8 @@ Partial Public Class GLDSYS
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
                 Try
-                    Dim DriverSize As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim TmpPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(DriverSize)))
+                    Dim size As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
+                    Dim TmpPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim Tmp As Object
                     Dim ReturnStruct As QDBIStruct
                     Tmp = Marshal.PtrToStructure(TmpPtr, Me.GetType)

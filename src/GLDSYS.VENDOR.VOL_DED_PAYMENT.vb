@@ -338,12 +338,12 @@ Partial Public Class GLDSYS
 	''' </summary>
 	Public Shared Function GetSize(DataFormatString As String) As Integer
 
-		Dim myLenght As Integer
+		Dim myLength As Integer
 
 		If Trim(UCase(DataFormatString)) = "QDBI" Then
 			Try
 
-				myLenght = Marshal.SizeOf(sQDBIInt)
+				myLength = Marshal.SizeOf(sQDBIInt)
 			Catch ex As Exception
 				MsgBox("Error in GetSizeQDBI.  Class>GLDSYS and structure>VOL_DED_PAYMENT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
 				Throw New ApplicationException("Error in GetSizeQDBI.  Class>GLDSYS and structure>VOL_DED_PAYMENT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -351,14 +351,14 @@ Partial Public Class GLDSYS
 		Else
 			Try
 
-				myLenght = Marshal.SizeOf(sHPInt)
+				myLength = Marshal.SizeOf(sHPInt)
 			Catch ex As Exception
 				MsgBox("Error in GetSizeMPE.  Class>GLDSYS and structure>VOL_DED_PAYMENT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
 				Throw New ApplicationException("Error in GetSizeMPE.  Class>GLDSYS and structure>VOL_DED_PAYMENT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
 			End Try
 		End If
 
-		Return myLenght
+		Return myLength
 
 	End Function
 

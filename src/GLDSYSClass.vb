@@ -89,13 +89,13 @@ Partial Public Class GLDSYS
             ''' </summary>
             Friend Function [AsString]() As String
                 Try
-                    Dim okay As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
+                    Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim outstr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr
-                    ptr = Marshal.AllocHGlobal(okay)
+                    ptr = Marshal.AllocHGlobal(size)
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
-                        Marshal.Copy(ptr, outstr, 0, okay)
+                        Marshal.Copy(ptr, outstr, 0, size)
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
@@ -226,13 +226,13 @@ Friend AuditTime() As Char      ''''252(8)
             ''' </summary>
             Friend Function [AsString]() As String
                 Try
-                    Dim okay As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
+                    Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim outstr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr
-                    ptr = Marshal.AllocHGlobal(okay)
+                    ptr = Marshal.AllocHGlobal(size)
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
-                        Marshal.Copy(ptr, outstr, 0, okay)
+                        Marshal.Copy(ptr, outstr, 0, size)
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
