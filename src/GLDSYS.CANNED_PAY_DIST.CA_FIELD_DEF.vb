@@ -105,11 +105,11 @@ Partial Public Class GLDSYS
 
             Private Shared Function StringToByteArray(ByVal str As String) As Byte()
                 Try
-                    Dim oUni8 As New UnicodeEncoding
+                    Dim enc As New UnicodeEncoding
                     ' UnicodeEncoding is UTF-16 little-endian with two bytes per character, so 42
                     ' characters give 84 bytes. That is not the one-byte-per-character form
                     ' ByteArrayToString reads.
-                    Return oUni8.GetBytes(str)
+                    Return enc.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>GLDSYS and structure>CANNED_PAY_DIST.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in StringToByteArray.  Class>GLDSYS and structure>CANNED_PAY_DIST.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -207,9 +207,9 @@ Partial Public Class GLDSYS
 
             Private Shared Function StringToByteArray(ByVal str As String) As Byte()
                 Try
-                    Dim oUni8 As New UnicodeEncoding
+                    Dim enc As New UnicodeEncoding
 
-                    Return oUni8.GetBytes(str)
+                    Return enc.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>GLDSYS and structure>CANNED_PAY_DIST.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in StringToByteArray.  Class>GLDSYS and structure>CANNED_PAY_DIST.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

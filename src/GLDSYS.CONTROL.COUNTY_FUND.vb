@@ -108,8 +108,8 @@ Partial Public Class GLDSYS
             ''' </summary>
             Private Shared Function StringToByteArray(ByVal str As String) As Byte()
                 Try
-                    Dim eAscii As New System.Text.UnicodeEncoding()
-                    Return eAscii.GetBytes(str)
+                    Dim enc As New System.Text.UnicodeEncoding()
+                    Return enc.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>GLDSYS and structure>CONTROL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in StringToByteArray.  Class>GLDSYS and structure>CONTROL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -200,8 +200,8 @@ Partial Public Class GLDSYS
 
             Private Shared Function StringToByteArray(ByVal str As String) As Byte()
                 Try
-                    Dim eAscii As New System.Text.UnicodeEncoding()
-                    Return eAscii.GetBytes(str)
+                    Dim enc As New System.Text.UnicodeEncoding()
+                    Return enc.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>GLDSYS and structure>COUNTY_FUND.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in StringToByteArray.  Class>GLDSYS and structure>COUNTY_FUND.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -193,8 +193,8 @@ Partial Public Class GLDSYS
       ''' </summary>
       Private Shared Function StringToByteArray(ByVal str As String) As Byte()
         Try
-          Dim asen As New System.Text.UnicodeEncoding()
-          Return asen.GetBytes(str)
+          Dim enc As New System.Text.UnicodeEncoding()
+          Return enc.GetBytes(str)
 
         Catch ex As Exception
           MsgBox("Error in StringToByteArray.  Class>GLDSYS and structure>D_GL_DETAIL.  message>" _
@@ -296,8 +296,8 @@ Partial Public Class GLDSYS
       End Function
       Private Shared Function StringToByteArray(ByVal str As String) As Byte()
         Try
-          Dim asen As New System.Text.UnicodeEncoding()
-          Return asen.GetBytes(str)
+          Dim enc As New System.Text.UnicodeEncoding()
+          Return enc.GetBytes(str)
 
         Catch ex As Exception
           MsgBox("Error in StringToByteArray.  Class>GLDSYS and structure>D_GL_DETAIL.  message>" _
