@@ -52,7 +52,7 @@ Partial Public Class GLDSYS
                 Try
                     Dim obj As Object
                     Dim ptr As IntPtr
-                    Dim sQDBIInt As QDBIStruct
+                    Dim result As QDBIStruct
                     Dim size As Integer
 
                     size = Marshal.SizeOf(Me)
@@ -66,10 +66,10 @@ Partial Public Class GLDSYS
                     ' Returns a new structure and leaves Me unchanged, so callers must use the
                     ' result.
                     obj = Marshal.PtrToStructure(ptr, Me.GetType)
-                    sQDBIInt = CType(obj, QDBIStruct)
+                    result = CType(obj, QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
 
-                    FromString = sQDBIInt
+                    FromString = result
 
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>GLDSYS and structure>BEN_DISTRIBUTION.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

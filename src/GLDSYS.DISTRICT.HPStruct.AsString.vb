@@ -35,11 +35,11 @@ Partial Public Class GLDSYS
                     ' The ANSI buffer must hold at least Marshal.SizeOf(Me) bytes, because
                     ' PtrToStructure reads that many. So a shorter str is first padded with spaces
                     ' to that many characters.
-                    Dim bar As IntPtr = Marshal.StringToHGlobalAnsi(If(myString Is Nothing, myString, myString.PadRight(size)))
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(myString Is Nothing, myString, myString.PadRight(size)))
                     ' PtrToStructure builds a new copy, so Me is left unchanged and callers must
                     ' use the returned value.
-                    Dim st2 As HPStruct = DirectCast(Marshal.PtrToStructure(bar, Me.[GetType]()), HPStruct)
-                    Marshal.FreeHGlobal(bar)
+                    Dim st2 As HPStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.[GetType]()), HPStruct)
+                    Marshal.FreeHGlobal(ptr)
                     Return st2
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>GLDSYS and structure>DISTRICT.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

@@ -187,7 +187,7 @@ Partial Public Class GLDSYS
                 '***************************************************************
                 Dim size As Int32
                 Dim ptr As IntPtr
-                Dim tasktype As HPStruct
+                Dim retValue As HPStruct
                 Try
                     size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' Converts str to ANSI bytes with a trailing null in unmanaged memory. This
@@ -195,12 +195,12 @@ Partial Public Class GLDSYS
                     ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' [GetType]() is the type of Me, so the block is read back as the same
                     ' structure type and cast to it.
-                    tasktype = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr,
+                    retValue = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr,
                                                                                            [GetType]()), 
                                      HPStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
 
-                    FromString = tasktype
+                    FromString = retValue
 
                 Catch exc As Exception
 
@@ -442,18 +442,18 @@ Partial Public Class GLDSYS
                 '***************************************************************
                 Dim size As Integer
                 Dim ptr As IntPtr
-                Dim tasktype As QDBIStruct
+                Dim retValue As QDBIStruct
                 Try
                     size = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The one-byte ANSI conversion here is what lets a string from AsString come
                     ' back with the same field offsets.
                     ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    tasktype = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr,
+                    retValue = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr,
                                                                                            [GetType]()), 
                                      QDBIStruct)
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
 
-                    FromString = tasktype
+                    FromString = retValue
 
                 Catch exc As Exception
 

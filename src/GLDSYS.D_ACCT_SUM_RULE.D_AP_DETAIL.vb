@@ -53,16 +53,16 @@ Partial Public Class GLDSYS
             ''' Short fields keep their padding characters.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
-                Dim thingy As New QDBIStruct
+                Dim TMPStruct As New QDBIStruct
                 Dim size As Integer
                 Try
                     size = Marshal.SizeOf(Me)
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    Dim stuff = Marshal.PtrToStructure(ptr, thingy.[GetType]())
-                    Dim s = If(stuff Is Nothing, New QDBIStruct(), DirectCast(stuff, QDBIStruct))
-                    Dim thingy2 As QDBIStruct = s
+                    Dim obj = Marshal.PtrToStructure(ptr, TMPStruct.[GetType]())
+                    Dim s = If(obj Is Nothing, New QDBIStruct(), DirectCast(obj, QDBIStruct))
+                    Dim TMPStruct2 As QDBIStruct = s
                     Marshal.FreeHGlobal(ptr)
-                    Return thingy2
+                    Return TMPStruct2
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>GLDSYS" + " and structure>" + "D_ACCT_SUM_RULE.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in Internal FromString.  Class>GLDSYS" + " and structure>" + "D_ACCT_SUM_RULE.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
@@ -150,8 +150,8 @@ Partial Public Class GLDSYS
                 Try
                     size = Marshal.SizeOf(Me)
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    Dim stuff = Marshal.PtrToStructure(ptr, TMPStruct.[GetType]())
-                    Dim s = If(stuff Is Nothing, New HPStruct(), DirectCast(stuff, HPStruct))
+                    Dim obj = Marshal.PtrToStructure(ptr, TMPStruct.[GetType]())
+                    Dim s = If(obj Is Nothing, New HPStruct(), DirectCast(obj, HPStruct))
                     Dim TMPStruct2 As HPStruct = s
                     Marshal.FreeHGlobal(ptr)
                     Return TMPStruct2

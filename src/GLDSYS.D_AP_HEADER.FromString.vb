@@ -215,16 +215,16 @@ Partial Public Class GLDSYS
                     If str IsNot Nothing Then str = str.PadRight(FixedSize)
                     Dim pd As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(str)
                     ' Me supplies only the target type here; its own field values are not read.
-                    Dim tramp As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(pd, Me.GetType)
+                    Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(pd, Me.GetType)
                     Dim RetVal As HPStruct
                     ' A Nothing input gives a zero pointer, for which PtrToStructure returns
                     ' Nothing; a default structure whose arrays are Nothing is returned instead,
                     ' and FreeHGlobal on the zero pointer does nothing.
-                    If tramp Is Nothing Then
+                    If obj Is Nothing Then
                         Dim tempHP As New HPStruct()
                         RetVal = tempHP
                     Else
-                        RetVal = CType(tramp, HPStruct)
+                        RetVal = CType(obj, HPStruct)
                     End If
                     ' The marshaller has already copied every field into managed arrays, so the
                     ' unmanaged buffer can be released before returning.
@@ -347,13 +347,13 @@ Partial Public Class GLDSYS
                     ' spaces to 167 characters, and a Nothing input yields a default
                     ' structure.
                     Dim pd As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(FixedSize)))
-                    Dim tramp As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(pd, Me.GetType)
+                    Dim obj As Object = System.Runtime.InteropServices.Marshal.PtrToStructure(pd, Me.GetType)
                     Dim RetVal As QDBIStruct
-                    If tramp Is Nothing Then
+                    If obj Is Nothing Then
                         Dim tempQDBI As New QDBIStruct()
                         RetVal = tempQDBI
                     Else
-                        RetVal = CType(tramp, QDBIStruct)
+                        RetVal = CType(obj, QDBIStruct)
                     End If
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(pd)
                     Return RetVal

@@ -388,7 +388,7 @@ Partial Public Class GLDSYS
             Private Shared Function ByteArrayToString(ByVal byteArray() As Byte) As String
 
                 Dim Result As String
-                Dim iLoopBack As Byte
+                Dim b As Byte
                 Dim sb As System.Text.StringBuilder
                 Dim StructSize As Integer
 
@@ -406,9 +406,9 @@ Partial Public Class GLDSYS
                     ' Chr maps each byte above 127 through the system ANSI code page. FromString
                     ' reads the record back with StringToHGlobalAnsi, so both directions must use
                     ' the same code page for the binary COMP bytes to come back unchanged.
-                    For Each iLoopBack In byteArray
-                        sb.Append(Chr(iLoopBack))
-                    Next iLoopBack ' EACH BYTE.
+                    For Each b In byteArray
+                        sb.Append(Chr(b))
+                    Next b ' EACH BYTE.
 
                     Return sb.ToString()
 

@@ -217,33 +217,33 @@ Partial Public Class GLDSYS
         ''' result stay Nothing.
         ''' </summary>
         Public Function FromString(ByVal str As String, ByVal DataFormatString As String) As M_BUYER_MASTER
-            Dim xUSERF As M_BUYER_MASTER
+            Dim rec As M_BUYER_MASTER
             Try
-                xUSERF = New M_BUYER_MASTER(Nothing)
+                rec = New M_BUYER_MASTER(Nothing)
                 Select Case Trim(UCase(DataFormatString))
                     Case "QDBI"
                         sQDBIInt = sQDBIInt.FromString(str)
                         ' Deflating to width 2 mirrors the inflation to width 3 in AsString.
-                        xUSERF.BuyDist = QSSHPNET.DeflateString(New String(sQDBIInt.BuyDist), 2, "0", True)
-                        xUSERF.BuyBuyer = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.BuyBuyer))
-                        xUSERF.BuyName = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.BuyName))
-                        xUSERF.BuyPoText = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.BuyPoText))
-                        xUSERF.BuyAuditDate = QSSHPNET.HPUnsignedNumToVBDate(New String(sQDBIInt.BuyAuditDate))
-                        xUSERF.BuyAuditId = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.BuyAuditId))
-                        xUSERF.BuyAuditTime = QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.BuyAuditTime), False)
-                        xUSERF.BuyStatus = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.BuyStatus))
-                        xUSERF.BuyRfu = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.BuyRfu))
+                        rec.BuyDist = QSSHPNET.DeflateString(New String(sQDBIInt.BuyDist), 2, "0", True)
+                        rec.BuyBuyer = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.BuyBuyer))
+                        rec.BuyName = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.BuyName))
+                        rec.BuyPoText = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.BuyPoText))
+                        rec.BuyAuditDate = QSSHPNET.HPUnsignedNumToVBDate(New String(sQDBIInt.BuyAuditDate))
+                        rec.BuyAuditId = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.BuyAuditId))
+                        rec.BuyAuditTime = QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.BuyAuditTime), False)
+                        rec.BuyStatus = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.BuyStatus))
+                        rec.BuyRfu = QSSHPNET.HPStrToVBStr(New String(sQDBIInt.BuyRfu))
                     Case Else
                         sHPInt = sHPInt.FromString(str)
-                        xUSERF.BuyDist = QSSHPNET.HPStrToVBStr(New String(sHPInt.BuyDist))
-                        xUSERF.BuyBuyer = QSSHPNET.HPStrToVBStr(New String(sHPInt.BuyBuyer))
-                        xUSERF.BuyName = QSSHPNET.HPStrToVBStr(New String(sHPInt.BuyName))
-                        xUSERF.BuyPoText = QSSHPNET.HPStrToVBStr(New String(sHPInt.BuyPoText))
-                        xUSERF.BuyAuditDate = QSSHPNET.COMPToVBDate(New String(sHPInt.BuyAuditDate))
-                        xUSERF.BuyAuditId = QSSHPNET.HPStrToVBStr(New String(sHPInt.BuyAuditId))
-                        xUSERF.BuyAuditTime = QSSHPNET.COMPToVar(New String(sHPInt.BuyAuditTime), False)
+                        rec.BuyDist = QSSHPNET.HPStrToVBStr(New String(sHPInt.BuyDist))
+                        rec.BuyBuyer = QSSHPNET.HPStrToVBStr(New String(sHPInt.BuyBuyer))
+                        rec.BuyName = QSSHPNET.HPStrToVBStr(New String(sHPInt.BuyName))
+                        rec.BuyPoText = QSSHPNET.HPStrToVBStr(New String(sHPInt.BuyPoText))
+                        rec.BuyAuditDate = QSSHPNET.COMPToVBDate(New String(sHPInt.BuyAuditDate))
+                        rec.BuyAuditId = QSSHPNET.HPStrToVBStr(New String(sHPInt.BuyAuditId))
+                        rec.BuyAuditTime = QSSHPNET.COMPToVar(New String(sHPInt.BuyAuditTime), False)
                 End Select
-                Return xUSERF
+                Return rec
             Catch ex1 As Exception
                 ' Any failure in either branch surfaces here after the message box. No partly
                 ' filled record is returned.
@@ -303,7 +303,7 @@ Partial Public Class GLDSYS
                 Return str
             End Function
             Friend Function FromString(ByVal str As String) As M_BUYER_MASTER.HPStruct
-                Dim AppMgmtInfoF As M_BUYER_MASTER.HPStruct
+                Dim result As M_BUYER_MASTER.HPStruct
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' StringToHGlobalAnsi writes one byte per character plus a terminating null.
@@ -312,13 +312,13 @@ Partial Public Class GLDSYS
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     ' Fields are filled in declaration order, so each field takes the next
                     ' SizeConst bytes of str.
-                    AppMgmtInfoF = CType(Marshal.PtrToStructure(ptr, Me.GetType), M_BUYER_MASTER.HPStruct)
+                    result = CType(Marshal.PtrToStructure(ptr, Me.GetType), M_BUYER_MASTER.HPStruct)
                     Marshal.FreeHGlobal(ptr)
                 Catch ex1 As Exception
                     MsgBox("Error in Internal FromString.  Class>GLDSYS and structure>M_BUYER_MASTER.  message>" & ex1.Message.ToString & "<stacktrace>" & ex1.StackTrace.ToString)
                     Throw New ApplicationException("Error in Internal FromString.  Class>GLDSYS and structure>M_BUYER_MASTER.  message>" & ex1.Message.ToString & "<stacktrace>" & ex1.StackTrace.ToString)
                 End Try
-                Return AppMgmtInfoF
+                Return result
             End Function
 
             ' Template for string handling and marshalling methods
@@ -397,19 +397,19 @@ Partial Public Class GLDSYS
                 Return str
             End Function
             Friend Function FromString(ByVal str As String) As M_BUYER_MASTER.QDBIStruct
-                Dim AppMgmtInfoF As M_BUYER_MASTER.QDBIStruct
+                Dim result As M_BUYER_MASTER.QDBIStruct
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     ' The same rule applies here with this layout's size: a shorter str is padded
                     ' with spaces to 93 characters.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
-                    AppMgmtInfoF = CType(Marshal.PtrToStructure(ptr, Me.GetType), M_BUYER_MASTER.QDBIStruct)
+                    result = CType(Marshal.PtrToStructure(ptr, Me.GetType), M_BUYER_MASTER.QDBIStruct)
                     Marshal.FreeHGlobal(ptr)
                 Catch ex1 As Exception
                     MsgBox("Error in Internal FromString.  Class>GLDSYS and structure>M_BUYER_MASTER.  message>" & ex1.Message.ToString & "<stacktrace>" & ex1.StackTrace.ToString)
                     Throw New ApplicationException("Error in Internal FromString.  Class>GLDSYS and structure>M_BUYER_MASTER.  message>" & ex1.Message.ToString & "<stacktrace>" & ex1.StackTrace.ToString)
                 End Try
-                Return AppMgmtInfoF
+                Return result
             End Function
 
         End Structure

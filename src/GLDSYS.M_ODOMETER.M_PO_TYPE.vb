@@ -74,13 +74,13 @@ Partial Public Class GLDSYS
             Try
                Dim Size As Integer = Marshal.SizeOf(Me)
                Dim arr(Marshal.SizeOf(Me) - 1) As Byte
-               Dim mmstPtr As IntPtr = Marshal.AllocHGlobal(Size)
+               Dim ptr As IntPtr = Marshal.AllocHGlobal(Size)
 
                Try
-                  Marshal.StructureToPtr(Me, mmstPtr, True)
-                  Marshal.Copy(mmstPtr, arr, 0, Size)
+                  Marshal.StructureToPtr(Me, ptr, True)
+                  Marshal.Copy(ptr, arr, 0, Size)
                Finally
-                  Marshal.FreeHGlobal(mmstPtr)
+                  Marshal.FreeHGlobal(ptr)
                End Try
                Return ByteArrayToString(arr)
             Catch e As Exception
@@ -106,12 +106,12 @@ Partial Public Class GLDSYS
                ' StringToHGlobalAnsi copies the string into unmanaged memory. PtrToStructure then
                ' reads the full marshalled size (28 here) from that buffer, so a shorter input is
                ' first padded with spaces to that many characters.
-               Dim mmstPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
-               Dim mmst As HPStruct = DirectCast(Marshal.PtrToStructure(mmstPtr, Me.GetType()), HPStruct)
+               Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
+               Dim result As HPStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
                ' Freeing is only possible here because PtrToStructure has already copied the
                ' arrays into managed Char arrays.
-               Marshal.FreeHGlobal(mmstPtr)
-               Return mmst
+               Marshal.FreeHGlobal(ptr)
+               Return result
             Catch e As Exception
                MsgBox("Error in Internal FromString.  Class>GLDSYS and structure>M_ODOMETER.  message>" + e.Message.ToString() + "<stacktrace>" + e.StackTrace.ToString())
                Throw New ApplicationException("Error in Internal FromString.  Class>GLDSYS and structure>M_ODOMETER.  message>" + e.Message.ToString() + "<stacktrace>" + e.StackTrace.ToString())
@@ -229,13 +229,13 @@ Partial Public Class GLDSYS
             Try
                Dim Size As Integer = Marshal.SizeOf(Me)
                Dim arr(Marshal.SizeOf(Me) - 1) As Byte
-               Dim mmstPtr As IntPtr = Marshal.AllocHGlobal(Size)
+               Dim ptr As IntPtr = Marshal.AllocHGlobal(Size)
 
                Try
-                  Marshal.StructureToPtr(Me, mmstPtr, True)
-                  Marshal.Copy(mmstPtr, arr, 0, Size)
+                  Marshal.StructureToPtr(Me, ptr, True)
+                  Marshal.Copy(ptr, arr, 0, Size)
                Finally
-                  Marshal.FreeHGlobal(mmstPtr)
+                  Marshal.FreeHGlobal(ptr)
                End Try
                Return ByteArrayToString(arr)
             Catch e As Exception
@@ -255,10 +255,10 @@ Partial Public Class GLDSYS
          Friend Function FromString(ByVal str As String) As QDBIStruct
             Try
                Dim Size As Integer = Marshal.SizeOf(Me)
-               Dim mmstPtr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
-               Dim mmst As QDBIStruct = DirectCast(Marshal.PtrToStructure(mmstPtr, Me.GetType()), QDBIStruct)
-               Marshal.FreeHGlobal(mmstPtr)
-               Return mmst
+               Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(Size)))
+               Dim result As QDBIStruct = DirectCast(Marshal.PtrToStructure(ptr, Me.GetType()), QDBIStruct)
+               Marshal.FreeHGlobal(ptr)
+               Return result
             Catch e As Exception
                MsgBox("Error in Internal FromString.  Class>GLDSYS and structure>M_ODOMETER.  message>" + e.Message.ToString() + "<stacktrace>" + e.StackTrace.ToString())
                Throw New ApplicationException("Error in Internal FromString.  Class>GLDSYS and structure>M_ODOMETER.  message>" + e.Message.ToString() + "<stacktrace>" + e.StackTrace.ToString())

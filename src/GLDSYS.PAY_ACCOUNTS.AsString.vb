@@ -444,11 +444,11 @@ Partial Public Class GLDSYS
                     ' The string is converted to bytes with the system ANSI code page.
                     ' PtrToStructure then reads a full record's worth of bytes from the start of
                     ' that block, so a shorter str is first padded with spaces to the record width.
-                    Dim PtrU As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
+                    Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
                     ' Me.GetType() only names HPStruct here. The contents of Me are not read.
-                    Dim utf As HPStruct = CType(Marshal.PtrToStructure(PtrU, Me.GetType()), HPStruct)
-                    Marshal.FreeHGlobal(PtrU)
-                    Return utf
+                    Dim result As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType()), HPStruct)
+                    Marshal.FreeHGlobal(ptr)
+                    Return result
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>GLDSYS" & _
                            " and structure>PAY_ACCOUNTS." & _

@@ -134,17 +134,17 @@ Partial Public Class GLDSYS
 				Try
 
 					Dim n As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-					Dim Armored(0 To (Marshal.SizeOf(Me) - 1)) As Byte
+					Dim byteArray(0 To (Marshal.SizeOf(Me) - 1)) As Byte
 
-					Dim arr As IntPtr = Marshal.AllocHGlobal(n)
+					Dim ptr As IntPtr = Marshal.AllocHGlobal(n)
 					Try
-						Marshal.StructureToPtr(Me, arr, True)
-						Marshal.Copy(arr, Armored, 0, n)
+						Marshal.StructureToPtr(Me, ptr, True)
+						Marshal.Copy(ptr, byteArray, 0, n)
 					Finally
-						Marshal.FreeHGlobal(arr)
+						Marshal.FreeHGlobal(ptr)
 					End Try
 
-					Return ByteArrayToString(Armored)
+					Return ByteArrayToString(byteArray)
 
 				Catch ex As Exception
 					MsgBox("Error in Internal " & funcName & ".  Class>GLDSYS and structure>VENDOR.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

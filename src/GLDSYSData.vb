@@ -72,11 +72,11 @@ Partial Public Class GLDSYS
                         Return New String(CChar(Space(1)), iSize)
                     End If
 
-                    Dim aChar As New System.Text.StringBuilder
+                    Dim sb As New System.Text.StringBuilder
                     For Each aByte As Byte In byteArray
-                        aChar.Append(Chr(aByte))
+                        sb.Append(Chr(aByte))
                     Next
-                    Return aChar.ToString
+                    Return sb.ToString
 
                 Catch ex As Exception
                     MsgBox("Error in ByteArrayToString.  Class>GLDSYS and structure>D_VENDOR_EXT.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
