@@ -80,7 +80,6 @@ Partial Public Class GLDSYS
 #Region " ByteArrayToString"
             Private Shared Function ByteArrayToString(ByVal byteArray() As Byte) As String
                 Try
-                    Dim tmpString As String
                     Dim size As Integer
 
 
@@ -91,8 +90,7 @@ Partial Public Class GLDSYS
                         ' Space(1) is narrowed to its first character, a space. A Nothing
                         ' array therefore gives a record of size spaces rather than an empty
                         ' string.
-                        tmpString = New String(Space(1), size)
-                        Return tmpString
+                        Return New String(Space(1), size)
                     End If
 
                     Dim str As New System.Text.StringBuilder

@@ -255,9 +255,7 @@ Partial Public Class GLDSYS
                     ' 198-character record gives 396 bytes, not the one byte per character that
                     ' ByteArrayToString reads.
                     Dim enc As New UnicodeEncoding()
-                    Dim byteArray() As Byte
-                    byteArray = enc.GetBytes(str)
-                    Return byteArray
+                    Return enc.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>" & GetType(GLDSYS).Name & " and structure>" & GetType(CREDIT_MEMO).Name & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in StringToByteArray.  Class>" & GetType(GLDSYS).Name & " and structure>" & GetType(CREDIT_MEMO).Name & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

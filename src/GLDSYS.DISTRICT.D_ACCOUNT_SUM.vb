@@ -96,9 +96,7 @@ Partial Public Class GLDSYS
                     ' A missing array becomes a string of spaces as long as the zoned structure,
                     ' so callers still get a full-width record.
                     If byteArray Is Nothing Then
-                        Dim returnString As String
-                        returnString = New String(CChar(Space(1)), iLen)
-                        Return returnString
+                        Return New String(CChar(Space(1)), iLen)
                     Else
                         stringBuilder = New StringBuilder()
 

@@ -265,8 +265,7 @@ Partial Public Class GLDSYS
                     ' this array is twice the string's length rather than one byte per record
                     ' position.
                     Dim enc As New System.Text.UnicodeEncoding()
-                    Dim RetVal As Byte() = enc.GetBytes(str)
-                    Return RetVal
+                    Return enc.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>GLDSYS and structure>D_AP_HEADER.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString())
                     Throw New System.ApplicationException("Error in StringToByteArray.  Class>GLDSYS and structure>D_AP_HEADER.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString())

@@ -173,8 +173,7 @@ Private Structure HPStruct
                         ' A missing array yields a blank record of full length. For this layout
                         ' that means 166 spaces.
                         If byteArray Is Nothing Then
-                            Dim spaces As String = New String(CChar(Space(1)), byteSize)
-                            Return spaces
+                            Return New String(CChar(Space(1)), byteSize)
                         End If
                         Dim str As String = ""
                         For Each b As Byte In byteArray
@@ -360,8 +359,7 @@ Private Structure QDBIStruct
                         ' record for a Nothing array.
                         Dim byteSize As Integer = Marshal.SizeOf(sQDBIInt)
                         If byteArray Is Nothing Then
-                            Dim spaces As String = New String(CChar(Space(1)), byteSize)
-                            Return spaces
+                            Return New String(CChar(Space(1)), byteSize)
                         End If
                         Dim str As String = ""
                         For Each b As Byte In byteArray

@@ -338,8 +338,7 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
-                    Dim DataSize As Integer = Marshal.SizeOf(sQDBIInt)
-                    Return DataSize
+                    Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeQDBI.  Class>GLDSYS and structure>D_FLDREL_DETAIL.  " & _
                     "message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -350,8 +349,7 @@ Partial Public Class GLDSYS
                 ' This branch covers every format name except "QDBI", whatever the error text
                 ' calls it.
                 Try
-                    Dim DataSize As Integer = Marshal.SizeOf(sHPInt)
-                    Return DataSize
+                    Return Marshal.SizeOf(sHPInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeMPE.  Class>GLDSYS and structure>D_FLDREL_DETAIL.  " & _
                     "message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -176,8 +176,7 @@ Partial Public Class GLDSYS
               str.Append(Chr(b))
             Next
 
-            Dim tmpstr As String = str.ToString()
-            Return tmpstr
+            Return str.ToString()
           End If
         Catch ex As Exception
           MsgBox("Error in ByteArrayToString.  Class>GLDSYS and structure>D_GL_DETAIL.  message>" _
@@ -283,8 +282,7 @@ Partial Public Class GLDSYS
               str.Append(Chr(b))
             Next
 
-            Dim tmpstr As String = str.ToString()
-            Return tmpstr
+            Return str.ToString()
           End If
         Catch ex As Exception
           MsgBox("Error in ByteArrayToString.  Class>GLDSYS and structure>D_GL_DETAIL.  message>" _

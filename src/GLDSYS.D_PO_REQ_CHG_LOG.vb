@@ -389,9 +389,7 @@ Partial Public Class GLDSYS
                 Try
 
                     Dim encoding As New UnicodeEncoding
-                    Dim bValue As Byte() = encoding.GetBytes(str)
-
-                    StringToByteArray = bValue
+                    StringToByteArray = encoding.GetBytes(str)
 
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>GLDSYS and structure>D_PO_REQ_CHG_LOG.  " _

@@ -318,16 +318,14 @@ Partial Public Class GLDSYS
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
-                    Dim structsize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
-                    Return structsize
+                    Return System.Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeQDBI.  Class>GLDSYS and structure>PO_REQ_DESC.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString, MsgBoxStyle.OkOnly)
                     Throw New System.ApplicationException("Error in GetSizeQDBI.  Class>GLDSYS and structure>PO_REQ_DESC.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
                 End Try
             Else
                 Try
-                    Dim structsize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
-                    Return structsize
+                    Return System.Runtime.InteropServices.Marshal.SizeOf(sHPInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeMPE.  Class>GLDSYS and structure>PO_REQ_DESC.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString, MsgBoxStyle.OkOnly)
                     Throw New System.ApplicationException("Error in GetSizeMPE.  Class>GLDSYS and structure>PO_REQ_DESC.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
