@@ -234,7 +234,7 @@ Partial Public Class GLDSYS
                     If byteArray Is Nothing Then
                         ' A missing array gives a record-width string of spaces rather than an
                         ' empty string, so callers always get a full-width record.
-                        Return CStr(New String(Space(1), DataSize))
+                        Return New String(Space(1), DataSize)
                     Else
                         Dim sb As New System.Text.StringBuilder
                         For Each bin As Byte In byteArray

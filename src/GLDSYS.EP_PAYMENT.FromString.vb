@@ -261,7 +261,7 @@ Partial Public Class GLDSYS
                     ' Marshals Me into unmanaged memory and copies the bytes out, giving one
                     ' character per byte, 216 for this layout.
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim arr(CInt(Marshal.SizeOf(Me)) - 1) As Byte
+                    Dim arr(Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr = Marshal.AllocHGlobal(size)
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)

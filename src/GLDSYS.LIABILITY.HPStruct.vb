@@ -100,7 +100,7 @@ Partial Public Class GLDSYS
           Dim Size As Integer = Marshal.SizeOf(sHPInt)
           If byteArray Is Nothing Then
             ' With no bytes, a blank record of full HP length is returned, 236 spaces.
-            Return New String(Space(1), CInt(Size))
+            Return New String(Space(1), Size)
           End If
           Dim encoding As String = ""
           Dim bytVal2 As Byte

@@ -322,7 +322,7 @@ Partial Public Class GLDSYS
                     If byteArray Is Nothing Then
                         ' A missing array still yields a record-length result of iSize spaces, 10
                         ' for this layout.
-                        Return New String(CStr(Space(1)), iSize)
+                        Return New String(Space(1), iSize)
                     Else
                         Dim SB As New StringBuilder
                         For Each b As Byte In byteArray
@@ -440,7 +440,7 @@ Partial Public Class GLDSYS
 
                     If byteArray Is Nothing Then
                         ' 41 spaces for this layout.
-                        Return New String(CStr(Space(1)), iSize)
+                        Return New String(Space(1), iSize)
                     Else
                         Dim SB As New StringBuilder
                         For Each b As Byte In byteArray

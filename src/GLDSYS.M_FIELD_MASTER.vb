@@ -317,7 +317,7 @@ Partial Public Class GLDSYS
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim stru As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
 
-                    retVal = If(stru IsNot Nothing, CType(stru, HPStruct), CType(New HPStruct, HPStruct))
+                    retVal = If(stru IsNot Nothing, CType(stru, HPStruct), New HPStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                 Catch e As Exception
                     MsgBox("Error in Internal FromString.  Class>GLDSYS and structure>M_FIELD_MASTER.  " &
@@ -426,7 +426,7 @@ Partial Public Class GLDSYS
                     Dim ptr As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(size)))
                     Dim stru As Object = Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType())
 
-                    retVal = If(stru IsNot Nothing, CType(stru, QDBIStruct), CType(New QDBIStruct, QDBIStruct))
+                    retVal = If(stru IsNot Nothing, CType(stru, QDBIStruct), New QDBIStruct)
                     Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                 Catch e As Exception
                     MsgBox("Error in Internal FromString.  Class>GLDSYS and structure>M_FIELD_MASTER.  " &

@@ -333,7 +333,7 @@ Partial Public Class GLDSYS
          Dim s As String
          ' The comparison ignores case and surrounding spaces, so " qdbi " selects QDBI. Every
          ' other value, including "MPE" or empty, takes the HP layout.
-         Dim lsDFS As String = CStr(Trim(UCase(DataFormatString)))
+         Dim lsDFS As String = Trim(UCase(DataFormatString))
          If lsDFS = "QDBI" Then
             Try
 
@@ -474,7 +474,7 @@ Partial Public Class GLDSYS
 
          Try
             Dim retStruct As New M_ODOMETER(Nothing)
-            Dim lsDFS As String = CStr(Trim(UCase(DataFormatString)))
+            Dim lsDFS As String = Trim(UCase(DataFormatString))
 
             If lsDFS = "QDBI" Then
 
