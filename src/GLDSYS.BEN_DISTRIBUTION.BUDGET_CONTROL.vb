@@ -390,7 +390,7 @@ Partial Public Class GLDSYS
                 ' The result starts from the dummy constructor, so Tag and ExtraData are new
                 ' empty objects and IsDirty is False; nothing is copied from Me. In the QDBI
                 ' branch Name is never assigned and stays Nothing.
-                Dim vbstr As New BUDGET_CONTROL(Nothing)
+                Dim rec As New BUDGET_CONTROL(Nothing)
 
                 Select Case Trim(UCase(DataFormatString))
                     Case "QDBI"
@@ -398,7 +398,7 @@ Partial Public Class GLDSYS
                         ' shared field, and the conversions below then read from that field.
                         sQDBIInt = sQDBIInt.FromString(str)
 
-                        With vbstr
+                        With rec
                             'format from string to the structure
 
                             '------------------------------------------------------------
@@ -433,7 +433,7 @@ Partial Public Class GLDSYS
                     Case Else
                         sHPInt = sHPInt.FromString(str)
 
-                        With vbstr
+                        With rec
                             'format from string to the structure
                             '------------------------------------------------------------
                             .DiNo = QSSHPNET.HPStrToVBStr(New String(sHPInt.DiNo))
@@ -468,7 +468,7 @@ Partial Public Class GLDSYS
 
                 End Select
 
-                FromString = vbstr
+                FromString = rec
 
             Catch ex As Exception
                 MsgBox("Error in Public FromString.  Class>GLDSYS and structure>BUDGET_CONTROL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -102,14 +102,14 @@ Partial Public Class GLDSYS
             ' With no bytes, a blank record of full HP length is returned, 236 spaces.
             Return New String(Space(1), Size)
           End If
-          Dim encoding As String = ""
+          Dim result As String = ""
           Dim bytVal2 As Byte
           For Each bytVal2 In byteArray
             ' Chr maps each byte through the current ANSI code page, one character per byte. This
             ' mirrors StringToHGlobalAnsi on the read side, so string length equals record length.
-            encoding &= Chr(bytVal2).ToString
+            result &= Chr(bytVal2).ToString
           Next
-          Return encoding
+          Return result
         Catch ex As Exception
           MsgBox("Error in ByteArrayToString.  Class>GLDSYS and structure>LIABILITY.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
           Throw New ApplicationException("Error in ByteArrayToString.  Class>GLDSYS and structure>LIABILITY.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
