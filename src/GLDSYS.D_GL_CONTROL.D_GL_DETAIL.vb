@@ -40,18 +40,18 @@ Partial Public Class GLDSYS
             Friend Function AsString() As String
                 Try
                     Dim mySize As Integer = Marshal.SizeOf(Me)
-                    Dim str(Marshal.SizeOf(Me) - 1) As Byte
+                    Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim pstr As IntPtr
                     pstr = Marshal.AllocHGlobal(mySize)
                     ' Marshal.SizeOf is the same for every instance because every field is a
                     ' fixed-size ByValArray. That lets the buffer be sized before the copy.
                     Try
                         Marshal.StructureToPtr(Me, pstr, True)
-                        Marshal.Copy(pstr, str, 0, mySize)
+                        Marshal.Copy(pstr, byteArray, 0, mySize)
                     Finally
                         Marshal.FreeHGlobal(pstr)
                     End Try
-                    Return ByteArrayToString(str)
+                    Return ByteArrayToString(byteArray)
                 Catch ex As Exception
                     ' The message box blocks before the rethrow, so the caller regains control
                     ' only after the user dismisses it. The new exception carries the old message

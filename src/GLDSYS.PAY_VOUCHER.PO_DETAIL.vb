@@ -88,17 +88,17 @@ Partial Public Class GLDSYS
                     ' This is the marshaled, fixed-width size, which is the sum of all SizeConst
                     ' values. It is not the managed size of the structure.
                     Dim size As Integer = Marshal.SizeOf(Me)
-                    Dim Str(Marshal.SizeOf(Me) - 1) As Byte
+                    Dim byteArray(Marshal.SizeOf(Me) - 1) As Byte
                     Dim intPtr As IntPtr = Marshal.AllocHGlobal(size)
                     ' Each Char array must be exactly its SizeConst length. Otherwise marshaling
                     ' throws because the embedded array does not match the declared layout.
                     Try
                         Marshal.StructureToPtr(Me, intPtr, True)
-                        Marshal.Copy(intPtr, Str, 0, size)
+                        Marshal.Copy(intPtr, byteArray, 0, size)
                     Finally
                         Marshal.FreeHGlobal(intPtr)
                     End Try
-                    AsString = ByteArrayToString(Str)
+                    AsString = ByteArrayToString(byteArray)
                 Catch exc As Exception
                     ' The error is shown to the user first, then raised again as an
                     ' ApplicationException. The new exception carries the message and stack text

@@ -90,16 +90,16 @@ Partial Public Class GLDSYS
             Friend Function [AsString]() As String
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim outstr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
+                    Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr
                     ptr = Marshal.AllocHGlobal(size)
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
-                        Marshal.Copy(ptr, outstr, 0, size)
+                        Marshal.Copy(ptr, byteArray, 0, size)
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
-                    [AsString] = ByteArrayToString(outstr)
+                    [AsString] = ByteArrayToString(byteArray)
                 Catch t As Exception
                     ' A message box is shown first, then an ApplicationException is thrown that
                     ' carries the message and stack trace as text only. The caught exception is
@@ -227,16 +227,16 @@ Friend AuditTime() As Char      ''''252(8)
             Friend Function [AsString]() As String
                 Try
                     Dim size As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim outstr(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
+                    Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr
                     ptr = Marshal.AllocHGlobal(size)
                     Try
                         Marshal.StructureToPtr(Me, ptr, True)
-                        Marshal.Copy(ptr, outstr, 0, size)
+                        Marshal.Copy(ptr, byteArray, 0, size)
                     Finally
                         Marshal.FreeHGlobal(ptr)
                     End Try
-                    [AsString] = ByteArrayToString(outstr)
+                    [AsString] = ByteArrayToString(byteArray)
                 Catch t As Exception
                     MsgBox("Error in Internal AsString.  Class>GLDSYS and structure>APY_ACCOUNTS.  message>" & t.Message.ToString() & "<stacktrace>" & t.StackTrace.ToString())
                     Throw New System.ApplicationException("Error in Internal AsString.  Class>GLDSYS and structure>APY_ACCOUNTS.  message>" & t.Message.ToString() & "<stacktrace>" & t.StackTrace.ToString())
