@@ -54,15 +54,15 @@ Partial Public Class PERPAY
 			<System.Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValArray, sizeconst:=4)> Friend PbcIdMod() As Char '	Id Modified
 			Friend Function AsString() As String
 				Try
-					Dim RecordSzie As Integer
+					Dim RecordSize As Integer
 					' Marshal.SizeOf of this layout is the fixed record length, 110 bytes, and
 					' both the unmanaged buffer and the byte array have that size.
-					RecordSzie = System.Runtime.InteropServices.Marshal.SizeOf(Me)
+					RecordSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
-					Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(RecordSzie)
+					Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(RecordSize)
 					Try
 						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-						System.Runtime.InteropServices.Marshal.Copy(myIntPtr, byteArray, 0, RecordSzie)
+						System.Runtime.InteropServices.Marshal.Copy(myIntPtr, byteArray, 0, RecordSize)
 					Finally
 						System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
 					End Try
@@ -79,14 +79,14 @@ Partial Public Class PERPAY
 			''' </summary>
 			Friend Function FromString(ByVal str As String) As HPStruct
 				Try
-					Dim RecordSzie As Integer
-					RecordSzie = System.Runtime.InteropServices.Marshal.SizeOf(Me)
+					Dim RecordSize As Integer
+					RecordSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' StringToHGlobalAnsi writes one byte per character in the system ANSI
 					' code page, plus a terminating zero. PtrToStructure then reads exactly
 					' Marshal.SizeOf bytes, which is 110 for this layout. A shorter input is
 					' first padded with spaces to a full record, and characters past it are
 					' ignored.
-					Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(RecordSzie)))
+					Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(RecordSize)))
 					Dim HPRet As HPStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
 					Return HPRet
@@ -169,15 +169,15 @@ Partial Public Class PERPAY
 			<System.Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValArray, sizeconst:=8)> Friend PbcIdMod() As Char '	Id Modified
 			Friend Function AsString() As String
 				Try
-					Dim RecordSzie As Integer
+					Dim RecordSize As Integer
 					' Marshal.SizeOf of this layout is the fixed record length, 173 bytes, and
 					' both buffers have that size.
-					RecordSzie = System.Runtime.InteropServices.Marshal.SizeOf(Me)
+					RecordSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					Dim byteArray(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
-					Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(RecordSzie)
+					Dim myIntPtr As IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(RecordSize)
 					Try
 						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, myIntPtr, True)
-						System.Runtime.InteropServices.Marshal.Copy(myIntPtr, byteArray, 0, RecordSzie)
+						System.Runtime.InteropServices.Marshal.Copy(myIntPtr, byteArray, 0, RecordSize)
 					Finally
 						System.Runtime.InteropServices.Marshal.FreeHGlobal(myIntPtr)
 					End Try
@@ -190,11 +190,11 @@ Partial Public Class PERPAY
 
 			Friend Function FromString(ByVal str As String) As QDBIStruct
 				Try
-					Dim RecordSzie As Integer
-					RecordSzie = System.Runtime.InteropServices.Marshal.SizeOf(Me)
+					Dim RecordSize As Integer
+					RecordSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
 					' This reads the same way as the HP layout, but the record here is 173
 					' bytes, so a shorter input is padded with spaces to 173 characters.
-					Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(RecordSzie)))
+					Dim ptr As IntPtr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(RecordSize)))
 					Dim HPRet As QDBIStruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType), QDBIStruct)
 					System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
 					Return HPRet

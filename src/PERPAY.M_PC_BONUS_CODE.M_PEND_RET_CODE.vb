@@ -247,10 +247,10 @@ Partial Public Class PERPAY
                     ' this looks really strange, but VB skrinks the byte array to 
                     ' the maximum declared length when marshalling, but at the
                     ' same time it fills behind the data with randomness
-                    Dim expectedLegth As Integer = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
+                    Dim expectedLength As Integer = Runtime.InteropServices.Marshal.SizeOf(sQDBIInt)
                     ' A missing array yields a blank record of the expected length rather than an
                     ' empty string.
-                    If byteArray Is Nothing Then Return New String(Chr(32), expectedLegth)
+                    If byteArray Is Nothing Then Return New String(Chr(32), expectedLength)
                     Dim builder As New System.Text.StringBuilder
                     Dim bbyte As Byte
                     For Each bbyte In byteArray
