@@ -245,14 +245,14 @@ Partial Public Class PERPAY
                         ' for the current HPStruct layout.
                         Return New String(Space(1), size)
                     End If
-                    Dim str__1 As New StringBuilder()
+                    Dim builder As New StringBuilder()
                     For element As Integer = 0 To byteArray.Length - 1
                         ' Chr maps each byte back through the same ANSI code page, one char
                         ' per byte. A record written here and read again by FromString under
                         ' the same code page keeps its binary COMP fields intact.
-                        str__1.Append(Chr(byteArray(element)))
+                        builder.Append(Chr(byteArray(element)))
                     Next
-                    Return str__1.ToString()
+                    Return builder.ToString()
                 Catch e As System.Exception
                     MsgBox("Error in ByteArrayToString.  Class>" & "PERPAY" & " and structure>" & "M_STA_DEDUCTIONS" & ".  message>" & e.Message.ToString() & "<stacktrace>" & e.StackTrace.ToString())
                     Throw New ApplicationException("Error in ByteArrayToString.  Class>" & "PERPAY" & " and structure>" & "M_STA_DEDUCTIONS" & ".  message>" & e.Message.ToString() & "<stacktrace>" & e.StackTrace.ToString())

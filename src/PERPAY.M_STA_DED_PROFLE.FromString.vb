@@ -282,14 +282,14 @@ Partial Public Class PERPAY
                     ' A missing buffer yields a record of spaces at full length, so callers always
                     ' get a fixed-width string.
                     If byteArray Is Nothing Then Return New String(CChar(Space(1)), psize)
-                    Dim test As StringBuilder = New StringBuilder
+                    Dim builder As StringBuilder = New StringBuilder
                     For Each b As Byte In byteArray
                         ' Chr maps each byte through the system ANSI code page, the same page
                         ' StringToHGlobalAnsi uses in FromString, so the text here mirrors the
                         ' bytes that parsing reads.
-                        test.Append(Chr(b))
+                        builder.Append(Chr(b))
                     Next
-                    Return test.ToString
+                    Return builder.ToString
                 Catch e As Exception
                     MsgBox("Error in ByteArrayToString.  Class>PERPAY and structure>M_STA_DED_PROFLE.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
                     Throw New ApplicationException("Error in ByteArrayToString.  Class>PERPAY and structure>M_STA_DED_PROFLE.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)

@@ -339,59 +339,59 @@ Partial Public Structure TXI_D_W2_Record
 			' The result is a new record built through the one-argument constructor, so Tag and
 			' ExtraData exist and IsDirty is False. Me is left unchanged, and callers must use the
 			' returned value.
-			Dim main_home As TXI_D_W2_Record = New TXI_D_W2_Record(Nothing)
+			Dim result As TXI_D_W2_Record = New TXI_D_W2_Record(Nothing)
 			Dim t As String = Trim(UCase(DataFormatString))
 			If t = "QDBI" Then
 				' The parsed fields stay in the shared buffer until the next call on any record
 				' replaces them.
 				sQDBIInt = sQDBIInt.FromString(str)
-				main_home.W2hDiSsn = LorroZo.TELTANORNetBase.QSSHPNET.DeflateString(New String(sQDBIInt.W2hDiSsn), 2, "0", True)
+				result.W2hDiSsn = LorroZo.TELTANORNetBase.QSSHPNET.DeflateString(New String(sQDBIInt.W2hDiSsn), 2, "0", True)
 				If Not CStr(LorroZo.TELTANORNetBase.QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.W2hSsn), 0)) Is vbNullString Then
-					main_home.W2hSsn = CInt(LorroZo.TELTANORNetBase.QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.W2hSsn), 0))
+					result.W2hSsn = CInt(LorroZo.TELTANORNetBase.QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.W2hSsn), 0))
 				Else
 					' Assigning Nothing to an Integer stores 0, so an empty numeric field reads
 					' back as 0, the same as a stored zero.
-					main_home.W2hSsn = Nothing
+					result.W2hSsn = Nothing
 				End If
-				main_home.W2hDiSsn2 = LorroZo.TELTANORNetBase.QSSHPNET.DeflateString(New String(sQDBIInt.W2hDiSsn), 2, "0", True)
+				result.W2hDiSsn2 = LorroZo.TELTANORNetBase.QSSHPNET.DeflateString(New String(sQDBIInt.W2hDiSsn), 2, "0", True)
 				If Not CStr(LorroZo.TELTANORNetBase.QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.W2hSsn), 0)) Is vbNullString Then
-					main_home.W2hSsn2 = CInt(LorroZo.TELTANORNetBase.QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.W2hSsn), 0))
+					result.W2hSsn2 = CInt(LorroZo.TELTANORNetBase.QSSHPNET.HPUnsignedNumToVar(New String(sQDBIInt.W2hSsn), 0))
 				Else
-					main_home.W2hSsn2 = Nothing
+					result.W2hSsn2 = Nothing
 				End If
-				main_home.W2hTaxYear = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.W2hTaxYear)))
-				main_home.W2hDiNo = LorroZo.TELTANORNetBase.QSSHPNET.DeflateString(New String(sQDBIInt.W2hDiSsn), 2, "0", True)
-				main_home.W2hDiTaxYear = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.W2hTaxYear)))
-				main_home.W2hAuditId = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.W2hAuditId)))
-				main_home.W2hAuditDate = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBDate(New String(sQDBIInt.W2hAuditDate)))
-				main_home.W2hAuditTime = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.W2hAuditTime)))
-				main_home.W2hData = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.W2hData)))
+				result.W2hTaxYear = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.W2hTaxYear)))
+				result.W2hDiNo = LorroZo.TELTANORNetBase.QSSHPNET.DeflateString(New String(sQDBIInt.W2hDiSsn), 2, "0", True)
+				result.W2hDiTaxYear = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.W2hTaxYear)))
+				result.W2hAuditId = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.W2hAuditId)))
+				result.W2hAuditDate = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBDate(New String(sQDBIInt.W2hAuditDate)))
+				result.W2hAuditTime = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.W2hAuditTime)))
+				result.W2hData = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sQDBIInt.W2hData)))
 			Else
 				' The HP branch reads each field from its own slot in the HP layout.
 				sHPInt = sHPInt.FromString(str)
-				main_home.W2hDiSsn = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hDiSsn)))
-				main_home.Filler = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.Filler)))
+				result.W2hDiSsn = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hDiSsn)))
+				result.Filler = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.Filler)))
 				If Not CStr(LorroZo.TELTANORNetBase.QSSHPNET.HPUnsignedNumToVar(New String(sHPInt.W2hSsn), 0)) Is vbNullString Then
-					main_home.W2hSsn = CInt(LorroZo.TELTANORNetBase.QSSHPNET.HPUnsignedNumToVar(New String(sHPInt.W2hSsn), 0))
+					result.W2hSsn = CInt(LorroZo.TELTANORNetBase.QSSHPNET.HPUnsignedNumToVar(New String(sHPInt.W2hSsn), 0))
 				Else
-					main_home.W2hSsn = Nothing
+					result.W2hSsn = Nothing
 				End If
-				main_home.W2hDiSsn2 = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hDiSsn2)))
-				main_home.Filler2 = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.Filler2)))
+				result.W2hDiSsn2 = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hDiSsn2)))
+				result.Filler2 = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.Filler2)))
 				If Not CStr(LorroZo.TELTANORNetBase.QSSHPNET.HPUnsignedNumToVar(New String(sHPInt.W2hSsn2), 0)) Is vbNullString Then
-					main_home.W2hSsn2 = CInt(LorroZo.TELTANORNetBase.QSSHPNET.HPUnsignedNumToVar(New String(sHPInt.W2hSsn2), 0))
+					result.W2hSsn2 = CInt(LorroZo.TELTANORNetBase.QSSHPNET.HPUnsignedNumToVar(New String(sHPInt.W2hSsn2), 0))
 				Else
-					main_home.W2hSsn2 = Nothing
+					result.W2hSsn2 = Nothing
 				End If
-				main_home.W2hTaxYear = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hTaxYear)))
-				main_home.W2hDiNo = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hDiNo)))
-				main_home.W2hDiTaxYear = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hDiTaxYear)))
-				main_home.W2hAuditId = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hAuditId)))
-				main_home.W2hAuditDate = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBDate(New String(sHPInt.W2hAuditDate)))
-				main_home.W2hAuditTime = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hAuditTime)))
-				main_home.W2hData = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hData)))
+				result.W2hTaxYear = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hTaxYear)))
+				result.W2hDiNo = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hDiNo)))
+				result.W2hDiTaxYear = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hDiTaxYear)))
+				result.W2hAuditId = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hAuditId)))
+				result.W2hAuditDate = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBDate(New String(sHPInt.W2hAuditDate)))
+				result.W2hAuditTime = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hAuditTime)))
+				result.W2hData = (LorroZo.TELTANORNetBase.QSSHPNET.HPStrToVBStr(New String(sHPInt.W2hData)))
 			End If
-			Return main_home
+			Return result
 		Catch e As Exception
 			MsgBox("Error in Public FromString.  Class>PERPAY and structure>TXI_D_W2_Record.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString)
 			Throw (New ApplicationException("Error in Public FromString.  Class>PERPAY and structure>TXI_D_W2_Record.  message>" & e.Message.ToString & "<stacktrace>" & e.StackTrace.ToString))

@@ -102,9 +102,9 @@ Partial Public Class PERPAY
                     Dim [structure] As Object = Marshal.PtrToStructure(ptr, Me.[GetType]())
                     ' If nothing is produced, a default record is returned, and its arrays are
                     ' Nothing.
-                    Dim stuff As HPStruct = If([structure] Is Nothing, New HPStruct(), CType([structure], HPStruct))
+                    Dim result As HPStruct = If([structure] Is Nothing, New HPStruct(), CType([structure], HPStruct))
                     Marshal.FreeHGlobal(ptr)
-                    Return stuff
+                    Return result
 
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>TXI_D_W2_Record.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -222,9 +222,9 @@ Partial Public Class PERPAY
                     ' reads the whole layout.
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(a)))
                     Dim [structure] As Object = Marshal.PtrToStructure(ptr, Me.[GetType]())
-                    Dim stuff As QDBIStruct = If([structure] Is Nothing, New QDBIStruct(), CType([structure], QDBIStruct))
+                    Dim result As QDBIStruct = If([structure] Is Nothing, New QDBIStruct(), CType([structure], QDBIStruct))
                     Marshal.FreeHGlobal(ptr)
-                    Return stuff
+                    Return result
 
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>TXI_D_W2_Record.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

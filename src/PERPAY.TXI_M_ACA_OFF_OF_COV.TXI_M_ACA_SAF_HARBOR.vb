@@ -95,11 +95,11 @@ Partial Public Class PERPAY
                     ' padded with spaces to the record length to fill every field.
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
                     ' If nothing comes back, an empty structure is returned in place of a failure.
-                    Dim dwn As HPStruct = If(obj Is Nothing, New HPStruct(), CType(obj, HPStruct))
+                    Dim result As HPStruct = If(obj Is Nothing, New HPStruct(), CType(obj, HPStruct))
                     ' The buffer is released only after PtrToStructure has copied the data into
                     ' the managed structure.
                     Marshal.FreeHGlobal(ptr)
-                    Return dwn
+                    Return result
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>TXI_M_ACA_OFF_OF_COV.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New System.ApplicationException("Error in Internal FromString.  Class>PERPAY and structure>TXI_M_ACA_OFF_OF_COV.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -217,9 +217,9 @@ Partial Public Class PERPAY
                     Dim ptr As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(nsize)))
 
                     Dim obj As Object = Marshal.PtrToStructure(ptr, Me.GetType)
-                    Dim dwn As QDBIStruct = If(obj Is Nothing, New QDBIStruct(), CType(obj, QDBIStruct))
+                    Dim result As QDBIStruct = If(obj Is Nothing, New QDBIStruct(), CType(obj, QDBIStruct))
                     Marshal.FreeHGlobal(ptr)
-                    Return dwn
+                    Return result
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>TXI_M_ACA_OFF_OF_COV.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New System.ApplicationException("Error in Internal FromString.  Class>PERPAY and structure>TXI_M_ACA_OFF_OF_COV.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

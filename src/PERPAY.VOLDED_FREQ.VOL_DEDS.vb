@@ -135,12 +135,12 @@ Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
 End Function
 
 Public Function AsString(ByVal DataFormatString As String) As String Implements LorroZo.TELTANORNetBase.IMasterfileRetriever.AsString
-  Dim switchVar43 As String
+  Dim dataFormat As String
 
   ' The format is trimmed and upper-cased, so " qdbi " selects QDBI. Every other value,
   ' including an empty one, takes the MPE layout.
-  switchVar43 = Trim(UCase(DataFormatString))
-  If switchVar43 = "QDBI" Then
+  dataFormat = Trim(UCase(DataFormatString))
+  If dataFormat = "QDBI" Then
     Try
       With sQDBIInt
         ' A field that is Nothing becomes spaces of the field width, so every field keeps its

@@ -250,8 +250,8 @@ Partial Public Class PERPAY
             ''' </summary>
             Private Shared Function StringToByteArray(ByVal str As String) As Byte()
                 Try
-                    Dim buttplug As System.Text.UnicodeEncoding = New System.Text.UnicodeEncoding
-                    Return CType(buttplug.GetBytes(str), Byte())
+                    Dim encoding As System.Text.UnicodeEncoding = New System.Text.UnicodeEncoding
+                    Return CType(encoding.GetBytes(str), Byte())
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>PERPAY and structure>W2REC11.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in StringToByteArray.  Class>PERPAY and structure>W2REC11.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

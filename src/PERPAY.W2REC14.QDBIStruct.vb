@@ -251,13 +251,13 @@ Partial Public Class PERPAY
                     If byteArray Is Nothing Then
                         Return New String(CChar(Space(1)), iQDBISize)
                     Else
-                        Dim gg As String = ""
+                        Dim result As String = ""
                         For Each b As Byte In byteArray
                             ' Chr maps 0 to 127 to the matching ASCII character and maps higher
                             ' values through the current culture's ANSI code page.
-                            gg = gg + Chr(b).ToString
+                            result = result + Chr(b).ToString
                         Next
-                        Return gg
+                        Return result
                     End If
                 Catch ex As Exception
                     MsgBox("Error in ByteArrayToString.  Class>PERPAY and structure>W2REC14.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)

@@ -334,10 +334,10 @@ Partial Public Class PERPAY
                     ' PtrToStructure reads the full marshalled size (1024 bytes) from the buffer,
                     ' so a shorter input string is first padded with spaces to one whole record.
                     ' Text past that length is not read.
-                    Dim myThingy As Object = Marshal.PtrToStructure(srcbuff, Me.GetType)
+                    Dim boxedRecord As Object = Marshal.PtrToStructure(srcbuff, Me.GetType)
 
                     ' Unboxes the copy. lAns is independent of the buffer freed next.
-                    lAns = CType(myThingy, HPStruct)
+                    lAns = CType(boxedRecord, HPStruct)
 
                     ' PtrToStructure has already copied the bytes into managed Char arrays, so the
                     ' unmanaged block is no longer needed.

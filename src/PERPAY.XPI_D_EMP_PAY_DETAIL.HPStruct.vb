@@ -243,9 +243,9 @@ Partial Public Class PERPAY
 
                     ' PtrToStructure copies the bytes into new managed Char arrays, so the
                     ' unmanaged copy is no longer needed once this returns.
-                    Dim gg As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
+                    Dim result As HPStruct = CType(Marshal.PtrToStructure(ptr, Me.GetType), HPStruct)
                     Marshal.FreeHGlobal(ptr)
-                    Return gg
+                    Return result
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>XPI_D_EMP_PAY_DETAIL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in Internal FromString.  Class>PERPAY and structure>XPI_D_EMP_PAY_DETAIL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -262,14 +262,14 @@ Partial Public Class PERPAY
                     If byteArray Is Nothing Then
                         Return New String(" "c, i)
                     Else
-                        Dim gg As String = ""
+                        Dim result As String = ""
                         ' Chr turns each byte into exactly one character, so 374 bytes give a
                         ' 374-character string. Bytes above 127 are mapped through the current
                         ' ANSI code page.
                         For Each ss As Byte In byteArray
-                            gg = gg & Chr(ss).ToString
+                            result = result & Chr(ss).ToString
                         Next
-                        Return gg
+                        Return result
                     End If
                 Catch ex As Exception
                     MsgBox("Error in ByteArrayToString.  Class>PERPAY and structure>XPI_D_EMP_PAY_DETAIL.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

@@ -234,11 +234,11 @@ Partial Public Class PERPAY
             ''' </summary>
             Private Shared Function ByteArrayToString(ByVal byteArray() As Byte) As String
                 Try
-                    Dim sortOfSize As Integer = Marshal.SizeOf(sQDBIInt)
+                    Dim size As Integer = Marshal.SizeOf(sQDBIInt)
                     ' A Nothing array yields a blank record, Marshal.SizeOf(sQDBIInt) spaces
                     ' long, rather than Nothing or an empty string.
                     If byteArray Is Nothing Then
-                        Return New String(CChar(Space(1)), sortOfSize)
+                        Return New String(CChar(Space(1)), size)
                     End If
 
                     Dim sba As String = ""

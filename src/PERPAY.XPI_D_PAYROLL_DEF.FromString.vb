@@ -190,13 +190,13 @@ Partial Public Class PERPAY
                     TheSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim theBuffer As Byte()
                     ReDim theBuffer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
-                    Dim nextOne As IntPtr
-                    nextOne = System.Runtime.InteropServices.Marshal.AllocHGlobal(TheSize)
+                    Dim ptr As IntPtr
+                    ptr = System.Runtime.InteropServices.Marshal.AllocHGlobal(TheSize)
                     Try
-                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, nextOne, True)
-                        System.Runtime.InteropServices.Marshal.Copy(nextOne, theBuffer, 0, TheSize)
+                        System.Runtime.InteropServices.Marshal.StructureToPtr(Me, ptr, True)
+                        System.Runtime.InteropServices.Marshal.Copy(ptr, theBuffer, 0, TheSize)
                     Finally
-                        System.Runtime.InteropServices.Marshal.FreeHGlobal(nextOne)
+                        System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     End Try
                     Result = ByteArrayToString(theBuffer)
                 Catch ex As Exception
@@ -214,14 +214,14 @@ Partial Public Class PERPAY
                 Try
                     Dim TheSize As Integer
                     TheSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim nextOne As IntPtr
+                    Dim ptr As IntPtr
                     ' The string is copied to unmanaged memory as ANSI, one byte per character,
                     ' and PtrToStructure then reads SizeOf(Me) bytes from it. A shorter input is
                     ' first padded with spaces to one full record, which is 60 characters for this
                     ' layout.
-                    nextOne = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(TheSize)))
+                    ptr = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(TheSize)))
                     Dim lTmp As Object
-                    lTmp = System.Runtime.InteropServices.Marshal.PtrToStructure(nextOne, Me.GetType)
+                    lTmp = System.Runtime.InteropServices.Marshal.PtrToStructure(ptr, Me.GetType)
                     Dim ObjectOut As New PERPAY.XPI_D_PAYROLL_DEF.HPStruct
                     ' A Nothing result from PtrToStructure gives an HPStruct with default fields.
                     If lTmp Is Nothing Then
@@ -229,7 +229,7 @@ Partial Public Class PERPAY
                     Else
                         ObjectOut = CType(lTmp, HPStruct)
                     End If
-                    System.Runtime.InteropServices.Marshal.FreeHGlobal(nextOne)
+                    System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
                     Result = ObjectOut
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>XPI_D_PAYROLL_DEF.  message>" + ex.Message.ToString + "<stacktrace>" + ex.StackTrace.ToString)
