@@ -285,7 +285,7 @@ Partial Public Class PERPAY
             ' Cast the string HPStr into the various fields in the Structure.
             '------------------------------------------
 
-            Const cHPString As String = "QDBI"
+            Const cQDBIString As String = "QDBI"
 
             ' Every string field of ret starts as Nothing and the date at its default; all of them
             ' are assigned below before ret is returned.
@@ -296,7 +296,7 @@ Partial Public Class PERPAY
             Try
                 ' Must test the same format name as AsString, so that text written in one layout
                 ' is read back with the same layout.
-                If myDataFormat = cHPString Then
+                If myDataFormat = cQDBIString Then
 
                     ' The shared buffer must be refilled from str before any field is read below.
                     ' Otherwise the fields would come from whatever record was converted last.
