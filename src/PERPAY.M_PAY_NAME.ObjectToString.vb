@@ -38,7 +38,7 @@ Partial Public Class PERPAY
                     ' This is the record length in bytes (318), used for both the allocation and
                     ' the copy.
                     Dim iLength As Integer = Runtime.InteropServices.Marshal.SizeOf(Me)
-                    Dim arr() As Byte = CType(New Byte(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}, Byte())
+                    Dim arr() As Byte = New Byte(Runtime.InteropServices.Marshal.SizeOf(Me) - 1) {}
                     Dim iptr As IntPtr = IntPtr.Zero
                     iptr = Runtime.InteropServices.Marshal.AllocHGlobal(iLength)
                     ' This writes the managed fields into the unmanaged block in declaration

@@ -392,27 +392,27 @@ Partial Public Class PERPAY
                             ' "0", the same call made for a present value padded to 3.
                             .Dist = CType(QSSHPNET.InflateString(Space(3), 3, "0", False), Char())
                         Else
-                            .Dist = CType(QSSHPNET.InflateString(CStr(Me.Dist).PadRight(3), 3, "0", False), Char())
+                            .Dist = CType(QSSHPNET.InflateString(Me.Dist.PadRight(3), 3, "0", False), Char())
                         End If
                         If Me.Code Is Nothing Then
                             .Code = CType(QSSHPNET.VBStrToHPStr(Space(2), 2), Char())
                         Else
-                            .Code = CType(QSSHPNET.VBStrToHPStr(CStr(Me.Code).PadRight(2), 2), Char())
+                            .Code = CType(QSSHPNET.VBStrToHPStr(Me.Code.PadRight(2), 2), Char())
                         End If
                         If Me.Name Is Nothing Then
                             .Name = CType(QSSHPNET.VBStrToHPStr(Space(30), 30), Char())
                         Else
-                            .Name = CType(QSSHPNET.VBStrToHPStr(CStr(Me.Name).PadRight(30), 30), Char())
+                            .Name = CType(QSSHPNET.VBStrToHPStr(Me.Name.PadRight(30), 30), Char())
                         End If
                         If Me.NameAbbr Is Nothing Then
                             .NameAbbr = CType(QSSHPNET.VBStrToHPStr(Space(8), 8), Char())
                         Else
-                            .NameAbbr = CType(QSSHPNET.VBStrToHPStr(CStr(Me.NameAbbr).PadRight(8), 8), Char())
+                            .NameAbbr = CType(QSSHPNET.VBStrToHPStr(Me.NameAbbr.PadRight(8), 8), Char())
                         End If
                         If Me.AuditId Is Nothing Then
                             .AuditId = CType(QSSHPNET.VBStrToHPStr(Space(8), 8), Char())
                         Else
-                            .AuditId = CType(QSSHPNET.VBStrToHPStr(CStr(Me.AuditId).PadRight(8), 8), Char())
+                            .AuditId = CType(QSSHPNET.VBStrToHPStr(Me.AuditId.PadRight(8), 8), Char())
                         End If
 
                         ' QDBI writes the audit date and time into 8-byte fields through the
@@ -440,29 +440,29 @@ Partial Public Class PERPAY
                         If Me.Dist Is Nothing Then
                             .Dist = CType(QSSHPNET.VBStrToHPStr(Space(2), 2), Char())
                         Else
-                            .Dist = CType(QSSHPNET.VBStrToHPStr(CStr(Me.Dist).PadRight(2), 2), Char())
+                            .Dist = CType(QSSHPNET.VBStrToHPStr(Me.Dist.PadRight(2), 2), Char())
                         End If
                         If Me.Code Is Nothing Then
                             .Code = CType(QSSHPNET.VBStrToHPStr(Space(2), 2), Char())
                         Else
-                            .Code = CType(QSSHPNET.VBStrToHPStr(CStr(Me.Code).PadRight(2), 2), Char())
+                            .Code = CType(QSSHPNET.VBStrToHPStr(Me.Code.PadRight(2), 2), Char())
                         End If
                         If Me.Name Is Nothing Then
                             .Name = CType(QSSHPNET.VBStrToHPStr(Space(30), 30), Char())
                         Else
-                            .Name = CType(QSSHPNET.VBStrToHPStr(CStr(Me.Name).PadRight(30), 30), Char())
+                            .Name = CType(QSSHPNET.VBStrToHPStr(Me.Name.PadRight(30), 30), Char())
                         End If
                         If Me.NameAbbr Is Nothing Then
                             .NameAbbr = CType(QSSHPNET.VBStrToHPStr(Space(8), 8), Char())
                         Else
-                            .NameAbbr = CType(QSSHPNET.VBStrToHPStr(CStr(Me.NameAbbr).PadRight(8), 8), Char())
+                            .NameAbbr = CType(QSSHPNET.VBStrToHPStr(Me.NameAbbr.PadRight(8), 8), Char())
                         End If
                         If Me.AuditId Is Nothing Then
                             ' AuditId is padded to 4 here but to 8 in the QDBI branch, matching
                             ' the different field widths of the two layouts.
                             .AuditId = CType(QSSHPNET.VBStrToHPStr(Space(4), 4), Char())
                         Else
-                            .AuditId = CType(QSSHPNET.VBStrToHPStr(CStr(Me.AuditId).PadRight(4), 4), Char())
+                            .AuditId = CType(QSSHPNET.VBStrToHPStr(Me.AuditId.PadRight(4), 4), Char())
                         End If
 
                         .AuditDate = CType(QSSHPNET.VBDateToCOMP(Me.AuditDate), Char())

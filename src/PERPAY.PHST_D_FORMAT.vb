@@ -21,63 +21,63 @@ Partial Public Class PERPAY
                                 ' QDBI gives DiNo 3 positions, while the HP layout gives it 2. The
                                 ' value is padded to 3 before InflateString, with "0" passed as
                                 ' the fill character.
-                                .DiNo = CStr(QSSHPNET.InflateString(CStr(DiNo.PadRight(3)), 3, "0", False))
+                                .DiNo = CStr(QSSHPNET.InflateString(DiNo.PadRight(3), 3, "0", False))
                             Else
-                                .DiNo = CStr(QSSHPNET.InflateString(CStr(Space(3)), 3, "0", False))
+                                .DiNo = CStr(QSSHPNET.InflateString(Space(3), 3, "0", False))
                             End If
                             If Not (FormatId Is Nothing) Then
                                 ' A Nothing field is written as spaces of the field width.
                                 ' PadRight only lengthens the string, so a value longer than the
                                 ' width reaches VBStrToHPStr at its full length.
-                                .FormatId = CStr(QSSHPNET.VBStrToHPStr(CStr(FormatId.PadRight(6)), 6))
+                                .FormatId = CStr(QSSHPNET.VBStrToHPStr(FormatId.PadRight(6), 6))
                             Else
-                                .FormatId = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(6)), 6))
+                                .FormatId = CStr(QSSHPNET.VBStrToHPStr(Space(6), 6))
                             End If
                             If Not (FieldName Is Nothing) Then
-                                .FieldName = CStr(QSSHPNET.VBStrToHPStr(CStr(FieldName.PadRight(16)), 16))
+                                .FieldName = CStr(QSSHPNET.VBStrToHPStr(FieldName.PadRight(16), 16))
                             Else
-                                .FieldName = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(16)), 16))
+                                .FieldName = CStr(QSSHPNET.VBStrToHPStr(Space(16), 16))
                             End If
                             If Not (FieldTitle Is Nothing) Then
-                                .FieldTitle = CStr(QSSHPNET.VBStrToHPStr(CStr(FieldTitle.PadRight(16)), 16))
+                                .FieldTitle = CStr(QSSHPNET.VBStrToHPStr(FieldTitle.PadRight(16), 16))
                             Else
-                                .FieldTitle = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(16)), 16))
+                                .FieldTitle = CStr(QSSHPNET.VBStrToHPStr(Space(16), 16))
                             End If
                             ' The width 2 matches the 2-position FieldSize slot in QDBIStruct.
-                            .FieldSize = CStr(QSSHPNET.VarToHPUnsignedNum(CInt(FieldSize), 2, 0))
+                            .FieldSize = CStr(QSSHPNET.VarToHPUnsignedNum(FieldSize, 2, 0))
                             If Not (FieldDivider Is Nothing) Then
-                                .FieldDivider = CStr(QSSHPNET.VBStrToHPStr(CStr(FieldDivider.PadRight(1)), 1))
+                                .FieldDivider = CStr(QSSHPNET.VBStrToHPStr(FieldDivider.PadRight(1), 1))
                             Else
-                                .FieldDivider = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(1)), 1))
+                                .FieldDivider = CStr(QSSHPNET.VBStrToHPStr(Space(1), 1))
                             End If
                             If Not (FieldJustify Is Nothing) Then
-                                .FieldJustify = CStr(QSSHPNET.VBStrToHPStr(CStr(FieldJustify.PadRight(1)), 1))
+                                .FieldJustify = CStr(QSSHPNET.VBStrToHPStr(FieldJustify.PadRight(1), 1))
                             Else
-                                .FieldJustify = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(1)), 1))
+                                .FieldJustify = CStr(QSSHPNET.VBStrToHPStr(Space(1), 1))
                             End If
                             If Not (LineIdArea Is Nothing) Then
-                                .LineIdArea = CStr(QSSHPNET.VBStrToHPStr(CStr(LineIdArea.PadRight(1)), 1))
+                                .LineIdArea = CStr(QSSHPNET.VBStrToHPStr(LineIdArea.PadRight(1), 1))
                             Else
-                                .LineIdArea = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(1)), 1))
+                                .LineIdArea = CStr(QSSHPNET.VBStrToHPStr(Space(1), 1))
                             End If
                             If Not (LineIdNo Is Nothing) Then
-                                .LineIdNo = CStr(QSSHPNET.VBStrToHPStr(CStr(LineIdNo.PadRight(1)), 1))
+                                .LineIdNo = CStr(QSSHPNET.VBStrToHPStr(LineIdNo.PadRight(1), 1))
                             Else
-                                .LineIdNo = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(1)), 1))
+                                .LineIdNo = CStr(QSSHPNET.VBStrToHPStr(Space(1), 1))
                             End If
                             If Not (LineSeq Is Nothing) Then
-                                .LineSeq = CStr(QSSHPNET.VBStrToHPStr(CStr(LineSeq.PadRight(2)), 2))
+                                .LineSeq = CStr(QSSHPNET.VBStrToHPStr(LineSeq.PadRight(2), 2))
                             Else
-                                .LineSeq = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(2)), 2))
+                                .LineSeq = CStr(QSSHPNET.VBStrToHPStr(Space(2), 2))
                             End If
                             If Not (AuditId Is Nothing) Then
-                                .AuditId = CStr(QSSHPNET.VBStrToHPStr(CStr(AuditId.PadRight(8)), 8))
+                                .AuditId = CStr(QSSHPNET.VBStrToHPStr(AuditId.PadRight(8), 8))
                             Else
-                                .AuditId = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(8)), 8))
+                                .AuditId = CStr(QSSHPNET.VBStrToHPStr(Space(8), 8))
                             End If
                             ' AuditDate and AuditTime each occupy 8 positions in QDBIStruct.
-                            .AuditDate = CStr(QSSHPNET.VBDateToHPUnsignedNum(CDate(AuditDate)))
-                            .AuditTime = CStr(QSSHPNET.VarToHPUnsignedNum(CInt(AuditTime), 8, 0))
+                            .AuditDate = CStr(QSSHPNET.VBDateToHPUnsignedNum(AuditDate))
+                            .AuditTime = CStr(QSSHPNET.VarToHPUnsignedNum(AuditTime, 8, 0))
                             AsString = sQDBIInt.AsString
                         End With
                     Catch excpError As System.Exception
@@ -91,43 +91,43 @@ Partial Public Class PERPAY
                     Try
                         With sHPInt
                             If Not (DiNo Is Nothing) Then
-                                .DiNo = CStr(QSSHPNET.VBStrToHPStr(CStr(DiNo.PadRight(2)), 2))
+                                .DiNo = CStr(QSSHPNET.VBStrToHPStr(DiNo.PadRight(2), 2))
                             Else
-                                .DiNo = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(2)), 2))
+                                .DiNo = CStr(QSSHPNET.VBStrToHPStr(Space(2), 2))
                             End If
                             If Not (FormatId Is Nothing) Then
-                                .FormatId = CStr(QSSHPNET.VBStrToHPStr(CStr(FormatId.PadRight(6)), 6))
+                                .FormatId = CStr(QSSHPNET.VBStrToHPStr(FormatId.PadRight(6), 6))
                             Else
-                                .FormatId = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(6)), 6))
+                                .FormatId = CStr(QSSHPNET.VBStrToHPStr(Space(6), 6))
                             End If
                             If Not (FieldName Is Nothing) Then
-                                .FieldName = CStr(QSSHPNET.VBStrToHPStr(CStr(FieldName.PadRight(16)), 16))
+                                .FieldName = CStr(QSSHPNET.VBStrToHPStr(FieldName.PadRight(16), 16))
                             Else
-                                .FieldName = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(16)), 16))
+                                .FieldName = CStr(QSSHPNET.VBStrToHPStr(Space(16), 16))
                             End If
                             If Not (FieldTitle Is Nothing) Then
-                                .FieldTitle = CStr(QSSHPNET.VBStrToHPStr(CStr(FieldTitle.PadRight(16)), 16))
+                                .FieldTitle = CStr(QSSHPNET.VBStrToHPStr(FieldTitle.PadRight(16), 16))
                             Else
-                                .FieldTitle = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(16)), 16))
+                                .FieldTitle = CStr(QSSHPNET.VBStrToHPStr(Space(16), 16))
                             End If
                             ' In this layout FieldSize goes through VarToCOMP instead of
                             ' VarToHPUnsignedNum. It is read back with COMPToVar, so both sides
                             ' must change together.
-                            .FieldSize = CStr(QSSHPNET.VarToCOMP(CInt(FieldSize), 2, 0))
+                            .FieldSize = CStr(QSSHPNET.VarToCOMP(FieldSize, 2, 0))
                             If Not (FieldDivider Is Nothing) Then
-                                .FieldDivider = CStr(QSSHPNET.VBStrToHPStr(CStr(FieldDivider.PadRight(1)), 1))
+                                .FieldDivider = CStr(QSSHPNET.VBStrToHPStr(FieldDivider.PadRight(1), 1))
                             Else
-                                .FieldDivider = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(1)), 1))
+                                .FieldDivider = CStr(QSSHPNET.VBStrToHPStr(Space(1), 1))
                             End If
                             If Not (FieldJustify Is Nothing) Then
-                                .FieldJustify = CStr(QSSHPNET.VBStrToHPStr(CStr(FieldJustify.PadRight(1)), 1))
+                                .FieldJustify = CStr(QSSHPNET.VBStrToHPStr(FieldJustify.PadRight(1), 1))
                             Else
-                                .FieldJustify = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(1)), 1))
+                                .FieldJustify = CStr(QSSHPNET.VBStrToHPStr(Space(1), 1))
                             End If
                             If Not (LineIdArea Is Nothing) Then
-                                .LineIdArea = CStr(QSSHPNET.VBStrToHPStr(CStr(LineIdArea.PadRight(1)), 1))
+                                .LineIdArea = CStr(QSSHPNET.VBStrToHPStr(LineIdArea.PadRight(1), 1))
                             Else
-                                .LineIdArea = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(1)), 1))
+                                .LineIdArea = CStr(QSSHPNET.VBStrToHPStr(Space(1), 1))
                             End If
                             If Not (LineIdNo Is Nothing) Then
                                 .LineIdNo = CStr(QSSHPNET.VBStrToHPStr(CStr(LineIdNo.PadRight(1)), 1))
@@ -195,8 +195,7 @@ Partial Public Class PERPAY
                             objEmpty.LineSeq = CStr(QSSHPNET.HPStrToVBStr(CStr(.LineSeq)))
                         End With
                 End Select
-                ' objEmpty is already of this type, so CType performs no conversion.
-                FromString = CType(objEmpty, PERPAY.PHST_D_FORMAT)
+                FromString = objEmpty
             Catch excpError As System.Exception
                 MsgBox("Error in Public FromString.  Class>PERPAY and structure>PHST_D_FORMAT.  message>" & excpError.Message.ToString & "<stacktrace>" & excpError.StackTrace.ToString, MsgBoxStyle.OkOnly)
                 Throw New ApplicationException("Error in Public FromString.  Class>PERPAY and structure>PHST_D_FORMAT.  message>" & excpError.Message.ToString & "<stacktrace>" & excpError.StackTrace.ToString)

@@ -136,7 +136,7 @@ Partial Public Class PERPAY
                     ' exactly one record.
                     Dim tSize As Integer = System.Runtime.InteropServices.Marshal.SizeOf(Me)
                     Dim tIntPtr As System.IntPtr = Nothing
-                    Dim tSer(CInt(System.Runtime.InteropServices.Marshal.SizeOf(Me)) - 1) As Byte
+                    Dim tSer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1) As Byte
                     tIntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(tSize)
                     Try
                         System.Runtime.InteropServices.Marshal.StructureToPtr(Me, tIntPtr, True)

@@ -251,7 +251,7 @@ Partial Public Class PERPAY
             Private Shared Function StringToByteArray(ByVal str As String) As Byte()
                 Try
                     Dim encoding As System.Text.UnicodeEncoding = New System.Text.UnicodeEncoding
-                    Return CType(encoding.GetBytes(str), Byte())
+                    Return encoding.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>PERPAY and structure>W2REC11.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in StringToByteArray.  Class>PERPAY and structure>W2REC11.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

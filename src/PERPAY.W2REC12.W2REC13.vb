@@ -426,7 +426,7 @@ Partial Public Class PERPAY
                     If IsNothing(byteArray) Then
                         ' A missing input still yields a full-width record filled with spaces, so
                         ' callers always get a block of the record size.
-                        Return CStr(New String(CType(Space(1), Char), size))
+                        Return New String(CType(Space(1), Char), size)
                     End If
                     Dim text As String = ""
                     For Each b As Byte In byteArray

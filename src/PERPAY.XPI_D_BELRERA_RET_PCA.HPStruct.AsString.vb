@@ -99,7 +99,7 @@ Partial Public Class PERPAY
                         er += Chr(b).ToString
                     Next
 
-                    sret = CType(er, String)
+                    sret = er
                 Catch ex As Exception
                     MsgBox("Error in ByteArrayToString.  Class>PERPAY " & _
                                                 "and structure>XPI_D_BELRERA_RET_PCA.  " & _
@@ -209,7 +209,7 @@ Partial Public Class PERPAY
                         er += Chr(b).ToString
                     Next
 
-                    sret = CType(er, String)
+                    sret = er
                 Catch ex As Exception
                     MsgBox("Error in ByteArrayToString.  Class>PERPAY and structure>XPI_D_BELRERA_RET_PCA.  " & _
                                                 "message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
