@@ -294,8 +294,7 @@ Partial Public Class PERPAY
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
 
-                    Dim size As Integer = Marshal.SizeOf(sQDBIInt)
-                    Return size
+                    Return Marshal.SizeOf(sQDBIInt)
 
                 Catch ex As Exception
                     MsgBox("Error in " & "GetSizeQDBI" & ".  Class>" & "PERPAY" & " and structure>" & "M_TEST_MASTER" & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -304,8 +303,7 @@ Partial Public Class PERPAY
             Else
                 Try
 
-                    Dim size As Integer = Marshal.SizeOf(sHPInt)
-                    Return size
+                    Return Marshal.SizeOf(sHPInt)
 
                 Catch ex As Exception
                     MsgBox("Error in " & "GetSizeMPE" & ".  Class>" & "PERPAY" & " and structure>" & "M_TEST_MASTER" & ".  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

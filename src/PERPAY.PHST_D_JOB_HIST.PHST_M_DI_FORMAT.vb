@@ -885,8 +885,7 @@ Partial Public Class PERPAY
                     End Try
                     ' Each byte becomes one character, so the string length equals the record
                     ' length.
-                    Dim myString As String = ByteArrayToString(myBuffer)
-                    Return myString
+                    Return ByteArrayToString(myBuffer)
                 Catch ex As Exception
                     ' The message box is shown first and blocks until it is dismissed, and
                     ' only then does the caller receive the ApplicationException. That

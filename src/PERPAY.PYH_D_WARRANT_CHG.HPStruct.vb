@@ -256,10 +256,9 @@ Partial Public Class PERPAY
         End Function
 
         Public Function StringToObject(str As String, DataFormatString As String) As IMasterfileRetriever Implements IMasterfileRetriever.StringToObject
-            Dim outbuf As PYH_D_WARRANT_CHG = FromString(str, DataFormatString)
             ' Returned through the interface, the structure is boxed, so the caller gets its own
             ' copy.
-            Return outbuf
+            Return FromString(str, DataFormatString)
         End Function
 
     End Structure

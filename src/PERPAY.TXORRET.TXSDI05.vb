@@ -288,8 +288,7 @@ Partial Public Class PERPAY
         Public Shared Function GetSize(ByVal DataFormatString As String) As Integer
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
-                    Dim sSize As Integer = Marshal.SizeOf(sQDBIInt)
-                    Return sSize
+                    Return Marshal.SizeOf(sQDBIInt)
 
                 Catch ex As Exception
 
@@ -299,8 +298,7 @@ Partial Public Class PERPAY
                 End Try
             Else
                 Try
-                    Dim sSize As Integer = Marshal.SizeOf(sHPInt)
-                    Return sSize
+                    Return Marshal.SizeOf(sHPInt)
 
                 Catch ex As Exception
 

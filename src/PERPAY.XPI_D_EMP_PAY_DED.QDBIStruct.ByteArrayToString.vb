@@ -39,8 +39,7 @@ Partial Public Class PERPAY
                     ' UTF-16 writes two bytes per character, so a string of 10 characters yields
                     ' 20 bytes; a null string makes GetBytes throw.
                     Dim encoding As New System.Text.UnicodeEncoding()
-                    Dim byteArray As Byte() = encoding.GetBytes(str)
-                    Return byteArray
+                    Return encoding.GetBytes(str)
                 Catch ex As Exception
                     MsgBox("Error in StringToByteArray.  Class>PERPAY and structure>XPI_D_EMP_PAY_DED.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New ApplicationException("Error in StringToByteArray.  Class>PERPAY and structure>XPI_D_EMP_PAY_DED.  message>" & ex.Message.ToString() & "<stacktrace>" & ex.StackTrace.ToString)
