@@ -150,7 +150,7 @@ Partial Public Class PERPAY
         ''' filled in.
         ''' </summary>
         Public Function StringToObject(str As String, DataFormatString As String) As IMasterfileRetriever Implements IMasterfileRetriever.StringToObject
-            Return DirectCast(FromString(str, DataFormatString), M_PAY_DED_RULE)
+            Return FromString(str, DataFormatString)
         End Function
 
         ''' <summary>

@@ -52,7 +52,7 @@ Partial Public Class PERPAY
                     Dim retobj As QDBIStruct = Nothing
                     ' If no object comes back, a default QDBIStruct is returned in place of
                     ' Nothing.
-                    retobj = DirectCast(If(obj Is Nothing, New QDBIStruct(), DirectCast(obj, QDBIStruct)), QDBIStruct)
+                    retobj = If(obj Is Nothing, New QDBIStruct(), DirectCast(obj, QDBIStruct))
                     ' PtrToStructure has already copied the data into a managed value, so freeing
                     ' the block here does not affect the returned record.
                     System.Runtime.InteropServices.Marshal.FreeHGlobal(ptr)
