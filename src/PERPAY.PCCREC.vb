@@ -9,12 +9,12 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Function AsString(ByVal DataFormatString As String) As String Implements TELTANORNetBase.IMasterfileRetriever.AsString
             Dim fromstr As String
-            Dim cast As String = Trim(UCase(DataFormatString))
+            Dim dataFormat As String = Trim(UCase(DataFormatString))
 
             ' The format name is trimmed and upper-cased first, so "qdbi" or " QDBI " also select
             ' the full layout. Every other value, including a misspelt one, falls through to the
             ' 2-byte HP layout.
-            If cast = "QDBI" Then
+            If dataFormat = "QDBI" Then
                 Try
                     With sQDBIInt
                         ' PccDiNo goes into the 3-char field, padded with "0".
@@ -154,9 +154,9 @@ Partial Public Class PERPAY
                 ' Fields not read from the layout keep whatever New PCCREC(Nothing) gives them. On
                 ' the HP path that is every field except PccDiNo.
                 Dim result As New PERPAY.PCCREC(Nothing)
-                Dim cast As String = Trim(UCase(DataFormatString))
+                Dim dataFormat As String = Trim(UCase(DataFormatString))
 
-                If cast = "QDBI" Then
+                If dataFormat = "QDBI" Then
                     ' Parsing goes through the shared buffer, so afterwards sQDBIInt holds this
                     ' input's fields.
                     sQDBIInt = sQDBIInt.FromString(str)

@@ -17,12 +17,12 @@ Partial Public Class PERPAY
 #Region "Public Methods"
         Public Shadows Function AsString(ByVal DataFormatString As String) As String Implements IMasterfileRetriever.AsString
             Dim strRet As String
-            Dim str03 As String
-            str03 = Trim(UCase$(DataFormatString))
+            Dim dataFormat As String
+            dataFormat = Trim(UCase$(DataFormatString))
             ' Only "QDBI" is rejected, compared after trimming and upper-casing, so " qdbi " is
             ' rejected too. Every other value, including an empty string or an unknown name, is
             ' handled as the HP layout.
-            Select Case str03
+            Select Case dataFormat
                 Case Is = "QDBI"
                     Throw New ApplicationException("This Data format " & DataFormatString & " is not yet supported")
                 Case Else
@@ -123,9 +123,9 @@ Partial Public Class PERPAY
         Public Shadows Function FromString(ByVal str As String, ByVal DataFormatString As String) As XPI_D_BELRERA_RET_C
             Try
                 Dim workStruct As New XPI_D_BELRERA_RET_C(Nothing)
-                Dim str03 As String
-                str03 = Trim(UCase$(DataFormatString))
-                Select Case str03
+                Dim dataFormat As String
+                dataFormat = Trim(UCase$(DataFormatString))
+                Select Case dataFormat
                     ' This Throw is inside the Try, so an unsupported format in FromString is
                     ' shown in a message box and rewrapped by the Catch below. In AsString the
                     ' same check sits outside the Try and raises without a box.

@@ -19,7 +19,7 @@ Partial Public Class PERPAY
         ''' </summary>
         Public Function AsString(ByVal DataFormatString As String) As String Implements TELTANORNetBase.IMasterfileRetriever.AsString
                                                       ' POWERHOUSE vs. COMP
-            Dim ld_As_String As String
+            Dim result As String
             ' The name is trimmed and upper-cased before the test, so " qdbi " selects the QDBI
             ' layout. Any other value, including Nothing, an empty string or a misspelling, falls
             ' through to the COMP layout without an error.
@@ -184,7 +184,7 @@ Partial Public Class PERPAY
                         ' The record text is read only after every field has been assigned. Moving
                         ' this line earlier would return the values left over from an earlier
                         ' call.
-                        ld_As_String = sQDBIInt.AsString
+                        result = sQDBIInt.AsString
                     End With
 
                 Catch ex As Exception
@@ -350,7 +350,7 @@ Partial Public Class PERPAY
 
                         ' As in the QDBI branch, the text is taken from the whole structure only
                         ' after every field has been set.
-                        ld_As_String = sHPInt.AsString
+                        result = sHPInt.AsString
                     End With
 
                 Catch ex As Exception
@@ -363,9 +363,9 @@ Partial Public Class PERPAY
 
             End If
 
-            ' ld_As_String is always assigned when execution reaches here, because both catch
+            ' result is always assigned when execution reaches here, because both catch
             ' blocks raise an exception and never fall through to this line.
-            Return ld_As_String
+            Return result
 
         End Function
 
