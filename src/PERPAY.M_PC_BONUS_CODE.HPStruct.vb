@@ -153,10 +153,10 @@ Partial Public Class PERPAY
           ' while PtrToStructure reads the full record width, so a shorter str is first padded
           ' with spaces to 414 characters.
           Dim ptr2 As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(TmpSize)))
-          Dim D2 = Marshal.PtrToStructure(ptr2, Me.GetType)
+          Dim boxedRecord = Marshal.PtrToStructure(ptr2, Me.GetType)
           ' A Nothing string gives IntPtr.Zero, for which PtrToStructure returns Nothing. The
           ' result is then a default record whose arrays are all Nothing.
-          TmpStruct = If(D2 Is Nothing, New HPStruct, DirectCast(D2, HPStruct))
+          TmpStruct = If(boxedRecord Is Nothing, New HPStruct, DirectCast(boxedRecord, HPStruct))
           Marshal.FreeHGlobal(ptr2)
           FromString = TmpStruct
         Catch ex As Exception

@@ -63,11 +63,11 @@ Partial Public Class PERPAY
                     ' shorter string is first padded with spaces to the record's length in
                     ' characters. The result is built from the string alone, and of Me only its
                     ' type is used.
-                    Dim retHist As HPStruct = CType(Marshal.PtrToStructure(hglobal, Me.GetType), HPStruct)
+                    Dim result As HPStruct = CType(Marshal.PtrToStructure(hglobal, Me.GetType), HPStruct)
                     ' The marshaler has already copied the bytes into the new structure's arrays,
                     ' so the unmanaged buffer can be freed before the structure is returned.
                     Marshal.FreeHGlobal(hglobal)
-                    Return retHist
+                    Return result
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>TXI_M_ACA_CLASS_CODE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString, , Nothing)
                     Throw New ApplicationException("Error in Internal FromString.  Class>PERPAY and structure>TXI_M_ACA_CLASS_CODE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
@@ -206,11 +206,11 @@ Partial Public Class PERPAY
                     ' PtrToStructure reads the full record size, 79 bytes by the offset notes, so
                     ' a shorter string is first padded with spaces to 79 characters. Only the
                     ' type of Me is used, not its field values.
-                    Dim retHist As QDBIStruct = CType(Marshal.PtrToStructure(hglobal, Me.GetType), QDBIStruct)
+                    Dim result As QDBIStruct = CType(Marshal.PtrToStructure(hglobal, Me.GetType), QDBIStruct)
                     ' The returned structure holds its own copies of the field arrays, so freeing
                     ' the buffer here leaves it intact.
                     Marshal.FreeHGlobal(hglobal)
-                    Return retHist
+                    Return result
                 Catch ex As Exception
                     MsgBox("Error in Internal FromString.  Class>PERPAY and structure>TXI_M_ACA_CLASS_CODE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString, , Nothing)
                     Throw New ApplicationException("Error in Internal FromString.  Class>PERPAY and structure>TXI_M_ACA_CLASS_CODE.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

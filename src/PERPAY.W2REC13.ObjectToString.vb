@@ -199,10 +199,10 @@ Partial Public Class PERPAY
                     ' bytes from this buffer, so a shorter str is first padded with spaces
                     ' to the full 1024-character width.
                     Dim ptrData As IntPtr = Marshal.StringToHGlobalAnsi(If(str Is Nothing, str, str.PadRight(objSize)))
-                    Dim strstr As Object = Marshal.PtrToStructure(ptrData, Me.GetType())
+                    Dim boxedRecord As Object = Marshal.PtrToStructure(ptrData, Me.GetType())
                     ' If PtrToStructure gives Nothing, an empty structure with all arrays
                     ' unset is returned.
-                    Dim rtStr As HPStruct = If(strstr Is Nothing, New HPStruct, DirectCast(strstr, HPStruct))
+                    Dim rtStr As HPStruct = If(boxedRecord Is Nothing, New HPStruct, DirectCast(boxedRecord, HPStruct))
                     ' Freed only after PtrToStructure has copied the values into the managed
                     ' structure.
                     Marshal.FreeHGlobal(ptrData)

@@ -216,11 +216,11 @@ Partial Public Class PERPAY
                     o = Marshal.PtrToStructure(HPtr, Me.GetType())
                     ' For a zero pointer PtrToStructure returns Nothing. A Nothing line
                     ' therefore yields a default HPStruct whose arrays are all unset.
-                    Dim HDR As HPStruct = If(o Is Nothing, New HPStruct, CType(o, HPStruct))
+                    Dim result As HPStruct = If(o Is Nothing, New HPStruct, CType(o, HPStruct))
                     ' PtrToStructure has already copied the characters into managed arrays, so
                     ' the unmanaged copy can be released.
                     Marshal.FreeHGlobal(HPtr)
-                    FromString = HDR
+                    FromString = result
 
                 Catch ex As Exception
 

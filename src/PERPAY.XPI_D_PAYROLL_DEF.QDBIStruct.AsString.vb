@@ -12,12 +12,12 @@ Partial Public Class PERPAY
 				Try
 					'define variables
 					Dim iSize As Integer
-					Dim aryStuff() As Byte
+					Dim buffer() As Byte
 					Dim oMemPtr As System.IntPtr
 
 					'size the array
 					iSize = System.Runtime.InteropServices.Marshal.SizeOf(Me)
-					ReDim aryStuff(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
+					ReDim buffer(System.Runtime.InteropServices.Marshal.SizeOf(Me) - 1)
 
 					'allocate memory
 					oMemPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(iSize)
@@ -27,7 +27,7 @@ Partial Public Class PERPAY
 						System.Runtime.InteropServices.Marshal.StructureToPtr(Me, oMemPtr, True)
 
 						'copy memory to array
-						System.Runtime.InteropServices.Marshal.Copy(oMemPtr, aryStuff, 0, iSize)
+						System.Runtime.InteropServices.Marshal.Copy(oMemPtr, buffer, 0, iSize)
 
 						'free memory
 					Finally
@@ -35,7 +35,7 @@ Partial Public Class PERPAY
 					End Try
 
 					'convert the array as a string
-					Return ByteArrayToString(aryStuff)
+					Return ByteArrayToString(buffer)
 				Catch ex As System.Exception
 					MsgBox("Error in Internal AsString." & _
 						"  Class>PERPAY and structure>XPI_D_PAYROLL_DEF.  message>" & ex.Message.ToString() & _
