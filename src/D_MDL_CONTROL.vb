@@ -325,12 +325,11 @@ Partial Public Class BDEVOL
 
 
         ''' <summary>
-        ''' DirectCast throws InvalidCastException if FromString returns anything other than a
-        ''' D_MDL_CONTROL. The structure is returned boxed as IMasterfileRetriever, so changes
-        ''' through that reference do not reach the caller's copy.
+        ''' The structure is returned boxed as IMasterfileRetriever, so changes through that
+        ''' reference do not reach the caller's copy.
         ''' </summary>
         Public Function StringToObject(ByVal str As String, ByVal DataFormatString As String) As IMasterfileRetriever Implements IMasterfileRetriever.StringToObject
-            Return DirectCast(Me.FromString(str, DataFormatString), D_MDL_CONTROL)
+            Return Me.FromString(str, DataFormatString)
         End Function
 
     End Structure
