@@ -1085,7 +1085,7 @@ Partial Public Class GLDSYS
                 ' layout's output cannot be read as the other.
                 Case Else
                     '
-                    ' QD-486 default the HP map format to make sure the data layout is correct by name 
+                    ' default the HP map format to make sure the data layout is correct by name 
                     Try
                         '
                         ' move vb string variables to the structure 

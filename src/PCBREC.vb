@@ -202,14 +202,14 @@ Partial Public Class PERPAY
             
             'Line#                  : 4601
             'PcbRetOverAdj          : 182 to 182          PCBRETOVERADJ
-            '* 09/06/89 TTS3275
+            '* 09/06/89
             '* ALLOW OVERRIDE OF RETIREMENT ADJ
             ' --------------------------------------------------
             <MarshalAs(UnmanagedType.ByValArray, SizeConst:=1)> Friend PcbRetOverAdj() As Char 'char(1)
             
             'Line#                  : 4602
             'PcbPppcalcOverride     : 183 to 183          PCBPPPCALCOVERRIDE
-            '* 08/29/90 TTS3411
+            '* 08/29/90
             '* ALLOW OVERRIDE OF PPP CALCULATED DIST.
             ' --------------------------------------------------
             <MarshalAs(UnmanagedType.ByValArray, SizeConst:=1)> Friend PcbPppcalcOverride() As Char 'char(1)

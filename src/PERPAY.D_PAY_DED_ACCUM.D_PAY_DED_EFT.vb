@@ -114,7 +114,7 @@ Partial Public Class PERPAY
         ''' <summary>
         ''' The QDBI layout writes this field 8 characters wide and the HP layout only 4.
         ''' </summary>
-        Public PdeAuditId As String            '[PDE-AUDIT-ID] PDE-AUDIT-ID X(08). QC17562 08/2016 see ASF-ID4 in copybook
+        Public PdeAuditId As String            '[PDE-AUDIT-ID] PDE-AUDIT-ID X(08). 08/2016 see ASF-ID4 in copybook
         Public PdeAuditDate As DateTime        '[PDE-AUDIT-DATE] PDE-AUDIT-DATE 9(08). QC17562 08/2016
         Public PdeAuditTime As Integer            '[PDE-AUDIT-TIME] PDE-AUDIT-TIME 9(08). QC17562 08/2016
 

@@ -11,7 +11,7 @@ Partial Public Class PERPAY
 
     Partial Public Structure W2REC09
         Implements IMasterfileRetriever
-        'VATIF-2506 Changes for NQP Reportable for 457B
+        'Changes for NQP Reportable for 457B
         Public Function FromString(ByVal str As String,
                           ByVal DataFormatString As String) As W2REC09
             Try
@@ -45,7 +45,7 @@ Partial Public Class PERPAY
                     NewObject.RetSystem = HPStrToVBStr(New String(sQDBIInt.RetSystem))
                     NewObject.PayLoc = HPStrToVBStr(New String(sQDBIInt.PayLoc))
                     NewObject.PayLoc2 = HPStrToVBStr(New String(sQDBIInt.PayLoc2))
-                    NewObject.BirthYear = HPStrToVBStr(New String(sQDBIInt.BirthYear)) 'VATIF-438
+                    NewObject.BirthYear = HPStrToVBStr(New String(sQDBIInt.BirthYear))
                     NewObject.ExemSit = HPStrToVBStr(New String(sQDBIInt.ExemSit))
                     NewObject.EmpInfoRfu = HPStrToVBStr(New String(sQDBIInt.EmpInfoRfu))
                     NewObject.ControlDi = DeflateString(New String(sQDBIInt.ControlDi), 2, "0", True)
@@ -63,14 +63,12 @@ Partial Public Class PERPAY
                     NewObject.FlagRfu = HPStrToVBStr(New String(sQDBIInt.FlagRfu))
                     NewObject.FedGross = QDBISignedNumToVar(New String(sQDBIInt.FedGross), 2)
                     NewObject.FicaGross = QDBISignedNumToVar(New String(sQDBIInt.FicaGross), 2)
-                    'VATIF-2970 Changes Starts
                     NewObject.Fica = QDBISignedNumToVar(New String(sQDBIInt.Fica), 2)
                     NewObject.MedicareGross = QDBISignedNumToVar(New String(sQDBIInt.MedicareGross), 2)
                     NewObject.Medicare = QDBISignedNumToVar(New String(sQDBIInt.Medicare), 2)
                     NewObject.Fit = QDBISignedNumToVar(New String(sQDBIInt.Fit), 2)
                     NewObject.Sit = QDBISignedNumToVar(New String(sQDBIInt.Sit), 2)
                     NewObject.Sdi = QDBISignedNumToVar(New String(sQDBIInt.Sdi), 2)
-                    'VATIF-2970 Changes End
                     NewObject.Eic = QDBISignedNumToVar(New String(sQDBIInt.Eic), 2)
                     NewObject.CarAmount = QDBISignedNumToVar(New String(sQDBIInt.CarAmount), 2)
                     NewObject.FringeOther = QDBISignedNumToVar(New String(sQDBIInt.FringeOther), 2)
@@ -115,14 +113,12 @@ Partial Public Class PERPAY
                     NewObject.CityTax1 = QDBISignedNumToVar(New String(sQDBIInt.CityTax1), 2)
                     NewObject.CityGross2 = QDBISignedNumToVar(New String(sQDBIInt.CityGross2), 2)
                     NewObject.CityTax2 = QDBISignedNumToVar(New String(sQDBIInt.CityTax2), 2)
-                    'VATIF-2506 Changes Starts
                     NewObject.FitAddbackGross = QDBISignedNumToVar(New String(sQDBIInt.FitAddbackGross), 2)
                     NewObject.EmployerHsa = QDBISignedNumToVar(New String(sQDBIInt.EmployerHsa), 2)
                     NewObject.SitAddbackGross = QDBISignedNumToVar(New String(sQDBIInt.SitAddbackGross), 2)
                     NewObject.Roth401k = QDBISignedNumToVar(New String(sQDBIInt.Roth401k), 2)
                     NewObject.Roth403b = QDBISignedNumToVar(New String(sQDBIInt.Roth403b), 2)
                     NewObject.EmployerMsa = QDBISignedNumToVar(New String(sQDBIInt.EmployerMsa), 2)
-                    'VATIF-2506 Changes Ends
                     NewObject.Seber = QDBISignedNumToVar(New String(sQDBIInt.Seber), 2)
                     NewObject.AdoptionBen = QDBISignedNumToVar(New String(sQDBIInt.AdoptionBen), 2)
                     NewObject.RfuAmt(0) = QDBISignedNumToVar(New String(sQDBIInt.RfuAmt_1), 2)
@@ -163,7 +159,7 @@ Partial Public Class PERPAY
                     NewObject.RetSystem = HPStrToVBStr(New String(sHPInt.RetSystem))
                     NewObject.PayLoc = HPStrToVBStr(New String(sHPInt.PayLoc))
                     NewObject.PayLoc2 = HPStrToVBStr(New String(sHPInt.PayLoc2))
-                    NewObject.BirthYear = HPStrToVBStr(New String(sHPInt.BirthYear)) 'VATIF-438
+                    NewObject.BirthYear = HPStrToVBStr(New String(sHPInt.BirthYear))
                     NewObject.ExemSit = HPStrToVBStr(New String(sHPInt.ExemSit))
                     NewObject.EmpInfoRfu = HPStrToVBStr(New String(sHPInt.EmpInfoRfu))
                     NewObject.ControlDi = HPStrToVBStr(New String(sHPInt.ControlDi))
@@ -181,14 +177,12 @@ Partial Public Class PERPAY
                     NewObject.FlagRfu = HPStrToVBStr(New String(sHPInt.FlagRfu))
                     NewObject.FedGross = QDBISignedNumToVar(New String(sHPInt.FedGross), 2)
                     NewObject.FicaGross = QDBISignedNumToVar(New String(sHPInt.FicaGross), 2)
-                    'VATIF-2970 Changes Starts
                     NewObject.Fica = QDBISignedNumToVar(New String(sHPInt.Fica), 2)
                     NewObject.MedicareGross = QDBISignedNumToVar(New String(sHPInt.MedicareGross), 2)
                     NewObject.Medicare = QDBISignedNumToVar(New String(sHPInt.Medicare), 2)
                     NewObject.Fit = QDBISignedNumToVar(New String(sHPInt.Fit), 2)
                     NewObject.Sit = QDBISignedNumToVar(New String(sHPInt.Sit), 2)
                     NewObject.Sdi = QDBISignedNumToVar(New String(sHPInt.Sdi), 2)
-                    'VATIF-2970 Changes End
                     NewObject.Eic = QDBISignedNumToVar(New String(sHPInt.Eic), 2)
                     NewObject.CarAmount = QDBISignedNumToVar(New String(sHPInt.CarAmount), 2)
                     NewObject.FringeOther = QDBISignedNumToVar(New String(sHPInt.FringeOther), 2)
@@ -233,14 +227,12 @@ Partial Public Class PERPAY
                     NewObject.CityTax1 = QDBISignedNumToVar(New String(sHPInt.CityTax1), 2)
                     NewObject.CityGross2 = QDBISignedNumToVar(New String(sHPInt.CityGross2), 2)
                     NewObject.CityTax2 = QDBISignedNumToVar(New String(sHPInt.CityTax2), 2)
-                    'VATIF-2506 Changes Starts
                     NewObject.FitAddbackGross = QDBISignedNumToVar(New String(sHPInt.FitAddbackGross), 2)
                     NewObject.EmployerHsa = QDBISignedNumToVar(New String(sHPInt.EmployerHsa), 2)
                     NewObject.SitAddbackGross = QDBISignedNumToVar(New String(sHPInt.SitAddbackGross), 2)
                     NewObject.Roth401k = QDBISignedNumToVar(New String(sHPInt.Roth401k), 2)
                     NewObject.Roth403b = QDBISignedNumToVar(New String(sHPInt.Roth403b), 2)
                     NewObject.EmployerMsa = QDBISignedNumToVar(New String(sHPInt.EmployerMsa), 2)
-                    'VATIF-2506 Changes Ends
                     NewObject.Seber = QDBISignedNumToVar(New String(sHPInt.Seber), 2)
                     NewObject.AdoptionBen = QDBISignedNumToVar(New String(sHPInt.AdoptionBen), 2)
                     NewObject.RfuAmt(0) = QDBISignedNumToVar(New String(sHPInt.RfuAmt_1), 2)
