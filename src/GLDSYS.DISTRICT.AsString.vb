@@ -27,7 +27,7 @@ Partial Public Class GLDSYS
                         With sQDBIInt
                             '
                             ' no is string natural right
-                            If CStr(Me.No) IsNot Nothing Then
+                            If Me.No IsNot Nothing Then
                                 ' No is padded only to one character, which turns an empty
                                 ' string into a single space. InflateString is then asked for
                                 ' a three-character field with "0" as the fill argument. For
@@ -44,7 +44,7 @@ Partial Public Class GLDSYS
                                 .No = QSSHPNET.InflateString(Space(1), 3, "0", False)
                             End If
                             ' yr_no is string natural right
-                            If CStr(Me.YrNo) IsNot Nothing Then
+                            If Me.YrNo IsNot Nothing Then
                                 ' YrNo goes through VBStrToQDBIYear with the "XXXX" argument,
                                 ' where the HP branch stores it as two characters of plain
                                 ' text. Keep the argument the same on this line and on the
@@ -58,7 +58,7 @@ Partial Public Class GLDSYS
                                 .YrNo = QSSHPNET.VBStrToQDBIYear(Space(1), "XXXX")
                             End If
                             ' 30 name is string natural right
-                            If CStr(Me.Name) IsNot Nothing Then
+                            If Me.Name IsNot Nothing Then
                                 ' PadRight only ever lengthens a string. "LINCOLN USD", 11
                                 ' characters, becomes those 11 plus 19 spaces, 30 in all. A
                                 ' 35-character name is passed on at full length, and any cut
@@ -71,7 +71,7 @@ Partial Public Class GLDSYS
                                 .Name = QSSHPNET.VBStrToHPStr(Space(30), 30)
                             End If
                             ' 2 status1 is string natural right
-                            If CStr(Me.Status1) IsNot Nothing Then
+                            If Me.Status1 IsNot Nothing Then
                                 ' Status1 through Status3 are 2 characters in both layouts. A
                                 ' one-letter status such as "A" is sent as "A" plus a space,
                                 ' letter first.
@@ -80,19 +80,19 @@ Partial Public Class GLDSYS
                                 .Status1 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 2 status2 is string natural right
-                            If CStr(Me.Status2) IsNot Nothing Then
+                            If Me.Status2 IsNot Nothing Then
                                 .Status2 = QSSHPNET.VBStrToHPStr(Me.Status2.PadRight(2), 2)
                             Else
                                 .Status2 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 2 status3 is string natural right
-                            If CStr(Me.Status3) IsNot Nothing Then
+                            If Me.Status3 IsNot Nothing Then
                                 .Status3 = QSSHPNET.VBStrToHPStr(Me.Status3.PadRight(2), 2)
                             Else
                                 .Status3 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 1 COLLAPSE_LEVEL is string natural right
-                            If CStr(Me.CollapseLevel) IsNot Nothing Then
+                            If Me.CollapseLevel IsNot Nothing Then
                                 ' An empty CollapseLevel and a Nothing one both reach
                                 ' VBStrToHPStr as a single space. A value of two or more
                                 ' characters passes PadRight(1) unchanged.
@@ -101,13 +101,13 @@ Partial Public Class GLDSYS
                                 .CollapseLevel = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
                             ' 1 NO_COLLAPSE_OPTION is string natural right
-                            If CStr(Me.NoCollapseOption) IsNot Nothing Then
+                            If Me.NoCollapseOption IsNot Nothing Then
                                 .NoCollapseOption = QSSHPNET.VBStrToHPStr(Me.NoCollapseOption.PadRight(1), 1)
                             Else
                                 .NoCollapseOption = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
                             ' gl_di_no is string natural right
-                            If CStr(Me.GlDiNo) IsNot Nothing Then
+                            If Me.GlDiNo IsNot Nothing Then
                                 ' Unlike No, which is padded only to one character, GlDiNo is
                                 ' space-padded to the full three before InflateString sees it.
                                 ' So "5" arrives as "5" followed by two spaces, not as "5"
@@ -123,7 +123,7 @@ Partial Public Class GLDSYS
                             End If
 
                             ' 2 ACTBAL_FLAG is string natural right
-                            If CStr(Me.ActbalFlag) IsNot Nothing Then
+                            If Me.ActbalFlag IsNot Nothing Then
                                 ' ActbalFlag is two characters in both layouts; "Y" goes out
                                 ' as "Y" plus a space.
                                 .ActbalFlag = QSSHPNET.VBStrToHPStr(Me.ActbalFlag.PadRight(2), 2)
@@ -131,7 +131,7 @@ Partial Public Class GLDSYS
                                 .ActbalFlag = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 8 OVERIDE_PWD is string natural right
-                            If CStr(Me.OveridePwd) IsNot Nothing Then
+                            If Me.OveridePwd IsNot Nothing Then
                                 ' OveridePwd is eight characters in both layouts. A
                                 ' six-character value gains two trailing spaces, and a Nothing
                                 ' value becomes eight spaces.
@@ -140,7 +140,7 @@ Partial Public Class GLDSYS
                                 .OveridePwd = QSSHPNET.VBStrToHPStr(Space(8), 8)
                             End If
                             ' 2 MAPPING_BEG is string array_x natural right
-                            If CStr(Me.MappingBeg(0)) IsNot Nothing Then
+                            If Me.MappingBeg(0) IsNot Nothing Then
                                 ' MappingBeg is written as text, not as a number, so a value
                                 ' of "5" goes out as "5" plus a space, with the digit first.
                                 ' All 16 entries are written on every call regardless of
@@ -156,7 +156,7 @@ Partial Public Class GLDSYS
                             ' slots are numbered from 1, so each index here is one less than
                             ' its slot suffix. Keep that offset in every one of these
                             ' sixteen-entry blocks.
-                            If CStr(Me.MappingBeg(1)) IsNot Nothing Then
+                            If Me.MappingBeg(1) IsNot Nothing Then
                                 ' Slots are filled in index order from 0 to 15. When an array
                                 ' is too short, the exception comes at the first index past
                                 ' its end, and the slots before that index have already been
@@ -165,72 +165,72 @@ Partial Public Class GLDSYS
                             Else
                                 .MappingBeg_2 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(2)) IsNot Nothing Then
+                            If Me.MappingBeg(2) IsNot Nothing Then
                                 .MappingBeg_3 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(2).PadRight(2), 2)
                             Else
                                 .MappingBeg_3 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(3)) IsNot Nothing Then
+                            If Me.MappingBeg(3) IsNot Nothing Then
                                 .MappingBeg_4 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(3).PadRight(2), 2)
                             Else
                                 .MappingBeg_4 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(4)) IsNot Nothing Then
+                            If Me.MappingBeg(4) IsNot Nothing Then
                                 .MappingBeg_5 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(4).PadRight(2), 2)
                             Else
                                 .MappingBeg_5 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(5)) IsNot Nothing Then
+                            If Me.MappingBeg(5) IsNot Nothing Then
                                 .MappingBeg_6 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(5).PadRight(2), 2)
                             Else
                                 .MappingBeg_6 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(6)) IsNot Nothing Then
+                            If Me.MappingBeg(6) IsNot Nothing Then
                                 .MappingBeg_7 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(6).PadRight(2), 2)
                             Else
                                 .MappingBeg_7 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(7)) IsNot Nothing Then
+                            If Me.MappingBeg(7) IsNot Nothing Then
                                 .MappingBeg_8 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(7).PadRight(2), 2)
                             Else
                                 .MappingBeg_8 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(8)) IsNot Nothing Then
+                            If Me.MappingBeg(8) IsNot Nothing Then
                                 .MappingBeg_9 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(8).PadRight(2), 2)
                             Else
                                 .MappingBeg_9 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(9)) IsNot Nothing Then
+                            If Me.MappingBeg(9) IsNot Nothing Then
                                 .MappingBeg_10 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(9).PadRight(2), 2)
                             Else
                                 .MappingBeg_10 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(10)) IsNot Nothing Then
+                            If Me.MappingBeg(10) IsNot Nothing Then
                                 .MappingBeg_11 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(10).PadRight(2), 2)
                             Else
                                 .MappingBeg_11 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(11)) IsNot Nothing Then
+                            If Me.MappingBeg(11) IsNot Nothing Then
                                 .MappingBeg_12 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(11).PadRight(2), 2)
                             Else
                                 .MappingBeg_12 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(12)) IsNot Nothing Then
+                            If Me.MappingBeg(12) IsNot Nothing Then
                                 .MappingBeg_13 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(12).PadRight(2), 2)
                             Else
                                 .MappingBeg_13 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(13)) IsNot Nothing Then
+                            If Me.MappingBeg(13) IsNot Nothing Then
                                 .MappingBeg_14 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(13).PadRight(2), 2)
                             Else
                                 .MappingBeg_14 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(14)) IsNot Nothing Then
+                            If Me.MappingBeg(14) IsNot Nothing Then
                                 .MappingBeg_15 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(14).PadRight(2), 2)
                             Else
                                 .MappingBeg_15 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(15)) IsNot Nothing Then
+                            If Me.MappingBeg(15) IsNot Nothing Then
                                 ' Index 15 is the highest one read. A MappingBeg array with 16
                                 ' elements passes. One with 15 fails on this index with
                                 ' IndexOutOfRangeException, and a Nothing array fails on index
@@ -241,7 +241,7 @@ Partial Public Class GLDSYS
                                 .MappingBeg_16 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 2 MAPPING_LEN is string array_x natural right
-                            If CStr(Me.MappingLen(0)) IsNot Nothing Then
+                            If Me.MappingLen(0) IsNot Nothing Then
                                 ' MappingLen is also 2-character text, not a number. Sixteen
                                 ' entries of 2 characters make 32 characters, and a
                                 ' three-character value such as "100" reaches VBStrToHPStr
@@ -252,83 +252,83 @@ Partial Public Class GLDSYS
                                 ' an empty string produces.
                                 .MappingLen_1 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(1)) IsNot Nothing Then
+                            If Me.MappingLen(1) IsNot Nothing Then
                                 .MappingLen_2 = QSSHPNET.VBStrToHPStr(Me.MappingLen(1).PadRight(2), 2)
                             Else
                                 .MappingLen_2 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(2)) IsNot Nothing Then
+                            If Me.MappingLen(2) IsNot Nothing Then
                                 .MappingLen_3 = QSSHPNET.VBStrToHPStr(Me.MappingLen(2).PadRight(2), 2)
                             Else
                                 .MappingLen_3 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(3)) IsNot Nothing Then
+                            If Me.MappingLen(3) IsNot Nothing Then
                                 .MappingLen_4 = QSSHPNET.VBStrToHPStr(Me.MappingLen(3).PadRight(2), 2)
                             Else
                                 .MappingLen_4 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(4)) IsNot Nothing Then
+                            If Me.MappingLen(4) IsNot Nothing Then
                                 .MappingLen_5 = QSSHPNET.VBStrToHPStr(Me.MappingLen(4).PadRight(2), 2)
                             Else
                                 .MappingLen_5 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(5)) IsNot Nothing Then
+                            If Me.MappingLen(5) IsNot Nothing Then
                                 .MappingLen_6 = QSSHPNET.VBStrToHPStr(Me.MappingLen(5).PadRight(2), 2)
                             Else
                                 .MappingLen_6 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(6)) IsNot Nothing Then
+                            If Me.MappingLen(6) IsNot Nothing Then
                                 .MappingLen_7 = QSSHPNET.VBStrToHPStr(Me.MappingLen(6).PadRight(2), 2)
                             Else
                                 .MappingLen_7 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(7)) IsNot Nothing Then
+                            If Me.MappingLen(7) IsNot Nothing Then
                                 .MappingLen_8 = QSSHPNET.VBStrToHPStr(Me.MappingLen(7).PadRight(2), 2)
                             Else
                                 .MappingLen_8 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(8)) IsNot Nothing Then
+                            If Me.MappingLen(8) IsNot Nothing Then
                                 .MappingLen_9 = QSSHPNET.VBStrToHPStr(Me.MappingLen(8).PadRight(2), 2)
                             Else
                                 .MappingLen_9 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(9)) IsNot Nothing Then
+                            If Me.MappingLen(9) IsNot Nothing Then
                                 .MappingLen_10 = QSSHPNET.VBStrToHPStr(Me.MappingLen(9).PadRight(2), 2)
                             Else
                                 .MappingLen_10 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(10)) IsNot Nothing Then
+                            If Me.MappingLen(10) IsNot Nothing Then
                                 .MappingLen_11 = QSSHPNET.VBStrToHPStr(Me.MappingLen(10).PadRight(2), 2)
                             Else
                                 .MappingLen_11 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(11)) IsNot Nothing Then
+                            If Me.MappingLen(11) IsNot Nothing Then
                                 .MappingLen_12 = QSSHPNET.VBStrToHPStr(Me.MappingLen(11).PadRight(2), 2)
                             Else
                                 .MappingLen_12 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(12)) IsNot Nothing Then
+                            If Me.MappingLen(12) IsNot Nothing Then
                                 .MappingLen_13 = QSSHPNET.VBStrToHPStr(Me.MappingLen(12).PadRight(2), 2)
                             Else
                                 .MappingLen_13 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(13)) IsNot Nothing Then
+                            If Me.MappingLen(13) IsNot Nothing Then
                                 .MappingLen_14 = QSSHPNET.VBStrToHPStr(Me.MappingLen(13).PadRight(2), 2)
                             Else
                                 .MappingLen_14 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(14)) IsNot Nothing Then
+                            If Me.MappingLen(14) IsNot Nothing Then
                                 .MappingLen_15 = QSSHPNET.VBStrToHPStr(Me.MappingLen(14).PadRight(2), 2)
                             Else
                                 .MappingLen_15 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(15)) IsNot Nothing Then
+                            If Me.MappingLen(15) IsNot Nothing Then
                                 .MappingLen_16 = QSSHPNET.VBStrToHPStr(Me.MappingLen(15).PadRight(2), 2)
                             Else
                                 .MappingLen_16 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 64 acct_title is string natural right
-                            If CStr(Me.AcctTitle) IsNot Nothing Then
+                            If Me.AcctTitle IsNot Nothing Then
                                 ' The QDBI layout gives each of the three account texts 64
                                 ' characters, 18 more than the 46 in the HP branch. A
                                 ' 50-character title fits here with 14 spaces added. In the HP
@@ -339,7 +339,7 @@ Partial Public Class GLDSYS
                                 .AcctTitle = QSSHPNET.VBStrToHPStr(Space(64), 64)
                             End If
                             ' 64 acct_preset is string natural right
-                            If CStr(Me.AcctPreset) IsNot Nothing Then
+                            If Me.AcctPreset IsNot Nothing Then
                                 ' AcctPreset follows the same 64-character rule as AcctTitle.
                                 ' Across the three account texts the QDBI record carries 3 x
                                 ' 64 = 192 characters, against 3 x 46 = 138 in the HP record.
@@ -348,7 +348,7 @@ Partial Public Class GLDSYS
                                 .AcctPreset = QSSHPNET.VBStrToHPStr(Space(64), 64)
                             End If
                             ' 64 acct_preset_req is string natural right
-                            If CStr(Me.AcctPresetReq) IsNot Nothing Then
+                            If Me.AcctPresetReq IsNot Nothing Then
                                 ' A Nothing AcctPresetReq and an empty one both give 64
                                 ' spaces.
                                 .AcctPresetReq = QSSHPNET.VBStrToHPStr(Me.AcctPresetReq.PadRight(64), 64)
@@ -388,7 +388,7 @@ Partial Public Class GLDSYS
                             ' 4 AC_NO_FIELDS is unsigned_number
                             .AcNoFields = QSSHPNET.VarToHPUnsignedNum(Me.AcNoFields, 4, 0)
                             ' 4 AC_FIELD_ID is string array_x natural right
-                            If CStr(Me.AcFieldId(0)) IsNot Nothing Then
+                            If Me.AcFieldId(0) IsNot Nothing Then
                                 ' FundLoc through AcNoFields above go through
                                 ' VarToHPUnsignedNum with width 4 and 0 decimals, and none of
                                 ' them is tested for Nothing: each value goes to the converter
@@ -399,83 +399,83 @@ Partial Public Class GLDSYS
                             Else
                                 .AcFieldId_1 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(1)) IsNot Nothing Then
+                            If Me.AcFieldId(1) IsNot Nothing Then
                                 .AcFieldId_2 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(1).PadRight(4), 4)
                             Else
                                 .AcFieldId_2 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(2)) IsNot Nothing Then
+                            If Me.AcFieldId(2) IsNot Nothing Then
                                 .AcFieldId_3 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(2).PadRight(4), 4)
                             Else
                                 .AcFieldId_3 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(3)) IsNot Nothing Then
+                            If Me.AcFieldId(3) IsNot Nothing Then
                                 .AcFieldId_4 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(3).PadRight(4), 4)
                             Else
                                 .AcFieldId_4 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(4)) IsNot Nothing Then
+                            If Me.AcFieldId(4) IsNot Nothing Then
                                 .AcFieldId_5 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(4).PadRight(4), 4)
                             Else
                                 .AcFieldId_5 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(5)) IsNot Nothing Then
+                            If Me.AcFieldId(5) IsNot Nothing Then
                                 .AcFieldId_6 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(5).PadRight(4), 4)
                             Else
                                 .AcFieldId_6 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(6)) IsNot Nothing Then
+                            If Me.AcFieldId(6) IsNot Nothing Then
                                 .AcFieldId_7 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(6).PadRight(4), 4)
                             Else
                                 .AcFieldId_7 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(7)) IsNot Nothing Then
+                            If Me.AcFieldId(7) IsNot Nothing Then
                                 .AcFieldId_8 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(7).PadRight(4), 4)
                             Else
                                 .AcFieldId_8 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(8)) IsNot Nothing Then
+                            If Me.AcFieldId(8) IsNot Nothing Then
                                 .AcFieldId_9 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(8).PadRight(4), 4)
                             Else
                                 .AcFieldId_9 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(9)) IsNot Nothing Then
+                            If Me.AcFieldId(9) IsNot Nothing Then
                                 .AcFieldId_10 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(9).PadRight(4), 4)
                             Else
                                 .AcFieldId_10 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(10)) IsNot Nothing Then
+                            If Me.AcFieldId(10) IsNot Nothing Then
                                 .AcFieldId_11 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(10).PadRight(4), 4)
                             Else
                                 .AcFieldId_11 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(11)) IsNot Nothing Then
+                            If Me.AcFieldId(11) IsNot Nothing Then
                                 .AcFieldId_12 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(11).PadRight(4), 4)
                             Else
                                 .AcFieldId_12 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(12)) IsNot Nothing Then
+                            If Me.AcFieldId(12) IsNot Nothing Then
                                 .AcFieldId_13 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(12).PadRight(4), 4)
                             Else
                                 .AcFieldId_13 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(13)) IsNot Nothing Then
+                            If Me.AcFieldId(13) IsNot Nothing Then
                                 .AcFieldId_14 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(13).PadRight(4), 4)
                             Else
                                 .AcFieldId_14 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(14)) IsNot Nothing Then
+                            If Me.AcFieldId(14) IsNot Nothing Then
                                 .AcFieldId_15 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(14).PadRight(4), 4)
                             Else
                                 .AcFieldId_15 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(15)) IsNot Nothing Then
+                            If Me.AcFieldId(15) IsNot Nothing Then
                                 .AcFieldId_16 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(15).PadRight(4), 4)
                             Else
                                 .AcFieldId_16 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
                             ' 1 AC_FIELD_DELIM is string array_x natural right
-                            If CStr(Me.AcFieldDelim(0)) IsNot Nothing Then
+                            If Me.AcFieldDelim(0) IsNot Nothing Then
                                 ' AcFieldDelim holds one character per entry. An empty entry
                                 ' and a Nothing entry both become a single space, so an entry
                                 ' with no delimiter and one whose delimiter is a space come
@@ -484,77 +484,77 @@ Partial Public Class GLDSYS
                             Else
                                 .AcFieldDelim_1 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(1)) IsNot Nothing Then
+                            If Me.AcFieldDelim(1) IsNot Nothing Then
                                 .AcFieldDelim_2 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(1).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_2 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(2)) IsNot Nothing Then
+                            If Me.AcFieldDelim(2) IsNot Nothing Then
                                 .AcFieldDelim_3 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(2).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_3 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(3)) IsNot Nothing Then
+                            If Me.AcFieldDelim(3) IsNot Nothing Then
                                 .AcFieldDelim_4 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(3).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_4 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(4)) IsNot Nothing Then
+                            If Me.AcFieldDelim(4) IsNot Nothing Then
                                 .AcFieldDelim_5 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(4).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_5 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(5)) IsNot Nothing Then
+                            If Me.AcFieldDelim(5) IsNot Nothing Then
                                 .AcFieldDelim_6 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(5).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_6 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(6)) IsNot Nothing Then
+                            If Me.AcFieldDelim(6) IsNot Nothing Then
                                 .AcFieldDelim_7 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(6).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_7 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(7)) IsNot Nothing Then
+                            If Me.AcFieldDelim(7) IsNot Nothing Then
                                 .AcFieldDelim_8 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(7).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_8 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(8)) IsNot Nothing Then
+                            If Me.AcFieldDelim(8) IsNot Nothing Then
                                 .AcFieldDelim_9 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(8).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_9 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(9)) IsNot Nothing Then
+                            If Me.AcFieldDelim(9) IsNot Nothing Then
                                 .AcFieldDelim_10 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(9).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_10 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(10)) IsNot Nothing Then
+                            If Me.AcFieldDelim(10) IsNot Nothing Then
                                 .AcFieldDelim_11 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(10).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_11 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(11)) IsNot Nothing Then
+                            If Me.AcFieldDelim(11) IsNot Nothing Then
                                 .AcFieldDelim_12 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(11).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_12 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(12)) IsNot Nothing Then
+                            If Me.AcFieldDelim(12) IsNot Nothing Then
                                 .AcFieldDelim_13 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(12).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_13 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(13)) IsNot Nothing Then
+                            If Me.AcFieldDelim(13) IsNot Nothing Then
                                 .AcFieldDelim_14 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(13).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_14 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(14)) IsNot Nothing Then
+                            If Me.AcFieldDelim(14) IsNot Nothing Then
                                 .AcFieldDelim_15 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(14).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_15 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(15)) IsNot Nothing Then
+                            If Me.AcFieldDelim(15) IsNot Nothing Then
                                 .AcFieldDelim_16 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(15).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_16 = QSSHPNET.VBStrToHPStr(Space(1), 1)
@@ -583,7 +583,7 @@ Partial Public Class GLDSYS
                             ' needs at least 16 elements or the Catch below is reached.
                             .AcFieldLink_16 = QSSHPNET.VarToHPUnsignedNum(Me.AcFieldLink(15), 4, 0)
                             ' 1 AC_FIELD_SIG is string array_x natural right
-                            If CStr(Me.AcFieldSig(0)) IsNot Nothing Then
+                            If Me.AcFieldSig(0) IsNot Nothing Then
                                 ' AcFieldSig, AcFieldType, AcCountyControl, AcFyControl and
                                 ' AcFieldBalsheet are all one-character text arrays handled
                                 ' the same way: 16 entries of 1 character each, written as a
@@ -592,83 +592,83 @@ Partial Public Class GLDSYS
                             Else
                                 .AcFieldSig_1 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(1)) IsNot Nothing Then
+                            If Me.AcFieldSig(1) IsNot Nothing Then
                                 .AcFieldSig_2 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(1).PadRight(1), 1)
                             Else
                                 .AcFieldSig_2 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(2)) IsNot Nothing Then
+                            If Me.AcFieldSig(2) IsNot Nothing Then
                                 .AcFieldSig_3 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(2).PadRight(1), 1)
                             Else
                                 .AcFieldSig_3 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(3)) IsNot Nothing Then
+                            If Me.AcFieldSig(3) IsNot Nothing Then
                                 .AcFieldSig_4 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(3).PadRight(1), 1)
                             Else
                                 .AcFieldSig_4 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(4)) IsNot Nothing Then
+                            If Me.AcFieldSig(4) IsNot Nothing Then
                                 .AcFieldSig_5 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(4).PadRight(1), 1)
                             Else
                                 .AcFieldSig_5 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(5)) IsNot Nothing Then
+                            If Me.AcFieldSig(5) IsNot Nothing Then
                                 .AcFieldSig_6 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(5).PadRight(1), 1)
                             Else
                                 .AcFieldSig_6 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(6)) IsNot Nothing Then
+                            If Me.AcFieldSig(6) IsNot Nothing Then
                                 .AcFieldSig_7 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(6).PadRight(1), 1)
                             Else
                                 .AcFieldSig_7 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(7)) IsNot Nothing Then
+                            If Me.AcFieldSig(7) IsNot Nothing Then
                                 .AcFieldSig_8 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(7).PadRight(1), 1)
                             Else
                                 .AcFieldSig_8 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(8)) IsNot Nothing Then
+                            If Me.AcFieldSig(8) IsNot Nothing Then
                                 .AcFieldSig_9 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(8).PadRight(1), 1)
                             Else
                                 .AcFieldSig_9 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(9)) IsNot Nothing Then
+                            If Me.AcFieldSig(9) IsNot Nothing Then
                                 .AcFieldSig_10 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(9).PadRight(1), 1)
                             Else
                                 .AcFieldSig_10 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(10)) IsNot Nothing Then
+                            If Me.AcFieldSig(10) IsNot Nothing Then
                                 .AcFieldSig_11 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(10).PadRight(1), 1)
                             Else
                                 .AcFieldSig_11 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(11)) IsNot Nothing Then
+                            If Me.AcFieldSig(11) IsNot Nothing Then
                                 .AcFieldSig_12 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(11).PadRight(1), 1)
                             Else
                                 .AcFieldSig_12 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(12)) IsNot Nothing Then
+                            If Me.AcFieldSig(12) IsNot Nothing Then
                                 .AcFieldSig_13 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(12).PadRight(1), 1)
                             Else
                                 .AcFieldSig_13 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(13)) IsNot Nothing Then
+                            If Me.AcFieldSig(13) IsNot Nothing Then
                                 .AcFieldSig_14 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(13).PadRight(1), 1)
                             Else
                                 .AcFieldSig_14 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(14)) IsNot Nothing Then
+                            If Me.AcFieldSig(14) IsNot Nothing Then
                                 .AcFieldSig_15 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(14).PadRight(1), 1)
                             Else
                                 .AcFieldSig_15 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(15)) IsNot Nothing Then
+                            If Me.AcFieldSig(15) IsNot Nothing Then
                                 .AcFieldSig_16 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(15).PadRight(1), 1)
                             Else
                                 .AcFieldSig_16 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
                             ' 1 AC_FIELD_TYPE is string array_x natural right
-                            If CStr(Me.AcFieldType(0)) IsNot Nothing Then
+                            If Me.AcFieldType(0) IsNot Nothing Then
                                 ' A two-character AcFieldType such as "AB" is not shortened by
                                 ' PadRight(1). The length 1 passed alongside is the only width
                                 ' limit given to VBStrToHPStr.
@@ -676,239 +676,239 @@ Partial Public Class GLDSYS
                             Else
                                 .AcFieldType_1 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(1)) IsNot Nothing Then
+                            If Me.AcFieldType(1) IsNot Nothing Then
                                 .AcFieldType_2 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(1).PadRight(1), 1)
                             Else
                                 .AcFieldType_2 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(2)) IsNot Nothing Then
+                            If Me.AcFieldType(2) IsNot Nothing Then
                                 .AcFieldType_3 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(2).PadRight(1), 1)
                             Else
                                 .AcFieldType_3 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(3)) IsNot Nothing Then
+                            If Me.AcFieldType(3) IsNot Nothing Then
                                 .AcFieldType_4 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(3).PadRight(1), 1)
                             Else
                                 .AcFieldType_4 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(4)) IsNot Nothing Then
+                            If Me.AcFieldType(4) IsNot Nothing Then
                                 .AcFieldType_5 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(4).PadRight(1), 1)
                             Else
                                 .AcFieldType_5 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(5)) IsNot Nothing Then
+                            If Me.AcFieldType(5) IsNot Nothing Then
                                 .AcFieldType_6 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(5).PadRight(1), 1)
                             Else
                                 .AcFieldType_6 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(6)) IsNot Nothing Then
+                            If Me.AcFieldType(6) IsNot Nothing Then
                                 .AcFieldType_7 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(6).PadRight(1), 1)
                             Else
                                 .AcFieldType_7 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(7)) IsNot Nothing Then
+                            If Me.AcFieldType(7) IsNot Nothing Then
                                 .AcFieldType_8 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(7).PadRight(1), 1)
                             Else
                                 .AcFieldType_8 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(8)) IsNot Nothing Then
+                            If Me.AcFieldType(8) IsNot Nothing Then
                                 .AcFieldType_9 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(8).PadRight(1), 1)
                             Else
                                 .AcFieldType_9 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(9)) IsNot Nothing Then
+                            If Me.AcFieldType(9) IsNot Nothing Then
                                 .AcFieldType_10 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(9).PadRight(1), 1)
                             Else
                                 .AcFieldType_10 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(10)) IsNot Nothing Then
+                            If Me.AcFieldType(10) IsNot Nothing Then
                                 .AcFieldType_11 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(10).PadRight(1), 1)
                             Else
                                 .AcFieldType_11 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(11)) IsNot Nothing Then
+                            If Me.AcFieldType(11) IsNot Nothing Then
                                 .AcFieldType_12 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(11).PadRight(1), 1)
                             Else
                                 .AcFieldType_12 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(12)) IsNot Nothing Then
+                            If Me.AcFieldType(12) IsNot Nothing Then
                                 .AcFieldType_13 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(12).PadRight(1), 1)
                             Else
                                 .AcFieldType_13 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(13)) IsNot Nothing Then
+                            If Me.AcFieldType(13) IsNot Nothing Then
                                 .AcFieldType_14 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(13).PadRight(1), 1)
                             Else
                                 .AcFieldType_14 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(14)) IsNot Nothing Then
+                            If Me.AcFieldType(14) IsNot Nothing Then
                                 .AcFieldType_15 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(14).PadRight(1), 1)
                             Else
                                 .AcFieldType_15 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(15)) IsNot Nothing Then
+                            If Me.AcFieldType(15) IsNot Nothing Then
                                 .AcFieldType_16 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(15).PadRight(1), 1)
                             Else
                                 .AcFieldType_16 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
                             ' 1 AC_COUNTY_CONTROL is string array_x natural right
-                            If CStr(Me.AcCountyControl(0)) IsNot Nothing Then
+                            If Me.AcCountyControl(0) IsNot Nothing Then
                                 .AcCountyControl_1 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(0).PadRight(1), 1)
                             Else
                                 .AcCountyControl_1 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(1)) IsNot Nothing Then
+                            If Me.AcCountyControl(1) IsNot Nothing Then
                                 .AcCountyControl_2 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(1).PadRight(1), 1)
                             Else
                                 .AcCountyControl_2 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(2)) IsNot Nothing Then
+                            If Me.AcCountyControl(2) IsNot Nothing Then
                                 .AcCountyControl_3 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(2).PadRight(1), 1)
                             Else
                                 .AcCountyControl_3 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(3)) IsNot Nothing Then
+                            If Me.AcCountyControl(3) IsNot Nothing Then
                                 .AcCountyControl_4 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(3).PadRight(1), 1)
                             Else
                                 .AcCountyControl_4 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(4)) IsNot Nothing Then
+                            If Me.AcCountyControl(4) IsNot Nothing Then
                                 .AcCountyControl_5 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(4).PadRight(1), 1)
                             Else
                                 .AcCountyControl_5 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(5)) IsNot Nothing Then
+                            If Me.AcCountyControl(5) IsNot Nothing Then
                                 .AcCountyControl_6 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(5).PadRight(1), 1)
                             Else
                                 .AcCountyControl_6 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(6)) IsNot Nothing Then
+                            If Me.AcCountyControl(6) IsNot Nothing Then
                                 .AcCountyControl_7 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(6).PadRight(1), 1)
                             Else
                                 .AcCountyControl_7 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(7)) IsNot Nothing Then
+                            If Me.AcCountyControl(7) IsNot Nothing Then
                                 .AcCountyControl_8 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(7).PadRight(1), 1)
                             Else
                                 .AcCountyControl_8 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(8)) IsNot Nothing Then
+                            If Me.AcCountyControl(8) IsNot Nothing Then
                                 .AcCountyControl_9 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(8).PadRight(1), 1)
                             Else
                                 .AcCountyControl_9 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(9)) IsNot Nothing Then
+                            If Me.AcCountyControl(9) IsNot Nothing Then
                                 .AcCountyControl_10 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(9).PadRight(1), 1)
                             Else
                                 .AcCountyControl_10 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(10)) IsNot Nothing Then
+                            If Me.AcCountyControl(10) IsNot Nothing Then
                                 .AcCountyControl_11 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(10).PadRight(1), 1)
                             Else
                                 .AcCountyControl_11 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(11)) IsNot Nothing Then
+                            If Me.AcCountyControl(11) IsNot Nothing Then
                                 .AcCountyControl_12 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(11).PadRight(1), 1)
                             Else
                                 .AcCountyControl_12 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(12)) IsNot Nothing Then
+                            If Me.AcCountyControl(12) IsNot Nothing Then
                                 .AcCountyControl_13 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(12).PadRight(1), 1)
                             Else
                                 .AcCountyControl_13 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(13)) IsNot Nothing Then
+                            If Me.AcCountyControl(13) IsNot Nothing Then
                                 .AcCountyControl_14 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(13).PadRight(1), 1)
                             Else
                                 .AcCountyControl_14 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(14)) IsNot Nothing Then
+                            If Me.AcCountyControl(14) IsNot Nothing Then
                                 .AcCountyControl_15 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(14).PadRight(1), 1)
                             Else
                                 .AcCountyControl_15 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(15)) IsNot Nothing Then
+                            If Me.AcCountyControl(15) IsNot Nothing Then
                                 .AcCountyControl_16 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(15).PadRight(1), 1)
                             Else
                                 .AcCountyControl_16 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
                             ' 1 AC_FY_CONTROL is string array_x natural right
-                            If CStr(Me.AcFyControl(0)) IsNot Nothing Then
+                            If Me.AcFyControl(0) IsNot Nothing Then
                                 .AcFyControl_1 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(0).PadRight(1), 1)
                             Else
                                 .AcFyControl_1 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(1)) IsNot Nothing Then
+                            If Me.AcFyControl(1) IsNot Nothing Then
                                 .AcFyControl_2 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(1).PadRight(1), 1)
                             Else
                                 .AcFyControl_2 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(2)) IsNot Nothing Then
+                            If Me.AcFyControl(2) IsNot Nothing Then
                                 .AcFyControl_3 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(2).PadRight(1), 1)
                             Else
                                 .AcFyControl_3 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(3)) IsNot Nothing Then
+                            If Me.AcFyControl(3) IsNot Nothing Then
                                 .AcFyControl_4 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(3).PadRight(1), 1)
                             Else
                                 .AcFyControl_4 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(4)) IsNot Nothing Then
+                            If Me.AcFyControl(4) IsNot Nothing Then
                                 .AcFyControl_5 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(4).PadRight(1), 1)
                             Else
                                 .AcFyControl_5 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(5)) IsNot Nothing Then
+                            If Me.AcFyControl(5) IsNot Nothing Then
                                 .AcFyControl_6 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(5).PadRight(1), 1)
                             Else
                                 .AcFyControl_6 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(6)) IsNot Nothing Then
+                            If Me.AcFyControl(6) IsNot Nothing Then
                                 .AcFyControl_7 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(6).PadRight(1), 1)
                             Else
                                 .AcFyControl_7 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(7)) IsNot Nothing Then
+                            If Me.AcFyControl(7) IsNot Nothing Then
                                 .AcFyControl_8 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(7).PadRight(1), 1)
                             Else
                                 .AcFyControl_8 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(8)) IsNot Nothing Then
+                            If Me.AcFyControl(8) IsNot Nothing Then
                                 .AcFyControl_9 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(8).PadRight(1), 1)
                             Else
                                 .AcFyControl_9 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(9)) IsNot Nothing Then
+                            If Me.AcFyControl(9) IsNot Nothing Then
                                 .AcFyControl_10 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(9).PadRight(1), 1)
                             Else
                                 .AcFyControl_10 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(10)) IsNot Nothing Then
+                            If Me.AcFyControl(10) IsNot Nothing Then
                                 .AcFyControl_11 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(10).PadRight(1), 1)
                             Else
                                 .AcFyControl_11 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(11)) IsNot Nothing Then
+                            If Me.AcFyControl(11) IsNot Nothing Then
                                 .AcFyControl_12 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(11).PadRight(1), 1)
                             Else
                                 .AcFyControl_12 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(12)) IsNot Nothing Then
+                            If Me.AcFyControl(12) IsNot Nothing Then
                                 .AcFyControl_13 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(12).PadRight(1), 1)
                             Else
                                 .AcFyControl_13 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(13)) IsNot Nothing Then
+                            If Me.AcFyControl(13) IsNot Nothing Then
                                 .AcFyControl_14 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(13).PadRight(1), 1)
                             Else
                                 .AcFyControl_14 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(14)) IsNot Nothing Then
+                            If Me.AcFyControl(14) IsNot Nothing Then
                                 .AcFyControl_15 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(14).PadRight(1), 1)
                             Else
                                 .AcFyControl_15 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(15)) IsNot Nothing Then
+                            If Me.AcFyControl(15) IsNot Nothing Then
                                 .AcFyControl_16 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(15).PadRight(1), 1)
                             Else
                                 .AcFyControl_16 = QSSHPNET.VBStrToHPStr(Space(1), 1)
@@ -955,7 +955,7 @@ Partial Public Class GLDSYS
                             .AcFieldLen_15 = QSSHPNET.VarToHPUnsignedNum(Me.AcFieldLen(14), 4, 0)
                             .AcFieldLen_16 = QSSHPNET.VarToHPUnsignedNum(Me.AcFieldLen(15), 4, 0)
                             ' 1 AC_FIELD_BALSHEET is string array_x natural right
-                            If CStr(Me.AcFieldBalsheet(0)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(0) IsNot Nothing Then
                                 ' AcFieldBalsheet is the last array in this branch. Like the
                                 ' others it is read at indexes 0 to 15, with no bound taken
                                 ' from AcNoFields.
@@ -963,77 +963,77 @@ Partial Public Class GLDSYS
                             Else
                                 .AcFieldBalsheet_1 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(1)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(1) IsNot Nothing Then
                                 .AcFieldBalsheet_2 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(1).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_2 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(2)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(2) IsNot Nothing Then
                                 .AcFieldBalsheet_3 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(2).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_3 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(3)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(3) IsNot Nothing Then
                                 .AcFieldBalsheet_4 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(3).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_4 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(4)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(4) IsNot Nothing Then
                                 .AcFieldBalsheet_5 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(4).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_5 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(5)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(5) IsNot Nothing Then
                                 .AcFieldBalsheet_6 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(5).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_6 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(6)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(6) IsNot Nothing Then
                                 .AcFieldBalsheet_7 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(6).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_7 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(7)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(7) IsNot Nothing Then
                                 .AcFieldBalsheet_8 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(7).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_8 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(8)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(8) IsNot Nothing Then
                                 .AcFieldBalsheet_9 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(8).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_9 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(9)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(9) IsNot Nothing Then
                                 .AcFieldBalsheet_10 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(9).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_10 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(10)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(10) IsNot Nothing Then
                                 .AcFieldBalsheet_11 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(10).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_11 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(11)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(11) IsNot Nothing Then
                                 .AcFieldBalsheet_12 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(11).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_12 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(12)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(12) IsNot Nothing Then
                                 .AcFieldBalsheet_13 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(12).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_13 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(13)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(13) IsNot Nothing Then
                                 .AcFieldBalsheet_14 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(13).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_14 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(14)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(14) IsNot Nothing Then
                                 .AcFieldBalsheet_15 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(14).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_15 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(15)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(15) IsNot Nothing Then
                                 .AcFieldBalsheet_16 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(15).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_16 = QSSHPNET.VBStrToHPStr(Space(1), 1)
@@ -1043,7 +1043,7 @@ Partial Public Class GLDSYS
                             ' 8 AUDIT_TIME is unsigned_number natural
                             .AuditTime = QSSHPNET.VarToHPUnsignedNum(Me.AuditTime, 8, 0)
                             ' 8 AUDIT_ID is string natural right
-                            If CStr(Me.AuditId) IsNot Nothing Then
+                            If Me.AuditId IsNot Nothing Then
                                 ' In this branch AuditDate goes through VBDateToHPUnsignedNum,
                                 ' AuditTime is a number of width 8 and AuditId is 8 characters
                                 ' of text. "CLERK01", 7 characters, goes out as "CLERK01" plus
@@ -1092,7 +1092,7 @@ Partial Public Class GLDSYS
                         With sHPInt
                             '
                             ' no is string natural right
-                            If CStr(Me.No) IsNot Nothing Then
+                            If Me.No IsNot Nothing Then
                                 ' In this layout No is plain two-character text with no
                                 ' InflateString call: "7" becomes "7" plus a space. The QDBI
                                 ' branch builds a three-character field instead.
@@ -1103,7 +1103,7 @@ Partial Public Class GLDSYS
                                 .No = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' yr_no is string natural right
-                            If CStr(Me.YrNo) IsNot Nothing Then
+                            If Me.YrNo IsNot Nothing Then
                                 ' YrNo here is two characters of plain text with no year
                                 ' conversion. A four-character value is not shortened by
                                 ' PadRight(2) and reaches VBStrToHPStr at full length.
@@ -1112,7 +1112,7 @@ Partial Public Class GLDSYS
                                 .YrNo = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 30 name is string natural right
-                            If CStr(Me.Name) IsNot Nothing Then
+                            If Me.Name IsNot Nothing Then
                                 ' Name is 30 characters in both layouts, so the same value
                                 ' gives the same padded text in either branch.
                                 .Name = QSSHPNET.VBStrToHPStr(Me.Name.PadRight(30), 30)
@@ -1120,37 +1120,37 @@ Partial Public Class GLDSYS
                                 .Name = QSSHPNET.VBStrToHPStr(Space(30), 30)
                             End If
                             ' 2 status1 is string natural right
-                            If CStr(Me.Status1) IsNot Nothing Then
+                            If Me.Status1 IsNot Nothing Then
                                 .Status1 = QSSHPNET.VBStrToHPStr(Me.Status1.PadRight(2), 2)
                             Else
                                 .Status1 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 2 status2 is string natural right
-                            If CStr(Me.Status2) IsNot Nothing Then
+                            If Me.Status2 IsNot Nothing Then
                                 .Status2 = QSSHPNET.VBStrToHPStr(Me.Status2.PadRight(2), 2)
                             Else
                                 .Status2 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 2 status3 is string natural right
-                            If CStr(Me.Status3) IsNot Nothing Then
+                            If Me.Status3 IsNot Nothing Then
                                 .Status3 = QSSHPNET.VBStrToHPStr(Me.Status3.PadRight(2), 2)
                             Else
                                 .Status3 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 1 collapse_level is string natural right
-                            If CStr(Me.CollapseLevel) IsNot Nothing Then
+                            If Me.CollapseLevel IsNot Nothing Then
                                 .CollapseLevel = QSSHPNET.VBStrToHPStr(Me.CollapseLevel.PadRight(1), 1)
                             Else
                                 .CollapseLevel = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
                             ' 1 no_collapse_option is string natural right
-                            If CStr(Me.NoCollapseOption) IsNot Nothing Then
+                            If Me.NoCollapseOption IsNot Nothing Then
                                 .NoCollapseOption = QSSHPNET.VBStrToHPStr(Me.NoCollapseOption.PadRight(1), 1)
                             Else
                                 .NoCollapseOption = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
                             ' 2 gl_di_no is string natural right
-                            If CStr(Me.GlDiNo) IsNot Nothing Then
+                            If Me.GlDiNo IsNot Nothing Then
                                 ' GlDiNo is two characters of text here, against three through
                                 ' InflateString in the QDBI branch; "5" becomes "5" plus a
                                 ' space.
@@ -1159,97 +1159,97 @@ Partial Public Class GLDSYS
                                 .GlDiNo = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 2 actbal_flag is string natural right
-                            If CStr(Me.ActbalFlag) IsNot Nothing Then
+                            If Me.ActbalFlag IsNot Nothing Then
                                 .ActbalFlag = QSSHPNET.VBStrToHPStr(Me.ActbalFlag.PadRight(2), 2)
                             Else
                                 .ActbalFlag = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 8 overide_pwd is string natural right
-                            If CStr(Me.OveridePwd) IsNot Nothing Then
+                            If Me.OveridePwd IsNot Nothing Then
                                 .OveridePwd = QSSHPNET.VBStrToHPStr(Me.OveridePwd.PadRight(8), 8)
                             Else
                                 .OveridePwd = QSSHPNET.VBStrToHPStr(Space(8), 8)
                             End If
                             ' 2 mapping_beg is string array_x natural right
                             ' complete the CONTRIVED field conversions
-                            If CStr(Me.MappingBeg(0)) IsNot Nothing Then
+                            If Me.MappingBeg(0) IsNot Nothing Then
                                 ' The mapping arrays keep the same 2-character text width and
                                 ' the same 0-to-15 indexing as in the QDBI branch.
                                 .MappingBeg_1 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(0).PadRight(2), 2)
                             Else
                                 .MappingBeg_1 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(1)) IsNot Nothing Then
+                            If Me.MappingBeg(1) IsNot Nothing Then
                                 .MappingBeg_2 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(1).PadRight(2), 2)
                             Else
                                 .MappingBeg_2 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(2)) IsNot Nothing Then
+                            If Me.MappingBeg(2) IsNot Nothing Then
                                 .MappingBeg_3 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(2).PadRight(2), 2)
                             Else
                                 .MappingBeg_3 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(3)) IsNot Nothing Then
+                            If Me.MappingBeg(3) IsNot Nothing Then
                                 .MappingBeg_4 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(3).PadRight(2), 2)
                             Else
                                 .MappingBeg_4 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(4)) IsNot Nothing Then
+                            If Me.MappingBeg(4) IsNot Nothing Then
                                 .MappingBeg_5 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(4).PadRight(2), 2)
                             Else
                                 .MappingBeg_5 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(5)) IsNot Nothing Then
+                            If Me.MappingBeg(5) IsNot Nothing Then
                                 .MappingBeg_6 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(5).PadRight(2), 2)
                             Else
                                 .MappingBeg_6 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(6)) IsNot Nothing Then
+                            If Me.MappingBeg(6) IsNot Nothing Then
                                 .MappingBeg_7 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(6).PadRight(2), 2)
                             Else
                                 .MappingBeg_7 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(7)) IsNot Nothing Then
+                            If Me.MappingBeg(7) IsNot Nothing Then
                                 .MappingBeg_8 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(7).PadRight(2), 2)
                             Else
                                 .MappingBeg_8 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(8)) IsNot Nothing Then
+                            If Me.MappingBeg(8) IsNot Nothing Then
                                 .MappingBeg_9 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(8).PadRight(2), 2)
                             Else
                                 .MappingBeg_9 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(9)) IsNot Nothing Then
+                            If Me.MappingBeg(9) IsNot Nothing Then
                                 .MappingBeg_10 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(9).PadRight(2), 2)
                             Else
                                 .MappingBeg_10 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(10)) IsNot Nothing Then
+                            If Me.MappingBeg(10) IsNot Nothing Then
                                 .MappingBeg_11 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(10).PadRight(2), 2)
                             Else
                                 .MappingBeg_11 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(11)) IsNot Nothing Then
+                            If Me.MappingBeg(11) IsNot Nothing Then
                                 .MappingBeg_12 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(11).PadRight(2), 2)
                             Else
                                 .MappingBeg_12 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(12)) IsNot Nothing Then
+                            If Me.MappingBeg(12) IsNot Nothing Then
                                 .MappingBeg_13 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(12).PadRight(2), 2)
                             Else
                                 .MappingBeg_13 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(13)) IsNot Nothing Then
+                            If Me.MappingBeg(13) IsNot Nothing Then
                                 .MappingBeg_14 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(13).PadRight(2), 2)
                             Else
                                 .MappingBeg_14 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(14)) IsNot Nothing Then
+                            If Me.MappingBeg(14) IsNot Nothing Then
                                 .MappingBeg_15 = QSSHPNET.VBStrToHPStr(Me.MappingBeg(14).PadRight(2), 2)
                             Else
                                 .MappingBeg_15 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingBeg(15)) IsNot Nothing Then
+                            If Me.MappingBeg(15) IsNot Nothing Then
                                 ' In this branch too, a MappingBeg array with fewer than 16
                                 ' elements fails at the first index past its end, and the
                                 ' Catch below handles it the same way as in the QDBI branch.
@@ -1258,88 +1258,88 @@ Partial Public Class GLDSYS
                                 .MappingBeg_16 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 2 mapping_len is string array_x natural right
-                            If CStr(Me.MappingLen(0)) IsNot Nothing Then
+                            If Me.MappingLen(0) IsNot Nothing Then
                                 .MappingLen_1 = QSSHPNET.VBStrToHPStr(Me.MappingLen(0).PadRight(2), 2)
                             Else
                                 .MappingLen_1 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(1)) IsNot Nothing Then
+                            If Me.MappingLen(1) IsNot Nothing Then
                                 .MappingLen_2 = QSSHPNET.VBStrToHPStr(Me.MappingLen(1).PadRight(2), 2)
                             Else
                                 .MappingLen_2 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(2)) IsNot Nothing Then
+                            If Me.MappingLen(2) IsNot Nothing Then
                                 .MappingLen_3 = QSSHPNET.VBStrToHPStr(Me.MappingLen(2).PadRight(2), 2)
                             Else
                                 .MappingLen_3 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(3)) IsNot Nothing Then
+                            If Me.MappingLen(3) IsNot Nothing Then
                                 .MappingLen_4 = QSSHPNET.VBStrToHPStr(Me.MappingLen(3).PadRight(2), 2)
                             Else
                                 .MappingLen_4 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(4)) IsNot Nothing Then
+                            If Me.MappingLen(4) IsNot Nothing Then
                                 .MappingLen_5 = QSSHPNET.VBStrToHPStr(Me.MappingLen(4).PadRight(2), 2)
                             Else
                                 .MappingLen_5 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(5)) IsNot Nothing Then
+                            If Me.MappingLen(5) IsNot Nothing Then
                                 .MappingLen_6 = QSSHPNET.VBStrToHPStr(Me.MappingLen(5).PadRight(2), 2)
                             Else
                                 .MappingLen_6 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(6)) IsNot Nothing Then
+                            If Me.MappingLen(6) IsNot Nothing Then
                                 .MappingLen_7 = QSSHPNET.VBStrToHPStr(Me.MappingLen(6).PadRight(2), 2)
                             Else
                                 .MappingLen_7 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(7)) IsNot Nothing Then
+                            If Me.MappingLen(7) IsNot Nothing Then
                                 .MappingLen_8 = QSSHPNET.VBStrToHPStr(Me.MappingLen(7).PadRight(2), 2)
                             Else
                                 .MappingLen_8 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(8)) IsNot Nothing Then
+                            If Me.MappingLen(8) IsNot Nothing Then
                                 .MappingLen_9 = QSSHPNET.VBStrToHPStr(Me.MappingLen(8).PadRight(2), 2)
                             Else
                                 .MappingLen_9 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(9)) IsNot Nothing Then
+                            If Me.MappingLen(9) IsNot Nothing Then
                                 .MappingLen_10 = QSSHPNET.VBStrToHPStr(Me.MappingLen(9).PadRight(2), 2)
                             Else
                                 .MappingLen_10 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(10)) IsNot Nothing Then
+                            If Me.MappingLen(10) IsNot Nothing Then
                                 .MappingLen_11 = QSSHPNET.VBStrToHPStr(Me.MappingLen(10).PadRight(2), 2)
                             Else
                                 .MappingLen_11 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(11)) IsNot Nothing Then
+                            If Me.MappingLen(11) IsNot Nothing Then
                                 .MappingLen_12 = QSSHPNET.VBStrToHPStr(Me.MappingLen(11).PadRight(2), 2)
                             Else
                                 .MappingLen_12 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(12)) IsNot Nothing Then
+                            If Me.MappingLen(12) IsNot Nothing Then
                                 .MappingLen_13 = QSSHPNET.VBStrToHPStr(Me.MappingLen(12).PadRight(2), 2)
                             Else
                                 .MappingLen_13 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(13)) IsNot Nothing Then
+                            If Me.MappingLen(13) IsNot Nothing Then
                                 .MappingLen_14 = QSSHPNET.VBStrToHPStr(Me.MappingLen(13).PadRight(2), 2)
                             Else
                                 .MappingLen_14 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(14)) IsNot Nothing Then
+                            If Me.MappingLen(14) IsNot Nothing Then
                                 .MappingLen_15 = QSSHPNET.VBStrToHPStr(Me.MappingLen(14).PadRight(2), 2)
                             Else
                                 .MappingLen_15 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
-                            If CStr(Me.MappingLen(15)) IsNot Nothing Then
+                            If Me.MappingLen(15) IsNot Nothing Then
                                 .MappingLen_16 = QSSHPNET.VBStrToHPStr(Me.MappingLen(15).PadRight(2), 2)
                             Else
                                 .MappingLen_16 = QSSHPNET.VBStrToHPStr(Space(2), 2)
                             End If
                             ' 46 acct_title is string natural right
-                            If CStr(Me.AcctTitle) IsNot Nothing Then
+                            If Me.AcctTitle IsNot Nothing Then
                                 ' The three account texts are 46 characters here, 18 fewer
                                 ' than in the QDBI layout. PadRight(46) leaves a 50-character
                                 ' title at 50, and whatever happens to the 4 extra characters
@@ -1350,7 +1350,7 @@ Partial Public Class GLDSYS
                                 .AcctTitle = QSSHPNET.VBStrToHPStr(Space(46), 46)
                             End If
                             ' 46 acct_preset is string natural right
-                            If CStr(Me.AcctPreset) IsNot Nothing Then
+                            If Me.AcctPreset IsNot Nothing Then
                                 ' AcctPreset is 46 characters here; a Nothing value becomes 46
                                 ' spaces.
                                 .AcctPreset = QSSHPNET.VBStrToHPStr(Me.AcctPreset.PadRight(46), 46)
@@ -1358,7 +1358,7 @@ Partial Public Class GLDSYS
                                 .AcctPreset = QSSHPNET.VBStrToHPStr(Space(46), 46)
                             End If
                             ' 46 acct_preset_req is string natural right
-                            If CStr(Me.AcctPresetReq) IsNot Nothing Then
+                            If Me.AcctPresetReq IsNot Nothing Then
                                 ' AcctPresetReq follows the same 46-character rule as the
                                 ' other two account texts in this layout.
                                 .AcctPresetReq = QSSHPNET.VBStrToHPStr(Me.AcctPresetReq.PadRight(46), 46)
@@ -1398,7 +1398,7 @@ Partial Public Class GLDSYS
                             ' 4 ac_no_fields is unsigned_number
                             .AcNoFields = QSSHPNET.VarToCOMP(Me.AcNoFields, 4, 0)
                             ' 4 ac_field_id is string array_x natural right
-                            If CStr(Me.AcFieldId(0)) IsNot Nothing Then
+                            If Me.AcFieldId(0) IsNot Nothing Then
                                 ' AcFieldId keeps its 4-character width from the QDBI branch.
                                 ' Between the two layouts only No, YrNo, GlDiNo, the three
                                 ' account texts, AuditId and the numeric and date converters
@@ -1407,158 +1407,158 @@ Partial Public Class GLDSYS
                             Else
                                 .AcFieldId_1 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(1)) IsNot Nothing Then
+                            If Me.AcFieldId(1) IsNot Nothing Then
                                 .AcFieldId_2 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(1).PadRight(4), 4)
                             Else
                                 .AcFieldId_2 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(2)) IsNot Nothing Then
+                            If Me.AcFieldId(2) IsNot Nothing Then
                                 .AcFieldId_3 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(2).PadRight(4), 4)
                             Else
                                 .AcFieldId_3 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(3)) IsNot Nothing Then
+                            If Me.AcFieldId(3) IsNot Nothing Then
                                 .AcFieldId_4 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(3).PadRight(4), 4)
                             Else
                                 .AcFieldId_4 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(4)) IsNot Nothing Then
+                            If Me.AcFieldId(4) IsNot Nothing Then
                                 .AcFieldId_5 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(4).PadRight(4), 4)
                             Else
                                 .AcFieldId_5 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(5)) IsNot Nothing Then
+                            If Me.AcFieldId(5) IsNot Nothing Then
                                 .AcFieldId_6 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(5).PadRight(4), 4)
                             Else
                                 .AcFieldId_6 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(6)) IsNot Nothing Then
+                            If Me.AcFieldId(6) IsNot Nothing Then
                                 .AcFieldId_7 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(6).PadRight(4), 4)
                             Else
                                 .AcFieldId_7 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(7)) IsNot Nothing Then
+                            If Me.AcFieldId(7) IsNot Nothing Then
                                 .AcFieldId_8 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(7).PadRight(4), 4)
                             Else
                                 .AcFieldId_8 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(8)) IsNot Nothing Then
+                            If Me.AcFieldId(8) IsNot Nothing Then
                                 .AcFieldId_9 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(8).PadRight(4), 4)
                             Else
                                 .AcFieldId_9 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(9)) IsNot Nothing Then
+                            If Me.AcFieldId(9) IsNot Nothing Then
                                 .AcFieldId_10 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(9).PadRight(4), 4)
                             Else
                                 .AcFieldId_10 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(10)) IsNot Nothing Then
+                            If Me.AcFieldId(10) IsNot Nothing Then
                                 .AcFieldId_11 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(10).PadRight(4), 4)
                             Else
                                 .AcFieldId_11 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(11)) IsNot Nothing Then
+                            If Me.AcFieldId(11) IsNot Nothing Then
                                 .AcFieldId_12 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(11).PadRight(4), 4)
                             Else
                                 .AcFieldId_12 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(12)) IsNot Nothing Then
+                            If Me.AcFieldId(12) IsNot Nothing Then
                                 .AcFieldId_13 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(12).PadRight(4), 4)
                             Else
                                 .AcFieldId_13 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(13)) IsNot Nothing Then
+                            If Me.AcFieldId(13) IsNot Nothing Then
                                 .AcFieldId_14 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(13).PadRight(4), 4)
                             Else
                                 .AcFieldId_14 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(14)) IsNot Nothing Then
+                            If Me.AcFieldId(14) IsNot Nothing Then
                                 .AcFieldId_15 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(14).PadRight(4), 4)
                             Else
                                 .AcFieldId_15 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
-                            If CStr(Me.AcFieldId(15)) IsNot Nothing Then
+                            If Me.AcFieldId(15) IsNot Nothing Then
                                 .AcFieldId_16 = QSSHPNET.VBStrToHPStr(Me.AcFieldId(15).PadRight(4), 4)
                             Else
                                 .AcFieldId_16 = QSSHPNET.VBStrToHPStr(Space(4), 4)
                             End If
                             ' 1 ac_field_delim is string array_x natural right
-                            If CStr(Me.AcFieldDelim(0)) IsNot Nothing Then
+                            If Me.AcFieldDelim(0) IsNot Nothing Then
                                 .AcFieldDelim_1 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(0).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_1 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(1)) IsNot Nothing Then
+                            If Me.AcFieldDelim(1) IsNot Nothing Then
                                 .AcFieldDelim_2 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(1).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_2 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(2)) IsNot Nothing Then
+                            If Me.AcFieldDelim(2) IsNot Nothing Then
                                 .AcFieldDelim_3 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(2).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_3 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(3)) IsNot Nothing Then
+                            If Me.AcFieldDelim(3) IsNot Nothing Then
                                 .AcFieldDelim_4 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(3).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_4 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(4)) IsNot Nothing Then
+                            If Me.AcFieldDelim(4) IsNot Nothing Then
                                 .AcFieldDelim_5 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(4).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_5 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(5)) IsNot Nothing Then
+                            If Me.AcFieldDelim(5) IsNot Nothing Then
                                 .AcFieldDelim_6 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(5).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_6 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(6)) IsNot Nothing Then
+                            If Me.AcFieldDelim(6) IsNot Nothing Then
                                 .AcFieldDelim_7 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(6).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_7 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(7)) IsNot Nothing Then
+                            If Me.AcFieldDelim(7) IsNot Nothing Then
                                 .AcFieldDelim_8 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(7).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_8 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(8)) IsNot Nothing Then
+                            If Me.AcFieldDelim(8) IsNot Nothing Then
                                 .AcFieldDelim_9 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(8).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_9 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(9)) IsNot Nothing Then
+                            If Me.AcFieldDelim(9) IsNot Nothing Then
                                 .AcFieldDelim_10 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(9).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_10 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(10)) IsNot Nothing Then
+                            If Me.AcFieldDelim(10) IsNot Nothing Then
                                 .AcFieldDelim_11 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(10).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_11 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(11)) IsNot Nothing Then
+                            If Me.AcFieldDelim(11) IsNot Nothing Then
                                 .AcFieldDelim_12 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(11).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_12 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(12)) IsNot Nothing Then
+                            If Me.AcFieldDelim(12) IsNot Nothing Then
                                 .AcFieldDelim_13 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(12).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_13 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(13)) IsNot Nothing Then
+                            If Me.AcFieldDelim(13) IsNot Nothing Then
                                 .AcFieldDelim_14 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(13).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_14 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(14)) IsNot Nothing Then
+                            If Me.AcFieldDelim(14) IsNot Nothing Then
                                 .AcFieldDelim_15 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(14).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_15 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldDelim(15)) IsNot Nothing Then
+                            If Me.AcFieldDelim(15) IsNot Nothing Then
                                 .AcFieldDelim_16 = QSSHPNET.VBStrToHPStr(Me.AcFieldDelim(15).PadRight(1), 1)
                             Else
                                 .AcFieldDelim_16 = QSSHPNET.VBStrToHPStr(Space(1), 1)
@@ -1589,325 +1589,325 @@ Partial Public Class GLDSYS
                             ' 16 elements in this layout too.
                             .AcFieldLink_16 = QSSHPNET.VarToCOMP(Me.AcFieldLink(15), 4, 0)
                             ' 1 ac_field_sig is string array_x natural right
-                            If CStr(Me.AcFieldSig(0)) IsNot Nothing Then
+                            If Me.AcFieldSig(0) IsNot Nothing Then
                                 .AcFieldSig_1 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(0).PadRight(1), 1)
                             Else
                                 .AcFieldSig_1 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(1)) IsNot Nothing Then
+                            If Me.AcFieldSig(1) IsNot Nothing Then
                                 .AcFieldSig_2 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(1).PadRight(1), 1)
                             Else
                                 .AcFieldSig_2 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(2)) IsNot Nothing Then
+                            If Me.AcFieldSig(2) IsNot Nothing Then
                                 .AcFieldSig_3 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(2).PadRight(1), 1)
                             Else
                                 .AcFieldSig_3 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(3)) IsNot Nothing Then
+                            If Me.AcFieldSig(3) IsNot Nothing Then
                                 .AcFieldSig_4 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(3).PadRight(1), 1)
                             Else
                                 .AcFieldSig_4 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(4)) IsNot Nothing Then
+                            If Me.AcFieldSig(4) IsNot Nothing Then
                                 .AcFieldSig_5 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(4).PadRight(1), 1)
                             Else
                                 .AcFieldSig_5 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(5)) IsNot Nothing Then
+                            If Me.AcFieldSig(5) IsNot Nothing Then
                                 .AcFieldSig_6 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(5).PadRight(1), 1)
                             Else
                                 .AcFieldSig_6 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(6)) IsNot Nothing Then
+                            If Me.AcFieldSig(6) IsNot Nothing Then
                                 .AcFieldSig_7 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(6).PadRight(1), 1)
                             Else
                                 .AcFieldSig_7 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(7)) IsNot Nothing Then
+                            If Me.AcFieldSig(7) IsNot Nothing Then
                                 .AcFieldSig_8 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(7).PadRight(1), 1)
                             Else
                                 .AcFieldSig_8 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(8)) IsNot Nothing Then
+                            If Me.AcFieldSig(8) IsNot Nothing Then
                                 .AcFieldSig_9 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(8).PadRight(1), 1)
                             Else
                                 .AcFieldSig_9 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(9)) IsNot Nothing Then
+                            If Me.AcFieldSig(9) IsNot Nothing Then
                                 .AcFieldSig_10 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(9).PadRight(1), 1)
                             Else
                                 .AcFieldSig_10 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(10)) IsNot Nothing Then
+                            If Me.AcFieldSig(10) IsNot Nothing Then
                                 .AcFieldSig_11 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(10).PadRight(1), 1)
                             Else
                                 .AcFieldSig_11 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(11)) IsNot Nothing Then
+                            If Me.AcFieldSig(11) IsNot Nothing Then
                                 .AcFieldSig_12 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(11).PadRight(1), 1)
                             Else
                                 .AcFieldSig_12 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(12)) IsNot Nothing Then
+                            If Me.AcFieldSig(12) IsNot Nothing Then
                                 .AcFieldSig_13 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(12).PadRight(1), 1)
                             Else
                                 .AcFieldSig_13 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(13)) IsNot Nothing Then
+                            If Me.AcFieldSig(13) IsNot Nothing Then
                                 .AcFieldSig_14 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(13).PadRight(1), 1)
                             Else
                                 .AcFieldSig_14 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(14)) IsNot Nothing Then
+                            If Me.AcFieldSig(14) IsNot Nothing Then
                                 .AcFieldSig_15 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(14).PadRight(1), 1)
                             Else
                                 .AcFieldSig_15 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldSig(15)) IsNot Nothing Then
+                            If Me.AcFieldSig(15) IsNot Nothing Then
                                 .AcFieldSig_16 = QSSHPNET.VBStrToHPStr(Me.AcFieldSig(15).PadRight(1), 1)
                             Else
                                 .AcFieldSig_16 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
                             ' 1 ac_field_type is string array_x natural right
-                            If CStr(Me.AcFieldType(0)) IsNot Nothing Then
+                            If Me.AcFieldType(0) IsNot Nothing Then
                                 .AcFieldType_1 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(0).PadRight(1), 1)
                             Else
                                 .AcFieldType_1 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(1)) IsNot Nothing Then
+                            If Me.AcFieldType(1) IsNot Nothing Then
                                 .AcFieldType_2 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(1).PadRight(1), 1)
                             Else
                                 .AcFieldType_2 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(2)) IsNot Nothing Then
+                            If Me.AcFieldType(2) IsNot Nothing Then
                                 .AcFieldType_3 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(2).PadRight(1), 1)
                             Else
                                 .AcFieldType_3 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(3)) IsNot Nothing Then
+                            If Me.AcFieldType(3) IsNot Nothing Then
                                 .AcFieldType_4 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(3).PadRight(1), 1)
                             Else
                                 .AcFieldType_4 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(4)) IsNot Nothing Then
+                            If Me.AcFieldType(4) IsNot Nothing Then
                                 .AcFieldType_5 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(4).PadRight(1), 1)
                             Else
                                 .AcFieldType_5 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(5)) IsNot Nothing Then
+                            If Me.AcFieldType(5) IsNot Nothing Then
                                 .AcFieldType_6 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(5).PadRight(1), 1)
                             Else
                                 .AcFieldType_6 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(6)) IsNot Nothing Then
+                            If Me.AcFieldType(6) IsNot Nothing Then
                                 .AcFieldType_7 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(6).PadRight(1), 1)
                             Else
                                 .AcFieldType_7 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(7)) IsNot Nothing Then
+                            If Me.AcFieldType(7) IsNot Nothing Then
                                 .AcFieldType_8 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(7).PadRight(1), 1)
                             Else
                                 .AcFieldType_8 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(8)) IsNot Nothing Then
+                            If Me.AcFieldType(8) IsNot Nothing Then
                                 .AcFieldType_9 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(8).PadRight(1), 1)
                             Else
                                 .AcFieldType_9 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(9)) IsNot Nothing Then
+                            If Me.AcFieldType(9) IsNot Nothing Then
                                 .AcFieldType_10 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(9).PadRight(1), 1)
                             Else
                                 .AcFieldType_10 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(10)) IsNot Nothing Then
+                            If Me.AcFieldType(10) IsNot Nothing Then
                                 .AcFieldType_11 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(10).PadRight(1), 1)
                             Else
                                 .AcFieldType_11 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(11)) IsNot Nothing Then
+                            If Me.AcFieldType(11) IsNot Nothing Then
                                 .AcFieldType_12 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(11).PadRight(1), 1)
                             Else
                                 .AcFieldType_12 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(12)) IsNot Nothing Then
+                            If Me.AcFieldType(12) IsNot Nothing Then
                                 .AcFieldType_13 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(12).PadRight(1), 1)
                             Else
                                 .AcFieldType_13 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(13)) IsNot Nothing Then
+                            If Me.AcFieldType(13) IsNot Nothing Then
                                 .AcFieldType_14 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(13).PadRight(1), 1)
                             Else
                                 .AcFieldType_14 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(14)) IsNot Nothing Then
+                            If Me.AcFieldType(14) IsNot Nothing Then
                                 .AcFieldType_15 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(14).PadRight(1), 1)
                             Else
                                 .AcFieldType_15 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldType(15)) IsNot Nothing Then
+                            If Me.AcFieldType(15) IsNot Nothing Then
                                 .AcFieldType_16 = QSSHPNET.VBStrToHPStr(Me.AcFieldType(15).PadRight(1), 1)
                             Else
                                 .AcFieldType_16 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
                             ' 1 ac_county_control is string array_x natural right
-                            If CStr(Me.AcCountyControl(0)) IsNot Nothing Then
+                            If Me.AcCountyControl(0) IsNot Nothing Then
                                 .AcCountyControl_1 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(0).PadRight(1), 1)
                             Else
                                 .AcCountyControl_1 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(1)) IsNot Nothing Then
+                            If Me.AcCountyControl(1) IsNot Nothing Then
                                 .AcCountyControl_2 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(1).PadRight(1), 1)
                             Else
                                 .AcCountyControl_2 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(2)) IsNot Nothing Then
+                            If Me.AcCountyControl(2) IsNot Nothing Then
                                 .AcCountyControl_3 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(2).PadRight(1), 1)
                             Else
                                 .AcCountyControl_3 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(3)) IsNot Nothing Then
+                            If Me.AcCountyControl(3) IsNot Nothing Then
                                 .AcCountyControl_4 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(3).PadRight(1), 1)
                             Else
                                 .AcCountyControl_4 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(4)) IsNot Nothing Then
+                            If Me.AcCountyControl(4) IsNot Nothing Then
                                 .AcCountyControl_5 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(4).PadRight(1), 1)
                             Else
                                 .AcCountyControl_5 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(5)) IsNot Nothing Then
+                            If Me.AcCountyControl(5) IsNot Nothing Then
                                 .AcCountyControl_6 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(5).PadRight(1), 1)
                             Else
                                 .AcCountyControl_6 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(6)) IsNot Nothing Then
+                            If Me.AcCountyControl(6) IsNot Nothing Then
                                 .AcCountyControl_7 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(6).PadRight(1), 1)
                             Else
                                 .AcCountyControl_7 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(7)) IsNot Nothing Then
+                            If Me.AcCountyControl(7) IsNot Nothing Then
                                 .AcCountyControl_8 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(7).PadRight(1), 1)
                             Else
                                 .AcCountyControl_8 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(8)) IsNot Nothing Then
+                            If Me.AcCountyControl(8) IsNot Nothing Then
                                 .AcCountyControl_9 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(8).PadRight(1), 1)
                             Else
                                 .AcCountyControl_9 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(9)) IsNot Nothing Then
+                            If Me.AcCountyControl(9) IsNot Nothing Then
                                 .AcCountyControl_10 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(9).PadRight(1), 1)
                             Else
                                 .AcCountyControl_10 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(10)) IsNot Nothing Then
+                            If Me.AcCountyControl(10) IsNot Nothing Then
                                 .AcCountyControl_11 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(10).PadRight(1), 1)
                             Else
                                 .AcCountyControl_11 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(11)) IsNot Nothing Then
+                            If Me.AcCountyControl(11) IsNot Nothing Then
                                 .AcCountyControl_12 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(11).PadRight(1), 1)
                             Else
                                 .AcCountyControl_12 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(12)) IsNot Nothing Then
+                            If Me.AcCountyControl(12) IsNot Nothing Then
                                 .AcCountyControl_13 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(12).PadRight(1), 1)
                             Else
                                 .AcCountyControl_13 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(13)) IsNot Nothing Then
+                            If Me.AcCountyControl(13) IsNot Nothing Then
                                 .AcCountyControl_14 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(13).PadRight(1), 1)
                             Else
                                 .AcCountyControl_14 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(14)) IsNot Nothing Then
+                            If Me.AcCountyControl(14) IsNot Nothing Then
                                 .AcCountyControl_15 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(14).PadRight(1), 1)
                             Else
                                 .AcCountyControl_15 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcCountyControl(15)) IsNot Nothing Then
+                            If Me.AcCountyControl(15) IsNot Nothing Then
                                 .AcCountyControl_16 = QSSHPNET.VBStrToHPStr(Me.AcCountyControl(15).PadRight(1), 1)
                             Else
                                 .AcCountyControl_16 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
                             ' 1 ac_fy_control is string array_x natural right
-                            If CStr(Me.AcFyControl(0)) IsNot Nothing Then
+                            If Me.AcFyControl(0) IsNot Nothing Then
                                 .AcFyControl_1 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(0).PadRight(1), 1)
                             Else
                                 .AcFyControl_1 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(1)) IsNot Nothing Then
+                            If Me.AcFyControl(1) IsNot Nothing Then
                                 .AcFyControl_2 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(1).PadRight(1), 1)
                             Else
                                 .AcFyControl_2 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(2)) IsNot Nothing Then
+                            If Me.AcFyControl(2) IsNot Nothing Then
                                 .AcFyControl_3 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(2).PadRight(1), 1)
                             Else
                                 .AcFyControl_3 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(3)) IsNot Nothing Then
+                            If Me.AcFyControl(3) IsNot Nothing Then
                                 .AcFyControl_4 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(3).PadRight(1), 1)
                             Else
                                 .AcFyControl_4 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(4)) IsNot Nothing Then
+                            If Me.AcFyControl(4) IsNot Nothing Then
                                 .AcFyControl_5 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(4).PadRight(1), 1)
                             Else
                                 .AcFyControl_5 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(5)) IsNot Nothing Then
+                            If Me.AcFyControl(5) IsNot Nothing Then
                                 .AcFyControl_6 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(5).PadRight(1), 1)
                             Else
                                 .AcFyControl_6 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(6)) IsNot Nothing Then
+                            If Me.AcFyControl(6) IsNot Nothing Then
                                 .AcFyControl_7 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(6).PadRight(1), 1)
                             Else
                                 .AcFyControl_7 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(7)) IsNot Nothing Then
+                            If Me.AcFyControl(7) IsNot Nothing Then
                                 .AcFyControl_8 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(7).PadRight(1), 1)
                             Else
                                 .AcFyControl_8 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(8)) IsNot Nothing Then
+                            If Me.AcFyControl(8) IsNot Nothing Then
                                 .AcFyControl_9 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(8).PadRight(1), 1)
                             Else
                                 .AcFyControl_9 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(9)) IsNot Nothing Then
+                            If Me.AcFyControl(9) IsNot Nothing Then
                                 .AcFyControl_10 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(9).PadRight(1), 1)
                             Else
                                 .AcFyControl_10 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(10)) IsNot Nothing Then
+                            If Me.AcFyControl(10) IsNot Nothing Then
                                 .AcFyControl_11 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(10).PadRight(1), 1)
                             Else
                                 .AcFyControl_11 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(11)) IsNot Nothing Then
+                            If Me.AcFyControl(11) IsNot Nothing Then
                                 .AcFyControl_12 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(11).PadRight(1), 1)
                             Else
                                 .AcFyControl_12 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(12)) IsNot Nothing Then
+                            If Me.AcFyControl(12) IsNot Nothing Then
                                 .AcFyControl_13 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(12).PadRight(1), 1)
                             Else
                                 .AcFyControl_13 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(13)) IsNot Nothing Then
+                            If Me.AcFyControl(13) IsNot Nothing Then
                                 .AcFyControl_14 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(13).PadRight(1), 1)
                             Else
                                 .AcFyControl_14 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(14)) IsNot Nothing Then
+                            If Me.AcFyControl(14) IsNot Nothing Then
                                 .AcFyControl_15 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(14).PadRight(1), 1)
                             Else
                                 .AcFyControl_15 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFyControl(15)) IsNot Nothing Then
+                            If Me.AcFyControl(15) IsNot Nothing Then
                                 .AcFyControl_16 = QSSHPNET.VBStrToHPStr(Me.AcFyControl(15).PadRight(1), 1)
                             Else
                                 .AcFyControl_16 = QSSHPNET.VBStrToHPStr(Space(1), 1)
@@ -1951,82 +1951,82 @@ Partial Public Class GLDSYS
                             .AcFieldLen_15 = QSSHPNET.VarToCOMP(Me.AcFieldLen(14), 4, 0)
                             .AcFieldLen_16 = QSSHPNET.VarToCOMP(Me.AcFieldLen(15), 4, 0)
                             ' 1 ac_field_balsheet is string array_x natural right
-                            If CStr(Me.AcFieldBalsheet(0)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(0) IsNot Nothing Then
                                 .AcFieldBalsheet_1 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(0).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_1 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(1)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(1) IsNot Nothing Then
                                 .AcFieldBalsheet_2 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(1).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_2 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(2)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(2) IsNot Nothing Then
                                 .AcFieldBalsheet_3 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(2).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_3 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(3)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(3) IsNot Nothing Then
                                 .AcFieldBalsheet_4 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(3).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_4 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(4)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(4) IsNot Nothing Then
                                 .AcFieldBalsheet_5 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(4).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_5 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(5)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(5) IsNot Nothing Then
                                 .AcFieldBalsheet_6 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(5).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_6 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(6)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(6) IsNot Nothing Then
                                 .AcFieldBalsheet_7 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(6).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_7 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(7)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(7) IsNot Nothing Then
                                 .AcFieldBalsheet_8 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(7).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_8 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(8)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(8) IsNot Nothing Then
                                 .AcFieldBalsheet_9 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(8).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_9 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(9)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(9) IsNot Nothing Then
                                 .AcFieldBalsheet_10 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(9).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_10 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(10)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(10) IsNot Nothing Then
                                 .AcFieldBalsheet_11 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(10).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_11 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(11)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(11) IsNot Nothing Then
                                 .AcFieldBalsheet_12 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(11).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_12 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(12)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(12) IsNot Nothing Then
                                 .AcFieldBalsheet_13 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(12).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_13 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(13)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(13) IsNot Nothing Then
                                 .AcFieldBalsheet_14 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(13).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_14 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(14)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(14) IsNot Nothing Then
                                 .AcFieldBalsheet_15 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(14).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_15 = QSSHPNET.VBStrToHPStr(Space(1), 1)
                             End If
-                            If CStr(Me.AcFieldBalsheet(15)) IsNot Nothing Then
+                            If Me.AcFieldBalsheet(15) IsNot Nothing Then
                                 .AcFieldBalsheet_16 = QSSHPNET.VBStrToHPStr(Me.AcFieldBalsheet(15).PadRight(1), 1)
                             Else
                                 .AcFieldBalsheet_16 = QSSHPNET.VBStrToHPStr(Space(1), 1)
@@ -2036,7 +2036,7 @@ Partial Public Class GLDSYS
                             ' 8 audit_time is unsigned_number natural
                             .AuditTime = QSSHPNET.VarToCOMP(Me.AuditTime, 8, 0)
                             ' 4 audit_id is string natural right
-                            If CStr(Me.AuditId) IsNot Nothing Then
+                            If Me.AuditId IsNot Nothing Then
                                 ' AuditId is four characters here against eight in the QDBI
                                 ' branch. PadRight(4) leaves "CLERK01" at 7 characters, and it
                                 ' reaches VBStrToHPStr at that length. The audit date and time
