@@ -184,29 +184,29 @@ Partial Public Class GLDSYS
                     ' than the field is passed on unchanged, with the width given as the
                     ' second argument.
                     If Not Me.RqcDist Is Nothing Then
-                        .RqcDist = QSSHPNET.VBStrToHPStr(CStr(Me.RqcDist.PadRight(2)), 2)
+                        .RqcDist = QSSHPNET.VBStrToHPStr(Me.RqcDist.PadRight(2), 2)
                     Else
                         .RqcDist = QSSHPNET.VBStrToHPStr(Space(2), 2)
                     End If
                     If Not Me.RqcYear Is Nothing Then
-                        .RqcYear = QSSHPNET.VBStrToHPStr(CStr(Me.RqcYear.PadRight(2)), 2)
+                        .RqcYear = QSSHPNET.VBStrToHPStr(Me.RqcYear.PadRight(2), 2)
                     Else
                         .RqcYear = QSSHPNET.VBStrToHPStr(Space(2), 2)
                     End If
                     If Not Me.RqcNo Is Nothing Then
-                        .RqcNo = QSSHPNET.VBStrToHPStr(CStr(Me.RqcNo.PadRight(6)), 6)
+                        .RqcNo = QSSHPNET.VBStrToHPStr(Me.RqcNo.PadRight(6), 6)
                     Else
                         .RqcNo = QSSHPNET.VBStrToHPStr(Space(6), 6)
                     End If
                     If Not Me.RqcReqNo Is Nothing Then
-                        .RqcReqNo = QSSHPNET.VBStrToHPStr(CStr(Me.RqcReqNo.PadRight(6)), 6)
+                        .RqcReqNo = QSSHPNET.VBStrToHPStr(Me.RqcReqNo.PadRight(6), 6)
                     Else
                         .RqcReqNo = QSSHPNET.VBStrToHPStr(Space(6), 6)
                     End If
                     ' Dates are not padded; the encoded value fills the four-character slot.
                     .RqcAuditDate = QSSHPNET.VBDateToCOMP(Me.RqcAuditDate)
                     If Not Me.RqcAuditId Is Nothing Then
-                        .RqcAuditId = QSSHPNET.VBStrToHPStr(CStr(Me.RqcAuditId.PadRight(4)), 4)
+                        .RqcAuditId = QSSHPNET.VBStrToHPStr(Me.RqcAuditId.PadRight(4), 4)
                     Else
                         .RqcAuditId = QSSHPNET.VBStrToHPStr(Space(4), 4)
                     End If

@@ -130,14 +130,14 @@ Partial Public Class PERPAY
                                 .LineIdArea = CStr(QSSHPNET.VBStrToHPStr(Space(1), 1))
                             End If
                             If Not (LineIdNo Is Nothing) Then
-                                .LineIdNo = CStr(QSSHPNET.VBStrToHPStr(CStr(LineIdNo.PadRight(1)), 1))
+                                .LineIdNo = CStr(QSSHPNET.VBStrToHPStr(LineIdNo.PadRight(1), 1))
                             Else
-                                .LineIdNo = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(1)), 1))
+                                .LineIdNo = CStr(QSSHPNET.VBStrToHPStr(Space(1), 1))
                             End If
                             If Not (LineSeq Is Nothing) Then
-                                .LineSeq = CStr(QSSHPNET.VBStrToHPStr(CStr(LineSeq.PadRight(2)), 2))
+                                .LineSeq = CStr(QSSHPNET.VBStrToHPStr(LineSeq.PadRight(2), 2))
                             Else
-                                .LineSeq = CStr(QSSHPNET.VBStrToHPStr(CStr(Space(2)), 2))
+                                .LineSeq = CStr(QSSHPNET.VBStrToHPStr(Space(2), 2))
                             End If
                             ' The HP layout carries no audit fields. AuditId, AuditDate and
                             ' AuditTime are not written here, and the COBOL branch of FromString
