@@ -224,7 +224,7 @@ Partial Public Class BDEVOL
                     ' The managed array and the unmanaged buffer are both sized from the marshaled
                     ' size, so Copy moves exactly one record.
                     Dim len As Integer = SizeOf(Me)
-                    Dim arr(CInt(SizeOf(Me) - 1)) As Byte
+                    Dim arr(SizeOf(Me) - 1) As Byte
                     Dim ptr As IntPtr
                     ptr = AllocHGlobal(len)
                     Try

@@ -60,7 +60,7 @@ Partial Public Class PERPAY
                     'Convert
                     structObj = Marshal.PtrToStructure(pNativeData, Me.GetType())
                     If structObj Is Nothing Then
-                        returnMe = CType(New QDBIStruct, QDBIStruct)
+                        returnMe = New QDBIStruct
                     Else
                         returnMe = CType(structObj, QDBIStruct)
                     End If

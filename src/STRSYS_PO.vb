@@ -105,7 +105,7 @@ Partial Public Class STRSYS
             Private Shared Function StringToByteArray(ByVal str As String) As Byte()
                 Try
                     Dim enc As New System.Text.UnicodeEncoding()
-                    StringToByteArray = CType(enc.GetBytes(str), Byte())
+                    StringToByteArray = enc.GetBytes(str)
                 Catch e As Exception
                     MsgBox("Error in StringToByteArray.  Class>STRSYS and structure>PROGRAM_OPTION.  message>" & e.Message.ToString() & "<stacktrace>" & e.StackTrace.ToString())
                     Throw New ApplicationException("Error in StringToByteArray.  Class>STRSYS and structure>PROGRAM_OPTION.  message>" & e.Message.ToString() & "<stacktrace>" & e.StackTrace.ToString())

@@ -215,18 +215,18 @@ Partial Public Class SYSCTL
                     With sQDBIInt
                         ' A Nothing string is written as spaces of the field width. A non-null
                         ' value is right-padded to that width first.
-                        If MessageIdType IsNot Nothing Then .MessageIdType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(MessageIdType.PadRight(CInt(2)), 2) Else .MessageIdType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(2), 2)
-                        If MessageIdTo IsNot Nothing Then .MessageIdTo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(MessageIdTo.PadRight(CInt(6)), 6) Else .MessageIdTo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(6), 6)
+                        If MessageIdType IsNot Nothing Then .MessageIdType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(MessageIdType.PadRight(2), 2) Else .MessageIdType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(2), 2)
+                        If MessageIdTo IsNot Nothing Then .MessageIdTo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(MessageIdTo.PadRight(6), 6) Else .MessageIdTo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(6), 6)
                         ' The odometer value goes into the 9-character field. The largest value
                         ' that fits, 999,999,999, is below Int32.MaxValue, so the CInt on the read
                         ' side cannot overflow for it.
                         .MessageIdOdo = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(MessageIdOdo, 9, 0)
-                        If MessageIdSpace IsNot Nothing Then .MessageIdSpace = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(MessageIdSpace.PadRight(CInt(1)), 1) Else .MessageIdSpace = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                        If MessageIdSpace IsNot Nothing Then .MessageIdSpace = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(MessageIdSpace.PadRight(1), 1) Else .MessageIdSpace = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
                         ' In the QDBI layout Seq is written as a 4-character unsigned number. The
                         ' HP branch instead uses VarToCOMP into a 2-character field, so the two
                         ' layouts are not interchangeable.
                         .Seq = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(Seq, 4, 0)
-                        If Message IsNot Nothing Then .Message = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Message.PadRight(CInt(254)), 254) Else .Message = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(254), 254)
+                        If Message IsNot Nothing Then .Message = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Message.PadRight(254), 254) Else .Message = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(254), 254)
                         Return sQDBIInt.AsString()
                     End With
                 Catch e As Exception
@@ -238,12 +238,12 @@ Partial Public Class SYSCTL
             Else
                 Try
                     With sHPInt
-                        If MessageIdType IsNot Nothing Then .MessageIdType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(MessageIdType.PadRight(CInt(2)), 2) Else .MessageIdType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(2), 2)
-                        If MessageIdTo IsNot Nothing Then .MessageIdTo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(MessageIdTo.PadRight(CInt(6)), 6) Else .MessageIdTo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(6), 6)
+                        If MessageIdType IsNot Nothing Then .MessageIdType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(MessageIdType.PadRight(2), 2) Else .MessageIdType = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(2), 2)
+                        If MessageIdTo IsNot Nothing Then .MessageIdTo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(MessageIdTo.PadRight(6), 6) Else .MessageIdTo = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(6), 6)
                         .MessageIdOdo = LorroZo.TELTANORNetBase.QSSHPNET.VarToHPUnsignedNum(MessageIdOdo, 9, 0)
-                        If MessageIdSpace IsNot Nothing Then .MessageIdSpace = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(MessageIdSpace.PadRight(CInt(1)), 1) Else .MessageIdSpace = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
+                        If MessageIdSpace IsNot Nothing Then .MessageIdSpace = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(MessageIdSpace.PadRight(1), 1) Else .MessageIdSpace = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(1), 1)
                         .Seq = LorroZo.TELTANORNetBase.QSSHPNET.VarToCOMP(Seq, 4, 0)
-                        If Message IsNot Nothing Then .Message = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Message.PadRight(CInt(254)), 254) Else .Message = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(254), 254)
+                        If Message IsNot Nothing Then .Message = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Message.PadRight(254), 254) Else .Message = LorroZo.TELTANORNetBase.QSSHPNET.VBStrToHPStr(Space(254), 254)
                         Return sHPInt.AsString()
                     End With
                 Catch e As Exception
