@@ -110,9 +110,7 @@ Partial Public Class PERPAY
         ''' not changed.
         ''' </summary>
         Function StringToObject(ByVal str As String, ByVal DataFormatString As String) As IMasterfileRetriever Implements IMasterfileRetriever.StringToObject
-            Dim hpb As IMasterfileRetriever
-            hpb = FromString(str, DataFormatString)
-            Return hpb
+            Return FromString(str, DataFormatString)
         End Function
 
 

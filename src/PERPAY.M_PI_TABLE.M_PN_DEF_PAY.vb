@@ -343,18 +343,14 @@ Partial Public Class PERPAY
             ' padded "QDBI" also gets the QDBI size.
             If Trim(UCase(DataFormatString)) = "QDBI" Then
                 Try
-                    Dim temp As Integer
-                    temp = Marshal.SizeOf(sQDBIInt)
-                    Return temp
+                    Return Marshal.SizeOf(sQDBIInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeQDBI.  Class>PERPAY and structure>M_PN_DEF_PAY.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New System.ApplicationException("Error in GetSizeQDBI.  Class>PERPAY and structure>M_PN_DEF_PAY.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                 End Try
             Else
                 Try
-                    Dim temp As Integer
-                    temp = Marshal.SizeOf(sHPInt)
-                    Return temp
+                    Return Marshal.SizeOf(sHPInt)
                 Catch ex As Exception
                     MsgBox("Error in GetSizeMPE.  Class>PERPAY and structure>M_PN_DEF_PAY.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)
                     Throw New System.ApplicationException("Error in GetSizeMPE.  Class>PERPAY and structure>M_PN_DEF_PAY.  message>" & ex.Message.ToString & "<stacktrace>" & ex.StackTrace.ToString)

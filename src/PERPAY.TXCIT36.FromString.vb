@@ -125,9 +125,7 @@ Partial Public Class PERPAY
         End Function
 
         Public Function ObjectToString(obj As IMasterfileRetriever, DataFormatString As String) As String Implements IMasterfileRetriever.ObjectToString
-            Dim res As String
-            res = AsString(DataFormatString)
-            Return res
+            Return AsString(DataFormatString)
         End Function
 
         Public Function StringToObject(str As String, DataFormatString As String) As IMasterfileRetriever Implements IMasterfileRetriever.StringToObject

@@ -26,12 +26,11 @@ Partial Public Class PERPAY
 	End Function
 
 	''' <summary>
-	''' TXSIT41 is a structure, so returning it through the interface boxes a copy. Changes made
-	''' through the returned reference do not reach Obj.
+	''' TXSIT41 is a structure, so returning it through the interface boxes a copy of the record
+	''' FromString reads.
 	''' </summary>
 	Function StringToObject(str As String, DataFormatString As String) As IMasterfileRetriever Implements IMasterfileRetriever.StringToObject
-		Dim Obj As TXSIT41 = FromString(str, DataFormatString)
-		Return Obj
+		Return FromString(str, DataFormatString)
 	End Function
 
 
