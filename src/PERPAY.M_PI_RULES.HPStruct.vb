@@ -212,7 +212,7 @@ Partial Public Class PERPAY
             End Function
 
             ''' <summary>
-            ''' Same rules as HPStruct.FromString, except that str must cover 81 bytes.
+            ''' Same rules as HPStruct.FromString, except that the record is 81 bytes wide.
             ''' </summary>
             Friend Function FromString(ByVal str As String) As QDBIStruct
 

@@ -307,9 +307,8 @@ Partial Public Class PERPAY
                 Case Else
                     Try
                         With sHPInt
-                            ' Only the division number is assigned here, as a 2-digit number.
-                            ' Every other field of sHPInt is left as it already stands in the
-                            ' shared buffer.
+                            ' The division number, as a 2-digit number, is the only field of
+                            ' this layout.
                             .PcfDiNo = VarToHPUnsignedNum(PcfDiNo, 2, 0)
                             AsString = .AsString
                         End With
